@@ -335,7 +335,8 @@ namespace ZALDETIA.SchedulerNET
 			m_oSchedule.GroupingAssemblyInstruction= scheduleGeneralControl1.GroupingAssemblyInstruction;
 			m_oSchedule.Invisible 				   = scheduleGeneralControl1.Invisible;
 			m_oSchedule.ReleaseLocked			   = scheduleGeneralControl1.ReleaseLocked;
-			m_oSchedule.LinkToReportLists 		   = scheduleLinkToRelease1.LinkToReportLists;
+			if (m_LoadedScheduleLinkToReleaseControl)
+				m_oSchedule.LinkToReportLists 		   = scheduleLinkToRelease1.LinkToReportLists;
 			m_oSchedule.ReleaseChildAssembliesByWorkOrder = scheduleGeneralControl1.ReleaseChildAssembliesByWorkOrder;
 			m_oSchedule.IncludeUnscheduledItems   = scheduleGeneralControl1.IncludeUnscheduledItems;
 			m_oSchedule.SecuritySettings          = scheduleGeneralControl1.ScheduleSecuritySetting;
