@@ -109,6 +109,7 @@ namespace ZALDETIA.SchedulerNET
                     // FindStringExact returns -1 and the selection is cleared.
                     cboReason.SelectedIndex = cboReason.FindStringExact(fBoReasons.SelectedBackOrderReason.Reason);
                 }
+                fBoReasons.Dispose();
             }
             else
             {
