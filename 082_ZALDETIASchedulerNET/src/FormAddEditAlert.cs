@@ -433,6 +433,7 @@ namespace ZALDETIA.SchedulerNET
 				ZALDETIA.Errorhandler.ErrorHandler oErr = new ZALDETIA.Errorhandler.ErrorHandler(ex);
 				oErr.ShowDialog();
 				oErr.Dispose();
+				DialogResult = DialogResult.None;
 			}
 			finally
 			{
@@ -458,6 +459,7 @@ namespace ZALDETIA.SchedulerNET
 				PopulateUsers();
 			}
 			oForm.Close();
+			oForm.Dispose();
 		}
 
 		private void tsbtnRemove_Click(object sender, EventArgs e)
@@ -492,11 +494,11 @@ namespace ZALDETIA.SchedulerNET
 				return;
 			}
 
-			// SaveAlertType shows its own error dialog and does not rethrow, so the next line runs
-			// whether or not the save succeeded.
-			SaveAlertType();
-
+			// SaveAlertType shows its own error dialog and does not rethrow; on failure it resets
+			// DialogResult so the form stays open.
 			DialogResult = DialogResult.OK;
+
+			SaveAlertType();
 		}
 
 		/// <summary>
