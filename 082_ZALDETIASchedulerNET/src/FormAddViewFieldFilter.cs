@@ -401,7 +401,7 @@ namespace ZALDETIA.SchedulerNET
                     {
                         // The value is parsed under the current culture, then stored quoted as
                         // month/day/year, whatever the user typed.
-                        sCriteria = "'" + Convert.ToDateTime(sCriteria).ToString("MM/dd/yyyy") + "'";
+                        sCriteria = "'" + Convert.ToDateTime(sCriteria).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "'";
                     }
                     catch
                     {
