@@ -967,11 +967,9 @@ namespace ZALDETIA.SchedulerNET
 
                 oFENMEROCommand.ExecuteNonQuery();
             }
-            catch (Exception e)
+            catch (Exception)
             {
-                ErrorHandler oErrHandler = new ErrorHandler(e);
-                oErrHandler.ShowDialog();
-                oErrHandler.Dispose();
+                throw;
             }
             finally
             {
@@ -1001,11 +999,9 @@ namespace ZALDETIA.SchedulerNET
                 SetCommandTimeout(ref oFENMEROCommand);
                 oFENMEROCommand.ExecuteNonQuery();
             }
-            catch (Exception e)
+            catch (Exception)
             {
-                ErrorHandler oErrHandler = new ErrorHandler(e);
-                oErrHandler.ShowDialog();
-                oErrHandler.Dispose();
+                throw;
             }
             finally
             {
@@ -1038,8 +1034,7 @@ namespace ZALDETIA.SchedulerNET
                 foreach (BacklogView oBacklogView in backlogViews)
                 {
                     // Builds an ID list such as "12,15,7". Callers pass a nonempty list: with
-                    // none, LastIndexOf returns -1, Remove throws, and the catch below shows the
-                    // error.
+                    // none, LastIndexOf returns -1 and Remove throws to the caller.
                     oSW.Append(oBacklogView.ViewID.ToString() + ",");
                 }
                 //remove last comma
@@ -1070,11 +1065,9 @@ namespace ZALDETIA.SchedulerNET
                 }
                 oDR.Close();
             }
-            catch (Exception e)
+            catch (Exception)
             {
-                ErrorHandler oErrHandler = new ErrorHandler(e);
-                oErrHandler.ShowDialog();
-                oErrHandler.Dispose();
+                throw;
             }
             finally
             {
@@ -1811,11 +1804,9 @@ namespace ZALDETIA.SchedulerNET
                 oXmlWriter.Close();
                 oXmlWriter = null;
             }
-            catch (Exception e)
+            catch (Exception)
             {
-                ErrorHandler oErrHandler = new ErrorHandler(e);
-                oErrHandler.ShowDialog();
-                oErrHandler.Dispose();
+                throw;
             }
         }
         #endregion
