@@ -249,7 +249,7 @@ namespace ZALDETIA.SchedulerNET
                     inclusionFilters, 
                     exclusionFilters, 
                     _config.FENMEROConnectionString, 
-                    _config.CommandTimeOut).ConfigureAwait(false);
+                    _config.CommandTimeOut);
             }
             else
             {
@@ -359,10 +359,10 @@ namespace ZALDETIA.SchedulerNET
             try
             {
                 // create stored procedure for restoring
+                this._restoreCancellationTokenSource = new CancellationTokenSource();
                 await this.CreateRestoreStoredProcedureAsync();
                 
                 // restore quotes
-                this._restoreCancellationTokenSource = new CancellationTokenSource();
                 Progress<(int Count, string SalesOrderNumber)> progress = new Progress<(int Count, string SalesOrderNumber)>(p =>
                 {
                     this.restoreProgressBar.Value = p.Count;
