@@ -3,6 +3,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 using System.Collections.Generic;
+using System.Globalization;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.SchedulerNET;
@@ -415,6 +416,10 @@ namespace ZALDETIA.SchedulerNET
 
         private void ToggleInactive()
         {
+            if (m_oDataTable == null)
+            {
+                return;
+            }
             // The pending cell edit is committed before the view changes under it.
             dgvTemplates.EndEdit();
             if (this.tsbShowInactive.Checked)
@@ -427,9 +432,41 @@ namespace ZALDETIA.SchedulerNET
                 // leaves that side open. Rows with Status false are never loaded at all. For
                 // example, a template whose effective date is tomorrow stays hidden until Show
                 // Inactive is checked.
-                m_oDataTable.DefaultView.RowFilter = "(EffectiveDate IS NULL OR EffectiveDate <= #" + DateTime.Today.Date + "#) AND (ExpirationDate IS NULL OR ExpirationDate >= #" + DateTime.Today.Date + "#)";
+                m_oDataTable.DefaultView.RowFilter = "(EffectiveDate IS NULL OR EffectiveDate <= #" + DateTime.Today.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) + "#) AND (ExpirationDate IS NULL OR ExpirationDate >= #" + DateTime.Today.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) + "#)";
             }
             dgvTemplates.DataSource = m_oDataTable;
+            RestoreRowStates();
+        }
+
+        /// <summary>
+        /// The grid rebuilds its rows when the view changes, so rows flagged by Delete are hidden
+        /// again and the cell locks from load are applied again.
+        /// </summary>
+        private void RestoreRowStates()
+        {
+            foreach (DataGridViewRow dr in dgvTemplates.Rows)
+            {
+                if (dr.Cells["Status"].Value is bool && !(bool)dr.Cells["Status"].Value)
+                {
+                    if (dr == dgvTemplates.CurrentRow)
+                    {
+                        dgvTemplates.CurrentCell = null;
+                    }
+                    dr.Visible = false;
+                }
+                else if (dr.Cells["CostType"].Value != null && dr.Cells["CostType"].Value != System.DBNull.Value && (LandedCostCostType)dr.Cells["CostType"].Value != LandedCostCostType.Auto)
+                {
+                    dr.Cells["RateType"].ReadOnly = true;
+                    dr.Cells["RateType"].ToolTipText = "This field is disabled when the cost type is not Auto";
+                    if ((LandedCostCostType)dr.Cells["CostType"].Value == LandedCostCostType.Manual)
+                    {
+                        dr.Cells["Cost"].Style.BackColor = System.Drawing.Color.LightGray;
+                        dr.Cells["Cost"].ToolTipText = "This field is disabled when the cost type is Manual";
+                        dr.Cells["Cost"].Value = System.DBNull.Value;
+                        dr.Cells["Cost"].ReadOnly = true;
+                    }
+                }
+            }
         }
 
         private SqlConnection GetFENMEROConn()
@@ -446,6 +483,10 @@ namespace ZALDETIA.SchedulerNET
         /// </summary>
         private void tsbAdd_Click(object sender, EventArgs e)
         {
+            if (m_oDataTable == null)
+            {
+                return;
+            }
             // The inserted row stays in the database even if the dialog is cancelled, so this flag
             // tells Cancel that unaccepted rows must be removed again.
             m_HasUnverifiedRows = true;
@@ -483,6 +524,10 @@ namespace ZALDETIA.SchedulerNET
 
         private void btnAccept_Click(object sender, EventArgs e)
         {
+            if (m_oDataTable == null)
+            {
+                return;
+            }
             bool allValid = true;
             // The message is reset so that only the first failing row's message is shown.
             m_sErrorMessage = "";
@@ -547,13 +592,20 @@ namespace ZALDETIA.SchedulerNET
                 }
                 m_oDataAdapter.Update(m_oDataTable);
             }
-            m_oSqlConnection.Close();
+            if (m_oSqlConnection != null)
+            {
+                m_oSqlConnection.Close();
+            }
             DialogResult = DialogResult.Cancel;
             Close();
         }
 
         private void dgvTemplates_CellClick(object sender, DataGridViewCellEventArgs e)
         {
+            if (dgvTemplates.CurrentCell == null)
+            {
+                return;
+            }
             if (dgvTemplates.CurrentCell.ColumnIndex == dgvTemplates.Columns.IndexOf(dgvTemplates.Columns["Filters"]))
             {
                 // Rows added through Add already carry their ID, because Add inserts them at once.

@@ -57,10 +57,9 @@ namespace ZALDETIA.SchedulerNET.Tests
                 return dialog is ThreadExceptionDialog ? DialogResult.Ignore : DialogResult.Cancel;
             });
 
-            Assert.Equal(2, dialogs.Count);
-            Assert.Equal("Error", dialogs[0]);
+            Assert.Equal(new[] { "Error" }, dialogs);
             Assert.Contains("ConnectionString", error);
-            // Its Load then fails on the templates it lacks, which Mono hands to Application.OnThreadException: the main window stays, and opens the next screen.
+            // The screen then opens with no templates: the main window stays, and opens the next screen.
             Assert.False(m_oWindow.IsDisposed);
             using (Form queue = (Form)m_oWindow.OpenScreen("Schedules/Monitor Complete Queue"))
                 Assert.True(queue.Visible);
