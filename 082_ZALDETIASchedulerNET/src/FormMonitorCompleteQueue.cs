@@ -25,12 +25,24 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>The data adapter for the connection to the database.</summary>
         private BaseDataAccess m_oDataAccess;
 
+        /// <summary>Status images shared by every status cell, released when the form is disposed.</summary>
+        private Bitmap m_bmpWarning;
+        private Bitmap m_bmpMachines;
+        private Bitmap m_bmpBlank;
+
         /// <summary>
         /// Constructor.
         /// </summary>
         public FormMonitorCompleteQueue()
         {
             InitializeComponent();
+
+            using (Image src = Properties.Resources.XPWarning)
+                m_bmpWarning = new Bitmap(src, 16, 16);
+            using (Image src = Properties.Resources.XPMachines)
+                m_bmpMachines = new Bitmap(src, 16, 16);
+            m_bmpBlank = Properties.Resources.blank;
+            this.Disposed += delegate { m_bmpWarning.Dispose(); m_bmpMachines.Dispose(); m_bmpBlank.Dispose(); };
 
             // F1 on this form opens HELP_FILE_TOPIC in HELP_FILE_NAME as a topic page.
             hpHelpProvider = new HelpProvider();
@@ -168,20 +180,20 @@ namespace ZALDETIA.SchedulerNET
                         if (hasErrors == true)
                         {
                             dgvWorkOrders.Rows[orderRowNum].Cells[colStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPWarning, 16, 16);
+                                m_bmpWarning;
                             dgvWorkOrders.Rows[orderRowNum].Cells[colStatus.Name].ToolTipText =
                                 "This row has errored out during processing";
                         }
                         else if (rowInfo["LockID"] != System.DBNull.Value && Convert.ToInt32(rowInfo["LockID"]) > 0)
                         {
                             dgvWorkOrders.Rows[orderRowNum].Cells[colStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPMachines, 16, 16);
+                                m_bmpMachines;
                             dgvWorkOrders.Rows[orderRowNum].Cells[colStatus.Name].ToolTipText =
                                 "This row is being processed right now";
                         }
                         else
                             dgvWorkOrders.Rows[orderRowNum].Cells[colStatus.Name].Value =
-                                Properties.Resources.blank;
+                                m_bmpBlank;
 
                         // The queue key is kept as a string in Tag. The button handlers convert it
                         // back to an int and pass it to the data access calls, so this must stay
@@ -236,20 +248,20 @@ namespace ZALDETIA.SchedulerNET
                         if (hasErrors == true)
                         {
                             dgvShipment.Rows[shipRowNum].Cells[colShipStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPWarning, 16, 16);
+                                m_bmpWarning;
                             dgvShipment.Rows[shipRowNum].Cells[colShipStatus.Name].ToolTipText =
                                 "This row has errored out during processing";
                         }
                         else if (rowInfo["LockID"] != System.DBNull.Value && Convert.ToInt32(rowInfo["LockID"]) > 0)
                         {
                             dgvShipment.Rows[shipRowNum].Cells[colShipStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPMachines, 16, 16);
+                                m_bmpMachines;
                             dgvShipment.Rows[shipRowNum].Cells[colShipStatus.Name].ToolTipText =
                                 "This row is being processed right now";
                         }
                         else
                             dgvShipment.Rows[shipRowNum].Cells[colShipStatus.Name].Value =
-                                Properties.Resources.blank;
+                                m_bmpBlank;
 
                         dgvShipment.Rows[shipRowNum].Tag = rowInfo["IndexKey"].ToString();
                     }
@@ -300,20 +312,20 @@ namespace ZALDETIA.SchedulerNET
                         if (hasErrors == true)
                         {
                             dgvSalesOrders.Rows[rowNumber].Cells[colSOStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPWarning, 16, 16);
+                                m_bmpWarning;
                             dgvSalesOrders.Rows[rowNumber].Cells[colSOStatus.Name].ToolTipText =
                                 "This row has errored out during processing";
                         }
                         else if (rowInfo["LockID"] != System.DBNull.Value && Convert.ToInt32(rowInfo["LockID"]) > 0)
                         {
                             dgvSalesOrders.Rows[rowNumber].Cells[colSOStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPMachines, 16, 16);
+                                m_bmpMachines;
                             dgvSalesOrders.Rows[rowNumber].Cells[colSOStatus.Name].ToolTipText =
                                 "This row is being processed right now";
                         }
                         else
                             dgvSalesOrders.Rows[rowNumber].Cells[colSOStatus.Name].Value =
-                                Properties.Resources.blank;
+                                m_bmpBlank;
 
                         dgvSalesOrders.Rows[rowNumber].Tag = rowInfo["IndexKey"].ToString();
                     }
@@ -365,21 +377,21 @@ namespace ZALDETIA.SchedulerNET
                         if (hasErrors == true)
                         {
                             dgvAssemblies2.Rows[assem2RowNum].Cells[colAssembly2Status.Name].Value =
-                                new Bitmap(Properties.Resources.XPWarning, 16, 16);
+                                m_bmpWarning;
                             dgvAssemblies2.Rows[assem2RowNum].Cells[colAssembly2Status.Name].ToolTipText =
                                 "This row has errored out during processing";
                         }
                         else if (rowInfo["LockID"] != System.DBNull.Value && Convert.ToInt32(rowInfo["LockID"]) > 0)
                         {
                             dgvAssemblies2.Rows[assem2RowNum].Cells[colAssembly2Status.Name].Value =
-                                new Bitmap(Properties.Resources.XPMachines, 16, 16);
+                                m_bmpMachines;
                             dgvAssemblies2.Rows[assem2RowNum].Cells[colAssembly2Status.Name].ToolTipText =
                                 "This row is being processed right now";
                         }
                         else
                         {
                             dgvAssemblies2.Rows[assem2RowNum].Cells[colAssembly2Status.Name].Value =
-                                Properties.Resources.blank;
+                                m_bmpBlank;
                         }
 
                         // The key goes into the same shared queue as the first three grids, so
@@ -435,20 +447,20 @@ namespace ZALDETIA.SchedulerNET
                         if (hasErrors == true)
                         {
                             dgvParts.Rows[partRowNum].Cells[colPartStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPWarning, 16, 16);
+                                m_bmpWarning;
                             dgvParts.Rows[partRowNum].Cells[colPartStatus.Name].ToolTipText =
                                 "This row has errored out during processing";
                         }
                         else if (rowInfo["LockID"] != System.DBNull.Value && Convert.ToInt32(rowInfo["LockID"]) > 0)
                         {
                             dgvParts.Rows[partRowNum].Cells[colPartStatus.Name].Value =
-                                new Bitmap(Properties.Resources.XPMachines, 16, 16);
+                                m_bmpMachines;
                             dgvParts.Rows[partRowNum].Cells[colPartStatus.Name].ToolTipText =
                                 "This row is being processed right now";
                         }
                         else
                             dgvParts.Rows[partRowNum].Cells[colPartStatus.Name].Value =
-                                Properties.Resources.blank;
+                                m_bmpBlank;
 
                         dgvParts.Rows[partRowNum].Tag = rowInfo["IndexKey"].ToString();
                     }
@@ -506,20 +518,20 @@ namespace ZALDETIA.SchedulerNET
                     if (hasErrors == true)
                     {
                         dgvAssemblies.Rows[rowNumber].Cells[colAssmStatus.Name].Value =
-                            new Bitmap(Properties.Resources.XPWarning, 16, 16);
+                            m_bmpWarning;
                         dgvAssemblies.Rows[rowNumber].Cells[colAssmStatus.Name].ToolTipText =
                             "This row has errored out during processing.";
                     }
                     else if (dr["LockID"] != System.DBNull.Value && Convert.ToInt32(dr["LockID"]) > 0)
                     {
                         dgvAssemblies.Rows[rowNumber].Cells[colAssmStatus.Name].Value =
-                            new Bitmap(Properties.Resources.XPMachines, 16, 16);
+                            m_bmpMachines;
                         dgvAssemblies.Rows[rowNumber].Cells[colAssmStatus.Name].ToolTipText =
                             "This row is being processed right now.";
                     }
                     else
                         dgvAssemblies.Rows[rowNumber].Cells[colAssmStatus.Name].Value =
-                            Properties.Resources.blank;
+                            m_bmpBlank;
 
                     dgvAssemblies.Rows[rowNumber].Tag = dr["IndexKey"].ToString();
                 }
