@@ -99,9 +99,15 @@ namespace ZALDETIA.SchedulerNET
             this.cboGroups.DataSource = this.m_oDataAccess.GetAllGroupsLimitedInfo();
 
             // Selecting an item fires the change handler, which loads the first user's and first
-            // group's ticks. Both lists need at least one entry, or this throws.
-            this.cboUsers.SelectedIndex = 0;
-            this.cboGroups.SelectedIndex = 0;
+            // group's ticks. An empty list is left with no selection.
+            if (this.cboUsers.Items.Count > 0)
+            {
+                this.cboUsers.SelectedIndex = 0;
+            }
+            if (this.cboGroups.Items.Count > 0)
+            {
+                this.cboGroups.SelectedIndex = 0;
+            }
         }
 
         // **************************
