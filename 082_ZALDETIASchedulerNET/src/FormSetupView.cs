@@ -191,6 +191,8 @@ namespace ZALDETIA.SchedulerNET
 				// carries ID 0 like a new view.
 				m_oView = oView.CloneMe();
 				m_oView.ID = 0;
+				// The grid is rebuilt so its rows hold the clone's fields.
+				PopulateGrid();
 			}
 			m_ID = 0;
 
