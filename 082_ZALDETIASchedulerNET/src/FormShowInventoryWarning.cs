@@ -134,6 +134,11 @@ namespace ZALDETIA.SchedulerNET
                 // The last column fills the grid's remaining width.
                 dgvInventory.Columns[dgvInventory.Columns.Count - 1].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
             }
+            else
+            {
+                _inventoryWarningsBindingList.Clear();
+                _inventoryWarningsContents.ForEach(ai => _inventoryWarningsBindingList.Add(ai));
+            }
 
             // This must run before DeleteSessionSpecificValues below. Both queries read the
             // assembly instances stored under sessionAssyID, and those are removed once both have
