@@ -367,6 +367,10 @@ namespace ZALDETIA.SchedulerNET
             {
                 m_oComparers = new ArrayList();
             }
+            else
+            {
+                m_oComparers.Clear();
+            }
 
             ShippingViewField field;
             ObjectComparer.SortOrders order;
