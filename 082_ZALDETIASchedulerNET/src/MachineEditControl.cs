@@ -119,7 +119,7 @@ namespace ZALDETIA.SchedulerNET
                     ret = false;
                     MessageBox.Show(this.ParentForm, "Path File is not valid");
                 }
-                if (!System.IO.Directory.Exists(txtPathFile.Text.Trim()))
+                else if (!System.IO.Directory.Exists(txtPathFile.Text.Trim()))
                 {
                     ret = false;
                     MessageBox.Show(this.ParentForm, "Path File is not valid");
@@ -133,7 +133,7 @@ namespace ZALDETIA.SchedulerNET
                     ret = false;
                     MessageBox.Show(this.ParentForm, "Path File 2 is not valid");
                 }
-                if (!System.IO.Directory.Exists(txtPathFile2.Text.Trim()))
+                else if (!System.IO.Directory.Exists(txtPathFile2.Text.Trim()))
                 {
                     ret = false;
                     MessageBox.Show(this.ParentForm, "Path File 2 is not valid");
