@@ -394,26 +394,28 @@ namespace ZALDETIA.SchedulerNET
 
                 if (frm.DialogResult == DialogResult.OK)
                 {
+                    SchedulerActiveReport oOriginal = mAllReports[oReport.ID];
+                    var originalPrinterName = oOriginal.PrinterName;
                     oReport.ViewID = frm.ViewID;
                     oReport.QuantityToPrint = frm.QuantityToPrint;
                     oReport.PrinterName = frm.PrinterName;
                     oReport.ViewName = frm.ViewName;
-                    // The grid cells are refreshed by hand because the rows are filled from
-                    // values, not bound to the report objects.
-                    row.Cells[colView.Index].Value = oReport.ViewName;
-                    row.Cells[colPrinterName.Index].Value = oReport.PrinterName;
 
                     if (frm.ClearedFields)
                     {
                         // Clearing the fields restores the printer from the entry held for this ID
                         // in the full list, which is the object passed in AllReports and not the
                         // selected copy held in the row's Tag.
-                        SchedulerActiveReport oOriginal = mAllReports[oReport.ID];
                         oReport.DefaultPrinter = oOriginal.DefaultPrinter;
-                        oReport.PrinterName = oOriginal.PrinterName;
+                        oReport.PrinterName = originalPrinterName;
                     }
                     else
                         oReport.DefaultPrinter = frm.DefaultPrinter;
+
+                    // The grid cells are refreshed by hand because the rows are filled from
+                    // values, not bound to the report objects.
+                    row.Cells[colView.Index].Value = oReport.ViewName;
+                    row.Cells[colPrinterName.Index].Value = oReport.PrinterName;
                 }
             }
         }
