@@ -61,8 +61,8 @@ namespace ZALDETIA.SchedulerNET
 			//This call is required by the Windows Form Designer.
 			InitializeComponent();
 			
-			// Gives the Sequence getter a parseable value before any caller sets it; int.Parse
-			// throws on empty text.
+			// Gives the Sequence box a starting value of 0 before any caller sets it; empty or
+			// non-numeric text also reads back as 0.
 			txtSequence.Text = "0";
 
 			LoadComboBoxes();
@@ -670,7 +670,12 @@ namespace ZALDETIA.SchedulerNET
 
 		public int Sequence
 		{
-			get { return int.Parse(txtSequence.Text); }
+			get
+			{
+				int iSequence = 0;
+				int.TryParse(txtSequence.Text.Trim(), out iSequence);
+				return iSequence;
+			}
 			set { txtSequence.Text = value.ToString(); }
 		}
 
