@@ -185,6 +185,8 @@ namespace ZALDETIA.SchedulerNET
                     machine.ViewID = oViewResult.ID;
                     row.Cells["dgcolView"].Value = oViewResult.Name;
                 }
+
+                oForm.Dispose();
             }
             else
             {
