@@ -158,7 +158,7 @@ namespace ZALDETIA.SchedulerNET
             get
             {
                 Boolean oValidState = true;
-                if (GetCheckedWorkstations().Count > 1)
+                if (GetSelectedSchedules().Count > 1)
                 {
                     oValidState = false;
                     ZALDETIABox.Show("Parent master schedule can't have more than one workstation !",
