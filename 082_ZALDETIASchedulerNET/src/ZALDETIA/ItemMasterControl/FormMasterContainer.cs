@@ -935,6 +935,7 @@ namespace ZALDETIA.ItemMasterControl
                 DoSearch();
                 PopulateComboSearch();
             }
+            formContainer.Dispose();
         }
         private void EditContainer()
         {
@@ -945,6 +946,7 @@ namespace ZALDETIA.ItemMasterControl
                 DoSearch();
             }
             PopulateComboSearch();
+            formContainer.Dispose();
         }
         /// <summary>
         /// The container loaded here is the first selected row. Its code goes into the
@@ -954,7 +956,7 @@ namespace ZALDETIA.ItemMasterControl
         private void DeleteContainer()
         {
             DialogResult drResult = DialogResult.No;
-            bool bSuccess = true;
+            bool bAnyDeleted = false;
             ContainerWithQuantity container = m_oDataAccess.GetContainer(((ContainerViewTag)lstContainer.SelectedItems[0].Tag).ID, true);
 
             //check items inside container
@@ -1012,17 +1014,16 @@ namespace ZALDETIA.ItemMasterControl
                                                                     InventoryTransactionDocType.Others,
                                                                     TransactionSources.Scheduler, null);
                     }
-                    bSuccess = m_oDataAccess.DeleteContainer(((ContainerViewTag)lstContainer.SelectedItems[i].Tag).ID);
+                    bAnyDeleted |= m_oDataAccess.DeleteContainer(((ContainerViewTag)lstContainer.SelectedItems[i].Tag).ID);
                 }
 
-                if (bSuccess)
+                if (bAnyDeleted)
                 {
                     if (iSelectedContainerParentID != 0)
                     {
                         alAfterContainerQty = m_oDataAccess.GetContainerAndAllParents(iSelectedContainerParentID);
                     }
-                    // Runs only when bSuccess is true. bSuccess holds the result of the last
-                    // DeleteContainer call in the loop.
+                    // Runs when at least one DeleteContainer call in the loop succeeded.
                     m_oDataAccess.BubbleUpContainerTransaction(0, "Delete container " + container.ContainerCode, alBeforeContainerQty, alAfterContainerQty);
                 }
                 DoSearch();
@@ -1130,8 +1131,8 @@ namespace ZALDETIA.ItemMasterControl
         }
 
         /// <summary>
-        /// Runs on the background search thread. LoadPreferences ends in ViewUpdate, and BindData
-        /// and UpdateUI marshal back to the UI thread through Invoke.
+        /// Runs on the background search thread. Only the query runs here; LoadPreferences and
+        /// PopulateView are invoked on the UI thread.
         /// </summary>
         private void DoRefreshSearch()
         {
@@ -1140,8 +1141,9 @@ namespace ZALDETIA.ItemMasterControl
                 m_oView = ContainerView.GenerateDefaultView();
             }
 
-            LoadPreferences();
-            PopulateView(m_oDataAccess.GetContainerView(m_oView, m_oCurrentFilters));
+            this.Invoke(new BindDataDelegate(LoadPreferences));
+            DataTable dtView = m_oDataAccess.GetContainerView(m_oView, m_oCurrentFilters);
+            this.Invoke(new BindDataDelegate(delegate { PopulateView(dtView); }));
         }
         /// <summary>
         /// Builds one ViewItem per row, with values in the same order as m_oView.Fields.
@@ -1676,9 +1678,10 @@ namespace ZALDETIA.ItemMasterControl
                 //-- if the view has already been changed by the user, do not disturb it.
                 if (!m_bManuallyChangedView)
                 {
+                    XmlTextReader textReader = null;
                     try
                     {
-                        XmlTextReader textReader = new XmlTextReader(m_sPreferenceFile);
+                        textReader = new XmlTextReader(m_sPreferenceFile);
                         // With no resolver, the preference XML cannot pull in external entities or
                         // DTDs.
                         textReader.XmlResolver = null;
@@ -1704,6 +1707,11 @@ namespace ZALDETIA.ItemMasterControl
                     {
                         Console.WriteLine(ex.Message);
                         LoadDefaultPreferences();
+                    }
+                    finally
+                    {
+                        if (textReader != null)
+                            textReader.Close();
                     }
                 }
             }
@@ -2061,6 +2069,7 @@ namespace ZALDETIA.ItemMasterControl
             formViewContainer = new FormViewContainer(((ContainerViewTag)lstContainer.SelectedItems[0].Tag).ID, m_oDataAccess);
 
             formViewContainer.ShowDialog(this);
+            formViewContainer.Dispose();
         }
 
         /// <summary>
