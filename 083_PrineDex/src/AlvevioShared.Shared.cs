@@ -157,10 +157,10 @@ namespace PrineDex
                         string productGroup = GetLineItemMasterExtraField(lim, "ProductGroup");
                         if (!String.IsNullOrEmpty(productGroup))
                         {
-                            List<string> ProductGroups = productGroup.Split(',').ToList();
+                            List<string> ProductGroups = productGroup.Split(',').Select(g => g.Trim()).ToList();
                             // A master's ProductGroup list is applied without the emptiness check
                             // below, so a single master can leave the quote with no groups at all.
-                            // Names are not trimmed after the split, so "A, B" yields " B".
+                            // Names are trimmed after the split, so "A, B" yields "B".
                             quote.AssociatedProductGroups = quote.AssociatedProductGroups.Intersect(ProductGroups).ToList();
                         }
                         if (lim.AssociatedProductGroups.Count > 0)
