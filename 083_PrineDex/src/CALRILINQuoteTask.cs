@@ -141,7 +141,31 @@ namespace PrineDex
         public int DeadlineDay
         {
             get { return this.EndDay + this.BufferDays; }
-            set { this.BufferDays = value - this.EndDay; }
+            set
+            {
+                if (m_bDeserializing)
+                    m_nPendingDeadlineDay = value;
+                else
+                    this.BufferDays = value - this.EndDay;
+            }
+        }
+
+        private bool m_bDeserializing;
+        private int? m_nPendingDeadlineDay;
+
+        [OnDeserializing]
+        private void OnDeserializingTask(StreamingContext context)
+        {
+            m_bDeserializing = true;
+            m_nPendingDeadlineDay = null;
+        }
+
+        [OnDeserialized]
+        private void OnDeserializedTask(StreamingContext context)
+        {
+            m_bDeserializing = false;
+            if (m_nPendingDeadlineDay.HasValue)
+                this.BufferDays = m_nPendingDeadlineDay.Value - this.EndDay;
         }
         #endregion
 
@@ -384,8 +408,8 @@ namespace PrineDex
             }
 
             int thisDay = numDays;
-            // ChildLinks must have been set before this is called, because this loop runs on it
-            // directly.
+            // ChildLinks may be unset, and then the task counts as having no children.
+            if (oTask.ChildLinks != null)
             foreach (TormeVex.QuoteWFLink link in oTask.ChildLinks)
             {
                 TormeVex.QuoteTask childTask = link.ChildTask;
