@@ -17,7 +17,7 @@ namespace PrineDex
     }
 
     /// <summary>
-    /// DiscountName does not raise PropertyChanged, so bound views are not told when it changes.
+    /// DiscountName raises PropertyChanged, so bound views are told when it changes.
     /// </summary>
     public class Discount : INotifyPropertyChanged
     {
@@ -29,7 +29,7 @@ namespace PrineDex
         public String DiscountName
         {
             get { return m_sDiscountName; }
-            set { m_sDiscountName = value; }
+            set { m_sDiscountName = value; OnPropertyChanged("DiscountName"); }
         }
         public String Description { get; set; }
 
@@ -227,8 +227,8 @@ namespace PrineDex
         }
 
         /// <summary>
-        /// Raises the change with the name "Deleted", not "IsDeleted", so a binding to IsDeleted
-        /// does not update.
+        /// Raises the change with the names "Deleted" and "IsDeleted", so a binding to IsDeleted
+        /// updates.
         /// </summary>
         public bool IsDeleted
         {
@@ -239,6 +239,7 @@ namespace PrineDex
                 {
                     m_bDeleted = value;
                     OnPropertyChanged("Deleted");
+                    OnPropertyChanged("IsDeleted");
                 }
             }
         }
