@@ -8,7 +8,7 @@ namespace PrineDex
     /// <summary>
     /// Used for displaying discount when in discount wizard
     /// </summary>
-    public class ClientDiscountDetail
+    public class ClientDiscountDetail : INotifyPropertyChanged
     {
         public ClientDiscountDetail()
         {
@@ -112,8 +112,7 @@ namespace PrineDex
         #region INotifyPropertyChanged
 
         /// <summary>
-        /// The class does not declare INotifyPropertyChanged, so binding does not listen to this
-        /// event through that interface.
+        /// Raised through INotifyPropertyChanged so bindings are told when a property changes.
         /// </summary>
         public event PropertyChangedEventHandler PropertyChanged;
         protected void OnPropertyChanged(string propertyName)
