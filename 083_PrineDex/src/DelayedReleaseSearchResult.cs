@@ -508,7 +508,7 @@ namespace PrineDex
             //Set Address value
             if (bSoldToMatch && bJobInfoMatch && !string.IsNullOrEmpty(strSoldTo))
             {
-                m_sAddress = strSoldTo + ", " + strJobInfo;
+                m_sAddress = string.IsNullOrEmpty(strJobInfo) ? strSoldTo : strSoldTo + ", " + strJobInfo;
             }
             else if (bJobInfoMatch)
             {
