@@ -100,10 +100,15 @@ namespace PrineDex
         }
 
         /// <summary>
-        /// MemberwiseClone copies the reference to m_Errors, so errors added to a clone also show
+        /// The clone gets its own copy of m_Errors, so errors added to a clone do not show
         /// on the original.
         /// </summary>
-        public object Clone() => MemberwiseClone();
+        public object Clone()
+        {
+            var copy = (ImportDiscount)MemberwiseClone();
+            copy.m_Errors = new List<string>(m_Errors);
+            return copy;
+        }
 
         /// <summary>
         /// a peropety that displays text if Error exist and can be used for generating error report
