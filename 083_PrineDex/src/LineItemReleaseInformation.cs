@@ -174,8 +174,8 @@ namespace PrineDex
             set
             {
                 // Line breaks become spaces so the description fits on one grid row. A null value
-                // throws here.
-                string strClean = value.Replace(Environment.NewLine, " ").
+                // is kept as null.
+                string strClean = value == null ? null : value.Replace(Environment.NewLine, " ").
                     Replace("\r\n", " ").
                     Replace("\n", " ").
                     Replace("\r", " ");
