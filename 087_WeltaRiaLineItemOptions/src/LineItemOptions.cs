@@ -244,6 +244,10 @@ namespace WeltaRia.LineItemOptions
                     }
                 }
             }
+            else
+            {
+                iAssemblyID = AddAssemblyRecord(parentMultLevBom, lineItemID, parentAssemblyID, bomData, ref bomTables);
+            }
 
             if (rootLevel)
             {
@@ -444,9 +448,8 @@ namespace WeltaRia.LineItemOptions
             double dblCapacityUsed = 0;
             nodeData = GetNodeData(routingNode, "capacityused", 0);
             Double.TryParse(nodeData, out dblCapacityUsed);
-            // CapacityUsed is written only when Sequence parsed to a positive number, because this
-            // test uses iNodeData from the Sequence step.
-            if (iNodeData > 0)
+            // CapacityUsed is written only when it parsed to a positive number.
+            if (dblCapacityUsed > 0)
                 routingRow["CapacityUsed"] = dblCapacityUsed;
 
             bomTables.Tables["BOMRoutings"].Rows.Add(routingRow);
