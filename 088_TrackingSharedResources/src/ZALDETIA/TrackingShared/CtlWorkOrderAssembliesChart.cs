@@ -395,14 +395,15 @@ namespace ZALDETIA.TrackingShared
                             leadTimeCounter++;
                             
                             // A day is coloured only if it lies inside the grid, falls within the
-                            // first LeadTime working days, is not on the completion day's MM/dd
-                            // header, and is strictly before CompleteDate. Counting only working
+                            // first LeadTime working days and, when there is a completion date, is
+                            // not on its MM/dd header and is strictly before it. Counting only working
                             // days can run past the last column, so the column check keeps the
                             // index in range.
                             if ((this.dgvMain.Rows.Count > iRowIndex) && 
                                 (row3.Cells.Count > iColIndex) && (leadTimeCounter <= row2.LeadTime) && 
-                                (this.dgvMain.Columns[iColIndex].HeaderText != row2.CompleteDate.ToString("MM/dd")) && 
-                                (dtCellDate < row2.CompleteDate))
+                                ((row2.CompleteDate == DateTime.MinValue) ||
+                                ((this.dgvMain.Columns[iColIndex].HeaderText != row2.CompleteDate.ToString("MM/dd")) && 
+                                (dtCellDate < row2.CompleteDate))))
                             {
                                 row3.Cells[iColIndex].Style.BackColor = assemblyColor;
                                 row3.Cells[iColIndex].Style.SelectionBackColor = Color.Orange;
