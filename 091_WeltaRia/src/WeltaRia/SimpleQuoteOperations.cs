@@ -439,8 +439,8 @@ namespace WeltaRia
         /// <param name="quoteLastModified">Returns the quote last modified.</param>
         public bool SaveQuote(clsQuotation quote, bool dirty, bool deleteMissingLines, bool suppressUI, bool temporarySave, bool saveLineItems, bool saveLineItemsInParallel, out DateTime quoteLastModified)
         {
-            // On the remote path rc becomes true once the header is saved and is then overwritten
-            // by each line master save result.
+            // On the remote path rc becomes true once the header is saved and is then set to false
+            // by any failed line master save.
             bool rc = false;
             Guid gQuoteHistoryID;
             // Totals are recalculated before saving unless the caller opted out, so the saved
@@ -469,7 +469,7 @@ namespace WeltaRia
                     foreach (clsLineItemMaster oLIM in quote.LineItemMasterListToDelete)
                     {
                         // With DisplayCopyLinesCheckBox on, deleted masters are saved with a
-                        // deleted flag and the pending list is cleared. Otherwise they are deleted
+                        // deleted flag and the pending list is cleared once all succeed. Otherwise they are deleted
                         // outright and the list is kept.
                         if (m_oAppObject.AppConfig.DisplayCopyLinesCheckBox)
                         {
@@ -484,7 +484,7 @@ namespace WeltaRia
                         }
                     }
 
-                    if (m_oAppObject.AppConfig.DisplayCopyLinesCheckBox)
+                    if (m_oAppObject.AppConfig.DisplayCopyLinesCheckBox && rc)
                     {
                         quote.LineItemMasterListToDelete.Clear();
                     }
@@ -536,9 +536,11 @@ namespace WeltaRia
                             // false.
                             foreach (clsLineItemMaster oLIM in quote)
                             {
-                                rc = cLIMM.AddSmart(quote.QuotationID, oLIM, gQuoteHistoryID, qlm, quote.HashCodeTypeVersion);
-                                if (!rc)
+                                if (!cLIMM.AddSmart(quote.QuotationID, oLIM, gQuoteHistoryID, qlm, quote.HashCodeTypeVersion))
+                                {
+                                    rc = false;
                                     break;
+                                }
                             }
                         }
                     }
