@@ -478,6 +478,7 @@ namespace ResourceScheduling
                         AppointmentCancellationForm dialog = new AppointmentCancellationForm();
                         dialog.Initialize(m_oAppointment, m_oUser, m_oDataAccess);
                         dialog.ShowDialog();
+                        dialog.Dispose();
                     }
 
                     this.DialogResult = DialogResult.OK;
@@ -555,7 +556,8 @@ namespace ResourceScheduling
             }
 
             // Equal start and end times are rejected as well as earlier ones.
-            if (dtpEndTime.Value.CompareTo(dtpStartTime.Value) <= 0)
+            if (new DateTime(dtpEndDate.Value.Year, dtpEndDate.Value.Month, dtpEndDate.Value.Day, dtpEndTime.Value.Hour, dtpEndTime.Value.Minute, 0).CompareTo(
+                new DateTime(dtpStartDate.Value.Year, dtpStartDate.Value.Month, dtpStartDate.Value.Day, dtpStartTime.Value.Hour, dtpStartTime.Value.Minute, 0)) <= 0)
             {
                 MessageBox.Show(ResourceSchedulingResource.Strings.TheEndTimeHasToBeAfterTheStartTime, ResourceSchedulingResource.Strings.Appointment, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return false;
@@ -652,6 +654,7 @@ namespace ResourceScheduling
 
                 dialog.Initialize(this.m_oInstallationCharges, this.m_oConfig.AlternateRowColor);
                 dialog.ShowDialog();
+                dialog.Dispose();
             }
         }
 
@@ -707,6 +710,8 @@ namespace ResourceScheduling
                 igr.Tag = row;
             }
 
+            this.igridHeldItems.ResumeLayout();
+
             this.m_bLoading = false;
         }
 
@@ -753,6 +758,7 @@ namespace ResourceScheduling
                 ZALDETIA.GeneralUI.FormQuoteAttachments dialog = new ZALDETIA.GeneralUI.FormQuoteAttachments(this.Icon, quote, this.m_oIDataAccess, true, this.m_oAppObject);
 
                 dialog.ShowDialog(this);
+                dialog.Dispose();
             }
         }
     }
