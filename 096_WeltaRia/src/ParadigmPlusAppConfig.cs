@@ -3694,10 +3694,10 @@ namespace WeltaRia
                             break;
 
                         case "AlternateUOMFractionalTolerance":
-                            // First tried as a plain number in the current culture. If that fails,
+                            // First tried as a plain number in the invariant culture. If that fails,
                             // the text is read as a fraction, so "1/64" gives 0.015625, the same
                             // as the default.
-                            if (!float.TryParse(sVal, out m_fAlternateUOMFractionalTolerance))
+                            if (!float.TryParse(sVal, NumberStyles.Float | NumberStyles.AllowThousands, useFormat, out m_fAlternateUOMFractionalTolerance))
                             {
                                 m_fAlternateUOMFractionalTolerance =
                                     TormeVex.GeneralMath.ConvertFractionToDecimal(sVal);
