@@ -140,9 +140,9 @@ namespace ZALDETIA.StockUnitManagement
 
             // For example, "OK" merged with "Warnings" gives "Warnings", while "A" merged with "B"
             // gives "A / B".
-            if (Left.ShortMessage == null || Left.ShortMessage.Equals(OK_MESSAGE, StringComparison.InvariantCultureIgnoreCase))
+            if (string.IsNullOrEmpty(Left.ShortMessage) || Left.ShortMessage.Equals(OK_MESSAGE, StringComparison.InvariantCultureIgnoreCase))
                 ShortMessage = Right.ShortMessage;
-            else if (Right.ShortMessage == null || Right.ShortMessage.Equals(OK_MESSAGE, StringComparison.InvariantCultureIgnoreCase))
+            else if (string.IsNullOrEmpty(Right.ShortMessage) || Right.ShortMessage.Equals(OK_MESSAGE, StringComparison.InvariantCultureIgnoreCase))
                 ShortMessage = Left.ShortMessage;
             else
                 ShortMessage = Left.ShortMessage + " / " + Right.ShortMessage;
@@ -377,7 +377,7 @@ namespace ZALDETIA.StockUnitManagement
             Doc.LoadXml(XML1);
 
             if (Doc.DocumentElement != null) 
-                msgs1 = Doc.DocumentElement.InnerText;
+                msgs1 = System.Security.SecurityElement.Escape(Doc.DocumentElement.InnerText);
 
             var msgs2 = string.Empty;
 
@@ -386,7 +386,7 @@ namespace ZALDETIA.StockUnitManagement
             DocB.LoadXml(XML2);
 
             if (DocB.DocumentElement != null) 
-                msgs2 = DocB.DocumentElement.InnerText;
+                msgs2 = System.Security.SecurityElement.Escape(DocB.DocumentElement.InnerText);
 
             return "<messages>" + msgs1 + msgs2 + "</messages>";
         }
