@@ -206,9 +206,7 @@ namespace ZALDETIA.SchedulerNET
             this.LoadSerializedAssemblies(n.OuterXml);
 
             n = e.SelectSingleNode("parts");
-            // Loaded parts are appended to the current Parts list, which is not cleared first.
-            // Loading into an instance that already has parts produces duplicates. Instructions
-            // and assemblies, by contrast, are replaced.
+            // Loaded parts replace the current Parts list, as instructions and assemblies do.
             if (n != null)
                 this.LoadSerializedParts(n.OuterXml);
         }
@@ -342,6 +340,7 @@ namespace ZALDETIA.SchedulerNET
 
             doc.LoadXml(PartsXml);
             XmlElement docElement = doc.DocumentElement;
+            this.Parts = new List<DataDefinitionPart>();
             DataDefinitionPart p;
 
             foreach (XmlNode n in docElement.ChildNodes)
