@@ -321,9 +321,10 @@ END
             {
                 // The column list for the custom table is read once and cached, just like the
                 // table name.
-                if (_extraColumnsInCustomQuoteArchiveSearchTable == null)
+                List<string> extraColumns = _extraColumnsInCustomQuoteArchiveSearchTable;
+                if (extraColumns == null)
                 {
-                    _extraColumnsInCustomQuoteArchiveSearchTable = new List<string>();
+                    extraColumns = new List<string>();
 
                     string columnQuery = "SELECT COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @TableName";
                     using (SqlConnection connection = new SqlConnection(fenmeroConnectionString))
@@ -338,25 +339,26 @@ END
                                 {
                                     string sColumn = reader[0]?.ToString();
                                     if (sColumn != null && (sColumn.ToUpperInvariant() == "QUOTENAME" || sColumn.ToUpperInvariant() == "PROJECTNAME"))
-                                        _extraColumnsInCustomQuoteArchiveSearchTable.Add(sColumn.ToUpperInvariant());
+                                        extraColumns.Add(sColumn.ToUpperInvariant());
                                 }
                             }
                         }
                     }
+                    _extraColumnsInCustomQuoteArchiveSearchTable = extraColumns;
                 }
 
                 // The custom table may lack QuoteName. The column is then dropped from the SELECT
                 // and its filters are removed from the caller's lists, because a filter on a
                 // missing column would make the query fail. Note that the caller's lists are
                 // changed here.
-                if (!_extraColumnsInCustomQuoteArchiveSearchTable.Contains("QUOTENAME"))
+                if (!extraColumns.Contains("QUOTENAME"))
                 {
                     query = query.Replace(", A.QuoteName", "");        // Remove the join on quote name           
                     inclusionFilters.RemoveAll(f => f.Item1.ToUpperInvariant() == "QUOTENAME");   // Remove any filters for this column
                     exclusionFilters.RemoveAll(f => f.Item1.ToUpperInvariant() == "QUOTENAME");   // Remove any filters for this column
                 }
 
-                if (!_extraColumnsInCustomQuoteArchiveSearchTable.Contains("PROJECTNAME"))
+                if (!extraColumns.Contains("PROJECTNAME"))
                 {
                     query = query.Replace(", A.ProjectName", "");        // Remove the join on project name           
                     inclusionFilters.RemoveAll(f => f.Item1.ToUpperInvariant() == "PROJECTNAME");   // Remove any filters for this column
