@@ -128,14 +128,15 @@ namespace ZALDETIA.SchedulerNET
             isInt1 = Int64.TryParse(n1, out i1);
             isInt2 = Int64.TryParse(n2, out i2);
 
-            // Two values with equal leading digits, such as "12A" and "12B", return 0 here and
-            // never reach the text comparison.
-            if (isInt1 && isInt2)
+            // Two values with equal leading digits, such as "12A" and "12B", fall through to the
+            // text comparison.
+            if (isInt1 && isInt2 && i1 != i2)
             {
                 return i1.CompareTo(i2) * x;
             }
 
-            // Culture-sensitive string comparison, used when either value has no leading digits.
+            // Culture-sensitive string comparison, used when either value has no leading digits
+            // or both have equal leading digits.
             return s1.CompareTo(s2) * x;
         }
 
