@@ -221,6 +221,11 @@ namespace ZALDETIA.SchedulerNET
 			oClone.FrameNumber = this.FrameNumber;
 			oClone.SashNumber = this.SashNumber;
 			oClone.Color = this.Color;
+			oClone.PartNumber = this.PartNumber;
+			oClone.ModelNumber = this.ModelNumber;
+			oClone.Code = this.Code;
+			oClone.StockLength = this.StockLength;
+			oClone.OriginalRepeatCount = this.OriginalRepeatCount;
 
 			return oClone;
 		}
@@ -631,7 +636,7 @@ namespace ZALDETIA.SchedulerNET
 
 			// The MaterialLength element and the Profile element are required. A missing one makes
 			// SelectSingleNode return null and the InnerText read throw.
-			m_fMaterialCutLength = double.Parse(myNode.SelectSingleNode("MaterialLength").InnerText, formatInfo);
+			m_fMaterialLength = double.Parse(myNode.SelectSingleNode("MaterialLength").InnerText, formatInfo);
 			m_sProfileID = myNode.SelectSingleNode("Profile").InnerText;
 
 			XmlNode nodeCuts = myNode.SelectSingleNode("CutParts");
