@@ -83,6 +83,10 @@ namespace ZALDETIA.SchedulerNET
                     case "ZALDETIA.SchedulerNET.WeightType":
                         ClassName.GetProperty(PropertyName).SetValue(Object, (WeightType)Convert.ToInt32(Value), null);
                         break;
+
+                    case "ZALDETIA.SchedulerNET.InternalShipmentStatus":
+                        ClassName.GetProperty(PropertyName).SetValue(Object, (InternalShipmentStatus)Convert.ToInt32(Value), null);
+                        break;
                 }
             }
         }
