@@ -30,7 +30,7 @@ namespace ValmeVo
             {
                 // Reached only when the configured icon path is non-empty and the file exists, so
                 // a bad path leaves the default icon.
-                this.Icon = BitmapFrame.Create(new Uri(appObject.AppConfig.ApplicationIcon)) as ImageSource;
+                this.Icon = BitmapFrame.Create(new Uri(System.IO.Path.GetFullPath(appObject.AppConfig.ApplicationIcon))) as ImageSource;
             }
 
             this.DataContext = this.m_bidSheetWizardViewModel;
