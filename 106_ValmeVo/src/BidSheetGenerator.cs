@@ -36,9 +36,10 @@ namespace ValmeVo
             {
                 // if manufacturer or user has multiple clients, need to search for the client. 
                 string sQuickSearchHeader = "Select Client";
-                // The icon path is not checked here, unlike in BidSheetDialog, so it has to point
-                // at a readable icon file.
-                var formClientSearch = new FormClientSearch(new System.Drawing.Icon(appObject.AppConfig.ApplicationIcon),
+                // As in BidSheetDialog, a missing icon file is allowed and no icon is passed.
+                string iconPath = appObject.AppConfig.ApplicationIcon;
+                var clientSearchIcon = (!string.IsNullOrEmpty(iconPath) && System.IO.File.Exists(iconPath)) ? new System.Drawing.Icon(iconPath) : null;
+                var formClientSearch = new FormClientSearch(clientSearchIcon,
                                                             sQuickSearchHeader, appObject, programmingPoints);
                 
                 if (formClientSearch.ShowDialog() == System.Windows.Forms.DialogResult.OK)
