@@ -67,6 +67,10 @@ namespace ValmeVo.ViewModels
                 // the bid sheet and the bound property.
                 m_bidSheet.QuestionCombinations = GlobalChanges = parsedGlobalChanges.ToList();
             }
+            else
+            {
+                GlobalChanges = m_bidSheet.QuestionCombinations;
+            }
         }
 
         /// <summary>
