@@ -283,11 +283,11 @@ namespace ValmeVo.ViewModels
 
         private void OnWindowsetSelectedChanged(object sender, PropertyChangedEventArgs e)
         {
-            // Only displayed windowsets are gathered, so a selected one hidden by the filter is
-            // left out of the bid sheet's selection.
+            // All loaded windowsets are gathered, so a selected one hidden by the filter stays in
+            // the bid sheet's selection.
             if (e.PropertyName == "IsSelected")
             {
-                m_bidSheet.SelectedWindowsets = WindowsetsToDisplay.ToList().FindAll(ws => ws.IsSelected);
+                m_bidSheet.SelectedWindowsets = Windowsets.FindAll(ws => ws.IsSelected);
 
                 // when the selected windowset changes
                 if (this.m_bidSheet.HasDimensionsSelected() || this.m_bidSheet.HasQuestionsSelected())
