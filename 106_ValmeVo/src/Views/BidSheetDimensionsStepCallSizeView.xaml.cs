@@ -39,10 +39,9 @@ namespace ValmeVo.Views
                     grdWidthHeaders.ColumnDefinitions[1].Width = new GridLength(SystemParameters.HorizontalScrollBarHeight);
                 }
             }
-            // The height header is also re-synced at offset zero. HorizontalOffset is compared
-            // against the cells' vertical offset, so this test can't be relied on alone for the
-            // reset back to the top.
-            if (GridHeightHeaderScrollBar.HorizontalOffset != GridCellsScroll.VerticalOffset || GridCellsScroll.VerticalOffset == 0)
+            // The height header is also re-synced at offset zero, so the reset back to the top
+            // always applies.
+            if (GridHeightHeaderScrollBar.VerticalOffset != GridCellsScroll.VerticalOffset || GridCellsScroll.VerticalOffset == 0)
             {
                 GridHeightHeaderScrollBar.ScrollToVerticalOffset(GridCellsScroll.VerticalOffset);
 
