@@ -278,9 +278,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
         private void PopulateProcessing(DataTable resultsTable)
         {
-            // These are declared outside the row loop and never cleared. A row whose column is
-            // missing or DBNull therefore keeps the previous row's value, and the blank check
-            // below can only reject rows that come before a field has been read once.
+            // These are declared outside the row loop and reset at the start of each row. A row
+            // whose column is missing or DBNull therefore leaves that field blank, and the blank
+            // check below rejects it.
             string strBatchId = "";
             string strBatchName = "";
             string strNumberOfAttempts = "";
@@ -301,6 +301,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         for (int iRow = 0; iRow < resultsTable.Rows.Count; iRow++)
                         {
                             DataRow dr = resultsTable.Rows[iRow];
+                            strBatchId = strBatchName = strNumberOfAttempts = strDateAdded = strReleaseProcessed = strReportProcessed = strMachineProcessed = strHasError = strReleaseQueueId = strNumAssemblies = "";
 
                             if (resultsTable.Columns.Contains("BatchID") && dr["BatchID"] != DBNull.Value)
                             {
@@ -426,10 +427,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         for (int iRow = 0; iRow < resultsTable.Rows.Count; iRow++)
                         {
                             DataRow dr = resultsTable.Rows[iRow];
+                            strBatchId = strName = strNumAssemblies = strStartDate = strCompDate = "";
 
                             // BID takes precedence. BatchID is read only when BID is missing or
-                            // null in this row. The same carry-over from previous rows applies
-                            // here as in PopulateProcessing.
+                            // null in this row. The values are reset for each row here as in
+                            // PopulateProcessing.
                             if (resultsTable.Columns.Contains("BID") && dr["BID"] != DBNull.Value)
                             {
                                 strBatchId = dr["BID"].ToString();
@@ -502,6 +504,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 FormViewBatchErrors frmViewErrors = new FormViewBatchErrors();
                 frmViewErrors.Initialize(m_oDataAccess, alBatchIDs);
                 frmViewErrors.ShowDialog();
+                frmViewErrors.Dispose();
             }
             else
             {
