@@ -371,6 +371,8 @@ namespace ZALDETIA.SchedulerNET
 				sName = oOrder.ShippingName;
 
 				prime = m_oDA.GetPrimeStreamForWorkOrder(oItem.LineItemID, ZALDETIA.View.ViewImagePullFrom.Parts);
+				try
+				{
 
 				// Grab the prime container for storing the primes
 				DrawDXF = new ZALDETIA.Controls.RenderControl.DrawDXF.RenderDXF();
@@ -412,6 +414,12 @@ namespace ZALDETIA.SchedulerNET
 
 				oWriter = null;
 				prime.Close();prime = null;
+				}
+				finally
+				{
+					if(oWriter != null) oWriter.Close();
+					if(prime != null) prime.Close();
+				}
 
 				// Get the BOM for this line item
 				sBOM = m_oDA.GetBOMForLineItem(oItem.LineItemID.ToString());
@@ -509,6 +517,9 @@ namespace ZALDETIA.SchedulerNET
 			newFileWriter.Write(allReport);
 			newFileWriter.Close();
 
+			try
+			{
+
             // Generate the report
             PurchaseReportGrouped orgReport = new PurchaseReportGrouped();
             orgReport.ds.FileURL = sNewFile;
@@ -525,12 +536,15 @@ namespace ZALDETIA.SchedulerNET
 				rv.ViewReport(orgReport);
 				rv.ShowDialog(this);
 			}
-
-			// The temporary XML is removed only after the report has been run, exported and
-			// viewed.
+			}
+			finally
+			{
+			// The temporary XML is removed after the report has been run, exported and
+			// viewed, or when any of those steps fails.
 			if(File.Exists(sNewFile))
 			{
 				File.Delete(sNewFile);
+			}
 			}
 
 			return true;
@@ -640,9 +654,11 @@ namespace ZALDETIA.SchedulerNET
 
 		private void buttonOK_Click(object sender, System.EventArgs e)
 		{
-			// Each path out of this handler must reset the cursor; an exception in ProcessParts
-			// leaves it as the wait cursor.
+			// Each path out of this handler resets the cursor, including an exception in
+			// ProcessParts.
 			this.Cursor = Cursors.WaitCursor;
+			try
+			{
 			if(!VerifyInput())
 			{
 				this.Cursor = Cursors.Default;
@@ -653,8 +669,11 @@ namespace ZALDETIA.SchedulerNET
 				DialogResult = DialogResult.OK;
 				Close();
 			}
-
+			}
+			finally
+			{
 			this.Cursor = Cursors.Default;
+			}
 		}
 
 		private void buttonCancel_Click(object sender, System.EventArgs e)
