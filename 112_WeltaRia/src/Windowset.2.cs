@@ -820,15 +820,6 @@ namespace WeltaRia
 						myXmlTextWriter.WriteEndElement();
 					}
 
-					// The condition tests the windowset's VisualIndicator, but the value written
-					// is the mull's own.
-					if (this.VisualIndicator != null && !this.VisualIndicator.Equals(String.Empty))
-					{
-						myXmlTextWriter.WriteStartElement("visualindicator", null);
-						myXmlTextWriter.WriteAttributeString("Value", m.VisualIndicator);
-						myXmlTextWriter.WriteEndElement();
-					}
-
 					myXmlTextWriter.WriteStartElement("height", null);
 					myXmlTextWriter.WriteAttributeString("Value", SerParams.FloatToString(m.Height));
 					myXmlTextWriter.WriteEndElement();
