@@ -91,8 +91,10 @@ namespace ZALDETIA.Controls.VirtualListView
             {
                 if (value is ListViewItem)
                 {
-                    // Does not set _colType, so a collection filled only this way stays Blank.
+                    // The first item added makes an empty collection a ListViewItem collection.
                     int idx = base.Add(value);
+                    if (_colType == CollectionType.Blank)
+                        _colType = CollectionType.ListViewItemCollection;
                     SetVirtualItemCount();
                     return idx;
                 }
@@ -111,20 +113,22 @@ namespace ZALDETIA.Controls.VirtualListView
                 if (_colType == CollectionType.ArrayList)
                     throw new ArgumentException("Can not mix ListViewItem with other collection type", "value");
                 int idx;
-                // In a ListViewItem collection the array becomes one item, each element a subitem;
-                // null becomes an empty string.
+                // In a ListViewItem collection the array becomes one item, element 0 its text and
+                // the rest subitems; null becomes an empty string.
                 if (_colType == CollectionType.ListViewItemCollection)
                 {
                     //break the array into the listview item and subitems
                     ListViewItem item = new ListViewItem();
                     ListViewItem.ListViewSubItemCollection subitems = item.SubItems;
 
+                    int col = 0;
                     foreach (object colValue in value)
                     {
-                        if (colValue != null)
-                            subitems.Add(colValue.ToString());
+                        string colText = colValue != null ? colValue.ToString() : string.Empty;
+                        if (col++ == 0)
+                            item.Text = colText;
                         else
-                            subitems.Add(string.Empty);
+                            subitems.Add(colText);
                     }
                     idx = base.Add(item);
                 }
@@ -256,8 +260,22 @@ namespace ZALDETIA.Controls.VirtualListView
             /// <param name="comp"></param>
             public void Sort(IComparer comp)
             {
-                innerList.Sort(comp);
-                // Indexes change with sorting, while checked states stay tied to indexes.
+                // The items are sorted together with their old indexes so checked states move with them.
+                object[] keys = innerList.ToArray();
+                int[] order = new int[keys.Length];
+                for (int i = 0; i < order.Length; i++)
+                    order[i] = i;
+                Array.Sort(keys, order, comp);
+                bool[] checks = new bool[order.Length];
+                for (int i = 0; i < order.Length; i++)
+                    checks[i] = GetCheckedState(order[i]);
+                _checkedStates.Clear();
+                for (int i = 0; i < order.Length; i++)
+                {
+                    innerList[i] = keys[i];
+                    if (checks[i])
+                        _checkedStates.Add(i, true);
+                }
                 owner.Refresh();
             }
 
@@ -324,18 +342,18 @@ namespace ZALDETIA.Controls.VirtualListView
                                     PropertyInfo pi;
                                     if (cnt > 0)
                                     {
-                                        // Property values are cast to string, so a mapped property
-                                        // must be of type string.
+                                        // Property values are converted to strings, so a mapped
+                                        // property may be of any type.
                                         pi = iType.GetProperty(mapNames[0]);
                                         if (pi != null && pi.CanRead)
-                                            lvitem.Text = (string)pi.GetValue(iObj, null);
+                                            lvitem.Text = Convert.ToString(pi.GetValue(iObj, null));
                                     }
                                     for (int i = 1; i < cnt; i++)
                                     {
                                         string propertyName = mapNames[i];
                                         pi = iType.GetProperty(propertyName);
                                         if (pi != null && pi.CanRead)
-                                            lvitem.SubItems.Add((string)pi.GetValue(iObj, null));
+                                            lvitem.SubItems.Add(Convert.ToString(pi.GetValue(iObj, null)));
                                     }
                                 }
                                 else
@@ -364,10 +382,10 @@ namespace ZALDETIA.Controls.VirtualListView
             public new void Clear() 
             {
                 base.Clear();
-                // The count is sent before the type is reset, so Count reads the emptied inner
+                // The type is reset before the count is sent, so Count reads the emptied inner
                 // list.
-                SetVirtualItemCount();
                 _colType = CollectionType.Blank;
+                SetVirtualItemCount();
                 _checkedStates.Clear();
                 // Refresh must run on the control's thread; from other threads it is marshalled
                 // there.
@@ -420,7 +438,11 @@ namespace ZALDETIA.Controls.VirtualListView
                 // Items of other types are ignored without an error.
                 if (item is ListViewItem)
                 {
+                    if (_colType != CollectionType.Blank && _colType != CollectionType.ListViewItemCollection)
+                        throw new ArgumentException("Can not mix ListViewItem with other collection type", "item");
                     base.Insert(index, item);
+                    if (_colType == CollectionType.Blank)
+                        _colType = CollectionType.ListViewItemCollection;
                     SetVirtualItemCount();
                 }
             }
@@ -458,8 +480,7 @@ namespace ZALDETIA.Controls.VirtualListView
                 // Any failure is swallowed, so removing an item not in the list does nothing.
                 try
                 {
-                    base.Remove(item);
-                    SetVirtualItemCount();
+                    RemoveAt(base.IndexOf(item));
                 }
                 catch { }
 
@@ -474,9 +495,18 @@ namespace ZALDETIA.Controls.VirtualListView
                 try
                 {
                     base.RemoveAt(index);
-                    // Checks of later rows keep their old indexes and do not move up.
+                    // Checks of later rows move up one index with their rows.
                     if (_checkedStates.ContainsKey(index))
                         _checkedStates.Remove(index);
+                    for (int i = index + 1; i <= Count; i++)
+                    {
+                        if (_checkedStates.ContainsKey(i))
+                        {
+                            bool rowCheck = (bool)_checkedStates[i];
+                            _checkedStates.Remove(i);
+                            _checkedStates.Add(i - 1, rowCheck);
+                        }
+                    }
                     SetVirtualItemCount();
 
                 }
@@ -512,6 +542,7 @@ namespace ZALDETIA.Controls.VirtualListView
                 {
                     if (_checkedStates.ContainsKey(row))
                         _checkedStates.Remove(row);
+                    UncheckStoredItem(row);
                 }
             }
             internal void SetAllCheckedState(bool check)
@@ -527,6 +558,8 @@ namespace ZALDETIA.Controls.VirtualListView
                 {
                     // Unchecking all drops the table and starts an empty one.
                     _checkedStates.ReCreateHash(100);
+                    for (int i = 0; i < base.Count; i++)
+                        UncheckStoredItem(i);
                 }
 
             }
@@ -534,6 +567,16 @@ namespace ZALDETIA.Controls.VirtualListView
             {
                 // Missing rows read as unchecked.
                 return ((_checkedStates.ContainsKey(row) && (bool)_checkedStates[row]));
+            }
+            private void UncheckStoredItem(int row)
+            {
+                // Stored ListViewItems keep a checked flag laid on by reads; clear it with the table.
+                if (_colType == CollectionType.ListViewItemCollection && row >= 0 && row < base.Count)
+                {
+                    ListViewItem stored = base[row] as ListViewItem;
+                    if (stored != null)
+                        stored.Checked = false;
+                }
             }
 
         }
