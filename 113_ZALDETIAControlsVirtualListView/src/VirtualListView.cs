@@ -163,6 +163,11 @@ namespace ZALDETIA.Controls.VirtualListView
                 mySelectedItems = null;
             }
             base.Dispose(disposing);
+            if (lvPtr != IntPtr.Zero)
+            {
+                Marshal.FreeHGlobal(lvPtr);
+                lvPtr = IntPtr.Zero;
+            }
         }
 
         #endregion
@@ -219,7 +224,8 @@ namespace ZALDETIA.Controls.VirtualListView
         {
             // Clearing items here also clears checked states and refreshes the control, before the
             // base class drops the handle.
-            myItems.Clear();
+            if (myItems != null)
+                myItems.Clear();
             base.OnHandleDestroyed(e);
         }
 
@@ -524,6 +530,7 @@ namespace ZALDETIA.Controls.VirtualListView
                 // Moves the origin so brushes line up with the clip area and not the bitmap
                 // corner.
                 g.RenderingOrigin = new Point(-clip.Left, -clip.Top);
+                g.TranslateTransform(-clip.Left, -clip.Top);
 
                 if (cItems > 0)
                 {
@@ -547,9 +554,8 @@ namespace ZALDETIA.Controls.VirtualListView
 
                 // put the bitmap on the screen
                 Graphics captialGraphics = Graphics.FromHdc(ps.hdc);
-                // The bitmap goes to 0,0 with the size of the clip, so the paint region is assumed
-                // to start at the top-left.
-                captialGraphics.DrawImage(bmp, 0, 0);
+                // The bitmap has the size of the clip and goes to the clip's top-left corner.
+                captialGraphics.DrawImage(bmp, clip.Left, clip.Top);
                 captialGraphics.Dispose();
 
                 g.Dispose();
