@@ -862,6 +862,10 @@ namespace WeltaRia.GrillePattern
 					
 					
 				}
+				else
+				{
+					tempQuestion.Visible = true;
+				}
 			}
 			
 			// A single spoke is drawn only when the radius shape check passed and no support bars
