@@ -809,7 +809,8 @@ namespace ZALDETIA.AutoloaderLib
 
             try
             {
-                MailMessage message = new MailMessage();
+                using (MailMessage message = new MailMessage())
+                {
 
                 message.From = new MailAddress(EmailFrom);
 
@@ -821,11 +822,13 @@ namespace ZALDETIA.AutoloaderLib
                 message.Body = "Autoloader failed to update the terminal server located at " + Assembly.GetExecutingAssembly().Location + " on " + Environment.MachineName + " with the follow message: \n\n" + Message;
                 message.Subject = "Autoloader Failure: " + DateTime.Now.ToString(Thread.CurrentThread.CurrentCulture);
 
-                SmtpClient sc = new SmtpClient(EmailServer);
-
-                sc.Send(message);
+                using (SmtpClient sc = new SmtpClient(EmailServer))
+                {
+                    sc.Send(message);
+                }
 
                 bResult = true;
+                }
             }
             catch (Exception e)
             {
@@ -855,7 +858,8 @@ namespace ZALDETIA.AutoloaderLib
 
             try
             {
-                MailMessage message = new MailMessage();
+                using (MailMessage message = new MailMessage())
+                {
 
                 message.From = new MailAddress(EmailFrom);
 
@@ -867,10 +871,12 @@ namespace ZALDETIA.AutoloaderLib
                 message.Body = sMessage;
                 message.Subject = " Maximum Throttling Count Exceeded : " + DateTime.Now.ToString(Thread.CurrentThread.CurrentCulture);
 
-                SmtpClient sc = new SmtpClient(EmailServer);
-
-                sc.Send(message);
+                using (SmtpClient sc = new SmtpClient(EmailServer))
+                {
+                    sc.Send(message);
+                }
                 bResult = true;
+                }
 
             }
             catch (Exception e)
