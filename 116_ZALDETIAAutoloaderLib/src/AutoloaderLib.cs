@@ -134,6 +134,7 @@ namespace ZALDETIA.AutoloaderLib
                         if (acPatchesCachedFiles == AutoloaderCacheCode.ACC_DATAVALID || acPatchesCachedFiles == AutoloaderCacheCode.ACC_DATAOLD)
                         {
                             bSaveToCache = true;
+                            bDownloadedFromCache = false;
                             arc = m_oDataAccessModule.GetServerUnzippedPKManifest(ref pkUnzippedManifest, configuratorVersion, ConfiguratorID.ToString(), pkVersion, UpdateServer, SessionID, sBrand);
                         }
                         else
@@ -310,11 +311,12 @@ namespace ZALDETIA.AutoloaderLib
                         arc = m_oDataAccessModule.GetServerZippedPKManifest(ref pkManifest, configuratorVersion, ConfiguratorID.ToString(), pkVersion, UpdateServer, SessionID, sBrand);
                 }
 
-                // On failure pkManifest is not cleared. A cached read that failed the corruption
-                // check and then had no server fallback may still hold the corrupt text, so
-                // callers should rely on the return value.
+                // On failure pkManifest is cleared. A cached read that failed the corruption
+                // check and then had no server fallback would otherwise still hold the corrupt
+                // text.
                 if (arc != AutoloaderReturnCode.ERC_SUCCESS)
                 {
+                    pkManifest = String.Empty;
                     oLogUtil.PostMessage("Failed to download product knowledge manifest " + manifestName + " from " + (bDownloadedFromCache ? "the cache" : "server " + UpdateServer) + ". Autoloader returned code " + arc.ToString(), "AutoloaderLib.GetZippedPKManifest");
                     bReturnVal = false;
                 }
@@ -376,14 +378,15 @@ namespace ZALDETIA.AutoloaderLib
                 arc = m_oDataAccessModule.GetPKManifest(ref pkManualManifest, sManualCachePath + @"\" + sManualManifestName);
                 if (arc == AutoloaderReturnCode.ERC_SUCCESS)
                 {
-                    // A corrupt manual manifest is blanked, but processing continues. The success
-                    // message still logs, and the flag override below still applies.
+                    // A corrupt manual manifest is blanked and processing stops, so neither the
+                    // success message nor the flag override below applies.
                     var sCorruption = this.CheckPKManifestCorruption(pkManualManifest, sManualManifestName, bUsePKPatchFiles ? PKManifestFileType.PatchManual : PKManifestFileType.Manual);
 
                     if (string.IsNullOrEmpty(sCorruption) == false)
                     {
                         pkManualManifest = String.Empty;
                         this.oLogUtil.PostMessage("Product knowledge manifest " + sManualManifestName + " is corrupted.", "AutoloaderLib.GetZippedPKManifest");
+                        return;
                     }
 
                     oLogUtil.PostMessage("Successfully retrieved product knowledge manifest " + sManualManifestName + " from the cache.", "AutoloaderLib.GetZippedPKManifest");
@@ -610,8 +613,8 @@ namespace ZALDETIA.AutoloaderLib
         {
             DownloadSources Source = DownloadSources.None;
             ZALDETIA.Autoloader.AutoloaderReturnCode returnCode = ZALDETIA.Autoloader.AutoloaderReturnCode.ERC_SUCCESS;
-            // bestServer is accepted but UpdateServer is passed on in its place.
-            return GetChunkedNZipped(ref fileChunkNZip, fileName, chunkSize, UpdateServer, Validate, UseDataCache, out Source, ref returnCode);
+            // bestServer is passed on as the server to download from and check the session with.
+            return GetChunkedNZipped(ref fileChunkNZip, fileName, chunkSize, bestServer, Validate, UseDataCache, out Source, ref returnCode);
         }
 
         public bool GetChunkedNZipped(ref byte[] fileChunkNZip, String fileName, int chunkSize, String bestServer, bool Validate, bool UseDataCache, out DownloadSources DownloadSource, ref ZALDETIA.Autoloader.AutoloaderReturnCode Arc)
