@@ -242,8 +242,8 @@ namespace WeltaRia.ThreadManager
 
 
                     mtDeleteExternalQuotes.RecieveMessage += new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnRecieveMessageHandler(this.MessageProcessed);
-                    mtDeleteExternalQuotes.ContactChanged += new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnContactChanged(this.ContactsChanged);
-                    mtDeleteExternalQuotes.DownloadQuote += new  ZALDETIAMessageManager.DeleteExternalQuotesThread.OnDownloadQuote(this.DownloadQuote);
+                    mtDeleteExternalQuotes.ContactChanged += new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnContactChanged(this.ContactsChangedHandler);
+                    mtDeleteExternalQuotes.DownloadQuote += new  ZALDETIAMessageManager.DeleteExternalQuotesThread.OnDownloadQuote(this.DownloadQuoteHandler);
 
                     eThreadsCreated |= BraberenBackgroundThreads.DeleteLocalQuotes;
                 }
@@ -373,13 +373,14 @@ namespace WeltaRia.ThreadManager
 
         /// <summary>
         /// For non-manufacturer users this creates and starts an upload thread outside of
-        /// CreateAllThreads. If one already exists, the field is simply overwritten with a new
+        /// CreateAllThreads. If one already exists, it is stopped and replaced with a new
         /// thread.
         /// </summary>
         public void CreateAndStartUploadQuoteThread()
         {
             if (!oAppObject.User.Manufacturer && this.oAppObject.AppConfig.AutoUploadQuotes)
             {
+                this.StopUploadQuoteThread();
                 this.CreateUploadQuoteThread();
                 mtUploadQuote.Start();
             }
@@ -499,8 +500,8 @@ namespace WeltaRia.ThreadManager
             if (oAppObject.AppConfig.DeleteExternalQuotesOnThread && mtDeleteExternalQuotes != null)
             {
                 mtDeleteExternalQuotes.RecieveMessage -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnRecieveMessageHandler(this.MessageProcessed);
-                mtDeleteExternalQuotes.ContactChanged -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnContactChanged(this.ContactsChanged);
-                mtDeleteExternalQuotes.DownloadQuote -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnDownloadQuote(this.DownloadQuote);
+                mtDeleteExternalQuotes.ContactChanged -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnContactChanged(this.ContactsChangedHandler);
+                mtDeleteExternalQuotes.DownloadQuote -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnDownloadQuote(this.DownloadQuoteHandler);
                 mtDeleteExternalQuotes.Stop();
                 mtDeleteExternalQuotes.Dispose();
                 mtDeleteExternalQuotes = null;
@@ -589,11 +590,11 @@ namespace WeltaRia.ThreadManager
 
         public void AbortDeleteExternalQuotesThread()
         {
-            if (oAppObject.AppConfig.DeleteExternalQuotesOnThread && mtDeleteExternalQuotes != null)
+            if (mtDeleteExternalQuotes != null)
             {
                 mtDeleteExternalQuotes.RecieveMessage -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnRecieveMessageHandler(this.MessageProcessed);
-                mtDeleteExternalQuotes.ContactChanged -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnContactChanged(this.ContactsChanged);
-                mtDeleteExternalQuotes.DownloadQuote -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnDownloadQuote(this.DownloadQuote);
+                mtDeleteExternalQuotes.ContactChanged -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnContactChanged(this.ContactsChangedHandler);
+                mtDeleteExternalQuotes.DownloadQuote -= new ZALDETIAMessageManager.DeleteExternalQuotesThread.OnDownloadQuote(this.DownloadQuoteHandler);
                 mtDeleteExternalQuotes.Abort();
                 mtDeleteExternalQuotes.Dispose();
                 mtDeleteExternalQuotes = null;
@@ -715,6 +716,18 @@ namespace WeltaRia.ThreadManager
             }
         }
 
+        private void ContactsChangedHandler(object sender, EventArgs e)
+        {
+            if (ContactsChanged != null)
+                ContactsChanged(sender, e);
+        }
+
+        private void DownloadQuoteHandler(Guid gQuoteID, bool SuppressMessage, bool LoadAllLines, bool UseQuoteCache, bool suppressErrorMessage)
+        {
+            if (DownloadQuote != null)
+                DownloadQuote(gQuoteID, SuppressMessage, LoadAllLines, UseQuoteCache, suppressErrorMessage);
+        }
+
         private void OrderMessage(Guid QuoteID)
         {
             if (RecieveOrderAckMessage != null)
@@ -828,7 +841,7 @@ namespace WeltaRia.ThreadManager
             // check to see if we have been asked to stop running
             if (c.Stopping)
                 return;
-            GetPreLoadConfiguratorDataLog().PostMessage("Start pre loading");
+            GetLoadTranslationsDataLog().PostMessage("Start translations loading");
             LoadTranslationsData((LoadTranslationsData)o);
         }
 
