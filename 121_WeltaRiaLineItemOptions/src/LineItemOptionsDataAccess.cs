@@ -4,6 +4,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.IO;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Transactions;
 using TormeVex;
 using TormeVex.Brands;
@@ -184,9 +185,9 @@ namespace WeltaRia.LineItemOptions
               {
                 dataBaseName = SQLHelper.GetConnectionStringField(sqlConnectionString, "initial catalog");
               }
-              // string.Replace rewrites every occurrence of the name in the connection string.
-              // With catalog "Brand" and version 7, the catalog becomes "Brand7".
-              sqlConnectionString = sqlConnectionString.Replace(dataBaseName, dataBaseName + brandPKVersion.ToString()); //bind database with version
+              // Only the catalog field's value is rewritten: with catalog "Brand" and version 7, the
+              // catalog becomes "Brand7", and a server or user of the same name stays as it is.
+              sqlConnectionString = Regex.Replace(sqlConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(dataBaseName) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + dataBaseName + brandPKVersion.ToString()); //bind database with version
               this.m_iCurrentPKVersion = pkVersion;
               this.m_iCurrentBrandID = brandID;
               this.m_sCurrentBrandParadigmPlusPKVersionConnectionString = sqlConnectionString;
@@ -291,7 +292,7 @@ namespace WeltaRia.LineItemOptions
       // AddWithKey also brings in the primary keys, which the relations below rely on. The same
       // adapter is reused for the remaining tables, so they get keys too.
       sqlDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
-      DataTable dt1 = new DataTable();
+      DataTable dt1 = new DataTable("BOMAssemblies");
       sqlDataAdapter.Fill(dt1);
       BomTables.Tables.Add(dt1);
 
@@ -315,7 +316,7 @@ namespace WeltaRia.LineItemOptions
 
     private static void AddTableToDataSet(string tableName, string baseQuery, SqlDataAdapter sqlDataAdapter, SqlCommand command, ref DataSet bomTables)
     {
-      DataTable table = new DataTable();
+      DataTable table = new DataTable(tableName);
       command.CommandText = baseQuery.Replace("{0}", tableName);
       // The same command object is reused, so its text is overwritten for each table in turn.
       sqlDataAdapter.SelectCommand = command;
@@ -425,7 +426,7 @@ namespace WeltaRia.LineItemOptions
         foreach (DataRow row in dtLIOptions.Rows)
         {
           //id field is treated differently
-          string id = GetFieldValue(row.ItemArray[0]);
+          string id = GetFieldValue(row.RowState == DataRowState.Deleted ? row[0, DataRowVersion.Original] : row.ItemArray[0]);
           switch (row.RowState)
           {
             case DataRowState.Added:
@@ -951,21 +952,23 @@ namespace WeltaRia.LineItemOptions
             
             // The bitmap size comes straight from configuration, so width and height must be
             // positive.
-            System.Drawing.Image image = new System.Drawing.Bitmap(ConfigurationData.ExportLineItemImagesResolutionWidth, ConfigurationData.ExportLineItemImagesResolutionHeight);
-
-            renderObject.DrawOnMe(System.Drawing.Graphics.FromImage(image), image.Width, image.Height, true, true);
-
-            try
+            using (System.Drawing.Image image = new System.Drawing.Bitmap(ConfigurationData.ExportLineItemImagesResolutionWidth, ConfigurationData.ExportLineItemImagesResolutionHeight))
+            using (System.Drawing.Graphics graphics = System.Drawing.Graphics.FromImage(image))
             {
-              // An existing PNG for the line item is never overwritten.
-              if (!System.IO.File.Exists(savePath + ".png")) //only save it if it's not there.
+              renderObject.DrawOnMe(graphics, image.Width, image.Height, true, true);
+
+              try
               {
-                image.Save(savePath + ".png", System.Drawing.Imaging.ImageFormat.Png);
+                // An existing PNG for the line item is never overwritten.
+                if (!System.IO.File.Exists(savePath + ".png")) //only save it if it's not there.
+                {
+                  image.Save(savePath + ".png", System.Drawing.Imaging.ImageFormat.Png);
+                }
               }
-            }
-            catch (Exception ex)
-            {
-              LogError("Exception while saving image", ex);
+              catch (Exception ex)
+              {
+                LogError("Exception while saving image", ex);
+              }
             }
           }
           break;
