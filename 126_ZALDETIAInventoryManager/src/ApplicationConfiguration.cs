@@ -167,12 +167,12 @@ namespace ZALDETIA.InventoryManager
       // overwrites an earlier one.
       ProcessTree(oXmlDocument.DocumentElement);
       string sConnectionString = m_sSchedulerConnectionString;
-      // Only a key written exactly as "database=" (any case, no spaces) is matched; "Initial
+      // Only a key written exactly as "database=" (any case, leading spaces ignored) is matched; "Initial
       // Catalog=" or "Database =" is not, and the load fails.
       string[] sItems = sConnectionString.Split(';');
       foreach (string sItem  in sItems)
       {
-        if (sItem.ToLower().StartsWith("database="))
+        if (sItem.Trim().ToLower().StartsWith("database="))
         {
           // A value that itself contains '=' splits into more than two parts and is skipped, so
           // e.g. "Database=a=b" leaves the name unset.
@@ -200,7 +200,7 @@ namespace ZALDETIA.InventoryManager
         foreach (string Item in sItems)
         {
           sItem = Item;
-          if (sItem.ToLower().StartsWith("database="))
+          if (sItem.Trim().ToLower().StartsWith("database="))
           {
             string[] sName = sItem.Split('=');
             if (sName.Length == 2)
@@ -221,7 +221,7 @@ namespace ZALDETIA.InventoryManager
       sItems = sConnectionString.Split(';');
       foreach (string sItem in sItems)
       {
-        if (sItem.ToLower().StartsWith("database="))
+        if (sItem.Trim().ToLower().StartsWith("database="))
         {
           string[] sName = sItem.Split('=');
           if (sName.Length == 2)
