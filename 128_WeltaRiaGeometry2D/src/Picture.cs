@@ -4,8 +4,7 @@ namespace WeltaRia.Geometry2D {
 	/// </summary>
 	public class Picture {
 		/// <summary>
-		/// Keyed from 1 upward; the position loop below visits keys 1 to Count - 1 only, so the
-		/// entry at key Count is never repositioned.
+		/// Keyed from 1 upward; the position loop below visits keys 1 to Count.
 		/// </summary>
 		public Shape_List			shape_list;
 		public Dimension_List		dimension_list;
@@ -29,9 +28,8 @@ namespace WeltaRia.Geometry2D {
 			 */
 			Count_number_of_divisions();
 
-			// The bound is Count - 1, so the highest key is skipped; a shape stored at key Count
-			// is never moved or resized here.
-			for (int shape_index = 1; shape_index <= shape_list.Count - 1; shape_index++) {
+			// The bound is Count, so every shape from key 1 to key Count is moved or resized here.
+			for (int shape_index = 1; shape_index <= shape_list.Count; shape_index++) {
 				Shape temp_shape = (Shape) shape_list[shape_index];
 
 				// If the dimension_1_id is a 0, this Shape is an indevelopment Shape to be ignored.
@@ -174,7 +172,7 @@ namespace WeltaRia.Geometry2D {
 				}
 			}
 
-			// Segment copies are keyed from 1 to Count, unlike shapes, and run after every shape
+			// Segment copies are keyed from 1 to Count, like shapes, and run after every shape
 			// is repositioned so they copy final geometry.
 			for (int segment_index = 1; segment_index <= segment_copy_list.Count; segment_index++) {
 				segment_copy_list[segment_index].Copy_segments();
@@ -193,16 +191,15 @@ namespace WeltaRia.Geometry2D {
 			Dimension temp_dimension;
 			Shape temp_shape;
 
-			// Uses less than Count, so the dimension at key Count keeps its old
-			// total_division_number.
-			for (int dimension_index = 1; dimension_index < dimension_list.Count; dimension_index++) {
+			// Visits keys 1 to Count, so every dimension gets a fresh total_division_number.
+			for (int dimension_index = 1; dimension_index <= dimension_list.Count; dimension_index++) {
 				temp_dimension = (Dimension) dimension_list[dimension_index];
 				// Both counters are reset on every call, so totals are never carried over between
 				// passes.
 				temp_dimension.total_division_number = 0;
 				temp_dimension.division_index = 0;
 
-				for (int shape_index = 1; shape_index <= shape_list.Count - 1; shape_index++) {
+				for (int shape_index = 1; shape_index <= shape_list.Count; shape_index++) {
 					temp_shape = (Shape) shape_list[shape_index];
 					
 					// Only dimensions with neither a multiplier nor a fixed value are counted;
