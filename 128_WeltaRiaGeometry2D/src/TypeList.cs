@@ -48,13 +48,11 @@ namespace WeltaRia.Geometry2D
                 end_pt.X = Math.Round(end_pt.X, 9);
                 end_pt.Y = Math.Round(end_pt.Y, 9);
 
-                // The perpendicular formula is used only when the point lies strictly between the
-                // endpoints on at least one axis. Otherwise the nearest endpoint is the answer, so
+                // The perpendicular formula is used only when the point's perpendicular foot lies
+                // strictly between the endpoints. Otherwise the nearest endpoint is the answer, so
                 // the end distance here only stands in and the final minimum picks the nearer end.
-                if (start_pt.X < point.X & point.X < end_pt.X |
-                    end_pt.X < point.X & point.X < start_pt.X |
-                    start_pt.Y < point.Y & point.Y < end_pt.Y |
-                    end_pt.Y < point.Y & point.Y < start_pt.Y)
+                if (((point.X - start_pt.X) * (end_pt.X - start_pt.X) + (point.Y - start_pt.Y) * (end_pt.Y - start_pt.Y)) > 0 &
+                    ((point.X - end_pt.X) * (start_pt.X - end_pt.X) + (point.Y - end_pt.Y) * (start_pt.Y - end_pt.Y)) > 0)
                 {
                     // The perpendicular distance is |start distance * sin(angle difference)|. For
                     // a line from (0,0) to (10,0) and the point (5,3), the start distance is
@@ -200,7 +198,7 @@ namespace WeltaRia.Geometry2D
                 double dist_3 = Calculate_distance(segment_2.Get_start_point(), segment_1);
                 double dist_4 = Calculate_distance(segment_2.Get_end_point(), segment_1);
 
-                double epsilon = Calculate_angle(segment_1.Inverse_transform_point(segment_2.Get_center_point()), segment_1.Inverse_transform_point(segment_1.Get_center_point()));
+                double epsilon = Calculate_angle(segment_1.Inverse_transform_point(segment_1.Get_center_point()), segment_1.Inverse_transform_point(segment_2.Get_center_point()));
                 double dist_5 = Calculate_distance(segment_1.Get_point_at_unit_angle(epsilon), segment_2);
 
                 minimum_distance = Math.Min(dist_1, Math.Min(dist_2, Math.Min(dist_3, Math.Min(dist_4, dist_5))));
@@ -415,7 +413,7 @@ namespace WeltaRia.Geometry2D
         {
             double slope = 0;
             double normalized_angle = Normalize_angle(angle);
-            if ((normalized_angle < (Math.PI / 2) | normalized_angle <= Math.PI & normalized_angle < ((3 * Math.PI) / 2)))
+            if ((normalized_angle < (Math.PI / 2) | (Math.PI / 2) < normalized_angle & normalized_angle < ((3 * Math.PI) / 2)))
             {
                 slope = Math.Tan(normalized_angle);
             }
@@ -471,7 +469,7 @@ namespace WeltaRia.Geometry2D
                 PointD new_point = new PointD();
                 new_point = segment.Inverse_transform_point(segment.Get_proportional_point(segment_postition));
 
-                tangent_angle = Calculate_angle(segment.Get_center_point(), new_point);
+                tangent_angle = Calculate_angle(segment.Inverse_transform_point(segment.Get_center_point()), new_point);
                 tangent_angle = Calculate_perpendicular_angle(tangent_angle);
             }
             return tangent_angle;
@@ -494,7 +492,7 @@ namespace WeltaRia.Geometry2D
             int divisor = (int)(angle / ((Math.PI)*2));
             if (angle < 0)
             {
-                return angle + ((Math.PI) * 2) * (divisor + 1);
+                return angle + ((Math.PI) * 2) * (1 - divisor);
             }
             else
             {
