@@ -162,10 +162,11 @@ namespace MultiSite {
         private void LogError(String Message, Exception TheEx) {
             try {
 
-                StreamWriter oStreamWritter = new StreamWriter(new FileStream(m_sAppPath + "\\error.log", FileMode.Append));
-                oStreamWritter.WriteLine("[" + DateTime.Now.ToString() + "] " + Message + Environment.NewLine + TheEx.ToString() + Environment.NewLine);
-                oStreamWritter.Flush();
-                oStreamWritter.Close();
+                using (StreamWriter oStreamWritter = new StreamWriter(new FileStream(m_sAppPath + "\\error.log", FileMode.Append))) {
+                    oStreamWritter.WriteLine("[" + DateTime.Now.ToString() + "] " + Message + Environment.NewLine + TheEx.ToString() + Environment.NewLine);
+                    oStreamWritter.Flush();
+                    oStreamWritter.Close();
+                }
 
             } catch (Exception exc) {
                 throw new Exception("Error log could not be appended", exc);
@@ -184,13 +185,16 @@ namespace MultiSite {
             }
 
             if (File.Exists(sConfigFile)) {
-                FileStream oStreamFile = new FileStream(sConfigFile, FileMode.Open);
+                FileStream oStreamFile = new FileStream(sConfigFile, FileMode.Open, FileAccess.Read);
 
                 XmlDocument oXmlDoc = new XmlDocument();
-                oXmlDoc.Load(oStreamFile);
-                oStreamFile.Close();
+                try {
+                    oXmlDoc.Load(oStreamFile);
+                } finally {
+                    oStreamFile.Close();
+                }
 
-                foreach (XmlNode xnode in oXmlDoc.FirstChild.ChildNodes) {
+                foreach (XmlNode xnode in oXmlDoc.DocumentElement.ChildNodes) {
                     if (xnode.NodeType == XmlNodeType.Element && xnode.Attributes.Count > 0) {
 
                         XmlAttribute xaKey = xnode.Attributes[0];
@@ -214,9 +218,10 @@ namespace MultiSite {
                     }
                 }
 
-                if (m_sClientID == null || m_sClientID.Length == 0)
-                    m_sClientID = Environment.MachineName + ":" + m_iPort.ToString();
             }
+
+            if (m_sClientID == null || m_sClientID.Length == 0)
+                m_sClientID = Environment.MachineName + ":" + m_iPort.ToString();
         }
 
         private void InitRemoting() {
@@ -226,6 +231,11 @@ namespace MultiSite {
 
 
                 try {
+                    if (m_oChannel != null) {
+                        if (ChannelServices.GetChannel(m_oChannel.ChannelName) == m_oChannel)
+                            ChannelServices.UnregisterChannel(m_oChannel);
+                        m_oChannel.StopListening(null);
+                    }
                     m_oChannel = new TcpChannel(m_iPort);
                     if (ChannelServices.GetChannel(m_oChannel.ChannelName) == null)
                         ChannelServices.RegisterChannel(m_oChannel, false);
@@ -246,13 +256,13 @@ namespace MultiSite {
                 m_oCallBackObject.CommServerToClientEvent += new RemotingCommEventHandler(m_oCallBackObject_CommServerToClientEvent);
                 try {
                     m_oCommObject.RegisterClient(m_sClientID, new RemotingCommEventHandler(m_oCallBackObject.HandleToClient));
+                    m_RemotingInitialized = true;
                 } catch (System.Net.Sockets.SocketException exc) {
                     m_oConfig.LogError(exc.Message + Environment.NewLine + exc.StackTrace);
                 } catch (Exception exc) {
                     m_oConfig.LogError(exc.Message + Environment.NewLine + exc.StackTrace);
                 }
 
-                m_RemotingInitialized = true;
             }
 
         }
