@@ -119,6 +119,7 @@ namespace MultiSite {
         //Stores clients registered with the server.
         //key is the clientID, value is the client callback method
         private static Dictionary<string, RemotingCommEventHandler> m_dicCallbacks;
+        private static readonly object m_oCallbacksLock = new object();
         #endregion
 
         #region Events/Delegates
@@ -130,7 +131,10 @@ namespace MultiSite {
         #region Constructors/Destructors
         public CommClientToServer() {
             //Set the callback dictionary for the singleton
-            m_dicCallbacks = new Dictionary<string, RemotingCommEventHandler>();
+            lock (m_oCallbacksLock) {
+                if (m_dicCallbacks == null)
+                    m_dicCallbacks = new Dictionary<string, RemotingCommEventHandler>();
+            }
         }
         #endregion
 
@@ -160,6 +164,7 @@ namespace MultiSite {
         /// </summary>
         public bool RegisterClient(String ClientID, RemotingCommEventHandler Callback) {
             //Register client - callback
+            lock (m_oCallbacksLock) {
             if (m_dicCallbacks.ContainsKey(ClientID)) {
                 m_dicCallbacks[ClientID] = Callback;
                 return true;
@@ -170,9 +175,11 @@ namespace MultiSite {
                 }
                 return true;
             }
+            }
         }
 
         public bool UnRegisterClient(String ClientID) {
+            lock (m_oCallbacksLock) {
             if (!m_dicCallbacks.ContainsKey(ClientID))
                 return false;
             m_dicCallbacks.Remove(ClientID);
@@ -180,18 +187,24 @@ namespace MultiSite {
                 OnClientUnRegistered(ClientID);
             }
             return true;
+            }
         }
 
         public RemotingCommEventHandler GetClientCallback(String ClientID) {
+            lock (m_oCallbacksLock) {
             if (m_dicCallbacks.ContainsKey(ClientID)) {
                 return m_dicCallbacks[ClientID];
             } else {
                 return null;
             }
+            }
         }
         public Dictionary<string, RemotingCommEventHandler> ClientCallbacks {
             get {
-                return m_dicCallbacks;
+                //A copy, so a client registering meanwhile does not break a caller's loop
+                lock (m_oCallbacksLock) {
+                    return new Dictionary<string, RemotingCommEventHandler>(m_dicCallbacks);
+                }
             }
         }
     }
