@@ -33,13 +33,13 @@ namespace MultiSite {
             }
 
             if(File.Exists(sConfigFile)) {
-                FileStream oStreamFile = new FileStream(sConfigFile, FileMode.Open);
-
                 XmlDocument oXmlDoc = new XmlDocument();
-                oXmlDoc.Load(oStreamFile);
-                oStreamFile.Close();
+                using (FileStream oStreamFile = new FileStream(sConfigFile, FileMode.Open, FileAccess.Read)) {
+                    oXmlDoc.Load(oStreamFile);
+                    oStreamFile.Close();
+                }
 
-                foreach (XmlNode xnode in oXmlDoc.FirstChild.ChildNodes) {
+                foreach (XmlNode xnode in oXmlDoc.DocumentElement.ChildNodes) {
                     if (xnode.NodeType == XmlNodeType.Element) {
                         switch (xnode.Name.ToLower()) {
                             case "tables":
@@ -71,10 +71,11 @@ namespace MultiSite {
         public void LogError(string ErrorMessage) {
             try {
 
-                StreamWriter oStreamWritter = new StreamWriter(new FileStream(m_sErrorLogFile, FileMode.Append));
-                oStreamWritter.WriteLine("[" + DateTime.Now.ToString() + "]" + Environment.NewLine + ErrorMessage);
-                oStreamWritter.Flush();
-                oStreamWritter.Close();
+                using (StreamWriter oStreamWritter = new StreamWriter(new FileStream(m_sErrorLogFile, FileMode.Append))) {
+                    oStreamWritter.WriteLine("[" + DateTime.Now.ToString() + "]" + Environment.NewLine + ErrorMessage);
+                    oStreamWritter.Flush();
+                    oStreamWritter.Close();
+                }
 
             } catch { }
         }
@@ -125,7 +126,7 @@ namespace MultiSite {
 
                 foreach (string PK_Table in oSyncTable.ForeignKeys.Keys) {
                     SyncTable oPKTable = GetSyncTable(PK_Table);
-                    if (oPKTable.SyncReferences) {
+                    if (oPKTable != null && oPKTable.SyncReferences) {
                         oPKTable.References.Add(oSyncTable.Name);
                     }
                 }
@@ -204,7 +205,7 @@ namespace MultiSite {
                 XmlAttribute xaFKField = xn.Attributes["field"];
                 XmlAttribute xaFKtable = xn.Attributes["table"];
 
-                m_ForeignKeys.Add(xaFKtable.Value, xaFKField.Value);
+                m_ForeignKeys[xaFKtable.Value] = xaFKField.Value;
                 m_ForeignKeysReversed.Add(xaFKField.Value, xaFKtable.Value);
             }
 
