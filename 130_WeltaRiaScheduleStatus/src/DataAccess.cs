@@ -30,6 +30,8 @@ namespace WeltaRia.ScheduleStatus
 			DataSet ds = new DataSet();
 			SqlConnection conn = new SqlConnection(sSchedulerConnection);
 			conn.Open();
+			try
+			{
 
 			ds.Tables.Add(GetLineItems(QuoteID, conn));
 			ds.Tables.Add(GetWorkOrders(QuoteID, conn));
@@ -53,7 +55,11 @@ namespace WeltaRia.ScheduleStatus
 			relation = new DataRelation("Parts", parentColumn, childColumn);
 			ds.Relations.Add(relation);
 
-			conn.Close();
+			}
+			finally
+			{
+				conn.Close();
+			}
 
 			return ds;
 		}
