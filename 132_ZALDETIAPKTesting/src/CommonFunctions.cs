@@ -87,8 +87,7 @@ namespace ZALDETIA.PKTesting
 			{
 				brands.FilterBrands(appObject.User.BrandIDs);
 			}
-			var frmBrandSelection = new BrandSelection(brands) { Icon = parentForm.Icon };
-
+			using (var frmBrandSelection = new BrandSelection(brands) { Icon = parentForm.Icon })
 			if (frmBrandSelection.ShowDialog(parentForm) == DialogResult.OK)
 			{
 				Brand b = frmBrandSelection.SelectedBrand;
@@ -733,8 +732,8 @@ namespace ZALDETIA.PKTesting
 				writer.Close();
 				origDoc.Close();
 				// Display the form showing the results
-				var oForm = new FormViewXmlDocument(icon, HtmlFile);
-				oForm.ShowDialog();
+				using (var oForm = new FormViewXmlDocument(icon, HtmlFile))
+					oForm.ShowDialog();
 
 			}
 			else
@@ -908,10 +907,10 @@ namespace ZALDETIA.PKTesting
 					if (pricePercentageDifference <= oTesting.PricingTolTgtModHi && pricePercentageDifference >= oTesting.PricingTolTgtModLo)
 					{
 						matchFound = true;
-						// Every match branch sets exactMatchFound together with matchFound, so the
-						// two flags always come out equal. Neither flag is ever reset to false
+						// Every match branch sets matchFound, and sets exactMatchFound only when
+						// the two prices are equal. Neither flag is ever reset to false
 						// here, so a true value from an earlier call carries over.
-						exactMatchFound = true;
+						exactMatchFound |= priceModValueToCompare == priceForComparison;
 						matchedPriceModList.Add(priceModToCompare);
 					}
 				}
@@ -925,7 +924,7 @@ namespace ZALDETIA.PKTesting
 					if (pricePercentageDifference <= oTesting.PricingTolerancePriceMod)
 					{
 						matchFound = true;
-						exactMatchFound = true;
+						exactMatchFound |= priceModValueToCompare == priceForComparison;
 						matchedPriceModList.Add(priceModToCompare);
 					}
 				}
@@ -935,7 +934,7 @@ namespace ZALDETIA.PKTesting
 				if (CommonFunctions.WithinTolerance(priceForComparison, priceModValueToCompare, oTesting.PricingTolerancePriceMod))
 				{
 					matchFound = true;
-					exactMatchFound = true;
+					exactMatchFound |= priceModValueToCompare == priceForComparison;
 					matchedPriceModList.Add(priceModToCompare);
 				}
 			}

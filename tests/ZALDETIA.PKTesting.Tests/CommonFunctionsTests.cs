@@ -65,7 +65,7 @@ namespace ZALDETIA.PKTesting.Tests
             Assert.False(match);
 
             CommonFunctions.CompareAndFindExactMatch(ref match, ref exact, ref matched, new clsNameValueVisible("Grille", "95"), 100, testing);
-            Assert.True(match && exact);
+            Assert.True(match && !exact);
             Assert.Single(matched);
         }
 
