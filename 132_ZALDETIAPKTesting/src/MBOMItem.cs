@@ -123,6 +123,12 @@ namespace ZALDETIA.PKTesting
 				// Throws if the text is not a number in the chosen culture.
 				this.Value = float.Parse(GetNodeValue(n), fformat);
 			}
+
+			n = node.SelectSingleNode("CustomOrder");
+			if (n != null)
+			{
+				this.CustomOrder = bool.Parse(GetNodeValue(n));
+			}
 		}
 
 		/// <summary>
