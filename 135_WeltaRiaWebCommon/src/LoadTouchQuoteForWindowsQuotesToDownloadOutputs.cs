@@ -35,6 +35,7 @@ namespace WeltaRia.WebCommon
                 {
                     // Create our XMLDOM-compliant document from the XML
                     XmlDocument x = new XmlDocument();
+                    x.XmlResolver = null;
                     x.LoadXml(Serialization);
 
                     // Load the quote IDs
