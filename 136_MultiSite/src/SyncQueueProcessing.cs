@@ -244,12 +244,12 @@ namespace MultiSite
 				m_LockOption = (LockOptions) Convert.ToInt32(xn.InnerText);
 			}
 
-			XmlNodeList xl = xd.SelectNodes("SyncData/PKValues");
+			XmlNodeList xl = xd.SelectNodes("SyncData/PKValues/Field");
 			XmlNode xnf, xnv;
 			foreach (XmlNode xn1 in xl)
 			{
-				xnf = xn1.SelectSingleNode("Field");
-				xnv = xn1.SelectSingleNode("Value");
+				xnf = xn1;
+				xnv = xn1.SelectSingleNode("following-sibling::Value[1]");
 
 				if (xnf != null && xnv != null)
 				{
@@ -341,8 +341,9 @@ namespace MultiSite
 
 				AddToQueue(args, oFENMEROConnection);
 			}
-			catch
+			catch (Exception ex)
 			{
+				m_oRemotingObject.Config.LogError(ex.Message + Environment.NewLine + ex.StackTrace);
 			}
 			finally
 			{
@@ -466,8 +467,9 @@ namespace MultiSite
 					throw new Exception("Could not add to multi-site sync queue history.");
 				}
 			}
-			catch
+			catch (Exception ex)
 			{
+				m_oRemotingObject.Config.LogError(ex.Message + Environment.NewLine + ex.StackTrace);
 			}
 			finally
 			{
@@ -522,9 +524,9 @@ namespace MultiSite
 						AddToSyncQueueArgs args = new AddToSyncQueueArgs();
 						args.LoadSerialization(sData);
 
-						SyncTable st = m_oRemotingObject.Config.SyncTables[args.Table];
+						SyncTable st = args.SyncType == SyncType.ExecuteSql ? null : m_oRemotingObject.Config.SyncTables[args.Table];
 
-						string sPrimaryKeyValue = args.PrimaryKeyValues[st.PrimaryKey];
+						string sPrimaryKeyValue = args.SyncType == SyncType.ExecuteSql ? null : args.PrimaryKeyValues[st.PrimaryKey];
 
 						DataTransferHelper dth = new DataTransferHelper(m_oRemotingObject.ConnectionString,
 							m_oRemotingObject.Config);
