@@ -51,11 +51,18 @@ namespace MultiSite
 
 			if (File.Exists(sSetupPath))
 			{
-				FileStream oStream = new FileStream(sSetupPath, FileMode.Open);
+				FileStream oStream = new FileStream(sSetupPath, FileMode.Open, FileAccess.Read);
 				XmlDocument oXmlDoc = new XmlDocument();
-				oXmlDoc.Load(oStream);
+				try
+				{
+					oXmlDoc.Load(oStream);
+				}
+				finally
+				{
+					oStream.Close();
+				}
 
-				foreach (XmlNode xnConfig in oXmlDoc.FirstChild.ChildNodes)
+				foreach (XmlNode xnConfig in oXmlDoc.DocumentElement.ChildNodes)
 				{
 					if (xnConfig.NodeType == XmlNodeType.Element)
 					{
@@ -69,13 +76,18 @@ namespace MultiSite
 								string name = xa.Name.ToLower();
 								val = xa.Value;
 							}
+							else
+							{
+								val = xnConfig.InnerText;
+							}
 
 							switch (xnConfig.Name.ToLower())
 							{
 								case "multisiteservers":
 									foreach (XmlNode xnServer in xnConfig)
 									{
-										if (xnServer.Attributes.Count > 0)
+										if (xnServer.Attributes != null && xnServer.Attributes.Count > 0 &&
+										    xnServer.Attributes["type"] != null && xnServer.Attributes["installpath"] != null)
 										{
 											string sType = xnServer.Attributes["type"].Value;
 											string sInstallPath = xnServer.Attributes["installpath"].Value;
@@ -100,7 +112,11 @@ namespace MultiSite
 									}
 									break;
 								case "throttleinterval":
-									Int32.TryParse(val, out m_iThrottleInterval);
+									int iInterval;
+									if (Int32.TryParse(val, out iInterval))
+									{
+										m_iThrottleInterval = iInterval;
+									}
 									break;
 							}
 						}
