@@ -551,14 +551,14 @@ namespace FileUtilities
         public static void DeleteFiles(string Source, bool DisplayUI, bool SendToRecycleBin, bool DisplayErrorUI)
         {
             // Only the source length matters here because a delete has no target.
-            if (Source.Length > MAX_PATH)
+            if (Source.Length > MAX_PATH && !SendToRecycleBin)
             {
                 // A long path that is not an existing file, such as a folder or a wildcard, still
                 // goes to the shell.
                 if (LongPathFile.Exists(Source))
                 {
-                    // This removes the file permanently. SendToRecycleBin is not applied on this
-                    // route.
+                    // This removes the file permanently, so it is used only when the recycle bin
+                    // is not asked for.
                     LongPathFile.Delete(Source);
                     return;
                 }
@@ -605,6 +605,8 @@ namespace FileUtilities
         public static void CreateLongPathForFile(string filePath)
         {
             string createdPath = string.Empty;
+            // For paths starting with "\\\\", creation waits until an existing root level is found.
+            bool rootReached = !filePath.StartsWith("\\\\");
             // LastIndexOf returns -1 when the path has no backslash, and Substring then throws
             // ArgumentOutOfRangeException. The file name after the last backslash is dropped. For
             // example, "C:\\a\\b\\f.txt" gives "C:\\a\\b".
@@ -615,6 +617,13 @@ namespace FileUtilities
 
             foreach (string folder in folders)
             {
+                // Empty segments, such as the leading ones of "\\\\server", keep their backslash.
+                if (folder.Length == 0)
+                {
+                    createdPath += "\\";
+                    continue;
+                }
+
                 // Path.Combine starting from an empty string returns just the first part, so the
                 // first pass yields "C:".
                 createdPath = Path.Combine(createdPath, folder);
@@ -634,7 +643,14 @@ namespace FileUtilities
                 {
                     // The long-path library is used for creation so that levels beyond the normal
                     // limit can still be made.
-                    Microsoft.Experimental.IO.LongPathDirectory.Create(createdPath);
+                    if (rootReached)
+                    {
+                        Microsoft.Experimental.IO.LongPathDirectory.Create(createdPath);
+                    }
+                }
+                else
+                {
+                    rootReached = true;
                 }
             }
         }
