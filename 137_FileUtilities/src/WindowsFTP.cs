@@ -127,13 +127,13 @@ namespace FileUtilities
                 return;
             // Ensure we have somewhere to write our debugging file to
             // Create one if not
-            string DebugDir = EnsureFTPLoggingDirectoryExists();
-            if (!DebugDir.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
-                DebugDir += System.IO.Path.DirectorySeparatorChar.ToString();
             // Logging failures are swallowed so a log problem never aborts an ftp operation.
             try
             {
-                using (StreamWriter sw = new StreamWriter(DebugDir + "FTPDebugLogging.txt", true))
+                string DebugDir = System.IO.Path.GetDirectoryName(m_sDebugFilePath);
+                if (!string.IsNullOrEmpty(DebugDir) && !Directory.Exists(DebugDir))
+                    System.IO.Directory.CreateDirectory(DebugDir);
+                using (StreamWriter sw = new StreamWriter(m_sDebugFilePath, true))
                 {
                     sw.WriteLine("");
                     sw.WriteLine("******************************************");
@@ -370,10 +370,9 @@ namespace FileUtilities
             else
                 Command = "asc" + Environment.NewLine + "put \"" + ScriptArgument(LocalDirectory + LocalFile) + "\" \"" + ScriptArgument(RemoteFile) + "\"";
 			bool RetrieveAllOutput = false;
-			// The first attempt has only a one-minute limit. On failure the upload runs in full
-			// again with output captured and a 480-minute limit, so a slow transfer may be sent
-			// twice.
-			string Results = RunFTPCommand (RemoteDirectory, Command, Environment.CurrentDirectory, 1, RetrieveAllOutput);
+			// The first attempt has a 480-minute limit. On failure the upload runs in full
+			// again with output captured and a 480-minute limit.
+			string Results = RunFTPCommand (RemoteDirectory, Command, Environment.CurrentDirectory, 480, RetrieveAllOutput);
             string ForCompare = Results.ToLower();
             if (ForCompare.Contains(m_sTransferOkayOnDownload) || ForCompare.Contains(m_sTransferOkayOnDownload2))
                 return true;
@@ -586,7 +585,7 @@ namespace FileUtilities
                     {
                         DateTime dtResult;
                         if (DateTime.TryParseExact(Line.Substring(4).TrimEnd('\r'),
-                            "yyyyMMddHHmmss", System.Globalization.CultureInfo.CurrentCulture, 
+                            "yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture, 
                             System.Globalization.DateTimeStyles.AssumeUniversal,
                             out dtResult))
                         {
