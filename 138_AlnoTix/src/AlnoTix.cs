@@ -18,16 +18,15 @@ namespace AlnoTix
         public DataTable QueryLocalData(string sQuery)
         {
             DataTable dt = new DataTable();
-            SqlCeConnection DBConn;
+            SqlCeConnection DBConn = null;
+            SqlCeDataAdapter SQLAdapter = null;
             try
             {
                 DBConn = new SqlCeConnection("Persist Security Info=False;Data Source='" + sSDFPath + "';Password='<password>';");
-                SqlCeDataAdapter SQLAdapter = new SqlCeDataAdapter(sQuery, DBConn);
+                SQLAdapter = new SqlCeDataAdapter(sQuery, DBConn);
                 // Fill opens and closes the connection itself, so no explicit Open is needed; an
                 // empty result still returns a table with the query's columns.
                 SQLAdapter.Fill(dt);
-                SQLAdapter.Dispose();
-                DBConn.Dispose();
             }
             catch (Exception ex)
             {
@@ -36,6 +35,13 @@ namespace AlnoTix
                 dt = new DataTable();
                 dt.Columns.Add(new DataColumn("ERROR", System.Type.GetType("System.String")));
                 dt.Rows.Add(ex.Message);
+            }
+            finally
+            {
+                if (SQLAdapter != null)
+                    SQLAdapter.Dispose();
+                if (DBConn != null)
+                    DBConn.Dispose();
             }
             return dt;
         }
