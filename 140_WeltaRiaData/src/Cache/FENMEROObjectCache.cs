@@ -129,7 +129,10 @@ namespace WeltaRia.Data.Cache
             // If acquire throws, nothing is stored and the exception reaches the caller; the lock
             // is still released by the using block.
             var newValue = acquire();
-            set(cacheKey, newValue);
+            if (newValue != null)
+            {
+                set(cacheKey, newValue);
+            }
 
             return newValue;
         }
