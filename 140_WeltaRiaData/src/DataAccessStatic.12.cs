@@ -508,7 +508,7 @@ namespace WeltaRia.Data
                 WhereColumn = "WindowSetID";
                 AnswerHoverTextTable = "DimensionAnswersHoverData";
             }
-            else if (DimType == TranslationTables.Window_Dimensions)
+            else if (DimType == TranslationTables.Window_Dimensions || DimType == TranslationTables.Window_Dimensions_Actual)
             {
                 AnswerTable = "WindowDimensionAnswers";
                 ObjectRelationshipTable = "WindowDimensionsToDimensionAnswers";
