@@ -296,6 +296,11 @@ namespace WeltaRia.Data
 
 			//Finds the index of the slash for the SQLToAccessDb Instance on the backend.
 			int indexSlash = localSqlToAccessDbPath.LastIndexOf(sqlToAccessDbRelativePath);
+			if (indexSlash < 0)
+			{
+				// The relative part was rewritten before combining, so split at the last separator.
+				indexSlash = localSqlToAccessDbPath.LastIndexOf(Path.DirectorySeparatorChar);
+			}
 			// The text before the relative part is the folder, and the rest, from the index on, is
 			// handed over as the database path.
 			string sqlToDbAccessBackendpath = localSqlToAccessDbPath.Substring(0, indexSlash);
