@@ -599,7 +599,9 @@ namespace WeltaRia.Data
 										// With a limit of 3, rows 1 to 3 are added and the method
 										// returns right after the third.
 										addAnsw = count <= ReturnAmbiguousEntriesLimit;
-										stopNow = count == ReturnAmbiguousEntriesLimit;
+										stopNow = count >= ReturnAmbiguousEntriesLimit;
+										if (returnValues.Count > ReturnAmbiguousEntriesLimit)
+											returnValues = returnValues.GetRange(0, ReturnAmbiguousEntriesLimit);
 									}
 									else
 										return null;
