@@ -170,6 +170,7 @@ namespace WeltaRia.Data
                     }
                 }
             }
+            keywords.Sort((a, b) => string.Compare(a.Item2, b.Item2, StringComparison.CurrentCulture));
             return keywords;
         }
 
