@@ -276,9 +276,6 @@ namespace WeltaRia.Data
             // Guid.Empty, which still counts toward the total below.
             var slabQA = slabQuestions.Cast<Question>().Where(q => q.Visible).Select(q => new GenericQuestionToAnswer(q.QuestionID, q.CurrentAnswer != null ? q.CurrentAnswer.ID : Guid.Empty)).ToList();
 
-            //If the number of visible questions doesn't match we definitely don't have a matching slab definition.
-            if (slabQuestions.Count != slabQA.Count) { return null; }
-
             // The key joins the lookup parameters with the hash code of each visible
             // question/answer pair in question order, so changing any visible answer selects a
             // different cache entry.
