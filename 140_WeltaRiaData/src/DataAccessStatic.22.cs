@@ -236,6 +236,11 @@ namespace WeltaRia.Data
 		/// </summary>
 		internal static Dictionary<EntryDoorQuestion, Question> GetEntryDoorQuestions(OnDemandConnection connection, DataProviderType? localDataProviderType, DBSchemaVersions schemaVersion, AWindow unit, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
+			if (schemaVersion < DBSchemaVersions.ThirtyNine)
+			{
+				return null;
+			}
+
 			if (unit == null) return null;
 			
 			var result = new Dictionary<EntryDoorQuestion, Question>();
