@@ -118,7 +118,7 @@ namespace WeltaRia.Data
                             // Non-deck orientations, panning included, build the key with
                             // MullOption_CPFRules.
                             eBuildType = type == MullOrientations.Deck ? LinkedObjectsForProductGroups.DeckMullOption_CPFRules : LinkedObjectsForProductGroups.MullOption_CPFRules;
-                            oProductGroupKey.SetData(eBuildType, null, null, null, null);
+                            oProductGroupKey.SetData(eBuildType, null, null, null, opt.MullID);
                             // The rule result overwrites the product-group result instead of
                             // combining with it, so an option excluded by its product group can
                             // come back as included here.
@@ -280,7 +280,7 @@ namespace WeltaRia.Data
                             }
                             if (bCheckExtensibleMullQuestionRules)
                             {
-                                oProductGroupKey.SetData(LinkedObjectsForProductGroups.ExtensibleMullQuestion_ProductGroups, null, null, question.IntQuestionID, null);
+                                oProductGroupKey.SetData(LinkedObjectsForProductGroups.MullQuestion_CPFRules, null, null, question.IntQuestionID, null);
                                 // As with options, the rule result replaces the product-group
                                 // result for the question.
                                 eMullOptionType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);

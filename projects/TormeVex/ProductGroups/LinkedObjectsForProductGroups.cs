@@ -158,6 +158,8 @@ namespace TormeVex.ProductGroups
         AccessoryDimAnswer,
         AttributeValue,
         WrapQuestionLaneProducts,
+        // 140 keys a mull question's rules under this name.
+        MullQuestion_CPFRules = 152,
         Tree = TreeNode,
         WindowAnswer = Answer,
         ApplicationAnswer = GrilleAppAnswer,
