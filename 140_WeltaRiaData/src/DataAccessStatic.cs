@@ -335,7 +335,7 @@ namespace WeltaRia.Data
 
     private static string MakeRaptorDBDirPath(bool twoAttrKey, PKDLLInfoByVersion raptorDBInfo, int pkVersion, int currentBrandID, BrandList brands, string configuratorPath)
     {
-      string sBackendName = brands.Find(currentBrandID).BackendName;
+      string sBackendName = currentBrandID != 0 ? brands.Find(currentBrandID).BackendName : string.Empty;
       // Brand 0 contributes no backend folder.
       if (currentBrandID != 0)
       {
