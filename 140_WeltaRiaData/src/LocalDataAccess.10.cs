@@ -470,6 +470,8 @@ namespace WeltaRia.Data
             IDbConnection myCon = new OleDbConnection();
             myCon.ConnectionString = sDesignPointConnectionString;
             myCon.Open();
+            try
+            {
 
             var rtn = new Result();
             string sSQL = "select ID, DPPositive, DPNegative, results.reportid from Results inner join reports on reports.reportid = results.reportid where id = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, ID);
@@ -497,10 +499,14 @@ namespace WeltaRia.Data
             rtn.WindowsetQuestions = LoadResultWindowsetQuestions(rtn.ID, myCon, SelectedQuestionsOnly);
             rtn.WindowDimensions = LoadResultWindowDimensions(rtn.ID, myCon, SelectedQuestionsOnly);
             rtn.WindowsetDimensions = LoadResultWindowsetDimensions(rtn.ID, myCon, SelectedQuestionsOnly);
-            myCon.Close();
             DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
 
             return rtn;
+            }
+            finally
+            {
+                myCon.Close();
+            }
         }
 
         private DimensionList LoadResultWindowDimensions(Guid ID, IDbConnection conn, bool SelectedQuestionsOnly)
@@ -554,6 +560,8 @@ namespace WeltaRia.Data
             IDbConnection myCon = new OleDbConnection();
             myCon.ConnectionString = sDesignPointConnectionString;
             myCon.Open();
+            try
+            {
 
             string sSQL = "select * from ResultWindowDimensionAnswers where resultid = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, ID) + " and DimensionID = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, DimensionID);
             if (SelectedAnswersOnly)
@@ -580,7 +588,11 @@ namespace WeltaRia.Data
                     }
                 }
             }
-            myCon.Close();
+            }
+            finally
+            {
+                myCon.Close();
+            }
             DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
             return rtn;
         }
@@ -635,6 +647,8 @@ namespace WeltaRia.Data
             IDbConnection myCon = new OleDbConnection();
             myCon.ConnectionString = sDesignPointConnectionString;
             myCon.Open();
+            try
+            {
 
             string sSQL = "select * from ResultWindowsetQuestionAnswers where resultid = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, ID) + " and QuestionID = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, QuestionID);
             if (SelectedAnswersOnly)
@@ -663,7 +677,11 @@ namespace WeltaRia.Data
                     }
                 }
             }
-            myCon.Close();
+            }
+            finally
+            {
+                myCon.Close();
+            }
             DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
             return rtn;
         }
@@ -679,6 +697,8 @@ namespace WeltaRia.Data
             IDbConnection myCon = new OleDbConnection();
             myCon.ConnectionString = sDesignPointConnectionString;
             myCon.Open();
+            try
+            {
 
             string sSQL = "select * from ResultWindowQuestionAnswers where resultid = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, ID) + " and QuestionID = " + DBFactory.GetGuidSyntax(DataProviderType.ODBC, QuestionID);
             if (SelectedAnswersOnly)
@@ -706,7 +726,11 @@ namespace WeltaRia.Data
                     }
                 }
             }
-            myCon.Close();
+            }
+            finally
+            {
+                myCon.Close();
+            }
             DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
             return rtn;
         }
