@@ -29,14 +29,16 @@ namespace WeltaRia.Data
                 IDbConnection iDbConn = new System.Data.OleDb.OleDbConnection();
                 iDbConn.ConnectionString = sDesignPointConnectionString;
                 iDbConn.Open();
+                try
+                {
                 string sqlSelectResults = "select ID from results inner join reports on reports.reportid = results.reportid where WSID = " + WSID.ToString();
                 // A result matches when its range contains the room size on both axes, MinHeight
                 // <= Height <= results.Height, and the same holds for width. For example, a room
                 // height of 60 matches a row with MinHeight 48 and Height 72.
-                sqlSelectResults += " and Height >= " + Height.ToString();
-                sqlSelectResults += " and MinHeight <= " + Height.ToString();
-                sqlSelectResults += " and Width >= " + Width.ToString();
-                sqlSelectResults += " and MinWidth <= " + Width.ToString();
+                sqlSelectResults += " and Height >= " + Height.ToString(System.Globalization.CultureInfo.InvariantCulture);
+                sqlSelectResults += " and MinHeight <= " + Height.ToString(System.Globalization.CultureInfo.InvariantCulture);
+                sqlSelectResults += " and Width >= " + Width.ToString(System.Globalization.CultureInfo.InvariantCulture);
+                sqlSelectResults += " and MinWidth <= " + Width.ToString(System.Globalization.CultureInfo.InvariantCulture);
                 // The returned IDs keep this order, sorted by DPNegative and then by DPPositive.
                 sqlSelectResults += " order by reports.DPNegative, reports.DPPositive";
 
@@ -48,7 +50,11 @@ namespace WeltaRia.Data
 							al.Add(dri.GetGuid(0));
 					}
 				}
-				iDbConn.Close();
+                }
+                finally
+                {
+                    iDbConn.Close();
+                }
 			}
 
 			DataAccessTraceHelper.EndDebugTrace(this.m_oAppConfig);
@@ -114,6 +120,8 @@ namespace WeltaRia.Data
             IDbConnection iDbConn = new System.Data.OleDb.OleDbConnection();
             iDbConn.ConnectionString = sDesignPointConnectionString;
             iDbConn.Open();
+            try
+            {
 
             string where = "select * from ResultWindowsetDimensionAnswers where resultid = " + DBFactory.GetGuidSyntax(DataProviderType.OleDb, ID) + " and DimensionID = " + DBFactory.GetGuidSyntax(DataProviderType.OleDb, DimensionID);
 			if (SelectedAnswersOnly)
@@ -138,7 +146,11 @@ namespace WeltaRia.Data
 					}
 				}
 			}
-			iDbConn.Close();
+            }
+            finally
+            {
+                iDbConn.Close();
+            }
 
 			DataAccessTraceHelper.EndDebugTrace(this.m_oAppConfig);
 
@@ -784,6 +796,7 @@ namespace WeltaRia.Data
             {
                 // GetString throws on a NULL Name or Description. The outer catch then ends the
                 // list with only the rows read so far.
+                lock (m_oLocker)
                 using (DbCommand dbCmd = DBFactory.GetCommand(this.m_ProviderType, "SELECT * FROM SG_GrooveTypes", pplusConn))
 				{
 					using (DbDataReader dr = dbCmd.ExecuteReader())
@@ -813,6 +826,7 @@ namespace WeltaRia.Data
             {
                 // The same rule holds here: a NULL text column stops reading, and the rows already
                 // added are returned.
+                lock (m_oLocker)
                 using (DbCommand dbCmd = DBFactory.GetCommand(this.m_ProviderType, "SELECT * FROM SG_MetalMaterials", pplusConn))
 				{
 					using (DbDataReader dr = dbCmd.ExecuteReader())
