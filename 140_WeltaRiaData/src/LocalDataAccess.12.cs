@@ -141,6 +141,7 @@ namespace WeltaRia.Data
                                             {
                                                 MemoryStream imgStream = new MemoryStream(yBuffer, true);
                                                 imgStream.Write(yBuffer, 0, yBuffer.Length);
+                                                imgStream.Position = 0;
 
                                                 oNewClusterPiece.Image = new Bitmap(imgStream);
                                             }
@@ -256,6 +257,7 @@ namespace WeltaRia.Data
                                             {
                                                 MemoryStream imgStream = new MemoryStream(yBuffer, true);
                                                 imgStream.Write(yBuffer, 0, yBuffer.Length);
+                                                imgStream.Position = 0;
 
                                                 sg.Image = new Bitmap(imgStream);
                                             }
