@@ -328,8 +328,11 @@ namespace WeltaRia.Data
 
                     mutex.SetAccessControl(mutexAC);
 
-                    // Renew connection to mutex
+                    // Renew connection to mutex; the restricted handle is closed once the new one
+                    // holds the mutex open.
+                    var restrictedMutex = mutex;
                     mutex = Mutex.OpenExisting(name);
+                    restrictedMutex.Close();
                 }
                 catch (System.UnauthorizedAccessException)
                 {
