@@ -275,6 +275,8 @@ namespace WeltaRia.Data {
       Dictionary<Int32, EntryDoorGlassDefinition> toLoad = new Dictionary<int, EntryDoorGlassDefinition>();
       foreach (var list in Definition.Values) {
         foreach (var definition in list) {
+          if (toLoad.ContainsKey(definition.ID))
+            continue;
           if (toLoad.Count > 0)
             sbCommand.Append(", ");
           sbCommand.Append(definition.ID);
@@ -306,6 +308,9 @@ namespace WeltaRia.Data {
             }
           }
         }
+        foreach (var list in Definition.Values)
+          foreach (var definition in list)
+            definition.QuestionsAnswers = toLoad[definition.ID].QuestionsAnswers;
       }
     }
 
@@ -347,6 +352,8 @@ namespace WeltaRia.Data {
       Dictionary<Int32, EntryDoorGlassDefinition> toLoad = new Dictionary<int, EntryDoorGlassDefinition>();
       foreach (var list in Definition.Values) {
         foreach (var definition in list) {
+          if (toLoad.ContainsKey(definition.ID))
+            continue;
           if (toLoad.Count > 0)
             sbCommand.Append(", ");
           sbCommand.Append(definition.ID);
@@ -375,6 +382,9 @@ namespace WeltaRia.Data {
             }
           }
         }
+        foreach (var list in Definition.Values)
+          foreach (var definition in list)
+            definition.Images = toLoad[definition.ID].Images;
       }
     }
 
