@@ -295,11 +295,10 @@ namespace WeltaRia.Data
 								// below throws, and the catch logs it.
 								if (cache.PKLibraryLimit == 0 || cache.BrandCache[item.BrandID].PKLibraryCacheClass.ContainsKey(item.ID))
 								{
-									int iMRU = -1;
-									// This is the reverse of the other cases: an item already
-									// cached gets the current MRU counter, and otherwise the value
-									// stays -1.
-									if (cache.BrandCache[item.BrandID].PKLibraryCacheClass.ContainsKey(item.ID)) iMRU = m_oPKDataCache.CurrentPKLibraryMRUNumber;
+									int iMRU = m_oPKDataCache.CurrentPKLibraryMRUNumber;
+									// As in the other cases, an item already cached is passed
+									// MRU -1, and otherwise the current MRU counter is used.
+									if (cache.BrandCache[item.BrandID].PKLibraryCacheClass.ContainsKey(item.ID)) iMRU = -1;
 									foreach (string cacheKey in cache.BrandCache[item.BrandID].PKLibraryCacheClass[item.ID].Keys)
 									{
 										AVSAPKLibrary theLib = (AVSAPKLibrary)GetPKLibrary(item.ID, 

@@ -58,13 +58,14 @@ namespace WeltaRia
                 list = new PKLibraryCacheInfoList(library.GetType().Assembly);
                 data.PKLibraryCacheClass[id] = list;
             }
-            // A listed class is filled in place: replacing the entry would change the list the data access's cache pass walks.
+            // A listed class is filled in place: replacing the entry would change the list the data access's cache pass walks; it keeps its MRU number when handed -1, as Fill does.
             PKLibraryCacheInfo info;
             if (list.TryGetValue(className, out info))
             {
                 info.PKLibrary = library;
                 info.Assembly = library.GetType().Assembly;
-                info.MRUNumber = mruNumber;
+                if (mruNumber != -1)
+                    info.MRUNumber = mruNumber;
             }
             else
                 list[className] = new PKLibraryCacheInfo(library, library.GetType().Assembly, mruNumber, id, className, brandID);
