@@ -586,17 +586,19 @@ namespace WeltaRia.Data {
 		public int GetPKLibraryID(string Name) {
 			// Returns 0 when no library has that name. If names repeat, only the first row read is
 			// used. The name parameter is capped at 64 characters.
-			int retVal = 0;
-			string sSQLCommand = "select ID from PKlibrary where name = @Name";
-			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, sSQLCommand, pplusConn)) {
-				oCommand.CommandType = System.Data.CommandType.Text;
-				DBFactory.AddParameterUnicodeString(oCommand, "@Name", Name, 64, false);
+			lock (m_oLocker) {
+				int retVal = 0;
+				string sSQLCommand = "select ID from PKlibrary where name = @Name";
+				using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, sSQLCommand, pplusConn)) {
+					oCommand.CommandType = System.Data.CommandType.Text;
+					DBFactory.AddParameterUnicodeString(oCommand, "@Name", Name, 64, false);
 
-				using (System.Data.Common.DbDataReader oReader = (System.Data.Common.DbDataReader)oCommand.ExecuteReader()) {
-					if (oReader.Read()) retVal = oReader.GetInt32(0);
-				}
-			}	// using
-			return retVal;
+					using (System.Data.Common.DbDataReader oReader = (System.Data.Common.DbDataReader)oCommand.ExecuteReader()) {
+						if (oReader.Read()) retVal = oReader.GetInt32(0);
+					}
+				}	// using
+				return retVal;
+			}
 		} // GetPKLibraryID()
 
 		/// <summary>
@@ -608,17 +610,19 @@ namespace WeltaRia.Data {
 		} // BuildProductTree()
 
 		public System.Collections.ArrayList GetIncludes(int wsid) {
-			DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, "GetIncludes");
-			ArrayList oWSIDList = new ArrayList();
+			lock (m_oLocker) {
+				DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, "GetIncludes");
+				ArrayList oWSIDList = new ArrayList();
 
-			var inclusions = DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(wsid), new OnDemandConnection(pplusConn), m_oCache, m_oCacheSettings);
-			// This assumes the inclusions query always returns a set and never null.
-			foreach (int wsID in inclusions) {
-				oWSIDList.Add(wsID);
-			} // foreach
+				var inclusions = DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(wsid), new OnDemandConnection(pplusConn), m_oCache, m_oCacheSettings);
+				// A null result from the inclusions query leaves the list empty.
+				foreach (int wsID in inclusions ?? Enumerable.Empty<int>()) {
+					oWSIDList.Add(wsID);
+				} // foreach
 
-			DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
-			return oWSIDList;
+				DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
+				return oWSIDList;
+			}
 		} // GetIncludes()
 
 		/// <summary>
@@ -627,19 +631,20 @@ namespace WeltaRia.Data {
 		/// <param name="filters">Determines whether the inclusion signs are flipped or if normal mulling rules are applied</param>
 		/// <returns>The list of window sets that should appear, or null if no window sets should appear.</returns>
 		public System.Collections.Generic.List<int> GetIncludes(StackingInclusionFilterList filters) {
-			DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, "GetIncludes");
-			List<int> oWSIDList = new List<int>();
+			lock (m_oLocker) {
+				DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, "GetIncludes");
+				List<int> oWSIDList = new List<int>();
 
-			var inclusions = DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(filters), new OnDemandConnection(pplusConn), m_oCache, m_oCacheSettings);
-			// Enumerating here assumes the inclusions are not null. With an empty or null filter
-			// list the query is null, so this depends on what RunInclusionsQuery returns for a
-			// null query.
-			foreach (int wsID in inclusions) {
-				oWSIDList.Add(wsID);
-			} // foreach
+				var inclusions = DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(filters), new OnDemandConnection(pplusConn), m_oCache, m_oCacheSettings);
+				// With an empty or null filter list the query is null, and a null result from
+				// RunInclusionsQuery leaves the list empty.
+				foreach (int wsID in inclusions ?? Enumerable.Empty<int>()) {
+					oWSIDList.Add(wsID);
+				} // foreach
 
-			DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
-			return oWSIDList;
+				DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
+				return oWSIDList;
+			}
 		} // GetIncludes()
 
 		/// <summary>
