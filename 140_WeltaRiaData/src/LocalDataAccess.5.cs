@@ -167,6 +167,7 @@ namespace WeltaRia.Data
                 string retval = DataAccessStatic.GetWindowSetAltDescription(m_gClientID, WindowSetID, new OnDemandConnection(pplusConn), m_eCurrentSchemaVersion, m_ProviderType, m_oCache, m_oCacheSettings);
                 if (retval != null)
                 {
+                    DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
                     return retval;
                 }
 
@@ -203,6 +204,7 @@ namespace WeltaRia.Data
                 string retval = DataAccessStatic.GetWindowSetAltDescription(m_gClientID, WindowSetID, new OnDemandConnection(pplusConn), m_eCurrentSchemaVersion, m_ProviderType, m_oCache, m_oCacheSettings);
                 if (retval != null)
                 {
+                    DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
                     return retval;
                 }
 
@@ -699,7 +701,7 @@ namespace WeltaRia.Data
 
                 // A blank price code is sent as null. The PriceCode = @PriceCode test is then
                 // never true, so no rows match and the result is BIG_DIM.
-                cmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", PriceCode.Trim().Length == 0 ? null : SafeString(PriceCode)));
+                cmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", PriceCode.Trim().Length == 0 ? null : PriceCode));
                 cmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceGroup", PriceGroup));
                 cmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@Width", Width));
                 cmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@Height", Height));
