@@ -515,7 +515,7 @@ namespace WeltaRia.Data
                 }
                 else
                 {
-                    dbCmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", SafeString(PriceCode)));
+                    dbCmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", PriceCode));
                 }
 
                 dbCmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@GroupID", PriceGroup));
