@@ -678,9 +678,9 @@ namespace WeltaRia.Data
                 this.VerifyDataBase(DataBasePath);
 
                 // SQLiteBufferSize is read here, so it must be set before Initialize to take
-                // effect. It defaults to 2 MB from the constructor. m_oAppConfig is dereferenced
-                // at this point.
-                sConnectionString = DBFactory.GetConnectionString(this.m_ProviderType, DataBasePath, dbPassword, this.m_oAppConfig.SQLiteBufferSettings.Enabled, this.SQLiteBufferSize);
+                // effect. It defaults to 2 MB from the constructor. Without an app config, buffer
+                // settings are treated as disabled.
+                sConnectionString = DBFactory.GetConnectionString(this.m_ProviderType, DataBasePath, dbPassword, (this.m_oAppConfig != null) && this.m_oAppConfig.SQLiteBufferSettings.Enabled, this.SQLiteBufferSize);
 
                 m_sDBPassword = dbPassword;
                 pplusConn = DBFactory.GetConnection(this.m_ProviderType);
