@@ -43,6 +43,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             data.Workstations.Add(new Workstation { ID = 11, Name = "Saw", MasterScheduleID = 3 });
             data.Workstations.Add(new Workstation { ID = 12, Name = "Glazing" });
             MasterSchedule schedule = new MasterSchedule { ScheduleID = 3, Name = "Glass", LeadTime = 2 };
+            schedule.LinkToReportLists.Add(new LinkToReport());
 
             using (AddSchedule form = new AddSchedule(null, config.SchedulerConfiguration, data, schedule, user))
             {
@@ -64,6 +65,8 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Find<Button>(form, "butOK").PerformClick();
                 Assert.Equal(new[] { "schedule 3 Glass line 2", "clear workstations 3", "workstations 3: Saw,Glazing" }, data.Writes);
                 Assert.Equal(DialogResult.OK, form.DialogResult);
+                // The Link to Report tab was never opened, so the schedule keeps its link.
+                Assert.Single(schedule.LinkToReportLists);
             }
         }
     }

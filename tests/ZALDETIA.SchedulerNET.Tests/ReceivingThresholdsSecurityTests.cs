@@ -78,5 +78,35 @@ namespace ZALDETIA.SchedulerNET.Tests
                     "SaveReceivingThresholdUserAssociation @UserID Bob @ReceivingThresholdID 2" }, data.Writes);
             }
         }
+
+        private class ThresholdDataWithoutGroups : ThresholdData
+        {
+            protected override DataSet QuerySet(string procedure, params object[] parameters)
+            {
+                DataSet result = base.QuerySet(procedure, parameters);
+                if (procedure == "GetAllGroupsLimitedInfo")
+                    result.Tables[0].Rows.Clear();
+                return result;
+            }
+        }
+
+        [Fact]
+        public void WithNoGroupsTheDialogOpensAndSavesTheUsersLinks()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ThresholdData data = new ThresholdDataWithoutGroups();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            using (FormReceivingThresholdsSecurity form = new FormReceivingThresholdsSecurity())
+            {
+                form.Initialize(data, null);
+                form.Show();
+                ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick();
+
+                // The users' links and the stored group link are written back.
+                Assert.Equal(new[] { "DeleteReceivingThresholdAssociations", "SaveReceivingThresholdUserAssociation @UserID Bob @ReceivingThresholdID 2",
+                    "SaveReceivingThresholdUserAssociation @UserID Ann @ReceivingThresholdID 1", "SaveReceivingThresholdUserAssociation @UserID Ann @ReceivingThresholdID 2",
+                    "SaveReceivingThresholdAssociation @GroupID Yard @ReceivingThresholdID 1" }, data.Writes);
+            }
+        }
     }
 }
