@@ -355,6 +355,8 @@ namespace ReportingShared
 
             //****** Writing XML using XmlTextWriter ******//
             System.Xml.XmlTextWriter myXmlTextWriter = new System.Xml.XmlTextWriter(Path, null);
+            try
+            {
             myXmlTextWriter.Formatting = System.Xml.Formatting.Indented;
 
 
@@ -427,6 +429,7 @@ namespace ReportingShared
                 myXmlTextWriter.WriteStartElement("WorkOrders", null);
                 WorkOrderGroup clsWorkOrderGroup = new WorkOrderGroup();
                 WorkOrderGroupList oWorkOrderGroupList = new WorkOrderGroupList();
+                List<WorkOrder> oAcceptedWorkOrders = new List<WorkOrder>();
 
                 if (String.IsNullOrEmpty(ViewID) || ViewID == "0" || ViewID == Guid.Empty.ToString())
                 {
@@ -491,6 +494,7 @@ namespace ReportingShared
                             arLineItemIDsAdded.Add(cWorkOrder.LineItemID);
 
                             clsWorkOrderGroup.WorkOrders.Add(cWorkOrder);
+                            oAcceptedWorkOrders.Add(cWorkOrder);
                             // The group is added once for each order that is accepted, so the same
                             // group object can appear several times in this list.
                             oWorkOrderGroupList.Add(clsWorkOrderGroup);
@@ -501,8 +505,8 @@ namespace ReportingShared
                     {
 
                         WorkOrderGroup cWorkOrderGroup = oWorkOrderGroupList[j];
-                        // Each entry in the group list writes the first work order of its group.
-                        WorkOrder cWorkOrder = cWorkOrderGroup.WorkOrders[0];
+                        // Each entry in the group list writes the work order accepted with it.
+                        WorkOrder cWorkOrder = oAcceptedWorkOrders[j];
                         //if process from sales order, need to check quoteID
                         if (QuoteID != Guid.Empty)
                         {
@@ -514,9 +518,9 @@ namespace ReportingShared
                                 List<string> oLineItemIDs = new List<string>();
                                 oLineItemIDs.Add(cWorkOrder.LineItemID.ToString());
                                 cWorkOrder.QuoteID = new Guid(m_oDataAccess.GetQuoteIDForLineItems(oLineItemIDs));
-                                if (cWorkOrder.QuoteID != QuoteID)
-                                    continue;
                             }
+                            if (cWorkOrder.QuoteID != QuoteID)
+                                continue;
                         }
                         myXmlTextWriter.WriteStartElement("WorkOrder", null);
                         GenerateWorkOrder(myXmlTextWriter, cWorkOrder, cWorkOrderGroup, oShipment);
@@ -537,9 +541,9 @@ namespace ReportingShared
                                 List<string> oLineItemIDs = new List<string>();
                                 oLineItemIDs.Add(clsWorkOrder.LineItemID.ToString());
                                 clsWorkOrder.QuoteID = new Guid(m_oDataAccess.GetQuoteIDForLineItems(oLineItemIDs));
-                                if (clsWorkOrder.QuoteID != QuoteID)
-                                    continue;
                             }
+                            if (clsWorkOrder.QuoteID != QuoteID)
+                                continue;
                         }
 
                         bool bFound = false;
@@ -598,7 +602,11 @@ namespace ReportingShared
 
             //finish
             myXmlTextWriter.Flush();
-            myXmlTextWriter.Close();
+            }
+            finally
+            {
+                myXmlTextWriter.Close();
+            }
             myXmlTextWriter = null;
         }
 
