@@ -250,9 +250,11 @@ namespace ZALDETIA.SchedulerNET
 
 			BaseDataAccess.GetOrdersForWorkOrderGroup(oView, oWorkOrderGroupIDs, adHocWhere, Type);
 
-			// The writer is not in a using block, so an exception below leaves the file open and
-			// partly written.
+			// The writer is closed in a finally block, so an exception below does not leave the
+			// file open.
 			XmlTextWriter myXmlTextWriter = new XmlTextWriter(Path, null);
+			try
+			{
 
 			//Opens the document
 			myXmlTextWriter.Formatting = Formatting.Indented;
@@ -327,6 +329,7 @@ namespace ZALDETIA.SchedulerNET
 
 				WorkOrderGroup group = new WorkOrderGroup();
 				WorkOrderGroupList wogList = new WorkOrderGroupList();
+				List<WorkOrder> acceptedOrders = new List<WorkOrder>();
 
 				if (ViewID == 0)
 				{
@@ -385,6 +388,7 @@ namespace ZALDETIA.SchedulerNET
 						{
 							lineItemsCovered.Add(oItem.LineItemID);
 							group.WorkOrders.Add(oItem);
+							acceptedOrders.Add(oItem);
 							wogList.Add(group);
 						}
 					}
@@ -394,21 +398,20 @@ namespace ZALDETIA.SchedulerNET
 					for (Int32 groupIndex = 0; groupIndex < wogList.Count; groupIndex++)
 					{
 						WorkOrderGroup oWorkOrderGroup = wogList[groupIndex];
-						// Only the first work order of each group entry is written, using the
+						// Each group entry writes the work order accepted with it, using the
 						// group-level quantities.
-						WorkOrder oWorkOrder = oWorkOrderGroup.WorkOrders[0];
-						// The quote ID is filled in lazily from the line item, and groups from
-						// another quote are skipped. Work orders that already carry a quote ID are
-						// not compared against QuoteID.
+						WorkOrder oWorkOrder = acceptedOrders[groupIndex];
+						// The quote ID is filled in lazily from the line item, and work orders of
+						// another quote are skipped.
 						if (QuoteID != System.Guid.Empty && oWorkOrder.QuoteID == System.Guid.Empty)
 						{
 							List<Guid> loadLineItems = new List<Guid>();
 							loadLineItems.Add(oWorkOrder.LineItemID);
 							oWorkOrder.QuoteID = BaseDataAccess.GetQuoteIDForLineItems(loadLineItems);
-							if (oWorkOrder.QuoteID != QuoteID)
-							{
-								continue;
-							}
+						}
+						if (QuoteID != System.Guid.Empty && oWorkOrder.QuoteID != QuoteID)
+						{
+							continue;
 						}
 						myXmlTextWriter.WriteStartElement("WorkOrder");
 
@@ -446,10 +449,10 @@ namespace ZALDETIA.SchedulerNET
 							List<Guid> loadLineItems = new List<Guid>();
 							loadLineItems.Add(oItem.LineItemID);
 							oItem.QuoteID = BaseDataAccess.GetQuoteIDForLineItems(loadLineItems);
-							if (oItem.QuoteID != QuoteID)
-							{
-								continue;
-							}
+						}
+						if (QuoteID != System.Guid.Empty && oItem.QuoteID != QuoteID)
+						{
+							continue;
 						}
 
 						bool covered = false;
@@ -498,8 +501,11 @@ namespace ZALDETIA.SchedulerNET
 
 			myXmlTextWriter.WriteEndElement(); //#ShippingManifests
 			myXmlTextWriter.Flush();
-
-			myXmlTextWriter.Close();
+			}
+			finally
+			{
+				myXmlTextWriter.Close();
+			}
 			myXmlTextWriter = null;
 		}
 
