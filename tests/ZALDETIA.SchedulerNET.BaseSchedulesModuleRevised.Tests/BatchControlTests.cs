@@ -91,5 +91,29 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
                 Assert.Empty(((ListView)control.Controls.Find("lvBatch", true)[0]).Items);
             }
         }
+
+        /// <summary>The batches above, the second one with no release queue entry.</summary>
+        private class NoQueueEntryData : BatchData
+        {
+            protected override DataTable Query(string procedure, params object[] parameters)
+            {
+                DataTable table = base.Query(procedure, parameters);
+                if (table.Rows.Count > 1)
+                    table.Rows[1]["ReleaseQueueID"] = DBNull.Value;
+                return table;
+            }
+        }
+
+        [Fact]
+        public void AProcessingBatchWithNoReleaseQueueEntryIsLeftOutRatherThanGivenTheEntryOfTheBatchBefore()
+        {
+            using (BatchControl control = Batches(new NoQueueEntryData()))
+            {
+                control.RefreshControl();
+
+                ListView batches = (ListView)control.Controls.Find("lvBatch", true)[0];
+                Assert.Equal(new[] { "31" }, batches.Items.Cast<ListViewItem>().Select(i => (string)i.Tag));
+            }
+        }
     }
 }

@@ -110,5 +110,15 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider.Tests
             Assert.Equal(2, xml.SelectNodes("/PackingSlipReport/Orders/Order").Count);
             Assert.Equal("img", xml.SelectSingleNode("/PackingSlipReport/Orders/Order/Image").InnerText);
         }
+
+        [Fact]
+        public void AnOrderOfQuantityZeroAddsNothingToItsCustomersTotalDue()
+        {
+            WorkOrderList orders = new WorkOrderList { Order("A", "1", 4, 1, 200), Order("A", "2", 0, 0, 80) };
+
+            XmlDocument xml = Write((provider, file) => provider.GenerateShippingReportXml(file, ref orders, "2024-05-01"));
+
+            Assert.Equal(GeneralMath.FormatCurrencyValue(150), xml.SelectSingleNode("/ShippingReport/Customers/Customer/TotalDue").InnerText);
+        }
     }
 }
