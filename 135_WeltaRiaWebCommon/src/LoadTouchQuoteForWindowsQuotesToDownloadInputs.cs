@@ -39,6 +39,7 @@ namespace WeltaRia.WebCommon
                 {
                     // Create our XMLDOM-compliant document from the XML
                     XmlDocument x = new XmlDocument();
+                    x.XmlResolver = null;
                     x.LoadXml(Serialization);
 
                     // Get the UserID.
