@@ -77,6 +77,7 @@ namespace WeltaRia.WebCommon
         public void LoadSerialization(string serializedInput)
         {
             XmlDocument myXML = new XmlDocument();
+            myXML.XmlResolver = null;
             myXML.LoadXml(serializedInput);
 
             // Elements are matched by name in any order. Unknown elements are ignored, and missing
