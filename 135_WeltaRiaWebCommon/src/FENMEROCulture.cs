@@ -60,6 +60,7 @@ namespace WeltaRia.WebCommon
             // Create our XMLDOM-compliant document from the XML,
             // then load the cultures
             XmlDocument xmlDoc = new XmlDocument();
+            xmlDoc.XmlResolver = null;
             xmlDoc.LoadXml(sXML);
 
             // Every child node is treated as a culture, including whitespace or comment nodes, so
@@ -152,6 +153,7 @@ namespace WeltaRia.WebCommon
         {
             // Create our XMLDOM-compliant document from the XML
             XmlDocument xmlDoc = new XmlDocument();
+            xmlDoc.XmlResolver = null;
             xmlDoc.LoadXml(serialization);
 
             // Load the fields from the root element
