@@ -337,5 +337,29 @@ namespace WeltaRia.Geometry2D.Tests
             Near(8, 3, right.Get_center_point());
             Assert.Equal(2, right.Get_width(), 6);
         }
+
+        [Fact]
+        public void Picture_places_the_shape_under_its_highest_key_too()
+        {
+            var picture = new Picture();
+            Shape only = Rectangle(0, 0, 4, 2);
+            picture.shape_list.Add(1, only);
+            foreach (double value in new[] { 10.0, -5, 8, 6 })
+                picture.dimension_list.Add(picture.dimension_list.Count + 1, new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, value, double.NaN, 0, 0, 0, picture));
+            only.dimension_1_id = 1; only.dimension_2_id = 2; only.dimension_3_id = 3; only.dimension_4_id = 4;
+            only.position_type = Shape.position_types.centered_by_values;
+
+            picture.Calculate_shape_positions();
+
+            Near(10, -5, only.Get_center_point());
+            Assert.Equal(8, only.Get_width(), 6);
+        }
+
+        [Fact]
+        public void A_point_past_the_end_of_a_diagonal_line_is_as_far_from_it_as_from_that_end()
+        {
+            // (13, 9) is within the line's height but its foot on the line lies past (10, 10).
+            Assert.Equal(Math.Sqrt(10), Calculation.Calculate_distance(P(13, 9), new Segment(P(0, 0), P(10, 10))), 6);
+        }
     }
 }

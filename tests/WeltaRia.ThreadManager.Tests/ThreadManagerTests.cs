@@ -68,7 +68,7 @@ namespace WeltaRia.ThreadManager.Tests
         public void ALocalUserGetsTheThreadsItsConfigurationAndSecurityChoose()
         {
             WeltaRia.ThreadManager.ThreadManager manager = Initialized(SignedIn("AutoUploadQuotes=\"True\" DeleteExternalQuotesOnThread=\"True\" AllowDataCaching=\"True\"", "", false));
-            // The clean-up thread is handed the client's handlers of these two as they stand, so they come first.
+            // The clean-up thread hands these two on to the client's handlers.
             manager.ContactsChanged += (sender, e) => { };
             manager.DownloadQuote += (quoteID, suppressMessage, loadAllLines, useQuoteCache, suppressErrorMessage) => { };
             Assert.Equal(BraberenBackgroundThreads.LoadTranslationsData | BraberenBackgroundThreads.DownloadMessages | BraberenBackgroundThreads.UploadQuotes

@@ -203,5 +203,19 @@ namespace WeltaRia.WindowClassLibrary.Tests
             Assert.Single(group.WindowSets);
             Assert.Equal(2, set.Windows.Count);
         }
+
+        [Fact]
+        public void AMullsVisualIndicatorIsSavedOnceWhateverTheSetsIndicator()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            set.VisualIndicator = "A";
+            mull.VisualIndicator = "M1";
+            XmlDocument saved = new XmlDocument();
+            saved.LoadXml(group.GetSerialization(false, false, 1, new PKSerializationParams()));
+
+            XmlNodeList indicators = saved.SelectNodes("//mull/visualindicator");
+            Assert.Single(indicators);
+            Assert.Equal("M1", ((XmlElement)indicators[0]).GetAttribute("Value"));
+        }
     }
 }
