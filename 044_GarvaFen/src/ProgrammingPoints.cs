@@ -504,7 +504,7 @@ namespace GarvaFen
 
             if (!String.IsNullOrEmpty(productGroupTemp))
             {
-                List<string> limProductGroups = productGroupTemp.Split(',').ToList();
+                List<string> limProductGroups = productGroupTemp.Split(',').Select(g => g.Trim()).ToList();
                 quote.AssociatedProductGroups = quote.AssociatedProductGroups.Intersect(limProductGroups).ToList();
             }
 
@@ -1498,7 +1498,7 @@ namespace GarvaFen
                         string productGroupTemp = AlvevioShared.GetLineItemMasterExtraField(limTemp, "ProductGroup");
                         if (!String.IsNullOrEmpty(productGroupTemp))
                         {
-                            List<string> limProdGroups = productGroupTemp.Split(',').ToList();
+                            List<string> limProdGroups = productGroupTemp.Split(',').Select(g => g.Trim()).ToList();
                             oQuote.AssociatedProductGroups = oQuote.AssociatedProductGroups.Intersect(limProdGroups).ToList();
                         }
 
