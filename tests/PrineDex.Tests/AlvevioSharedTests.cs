@@ -88,6 +88,12 @@ namespace PrineDex.Tests
             Assert.Equal(North, quote.ShippingBranchID);
             // The same group again moves nothing.
             Assert.False(AlvevioShared.SetQuoteShippingBranchId("Windows", quote, false, m_oApp));
+
+            // A space after a comma is no part of the group's name.
+            quote.LineItemMasters.Clear();
+            quote.LineItemMasters.Add(Line("Trim, Doors"));
+            AlvevioShared.CalculateAssociatedProductGroups(quote, m_oApp);
+            Assert.Equal(new[] { "Doors", "Trim" }, quote.AssociatedProductGroups);
         }
 
         [Fact]

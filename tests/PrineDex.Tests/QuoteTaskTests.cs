@@ -1,5 +1,7 @@
 using System;
+using System.IO;
 using System.Linq;
+using System.Runtime.Serialization;
 using TormeVex;
 using Xunit;
 
@@ -43,6 +45,20 @@ namespace PrineDex.Tests
             list.CalculateDeadlines(30);
 
             Assert.Equal(new[] { 17, 29, 5, 31 }, list.Select(t => t.DeadlineDay));
+        }
+
+        [Fact]
+        public void ATaskReadFromTheServiceKeepsItsDeadline_AndHasNoChildrenToRecalculateFrom()
+        {
+            var serializer = new DataContractSerializer(typeof(CALRILINQuoteTask));
+            var stream = new MemoryStream();
+            serializer.WriteObject(stream, new CALRILINQuoteTask { StartDay = 10, Length = 3, DeadlineDay = 15 });
+            stream.Position = 0;
+            var task = (CALRILINQuoteTask)serializer.ReadObject(stream);
+            Assert.Equal(15, task.DeadlineDay);
+
+            new CALRILINQuoteTaskList { task }.CalculateDeadlines(30);
+            Assert.Equal(29, task.DeadlineDay);
         }
 
         [Fact]

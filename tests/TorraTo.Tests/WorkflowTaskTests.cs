@@ -115,11 +115,11 @@ namespace TorraTo.Tests
             return task;
         }
 
-        private IRegionWrapper LoadTasksTab()
+        private IRegionWrapper LoadTasksTab(bool readOnly = false)
         {
             var oBootstrapper = new CustomBootstrapper();
             oBootstrapper.Initialize();
-            var oParameters = new CustomWorkflowTaskParameters { AppObject = m_oApp, WorkflowHelper = new WorkflowHelper(m_oApp, null), WorkflowTabControl = m_oWorkflowTabs };
+            var oParameters = new CustomWorkflowTaskParameters { AppObject = m_oApp, ReadOnly = readOnly, WorkflowHelper = new WorkflowHelper(m_oApp, null), WorkflowTabControl = m_oWorkflowTabs };
             return oBootstrapper.LoadCustomRegion(new Panel(), "WorkflowTaskTabPage", oParameters);
         }
 
@@ -165,6 +165,18 @@ namespace TorraTo.Tests
             var oToolStrip = (ToolStrip)m_oWorkflowTabs.TabPages[0].Controls.Find("toolStripTasks", true).Single();
             Assert.True(oToolStrip.Items["btnCompleteTask"].Enabled);
             Assert.True(oToolStrip.Items["btnDismissTask"].Enabled);
+        }
+
+        [Fact]
+        public void AReadOnlyTasksPageOffersNoTaskChanges()
+        {
+            Task("Measure", 1, QuoteTaskStatuses.Activated, 0);
+            LoadTasksTab(true);
+
+            ((DataGridView)Grid.Controls[0]).Rows[1].Selected = true;
+            var oToolStrip = (ToolStrip)m_oWorkflowTabs.TabPages[0].Controls.Find("toolStripTasks", true).Single();
+            Assert.False(oToolStrip.Items["btnCompleteTask"].Enabled);
+            Assert.False(oToolStrip.Items["btnDismissTask"].Enabled);
         }
 
         [Fact]
@@ -216,6 +228,16 @@ namespace TorraTo.Tests
             Assert.Equal("Priority", saved.GroupTaskBy);
             Assert.Equal("3:Descending", saved.SortOrder);
             Assert.StartsWith("Name:0,", saved.Columns);
+        }
+
+        [Fact]
+        public void ASavedColumnThatIsNoLongerConfiguredIsPassedOver()
+        {
+            File.WriteAllText(PreferenceFile, "<WorkflowField><Columns>Gone:0</Columns></WorkflowField>");
+            Task("Measure", 1, QuoteTaskStatuses.Activated, 0);
+            LoadTasksTab();
+
+            Assert.Equal(new[] { "DueToday", "  Measure" }, Shown());
         }
 
         [Fact]

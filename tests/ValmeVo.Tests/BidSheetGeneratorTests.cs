@@ -86,6 +86,32 @@ namespace ValmeVo.Tests
         }
 
         [Fact]
+        public void GetClient_AManufacturerPicksTheClientWhenNoIconIsSet()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "valmevo" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Guid user = Guid.NewGuid(), mine = Guid.NewGuid();
+            try
+            {
+                var appObject = new clsApplicationObject { LocalDataAccess = MakeClients(folder, user, mine, Guid.NewGuid()), User = new clsUser { UserID = user, Manufacturer = true } };
+                File.WriteAllText(folder + ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration.IPConfigFileName, "<config />");
+                appObject.AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration(folder);
+                Guid picked = Guid.Empty;
+                MessageBoxCloser.Answer(() => picked = BidSheetGenerator.GetClient(appObject, null), dialog =>
+                {
+                    dialog.Controls.OfType<System.Windows.Forms.TextBox>().Single().Text = "Mine";
+                    dialog.Controls.OfType<System.Windows.Forms.ListBox>().Single().SelectedIndex = 0;
+                    return System.Windows.Forms.DialogResult.OK;
+                });
+                Assert.Equal(mine, picked);
+            }
+            finally
+            {
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
         public void GetClient_TheSearchsOKIsOffOnceTheTextTypedClearsTheClientPicked()
         {
             string folder = Path.Combine(Path.GetTempPath(), "valmevo" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
