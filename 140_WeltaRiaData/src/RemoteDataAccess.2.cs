@@ -313,14 +313,14 @@ namespace WeltaRia.Data
                         case PKDLLTypes.PKLibrary:
                             try
                             {
-                                // Unlike the grille and window cases, an ID already in the cache
-                                // here gets the current MRU number, and a new one keeps -1.
+                                // As in the grille and window cases, an ID already in the cache
+                                // is passed MRU -1, and a new one gets the current MRU number.
                                 if (cache.PKLibraryLimit == 0 || cache.BrandCache[info.BrandID].PKLibraryCacheClass.ContainsKey(info.ID))
                                 {
-                                    int iMRU = -1;
+                                    int iMRU = m_oPKDataCache.CurrentPKLibraryMRUNumber;
 
                                     if (cache.BrandCache[info.BrandID].PKLibraryCacheClass.ContainsKey(info.ID))
-                                        iMRU = m_oPKDataCache.CurrentPKLibraryMRUNumber;
+                                        iMRU = -1;
 
                                     // One library object is loaded for each class name already
                                     // recorded under this ID, and each is reloaded by that class
