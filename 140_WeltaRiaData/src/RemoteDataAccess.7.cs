@@ -534,9 +534,9 @@ namespace WeltaRia.Data
             {
                 List<int> includeWSIDs = new List<int>();
 
-                // An empty or null filter list makes the query null. The foreach then depends on
-                // RunInclusionsQuery returning a non-null set for a null query.
-                foreach (int id in DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(filters), mainCon, m_oCache, m_oCacheSettings))
+                // An empty or null filter list makes the query null, and the null result of
+                // RunInclusionsQuery then leaves the list empty.
+                foreach (int id in DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(filters), mainCon, m_oCache, m_oCacheSettings) ?? new HashSet<int>())
                 {
                     includeWSIDs.Add(id);
                 }
