@@ -73,7 +73,7 @@ namespace WeltaRia.Data
                 if (PriceCode.Trim() == String.Empty)
                     tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", DBNull.Value));
                 else
-                    tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", SafeString(PriceCode)));
+                    tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", PriceCode));
                 tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@GroupID", PriceGroup));
                 if (queryWithVariables)
                 {
@@ -235,7 +235,7 @@ namespace WeltaRia.Data
                 if (PriceCode.Trim() == String.Empty)
                     tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", DBNull.Value));
                 else
-                    tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", SafeString(PriceCode)));
+                    tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@PriceCode", PriceCode));
                 tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@GroupID", PriceGroup));
                 tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@Width", Width));
                 tempSql.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@Height",Height));
