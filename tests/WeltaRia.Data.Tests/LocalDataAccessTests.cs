@@ -366,6 +366,7 @@ public class LocalDataAccessTests : IDisposable
             classes.Add("Labor", new PKLibraryCacheInfo(null, typeof(Pricing).Assembly, 0, 3, "Labor", data.CurrentBrandID));
             cache.BrandCache.Add(data.CurrentBrandID, new PKCachedData());
             cache.BrandCache[data.CurrentBrandID].PKLibraryCacheClass.Add(3, classes);
+            cache.CurrentPKLibraryMRUNumber = 5;
             PKDLLInfoByVersionList dlls = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { PKDLLType = PKDLLTypes.PKLibrary, ID = 3, BrandID = data.CurrentBrandID, BaseDLLName = "PK3.dll" } };
 
             data.GeneratePKCache(cache, new System.Collections.Generic.List<PKDLLTypes>(), dlls, new System.Collections.Generic.List<int>());
@@ -375,6 +376,8 @@ public class LocalDataAccessTests : IDisposable
             Assert.Same(cached, data.GetPKLibrary(3, "Pricing"));
             // Each class the DLL holds is made, not only the first (refreshing one while listing them threw).
             Assert.NotNull(data.GetPKLibrary(3, "Labor"));
+            // Refreshing a listed class keeps its recorded use, as for the other PK objects.
+            Assert.Equal(0, classes["Pricing"].MRUNumber);
         }
     }
 
@@ -719,6 +722,28 @@ public class LocalDataAccessTests : IDisposable
 
             Assert.Equal(new[] { 7 }, Assert.Single(tiles).WindowSetIds);
             Assert.Empty(questions);
+        }
+    }
+
+    [Fact]
+    public void AnEntryDoorGlassLinkedToTwoOfTheAnswersIsListedForEachWithItsImage()
+    {
+        Guid question = Guid.NewGuid(), clear = Guid.NewGuid(), frosted = Guid.NewGuid();
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.v2_4, "@Q", question.ToString(), "@A", clear.ToString(), "@B", frosted.ToString() },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE EntryDoorGlassDefinitions (ID int, Name text, GroupID int)",
+                "INSERT INTO EntryDoorGlassDefinitions VALUES (4, 'Rain', 0)",
+                "CREATE TABLE EntryDoorGlassDefinitionToAnswer (GlassDefinitionID int, QuestionID text, AnswerID text)",
+                "INSERT INTO EntryDoorGlassDefinitionToAnswer VALUES (4, @Q, @A), (4, @Q, @B)",
+                "CREATE TABLE EntryDoorGlassDefinitionToImage (GlassDefinitionID int, ImageIndex int, Height real, Width real, ImageFileName text)",
+                "INSERT INTO EntryDoorGlassDefinitionToImage VALUES (4, 0, 20, 10, 'rain.png')");
+        using (LocalDataAccess data = Open())
+        {
+            EntryDoorGlassDefinitionList glass = data.GetEntryDoorGlassDefinitions(question, new System.Collections.Generic.List<Guid> { clear, frosted }, 0);
+
+            Assert.Equal(2, glass.Count);
+            Assert.All(glass, definition => Assert.Equal("rain.png", Assert.Single(definition.Images).ImageFileName));
         }
     }
 
