@@ -83,13 +83,16 @@ namespace MultiSite {
             }
 
             if (File.Exists(sConfigFile)) {
-                FileStream oStreamFile = new FileStream(sConfigFile, FileMode.Open);
+                FileStream oStreamFile = new FileStream(sConfigFile, FileMode.Open, FileAccess.Read);
 
                 XmlDocument oXmlDoc = new XmlDocument();
-                oXmlDoc.Load(oStreamFile);
-                oStreamFile.Close();
+                try {
+                    oXmlDoc.Load(oStreamFile);
+                } finally {
+                    oStreamFile.Close();
+                }
 
-                foreach (XmlNode xnode in oXmlDoc.FirstChild.ChildNodes) {
+                foreach (XmlNode xnode in oXmlDoc.DocumentElement.ChildNodes) {
                     if (xnode.NodeType == XmlNodeType.Element && xnode.Attributes.Count > 0) {
 
                         XmlAttribute xaKey = xnode.Attributes[0];
