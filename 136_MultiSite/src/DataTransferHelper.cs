@@ -298,7 +298,7 @@ namespace MultiSite
         }
 
         string sql = "select ";
-        foreach(string value in st.ForeignKeys.Values)
+        foreach(string value in st.ForeignKeysReversed.Keys)
         {
           sql += value + ",";
         }
@@ -334,7 +334,7 @@ namespace MultiSite
         if(dtSerialize.Rows.Count > 0)
         {
           DataRow row = dtSerialize.Rows[0];
-          foreach(string fk in st.ForeignKeys.Values)
+          foreach(string fk in st.ForeignKeysReversed.Keys)
           {
             //not a junction table or the field is not the pk name
             if(!(st.IsJunction && fk == pkName))
@@ -551,7 +551,7 @@ namespace MultiSite
             writer.WriteRaw(Environment.NewLine);
             writer.WriteStartElement(col.ColumnName);
             SyncTable stRef = null;
-            if(st.ForeignKeys.ContainsValue(col.ColumnName))
+            if(st.ForeignKeysReversed.ContainsKey(col.ColumnName))
             {
               string ReferenceTable = (string)st.ForeignKeysReversed[col.ColumnName];
               stRef = m_mconfig.SyncTables.GetSyncTable(ReferenceTable);
