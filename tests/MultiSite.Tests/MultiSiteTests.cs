@@ -180,5 +180,18 @@ namespace MultiSite.Tests
             Assert.Equal("42", copy.PrimaryKeyValues["OrderID"]);
             Assert.Equal(args.SerializedRecords, copy.SerializedRecords);
         }
+
+        [Fact]
+        public void SyncQueueArgs_KeepEveryPrimaryKeyValue()
+        {
+            var args = new AddToSyncQueueArgs(SyncType.Normal, "site2", "site1", SyncDirection.Outgoing);
+            args.AddPrimaryKeyValue("OrderID", "42");
+            args.AddPrimaryKeyValue("LineID", "7");
+
+            var copy = args.Clone();
+
+            Assert.Equal("42", copy.PrimaryKeyValues["OrderID"]);
+            Assert.Equal("7", copy.PrimaryKeyValues["LineID"]);
+        }
     }
 }

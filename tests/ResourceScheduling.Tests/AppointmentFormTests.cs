@@ -123,6 +123,19 @@ namespace ResourceScheduling.Tests
         }
 
         [Fact]
+        public void AnAppointmentMayEndNextDayAtAnEarlierHour()
+        {
+            Open(null, new ResourceSchedulingConfiguration());
+            Get<TextBox>("txtSubject").Text = "Measure";
+            Get<TextBox>("txtDetails").Text = "Kitchen";
+            Get<DateTimePicker>("dtpEndDate").Value = Tomorrow.AddDays(1);
+            Get<DateTimePicker>("dtpEndTime").Value = Tomorrow.AddHours(9);
+
+            Assert.Empty(Accept());
+            Assert.Equal(Tomorrow.AddDays(1).AddHours(9), form.Appointment.EndTime);
+        }
+
+        [Fact]
         public void ConstraintChecksFailOrAskBeforeSaving()
         {
             Open(null, new ResourceSchedulingConfiguration(), group: new ResourceGroup { GroupName = "Crew 1", MinApptDuration = 120 });

@@ -105,5 +105,21 @@ namespace ZALDETIA.Controls.VirtualListView.Tests
                 Assert.Equal("1", view.Items[1].Text);
             }
         }
+
+        [Fact]
+        public void ChecksMoveWithTheirRowsWhenRowsAboveAreRemovedOrSorted()
+        {
+            using (VirtualListView view = new VirtualListView())
+            {
+                view.Items.AddRange(new[] { new ListViewItem(new[] { "1", "pear" }), new ListViewItem(new[] { "2", "kiwi" }), new ListViewItem(new[] { "3", "apple" }) });
+                view.SetItemCheckedState(2, true);
+
+                view.Items.RemoveAt(0);
+                Assert.True(view.Items[1].Checked);
+
+                view.Items.Sort(new GenericComparer { SortByColumn = 1 });
+                Assert.Equal(new[] { true, false }, new[] { view.Items[0].Checked, view.Items[1].Checked });
+            }
+        }
     }
 }

@@ -49,6 +49,22 @@ namespace ZALDETIA.TrackingShared.Tests
         }
 
         [Fact]
+        public void AnAssemblyNotYetCompletedIsChartedInItsStatusColour()
+        {
+            using (var chart = new CtlWorkOrderAssembliesChart())
+            {
+                DataSet data = OneAssembly();
+                data.Tables[0].Rows[0]["Status"] = 1;
+                data.Tables[0].Rows[0]["DateCompleted"] = DBNull.Value;
+                chart.Initialize(data, false, false);
+
+                DataGridViewRow row = Grid(chart).Rows.Cast<DataGridViewRow>().Single();
+                Assert.Equal(new[] { Color.Yellow, Color.Gray, Color.Gray, Color.Yellow, Color.Yellow },
+                    Enumerable.Range(5, 5).Select(i => row.Cells[i].Style.BackColor));
+            }
+        }
+
+        [Fact]
         public void GivenExclusionDatesReplaceWeekendsAndScheduleDatesApplyToTheirSchedule()
         {
             using (var chart = new CtlWorkOrderAssembliesChart())
