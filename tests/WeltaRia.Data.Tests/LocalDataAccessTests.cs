@@ -73,13 +73,13 @@ public class LocalDataAccessTests : IDisposable
     }
 
     /// <summary>Opens the brand's local database as the configurator opens each brand (InitializeSingleDataAccess).</summary>
-    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null, BrandList brands = null)
+    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null, BrandList brands = null, int brandID = 1)
     {
         LocalDataAccess data = new LocalDataAccess();
         data.WorkingPath = m_sDir;
         data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, client, new ParadigmPerformanceList(),
             PKDataMethods.PKDLLDataMethod, config ?? new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
-            null, brands ?? new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
+            null, brands ?? new BrandList(), brandID, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
             null, null, null, null, DateTime.Today, null, string.Empty, rules ?? new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
         data.PKPath = m_sDir;
         return data;
@@ -328,6 +328,36 @@ public class LocalDataAccessTests : IDisposable
 
             // 263's bay and bow lookup hands on a unit's series, which VB leaves Nothing; the database sends it as "".
             Assert.Equal("2.5", data.LookupAttribute(null, "Casement::3", "Mull Offset", "126"));
+        }
+    }
+
+    [Fact]
+    public void BrandZeroReadsTheRaptorAttributeStoreWithNoBackendFolder()
+    {
+        // Brand 0 is in no brand list and puts no backend folder in the path: pk5\Attributes\AttributeDB.
+        string folder = m_sDir + @"\pk5\Attributes";
+        Directory.CreateDirectory(folder);
+        using (RaptorDB.RaptorDBString32 store = new RaptorDB.RaptorDBString32(folder + @"\AttributeDB", false, false))
+        {
+            store.Set("126\u001D\u001DCasement::3\u001DMull Offset", new AttributeDataList { new AttributeData { EffectiveDate = DateTime.MinValue, Value = "2.5" } }.GetBinarySerialization());
+        }
+        using (LocalDataAccess data = Open(brandID: 0))
+        {
+            data.UseRaptorDB = true;
+            data.ConfiguratorPath = m_sDir;
+            data.DLLList = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { BrandID = 0, PKDLLType = PKDLLTypes.Attributes, DLLPKVersion = 5 } };
+
+            Assert.Equal("2.5", data.LookupAttribute(null, "Casement::3", "Mull Offset", "126"));
+        }
+    }
+
+    [Fact]
+    public void AnOlderSchemaHasNoEntryDoorQuestions()
+    {
+        // Schema 4 is older than the entry door assignment table.
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Null(data.GetEntryDoorQuestions(new Unit()));
         }
     }
 
