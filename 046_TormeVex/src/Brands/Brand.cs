@@ -281,10 +281,9 @@ namespace TormeVex.Brands
 
     public static string CreateBrandedParadigmPlusConnectionStringFromParadigmPlusConnectionString(string ParadigmPlusConnectionString, string BrandedDatabaseName)
     {
-      // Every occurrence of the database name in the string is replaced, not just the database
-      // field, so a name that also appears in the server or login would be changed too.
-      string UnbrandedDatabaseName = SQLHelper.GetConnectionStringField(ParadigmPlusConnectionString, "database");
-      return ParadigmPlusConnectionString.Replace(UnbrandedDatabaseName, BrandedDatabaseName);
+      // Only the database field's value is swapped; a name that also appears in the server or
+      // login is left as it is.
+      return BrandsHelper.GetSqlConnectionFromParadigmConnection(ParadigmPlusConnectionString, BrandedDatabaseName);
     }
 
     /// <summary>
