@@ -107,5 +107,16 @@ namespace TormeVex.Tests
             Assert.Equal(0, (int)(CurrentConfiguratorVersionData.ConfiguratorVersion & CurrentConfiguratorVersionData.PKVersion));
             Assert.Equal(0, (int)(CurrentConfiguratorVersionData.WorkingPath & versions));
         }
+
+        [Fact]
+        public void BrandConnection_SwapsOnlyTheDatabaseFieldForTheBrandsDatabase()
+        {
+            // As BrandList.SetSqlConnectionFromParadigmConnection points each brand at its own database (036, 045).
+            var brand = new TormeVex.Brands.Brand { DatabaseName = "PKDoors" };
+
+            brand.SetSqlConnectionFromParadigmConnection("Server=PK;Database=PK;User ID=PK");
+
+            Assert.Equal("Server=PK;Database=PKDoors;User ID=PK", brand.SqlConnectionString);
+        }
     }
 }

@@ -91,6 +91,14 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
         }
 
         [Fact]
+        public void BaseQuoteHeaderField_WithAnUnknownDealerClientType_Throws()
+        {
+            Exception ex = Assert.Throws<Exception>(() => new BaseQuoteHeaderConfiguration("<Header><PONumber><Visible>true</Visible><Name>PO</Name>" +
+                "<DealerClientTypes>Bilder</DealerClientTypes></PONumber></Header>"));
+            Assert.Contains("Invalid DealerClientTypes value 'Bilder' for the PONumber", ex.Message);
+        }
+
+        [Fact]
         public void BaseInvoiceCreatorConfiguration_CollectsMeasurementsInDocumentOrder()
         {
             BaseInvoiceCreatorConfiguration invoice = new BaseInvoiceCreatorConfiguration(

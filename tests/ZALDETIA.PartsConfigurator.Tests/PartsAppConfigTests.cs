@@ -31,5 +31,29 @@ namespace ZALDETIA.PartsConfigurator.Tests
                 Directory.Delete(dir, true);
             }
         }
+
+        [Fact]
+        public void CustomerPricingLimitsReadTheirDecimalPointUnderACommaDecimalLocale()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "PartsAppConfigTests" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            System.Globalization.CultureInfo culture = System.Globalization.CultureInfo.CurrentCulture;
+            try
+            {
+                new TormeVex.Security.Encryption().Encrypt(
+                    "<Configurator><Settings CustomerPricingMinValue=\"0.5\" CustomerPricingMaxValue=\"1250.75\" /></Configurator>",
+                    Path.Combine(dir, "configurator.config.enc"));
+                System.Globalization.CultureInfo.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+
+                PartsAppConfig config = new PartsAppConfig(false, dir, null);
+
+                Assert.Equal((0.5f, 1250.75f), (config.CustomerPricingMinValue, config.CustomerPricingMaxValue));
+            }
+            finally
+            {
+                System.Globalization.CultureInfo.CurrentCulture = culture;
+                Directory.Delete(dir, true);
+            }
+        }
     }
 }

@@ -24,6 +24,14 @@ namespace ZALDETIA.StockUnitManagement.Tests
         }
 
         [Fact]
+        public void MergingWithABlankResult_KeepsTheOtherMessageAlone()
+        {
+            var changed = new PKConversionResult { ShortMessage = "Changed" };
+
+            Assert.Equal("Changed", new PKConversionResult(new PKConversionResult(), changed).ShortMessage);
+        }
+
+        [Fact]
         public void UpdateResult_ReadsSuccessHardStopAndTheFailureMessageLevels()
         {
             var config = new clsApplicationConfiguration();
