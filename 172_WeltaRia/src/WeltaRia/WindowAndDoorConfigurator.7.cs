@@ -313,10 +313,8 @@ namespace WeltaRia
                         Brand currentBrand = paradigmPlusAppConfig.Brands.Find(newBrandID);
                         if (currentBrand != null)
                         {
-                            // Every occurrence of the current database name is replaced in the
-                            // whole string. If that name also appears in another field, that field
-                            // changes as well.
-                            PPConnectionString = PPConnectionString.Replace(TormeVex.SQLHelper.GetConnectionStringField(PPConnectionString, "database"), currentBrand.DatabaseName);
+                            // Only the database field's value is swapped; other fields are left as they are.
+                            PPConnectionString = TormeVex.Brands.BrandsHelper.GetSqlConnectionFromParadigmConnection(PPConnectionString, currentBrand.DatabaseName);
                         }
                     }
                     catch
