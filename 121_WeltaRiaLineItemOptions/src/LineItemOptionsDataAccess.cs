@@ -4,7 +4,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.IO;
 using System.Text;
-using System.Text.RegularExpressions;
 using System.Transactions;
 using TormeVex;
 using TormeVex.Brands;
@@ -187,7 +186,7 @@ namespace WeltaRia.LineItemOptions
               }
               // Only the catalog field's value is rewritten: with catalog "Brand" and version 7, the
               // catalog becomes "Brand7", and a server or user of the same name stays as it is.
-              sqlConnectionString = Regex.Replace(sqlConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(dataBaseName) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + dataBaseName + brandPKVersion.ToString()); //bind database with version
+              sqlConnectionString = BrandsHelper.GetSqlConnectionFromParadigmConnection(sqlConnectionString, dataBaseName, dataBaseName + brandPKVersion.ToString()); //bind database with version
               this.m_iCurrentPKVersion = pkVersion;
               this.m_iCurrentBrandID = brandID;
               this.m_sCurrentBrandParadigmPlusPKVersionConnectionString = sqlConnectionString;

@@ -764,8 +764,13 @@ namespace TormeVex.Brands
 
         public static string GetSqlConnectionFromParadigmConnection(string ConnectionString, string ReplacementDBName)
         {
+            return GetSqlConnectionFromParadigmConnection(ConnectionString, SQLHelper.GetConnectionStringField(ConnectionString, "database"), ReplacementDBName);
+        }
+
+        public static string GetSqlConnectionFromParadigmConnection(string ConnectionString, string DBName, string ReplacementDBName)
+        {
             // Only the value of the database field is swapped; other fields are left as they are.
-            string sqlConnectionString = Regex.Replace(ConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(SQLHelper.GetConnectionStringField(ConnectionString, "database")) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + ReplacementDBName);
+            string sqlConnectionString = Regex.Replace(ConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(DBName) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + ReplacementDBName);
             return sqlConnectionString;
         }
 
