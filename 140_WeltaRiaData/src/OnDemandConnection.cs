@@ -23,8 +23,17 @@ namespace WeltaRia.Data
                 {
                     // Opened lazily, so a connection-string instance that is never used never
                     // opens a connection.
-                    m_oConnection = new SqlConnection(m_sConnectionString);
-                    m_oConnection.Open();
+                    SqlConnection oConnection = new SqlConnection(m_sConnectionString);
+                    try
+                    {
+                        oConnection.Open();
+                    }
+                    catch
+                    {
+                        oConnection.Dispose();
+                        throw;
+                    }
+                    m_oConnection = oConnection;
                 }
 
                 return m_oConnection;
