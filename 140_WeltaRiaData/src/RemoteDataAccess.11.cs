@@ -268,9 +268,9 @@ namespace WeltaRia.Data
                 //set the dimensions if the window group dimensions table exists.
 				if(m_eCurrentSchemaVersion >= ASchemaVersions.WindowGroupDimensions)
                 {
-                    // Only a load that failed with an exception is rethrown. A null result with no
-                    // exception reaches the dimension load below.
-                    if (oWindowGroup == null && wgException != null)
+                    // A load that returned no object is reported as an error, with the factory's
+                    // exception attached when there is one.
+                    if (oWindowGroup == null)
                         throw new Exception("Window group object could not be loaded.", wgException);
 
                     if (ePKDataMethod == PKDataMethods.OldWay)
@@ -531,8 +531,8 @@ namespace WeltaRia.Data
 
         private void LoadRoomQuestionAnswers(QuestionInt oQuestion)
         {
-            // Any failure while loading answers is swallowed, so a question can end up with only
-            // some or none of its answers and no error is reported.
+            // Any failure while loading answers is reported to the caller with the question ID, so
+            // a question is never returned with only some or none of its answers.
             try
             {
                 using (SqlConnection sqlConn = this.GetSQLConnection())
@@ -598,8 +598,9 @@ namespace WeltaRia.Data
                     readerAnswer.Close();
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                throw new Exception("Room question answers could not be loaded for question " + oQuestion.QuestionID.ToString() + ".", ex);
             }
         }
 
