@@ -342,11 +342,11 @@ namespace WeltaRia.Data
                             {
                                 for (int i = 0; i < returnArray.Count; i++)
                                 {
-                                    // This is an exact float equality, not a maximum. With a limit
-                                    // of 0.5F, a spacer whose thickness converts to 0.5 stays and
-                                    // one at 0.25 is removed. The value must match after the
-                                    // conversion to float.
-                                    if ((float)SGFunctions.GetDecimal(((Spacer)returnArray[i]).Thickness) != fSpacerMaxThickness)
+                                    // This is a maximum. With a limit of 0.5F, a spacer whose
+                                    // thickness converts to 0.5 or 0.25 stays and one at 0.75 is
+                                    // removed. The comparison is made after the conversion to
+                                    // float.
+                                    if ((float)SGFunctions.GetDecimal(((Spacer)returnArray[i]).Thickness) > fSpacerMaxThickness)
                                     {
                                         // Decrementing i after the removal makes the next pass
                                         // check the item that has just moved into slot i. Without
