@@ -668,14 +668,14 @@ namespace WeltaRia.Data
         /// <summary>
         /// Loaded once from the Braberen connection and then served from
         /// m_lDeferredConversionData. It takes no lock, and exceptions reach the caller. The field
-        /// is assigned before reading, so a failure partway through leaves a partial list that
-        /// later calls return without a retry.
+        /// is assigned only after every row has been read, so a failure partway through leaves it
+        /// null and a later call reads again.
         /// </summary>
         private List<DeferredConversionData> GetDeferredConversionData()
         {
             if (m_lDeferredConversionData == null)
             {
-                m_lDeferredConversionData = new List<DeferredConversionData>();
+                List<DeferredConversionData> lData = new List<DeferredConversionData>();
                 using (SqlConnection dbcon = GetSQLConnection(SQLConnectionTypes.Braberen))
                 {
                     SqlCommand cmd = new SqlCommand("GetDeferredConversionData", dbcon);
@@ -684,7 +684,7 @@ namespace WeltaRia.Data
                     {
                         while (dr.Read())
                         {
-                            m_lDeferredConversionData.Add(new DeferredConversionData() 
+                            lData.Add(new DeferredConversionData() 
                             { 
                                 ID = Int32.Parse(dr["ID"].ToString()), 
                                 Name = dr["Name"].ToString(), 
@@ -693,6 +693,7 @@ namespace WeltaRia.Data
                         }
                     }
                 }
+                m_lDeferredConversionData = lData;
             }
             return m_lDeferredConversionData;
         }
@@ -844,6 +845,18 @@ namespace WeltaRia.Data
                                             retVal = true;
                                     }
                                     catch { }
+                                    if (!retVal)
+                                    {
+                                        try
+                                        {
+                                            cmd.CommandText = "DELETE FROM SG_Database WHERE ID = @id";
+                                            cmd.Parameters.Clear();
+                                            cmd.Parameters.AddWithValue("@id", sID);
+                                            cmd.CommandType = CommandType.Text;
+                                            cmd.ExecuteNonQuery();
+                                        }
+                                        catch { }
+                                    }
                                 }
                                 if (retVal == false)
                                     data.Entries.Remove(Entry.Name);
