@@ -178,12 +178,13 @@ namespace WeltaRia.Data
 		{
 			object objRetVal = null;
 			SqlDataReader objReader = null;
-			string strSQL = "SELECT TOP 1 " + FieldName + " FROM " + TableName + " WHERE " + FilterField + " = " + Criteria;
+			string strSQL = "SELECT TOP 1 " + FieldName + " FROM " + TableName + " WHERE " + FilterField + " = @criteria";
 
 			using (SqlConnection objConn = GetSQLConnection())
 			{
 				SqlCommand objCommand = new SqlCommand(strSQL, objConn);
 				objCommand.CommandType = CommandType.Text;
+				objCommand.Parameters.AddWithValue("@criteria", (object)Criteria ?? DBNull.Value);
 
 				try
 				{
