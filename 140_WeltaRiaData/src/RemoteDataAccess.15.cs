@@ -335,7 +335,19 @@ namespace WeltaRia.Data
             // no connection is opened.
             if (uncachedAnswerIDs.Count > 0)
             {
-                var uncachedDefinitions = GetEntryDoorGlassDefinitionsUncached(QuestionID, uncachedAnswerIDs, GroupID);
+                Dictionary<Guid, List<EntryDoorGlassDefinition>> uncachedDefinitions;
+                try
+                {
+                    uncachedDefinitions = GetEntryDoorGlassDefinitionsUncached(QuestionID, uncachedAnswerIDs, GroupID);
+                }
+                catch
+                {
+                    foreach (var answerID in uncachedAnswerIDs)
+                    {
+                        answerIdToGlassDefinitions.Remove(answerID);
+                    }
+                    throw;
+                }
                 foreach (var kvp in uncachedDefinitions)
                 {
                     foreach (var definition in kvp.Value)
@@ -358,10 +370,11 @@ namespace WeltaRia.Data
         private Dictionary<Guid, List<EntryDoorGlassDefinition>> GetEntryDoorGlassDefinitionsUncached(Guid QuestionID, IEnumerable<Guid> AnswerIDs, int GroupID)
         {
             var answerIdToGlassDefinitions = new Dictionary<Guid, List<EntryDoorGlassDefinition>>();
+            var idToGlassDefinition = new Dictionary<int, EntryDoorGlassDefinition>();
             var queryBuilder = new System.Text.StringBuilder();
 
-            // A definition linked to several of the answers comes back once per answer. Each row
-            // builds its own object.
+            // A definition linked to several of the answers comes back once per answer. Rows for
+            // the same definition share one object.
             queryBuilder.AppendLine("SELECT GDTA.AnswerID, GD.* ");
             queryBuilder.AppendLine("FROM   EntryDoorGlassDefinitionToAnswer GDTA WITH(NOLOCK)");
             queryBuilder.AppendLine("       INNER JOIN EntryDoorGlassDefinitions GD WITH(NOLOCK) ON GDTA.GlassDefinitionID = GD.ID ");
@@ -400,9 +413,15 @@ namespace WeltaRia.Data
                 {
                     while (_reader.Read())
                     {
-                        var glassDefinition = new EntryDoorGlassDefinition();
-                        glassDefinition.ID = int.Parse(Convert.ToString(_reader["ID"]));
-                        glassDefinition.Name = Convert.ToString(_reader["Name"]);
+                        var glassDefinitionId = int.Parse(Convert.ToString(_reader["ID"]));
+                        EntryDoorGlassDefinition glassDefinition;
+                        if (!idToGlassDefinition.TryGetValue(glassDefinitionId, out glassDefinition))
+                        {
+                            glassDefinition = new EntryDoorGlassDefinition();
+                            glassDefinition.ID = glassDefinitionId;
+                            glassDefinition.Name = Convert.ToString(_reader["Name"]);
+                            idToGlassDefinition.Add(glassDefinitionId, glassDefinition);
+                        }
 
                         var answerId = new Guid(_reader["AnswerID"].ToString());
 
@@ -498,6 +517,11 @@ namespace WeltaRia.Data
             {
                 foreach (var definition in definitions)
                 {
+                    if (glassDefinitionIdToDefinition.ContainsKey(definition.ID))
+                    {
+                        continue;
+                    }
+
                     if (glassDefinitionIdToDefinition.Count > 0)
                     {
                         _sb.Append(", ");
@@ -619,6 +643,11 @@ namespace WeltaRia.Data
             {
                 foreach (var definition in definitions)
                 {
+                    if (glassDefinitionIdToDefinition.ContainsKey(definition.ID))
+                    {
+                        continue;
+                    }
+
                     if (glassDefinitionIdToDefinition.Count > 0)
                     {
                         _sb.Append(", ");
