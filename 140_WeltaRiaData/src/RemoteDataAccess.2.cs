@@ -666,8 +666,7 @@ namespace WeltaRia.Data
                 StandardGroupQuestions sgq = new StandardGroupQuestions();
                 sgq.GroupID = gGroupID;
                 SqlConnection oConnection = GetSQLConnection();
-                // Any error is swallowed, so the caller gets the group with whatever dimensions
-                // were read before the failure, possibly none.
+                // Any error is passed on to the caller, so no partial group is returned.
                 try
                 {
                     if (m_eCurrentSchemaVersion >= DBSchemaVersions.DBVersion_44_00)
@@ -697,7 +696,6 @@ namespace WeltaRia.Data
                         }
                     }
                 }
-                catch { }
                 finally
                 {
                     if (oConnection != null) oConnection.Dispose();
