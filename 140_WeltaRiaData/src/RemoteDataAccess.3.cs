@@ -33,7 +33,7 @@ namespace WeltaRia.Data
             lock (this.m_sLocker)
             {
                 // The object is created before the connection opens, so the method returns a
-                // result with GroupID set and empty lists even when nothing loads.
+                // result with GroupID set and empty lists even when no rows are found.
                 StandardGroupQuestions oSG = new StandardGroupQuestions();
                 oSG.GroupID = GroupID;
                 // All five queries run in sequence on one connection. Each query fills a fresh
@@ -154,7 +154,7 @@ namespace WeltaRia.Data
                         }
                     }
                     catch
-                    { }
+                    { throw; }
                 }
                 return oSG;
             }
@@ -917,14 +917,14 @@ namespace WeltaRia.Data
 
                         using (oResults = commandone.ExecuteReader(CommandBehavior.CloseConnection))
                         {
-                            // A failure anywhere in this method is swallowed, and an empty or
-                            // partly filled list is returned instead of an exception.
+                            // A failure anywhere in this method is passed on to the caller as an
+                            // exception.
                             if (oResults.HasRows)
                             {
                                 while (oResults.Read())
                                 {
                                     // Column 0 must be a non-null uniqueidentifier, or the cast
-                                    // throws and the swallow above hides it.
+                                    // throws.
                                     glist.Add((Guid)oResults[0]);
                                 }
                             }
@@ -933,6 +933,7 @@ namespace WeltaRia.Data
                 }
                 catch
                 {
+                    throw;
                 }
                 return glist;
             }
