@@ -125,15 +125,18 @@ namespace WeltaRia.Data
                                 oQCList.Add(oQC);
                             }
                         }
-                        // If the read throws before this point, the reader is left open. The next
-                        // ExecuteReader on the same connection will then fail, unless the
-                        // connection allows multiple active result sets.
+                        // If the read throws before this point, the catch below closes the reader,
+                        // so the next ExecuteReader on the same connection can still run.
                         dr.Close();
                     }
                     catch
                     {
                         // don't throw an error because the user might not have any of these standards
                         // defined in their codebase
+                        if (dr != null)
+                        {
+                            dr.Close();
+                        }
                     }
 
                     if (m_eCurrentSchemaVersion >= DBSchemaVersions.v35_InitialCommit)
