@@ -216,10 +216,10 @@ namespace WeltaRia.Data
                 cmd.Connection = pplusConn;
                 cmd.CommandText = SQL;
                 cmd.CommandType = CommandType.Text;
-                // A blank or whitespace-only code is sent as DBNull rather than being passed
-                // through SafeString.
+                // A blank or whitespace-only code is sent as DBNull; any other code is bound as
+                // it is.
                 if (PriceCode.Trim().Length == 0) cmd.Parameters["@PriceCode"].Value = DBNull.Value;
-                else cmd.Parameters["@PriceCode"].Value = SafeString(PriceCode);
+                else cmd.Parameters["@PriceCode"].Value = PriceCode;
                 cmd.Parameters["@GroupID"].Value = PriceGroup;
                 cmd.Parameters["@Width"].Value = Width;
                 cmd.Parameters["@Height"].Value = Height;
@@ -317,7 +317,7 @@ namespace WeltaRia.Data
                 cmd.CommandType = CommandType.Text;
 
                 if (PriceCode.Trim().Length == 0) cmd.Parameters["@PriceCode"].Value = DBNull.Value;
-                else cmd.Parameters["@PriceCode"].Value = SafeString(PriceCode);
+                else cmd.Parameters["@PriceCode"].Value = PriceCode;
                 cmd.Parameters["@GroupID"].Value = PriceGroup;
                 cmd.Parameters["@Width"].Value = Width;
                 cmd.Parameters["@Height"].Value = Height;
@@ -619,7 +619,8 @@ namespace WeltaRia.Data
             }
             else
             {
-                SqlCommand cmd = new SqlCommand();
+                using (SqlCommand cmd = new SqlCommand())
+                {
 
                 string SQL;
                 if (CheckForLimitation)
@@ -695,6 +696,7 @@ namespace WeltaRia.Data
                         // The direct cast needs the ID column to hold a non-null uniqueidentifier.
                         ID = (System.Guid)rdr["ID"];
                     }
+                }
                 }
 
                 if (!CheckForLimitation)
@@ -812,12 +814,12 @@ namespace WeltaRia.Data
                     cmd.CommandText = "DimPriceInterpolateMaxWMaxH";
                     cmd.CommandType = CommandType.StoredProcedure;
 
-                    cmd.Parameters.AddWithValue("@PriceCode", PriceCode.Trim().Length == 0 ? null : SafeString(PriceCode));
+                    cmd.Parameters.AddWithValue("@PriceCode", PriceCode.Trim().Length == 0 ? (object)DBNull.Value : PriceCode);
                     cmd.Parameters.AddWithValue("@PriceGroup", PriceGroup);
                     cmd.Parameters.AddWithValue("@Width", Width);
                     cmd.Parameters.AddWithValue("@Height", Height);
                     cmd.Parameters.AddWithValue("@PriceBook", priceBook);
-                    cmd.Parameters.AddWithValue("@BizSegment", bizSegment);
+                    cmd.Parameters.AddWithValue("@BizSegment", bizSegment ?? string.Empty);
                     cmd.Parameters.AddWithValue("@CurrentDate", EffectiveOrCurrentDate);
 
                     using (SqlDataReader rdr = cmd.ExecuteReader())
