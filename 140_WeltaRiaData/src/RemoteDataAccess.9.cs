@@ -225,6 +225,8 @@ namespace WeltaRia.Data
                 bExists = false;
                 // The connection is opened and closed by hand. It is not wrapped in using.
                 oImportConn = new SqlConnection(IntegrationDBConnectionString);
+                try
+                {
                 oImportConn.Open();
 
                 string sQuery = "Select * from ParadigmEDI  with (NOLOCK) where id = '" + ID.ToString() + "'";
@@ -265,6 +267,11 @@ namespace WeltaRia.Data
                 // For an existing row this returns the stored ID. For a new row it returns the
                 // generated one.
                 ID = (Guid)oRow["ID"];
+                }
+                finally
+                {
+                    oImportConn.Dispose();
+                }
             }
             return ID;
         }
