@@ -96,7 +96,7 @@ namespace WeltaRia.Data
 						m_oPKDataCache.WindowHits++;
 					}
 				}
-				else if (PKCache != null && oCache == null)
+				else if (oCache == null)
 				{
 					// The personal cache is created lazily here so the lookup in the else branch
 					// below has something to query.
