@@ -441,8 +441,8 @@ namespace ZALDETIA.SchedulerNET
 			XmlDocument oDoc;
 			XmlNode oNode, oWindowsNode, oBomGroupsNode, oBomGroupNode;
 			
-			// These keep the last group of each name found. They are not reset per window or per
-			// line item, so a window without a group carries the previous window's group.
+			// These keep the last group of each name found. They are reset for each window, so a
+			// window without a group has none.
 			XmlNode oHighEndBomItems = null;
 			XmlNode oQuestionsAnswersBomItems = null;
 			XmlNode oGlassBomItems = null;
@@ -488,6 +488,10 @@ namespace ZALDETIA.SchedulerNET
 							
 							
 								XmlNode oWindowNode = oWindowsNode.ChildNodes[iWindow];
+								oHighEndBomItems = null;
+								oQuestionsAnswersBomItems = null;
+								oGlassBomItems = null;
+								oGrillesBomItems = null;
 								
 								oBomGroupsNode = oWindowNode.SelectSingleNode("BOMGroups");
 								if (oBomGroupsNode != null)
@@ -1296,6 +1300,8 @@ namespace ZALDETIA.SchedulerNET
 			// A null encoding makes XmlTextWriter write UTF-8. An existing file at Path is
 			// overwritten.
 			XmlTextWriter xmltxtwriter = new XmlTextWriter(Path, null);
+			try
+			{
 			xmltxtwriter.Formatting = Formatting.Indented;
 
 			// create the document root node
@@ -1530,7 +1536,11 @@ namespace ZALDETIA.SchedulerNET
 			xmltxtwriter.WriteEndElement(); // this ends the WorkOrders Node
 			xmltxtwriter.WriteEndElement(); // this ends the root node of the document
 			xmltxtwriter.Flush();
-			xmltxtwriter.Close();
+			}
+			finally
+			{
+				xmltxtwriter.Close();
+			}
 	
 		}
 
@@ -1542,6 +1552,8 @@ namespace ZALDETIA.SchedulerNET
 		private void GenerateGlassXML(string Path)
 		{
 			XmlTextWriter xmltxtwriter = new XmlTextWriter(Path, null);
+			try
+			{
 			xmltxtwriter.Formatting = Formatting.Indented;
 
 			// create the document root node
@@ -2234,7 +2246,11 @@ namespace ZALDETIA.SchedulerNET
 			xmltxtwriter.WriteEndElement(); // this ends the GlassEntries Node
 			xmltxtwriter.WriteEndElement(); // this ends the root node of the document
 			xmltxtwriter.Flush();
-			xmltxtwriter.Close();
+			}
+			finally
+			{
+				xmltxtwriter.Close();
+			}
 		}
 
 		
@@ -2488,6 +2504,8 @@ namespace ZALDETIA.SchedulerNET
 		private void GenerateGenericXML(string Path)
 		{
 			XmlTextWriter xmltxtwriter = new XmlTextWriter(Path, null);
+			try
+			{
 			xmltxtwriter.Formatting = Formatting.Indented;
 
 			// create the document root node
@@ -2771,7 +2789,11 @@ namespace ZALDETIA.SchedulerNET
 			xmltxtwriter.WriteEndElement(); // this ends the WorkOrders Node
 			xmltxtwriter.WriteEndElement(); // this ends the root node of the document
 			xmltxtwriter.Flush();
-			xmltxtwriter.Close();
+			}
+			finally
+			{
+				xmltxtwriter.Close();
+			}
 	
 		}
 
