@@ -466,6 +466,7 @@ namespace ZALDETIA.Reporting {
             } catch (System.Exception except) {
                 ZALDETIA.Errorhandler.ErrorHandler handler = new ErrorHandler(except);
                 handler.ShowDialog(this);
+                bSuccess = false;
             }
             return bSuccess;
         }
@@ -476,9 +477,10 @@ namespace ZALDETIA.Reporting {
         /// </summary>
         private void SetDocumentInViewer() {
             if (viewer1 != null) {
-                // Only the old viewer control is removed from the panel here; the viewer object
-                // itself is replaced.
+                // The old viewer control is removed from the panel and the old viewer is disposed
+                // before it is replaced.
                 pnlReport.Controls.Remove(viewer1.ViewerControl);
+                viewer1.Dispose();
             }
 
             viewer1 = new ZALDETIA.ActiveReports.ActiveReportViewer(m_oActiveReport.LayoutType);
