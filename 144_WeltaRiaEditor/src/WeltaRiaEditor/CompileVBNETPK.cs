@@ -325,6 +325,11 @@ namespace WeltaRiaEditor
         public void Dispose()
         {
             DisposeTranslator();
+            if (_configuratorRDA != null)
+            {
+                _configuratorRDA.Dispose();
+                _configuratorRDA = null;
+            }
         }
 
         private void DisposeTranslator()
@@ -345,32 +350,37 @@ namespace WeltaRiaEditor
             //Where to put the injected one
             string injectedLocation = GetInjectedFileLocation();
 
-            foreach (SourceCodeInfo ssi in ssis)
+            try
             {
-                string script, project;
-                LoadScriptAndProject(ssi, out script, out project);
-
-                if (script != null && script.Length > 0 && project != null && project.Length > 0)
+                foreach (SourceCodeInfo ssi in ssis)
                 {
-                    SetMessage(string.Format(Resources.Strings.CompilingGrillePattern, ssi.ID.ToString()));
-                    // The data is written to the temporary file only when injection is on;
-                    // otherwise the file path is still passed but no file exists there.
-                    if (_options.InjectDBData)
+                    string script, project;
+                    LoadScriptAndProject(ssi, out script, out project);
+
+                    if (script != null && script.Length > 0 && project != null && project.Length > 0)
                     {
-                        GrillePatternDataWrapper gpdw = new GrillePatternDataWrapper();
-                        gpdw.Questions = _configuratorRDA.GetGrillePatternQuestions(ssi.ID, -1, -1);
-                        gpdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        SetMessage(string.Format(Resources.Strings.CompilingGrillePattern, ssi.ID.ToString()));
+                        // The data is written to the temporary file only when injection is on;
+                        // otherwise the file path is still passed but no file exists there.
+                        if (_options.InjectDBData)
+                        {
+                            GrillePatternDataWrapper gpdw = new GrillePatternDataWrapper();
+                            gpdw.Questions = _configuratorRDA.GetGrillePatternQuestions(ssi.ID, -1, -1);
+                            gpdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        }
+                        CompileAndSave(script, project, ssi, null, injectedLocation);
+                        // Each item gets a fresh Injected.bin, so the previous one is deleted before
+                        // the next item is serialized into the same path.
+                        DeleteInjectedFile(injectedLocation);
                     }
-                    CompileAndSave(script, project, ssi, null, injectedLocation);
-                    // Each item gets a fresh Injected.bin, so the previous one is deleted before
-                    // the next item is serialized into the same path.
-                    DeleteInjectedFile(injectedLocation);
                 }
             }
-
-            // The temporary folder is created once per category and removed after the loop, even
-            // when no item was compiled.
-            DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            finally
+            {
+                // The temporary folder is created once per category and removed after the loop, even
+                // when no item was compiled.
+                DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            }
         }
         private void CompileGrilleApps()
         {
@@ -381,28 +391,33 @@ namespace WeltaRiaEditor
             //Where to put the injected one
             string injectedLocation = GetInjectedFileLocation();
 
-            foreach (SourceCodeInfo ssi in ssis)
+            try
             {
-                string script, project;
-                LoadScriptAndProject(ssi, out script, out project);
-
-                if (script != null && script.Length > 0 && project != null && project.Length > 0)
+                foreach (SourceCodeInfo ssi in ssis)
                 {
-                    SetMessage(string.Format(Resources.Strings.CompilingGrilleApp, ssi.ID.ToString()));
-                    if (_options.InjectDBData)
+                    string script, project;
+                    LoadScriptAndProject(ssi, out script, out project);
+
+                    if (script != null && script.Length > 0 && project != null && project.Length > 0)
                     {
-                        GrilleAppDataWrapper gpdw = new GrilleAppDataWrapper();
-                        gpdw.Questions = _configuratorRDA.GetGrilleAppQuestions(ssi.ID, -1, -1);
-                        gpdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        SetMessage(string.Format(Resources.Strings.CompilingGrilleApp, ssi.ID.ToString()));
+                        if (_options.InjectDBData)
+                        {
+                            GrilleAppDataWrapper gpdw = new GrilleAppDataWrapper();
+                            gpdw.Questions = _configuratorRDA.GetGrilleAppQuestions(ssi.ID, -1, -1);
+                            gpdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        }
+
+                        CompileAndSave(script, project, ssi, null, injectedLocation);
+
+                        DeleteInjectedFile(injectedLocation);
                     }
-
-                    CompileAndSave(script, project, ssi, null, injectedLocation);
-
-                    DeleteInjectedFile(injectedLocation);
                 }
             }
-
-            DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            finally
+            {
+                DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            }
         }
         private void CompileParametrics()
         {
@@ -429,28 +444,33 @@ namespace WeltaRiaEditor
             //Where to put the injected one
             string injectedLocation = GetInjectedFileLocation();
 
-            foreach (SourceCodeInfo ssi in ssis)
+            try
             {
-                string script, project;
-                LoadScriptAndProject(ssi, out script, out project);
-                if (script != null && script.Length > 0 && project != null && project.Length > 0)
+                foreach (SourceCodeInfo ssi in ssis)
                 {
-                    SetMessage(string.Format(Resources.Strings.CompilingWindowset, ssi.ID.ToString()));
-                    if (_options.InjectDBData)
+                    string script, project;
+                    LoadScriptAndProject(ssi, out script, out project);
+                    if (script != null && script.Length > 0 && project != null && project.Length > 0)
                     {
-                        WindowSetDataWrapper wsdw = new WindowSetDataWrapper();
-                        wsdw.Questions = _configuratorRDA.GetWindowSetLayoutQuestions(ssi.ID);
-                        wsdw.Dimensions = _configuratorRDA.GetWindowSetDimensions(ssi.ID);
-                        wsdw.SystemSettings = _configuratorRDA.GetWindowSetSystemSettings(ssi.ID);
+                        SetMessage(string.Format(Resources.Strings.CompilingWindowset, ssi.ID.ToString()));
+                        if (_options.InjectDBData)
+                        {
+                            WindowSetDataWrapper wsdw = new WindowSetDataWrapper();
+                            wsdw.Questions = _configuratorRDA.GetWindowSetLayoutQuestions(ssi.ID);
+                            wsdw.Dimensions = _configuratorRDA.GetWindowSetDimensions(ssi.ID);
+                            wsdw.SystemSettings = _configuratorRDA.GetWindowSetSystemSettings(ssi.ID);
 
-                        wsdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                            wsdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        }
+                        CompileAndSave(script, project, ssi, null, injectedLocation);
+                        DeleteInjectedFile(injectedLocation);
                     }
-                    CompileAndSave(script, project, ssi, null, injectedLocation);
-                    DeleteInjectedFile(injectedLocation);
                 }
             }
-
-            DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            finally
+            {
+                DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            }
         }
 
         private void CompileWindows()
@@ -461,36 +481,41 @@ namespace WeltaRiaEditor
             //Where to put the injected one
             string injectedLocation = GetInjectedFileLocation();
 
-            foreach (SourceCodeInfo ssi in ssis)
+            try
             {
-                string script, project;
-                LoadScriptAndProject(ssi, out script, out project);
-                if (script != null && script.Length > 0 && project != null && project.Length > 0)
+                foreach (SourceCodeInfo ssi in ssis)
                 {
-                    SetMessage(string.Format(Resources.Strings.CompilingWindow, ssi.ID));
-                    if (_options.InjectDBData)
+                    string script, project;
+                    LoadScriptAndProject(ssi, out script, out project);
+                    if (script != null && script.Length > 0 && project != null && project.Length > 0)
                     {
-                        // The window is loaded once and its parts copied into the wrapper, rather
-                        // than queried one by one as the other categories do.
-                        AWindow win = (AWindow)_configuratorRDA.GetWindow(ssi.ID);
-                        WindowDataWrapper wdw = new WindowDataWrapper();
+                        SetMessage(string.Format(Resources.Strings.CompilingWindow, ssi.ID));
+                        if (_options.InjectDBData)
+                        {
+                            // The window is loaded once and its parts copied into the wrapper, rather
+                            // than queried one by one as the other categories do.
+                            AWindow win = (AWindow)_configuratorRDA.GetWindow(ssi.ID);
+                            WindowDataWrapper wdw = new WindowDataWrapper();
 
-                        wdw.Questions = win.QuestionGroups;
-                        wdw.Dimensions = win.Dimensions;
-                        wdw.DetachedAnswers = win.DetachedAnswers;
-                        wdw.ObjectType = win.ObjectType;
-                        wdw.SystemSettings = win.SystemSettings;
-                        wdw.WrapID = win.WrapID;
-                        wdw.WrappingQAGroup = win.WrappingQAGroup;
+                            wdw.Questions = win.QuestionGroups;
+                            wdw.Dimensions = win.Dimensions;
+                            wdw.DetachedAnswers = win.DetachedAnswers;
+                            wdw.ObjectType = win.ObjectType;
+                            wdw.SystemSettings = win.SystemSettings;
+                            wdw.WrapID = win.WrapID;
+                            wdw.WrappingQAGroup = win.WrappingQAGroup;
 
-                        wdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                            wdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        }
+                        CompileAndSave(script, project, ssi, null, injectedLocation);
+                        DeleteInjectedFile(injectedLocation);
                     }
-                    CompileAndSave(script, project, ssi, null, injectedLocation);
-                    DeleteInjectedFile(injectedLocation);
                 }
             }
-
-            DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            finally
+            {
+                DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            }
         }
         private void CompileWrapping()
         {
@@ -500,25 +525,30 @@ namespace WeltaRiaEditor
             //Where to put the injected one
             string injectedLocation = GetInjectedFileLocation();
 
-            foreach (SourceCodeInfo ssi in ssis)
+            try
             {
-                string script, project;
-                LoadScriptAndProject(ssi, out script, out project);
-                if (script != null && script.Length > 0 && project != null && project.Length > 0)
+                foreach (SourceCodeInfo ssi in ssis)
                 {
-                    SetMessage(string.Format(Resources.Strings.CompilingWrapping, ssi.ID.ToString()));
-                    if (_options.InjectDBData)
+                    string script, project;
+                    LoadScriptAndProject(ssi, out script, out project);
+                    if (script != null && script.Length > 0 && project != null && project.Length > 0)
                     {
-                        WrappingDataWrapper wdw = new WrappingDataWrapper();
-                        wdw.Questions = _configuratorRDA.GetWrappingQuestions(ssi.ID, -1);
-                        wdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        SetMessage(string.Format(Resources.Strings.CompilingWrapping, ssi.ID.ToString()));
+                        if (_options.InjectDBData)
+                        {
+                            WrappingDataWrapper wdw = new WrappingDataWrapper();
+                            wdw.Questions = _configuratorRDA.GetWrappingQuestions(ssi.ID, -1);
+                            wdw.GetBinarySerialization(new PKDataSerializationTag(_translator), injectedLocation);
+                        }
+                        CompileAndSave(script, project, ssi, null, injectedLocation);
+                        DeleteInjectedFile(injectedLocation);
                     }
-                    CompileAndSave(script, project, ssi, null, injectedLocation);
-                    DeleteInjectedFile(injectedLocation);
                 }
             }
-
-            DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            finally
+            {
+                DeleteInjectedFolder(System.IO.Path.GetDirectoryName(injectedLocation));
+            }
         }
         private void CompileGrilleEngine()
         {
