@@ -318,13 +318,13 @@ namespace ZALDETIA.CreateNewPK
             if (File.Exists(docPath))
                 File.Delete(docPath);
 
-            using (FileStream outDll = new FileStream(dllPath, FileMode.Create, FileAccess.Write))
+            using (MemoryStream outDll = new MemoryStream())
             {
                 // A null stream tells Emit to skip that output, so the symbols and documentation
                 // files are written only when requested.
-                using (FileStream outPdb = _includeDebugInfo ? new FileStream(pdbPath, FileMode.Create, FileAccess.Write) : null)
+                using (MemoryStream outPdb = _includeDebugInfo ? new MemoryStream() : null)
                 {
-                    using (FileStream outDoc = generateDoc ? new FileStream(docPath, FileMode.Create, FileAccess.Write) : null)
+                    using (MemoryStream outDoc = generateDoc ? new MemoryStream() : null)
                     {
                         var emitResult = compilation.Emit(outDll, outPdb, outDoc, null, resources, emitOptions);
 
@@ -339,6 +339,11 @@ namespace ZALDETIA.CreateNewPK
                             }
                             throw new ApplicationException(sb.ToString());
                         }
+                        File.WriteAllBytes(dllPath, outDll.ToArray());
+                        if (outPdb != null)
+                            File.WriteAllBytes(pdbPath, outPdb.ToArray());
+                        if (outDoc != null)
+                            File.WriteAllBytes(docPath, outDoc.ToArray());
                     }
                 }
             }
