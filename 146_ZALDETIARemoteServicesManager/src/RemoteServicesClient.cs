@@ -94,14 +94,15 @@ namespace ZALDETIA.RemoteServicesManager
 						string sServiceName = xmlChildNode.SelectSingleNode("ServerName").InnerText;
 						string sVisibleSetting = xmlChildNode.SelectSingleNode("VisibleSecuritySetting").InnerText;
 
-						// A panel that fails to load is skipped silently, so the other services
+						// A panel that fails to load is logged and skipped, so the other services
 						// still appear.
 						try
 						{
 							oControl = CreateCustomControl(sAssembly, sClass, sAssemblyLocation);
 						}
-						catch
+						catch(Exception exLoad)
 						{
+							WriteErrorFile(Path.Combine(sAppPath, "RemoteS.log"), exLoad.Message + exLoad.Source + exLoad.StackTrace);
 						}
 
 						if(oControl != null)
