@@ -32,23 +32,33 @@ namespace WeltaRia
         public override bool CheckForPartNum(string PartNumber)
         {
             bool retVal = false;
+            SqlDataReader pSqlDataReader = null;
             pplusConn = new SqlConnection(ConnectionString);
-            pplusConn.Open();
-            string selectText = "Select * from ItemMaster where PartNumber = @PartNumber";
-            SqlCommand pSqlCommand = new SqlCommand(selectText, pplusConn);
-            // A null part number is sent as DBNull, and "PartNumber = NULL" matches no row, so
-            // null always yields false.
-            pSqlCommand.Parameters.AddWithValue("@PartNumber", (object)PartNumber ?? DBNull.Value);
-            SqlDataReader pSqlDataReader = pSqlCommand.ExecuteReader();
-            // Only whether a first row exists matters; one match or many both give true.
-            if (pSqlDataReader.Read())
+            try
             {
-                retVal = true;
+                pplusConn.Open();
+                string selectText = "Select * from ItemMaster where PartNumber = @PartNumber";
+                SqlCommand pSqlCommand = new SqlCommand(selectText, pplusConn);
+                // A null part number is sent as DBNull, and "PartNumber = NULL" matches no row, so
+                // null always yields false.
+                pSqlCommand.Parameters.AddWithValue("@PartNumber", (object)PartNumber ?? DBNull.Value);
+                pSqlDataReader = pSqlCommand.ExecuteReader();
+                // Only whether a first row exists matters; one match or many both give true.
+                if (pSqlDataReader.Read())
+                {
+                    retVal = true;
+                }
             }
-            // The reader is closed before its connection, and neither closes if Open or
-            // ExecuteReader throws.
-            pSqlDataReader.Close();
-            pplusConn.Close();
+            finally
+            {
+                // The reader is closed before its connection, and both close even if Open or
+                // ExecuteReader throws.
+                if (pSqlDataReader != null)
+                {
+                    pSqlDataReader.Close();
+                }
+                pplusConn.Close();
+            }
             return retVal;
         }
     }
