@@ -286,7 +286,7 @@ namespace ZALDETIA.TransactionControl
                         itd.FieldName = from_pos >= 0 ? reas.Substring(last_colon >= 0 ? last_colon + colon_len : 0, size_of_field_name) : string.Empty;
                     else
                         itd.FieldName = from_pos >= 0 ? reas.Substring(0, from_pos) : string.Empty;
-                    itd.BeforeValue = from_pos >= 0 && to_pos >= 0 ? reas.Substring(from_pos + from_len, to_pos - from_pos - from_len) : string.Empty;
+                    itd.BeforeValue = from_pos >= 0 && to_pos >= from_pos + from_len ? reas.Substring(from_pos + from_len, to_pos - from_pos - from_len) : string.Empty;
                     itd.AfterValue = to_pos >= 0 ? reas.Substring(to_pos + to_len) : string.Empty;
                     // Reasons without the "changed from" pattern get a field name from keyword
                     // matching. The first keyword found wins, so the order of these checks
@@ -371,6 +371,7 @@ namespace ZALDETIA.TransactionControl
                         if (ffj.ShowDialog(this) == DialogResult.OK)
                         {
                             m_oCurrentJournalPreferences = ffj.NewJournalPreferences;
+                            ffj.Dispose();
                             SavePreferences();
                             m_oDataSet = new DataSet();
                             m_iCurPage = 1;
@@ -381,6 +382,7 @@ namespace ZALDETIA.TransactionControl
                         }
                         else
                         {
+                            ffj.Dispose();
                             this.Cursor = Cursors.Default;
                             return;
                         }
@@ -1157,12 +1159,10 @@ namespace ZALDETIA.TransactionControl
                     lvi.SubItems.Add(itd.AfterValue);
                     lvi.SubItems.Add(user);
                 }
-                // m_iItemID is overwritten here on every rendered row, not only at construction.
-                m_iItemID = it.ItemID;
-                // The item and branch used by later reloads are taken from whichever row was
-                // rendered last. Filter, paging and refresh therefore reuse these values. In the
-                // item master view the branch becomes 0, which means all locations.
-                m_iBranchID = m_eCurrentColumnSet == TransactionControlColumnSet.ItemMasterOnly? 0 : it.BranchID;
+                // m_iItemID is taken from a rendered row only when no item was set at construction.
+                if (m_iItemID == 0) m_iItemID = it.ItemID;
+                // The branch used by later reloads stays as set at construction, so filter,
+                // paging and refresh keep the same location scope.
                 lvi.Tag = itd;
             }
             else
@@ -1272,6 +1272,7 @@ namespace ZALDETIA.TransactionControl
             ZALDETIA.InventoryManager.FormFindJournal f = new ZALDETIA.InventoryManager.FormFindJournal();
             f.FindJournal += new ZALDETIA.InventoryManager.FindJournalHandler(TransactionControl_FindJournal);
             f.ShowDialog(this);
+            f.Dispose();
         }
         private void listTransactions_KeyDown(object sender, KeyEventArgs e)
         {
