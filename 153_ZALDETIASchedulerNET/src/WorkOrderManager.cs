@@ -309,9 +309,9 @@ namespace ZALDETIA.SchedulerNET
 				m_oDataAccess.SetShipDate(workOrders, date, ActualShipdate, communicationNotes);
 				bRet = true;
 			}
-			// In-memory dates are updated even when the user cancelled the prompt, so they can
-			// differ from storage when this returns false.
-			for (int i = 0; i < workOrders.Count; i++)
+			// In-memory dates are updated only when the new date was saved, so they match
+			// storage when this returns false.
+			for (int i = 0; bRet && i < workOrders.Count; i++)
 			{
 				WorkOrder order = workOrders[i];
 
@@ -538,7 +538,7 @@ namespace ZALDETIA.SchedulerNET
 						m_oDataAccess.SetCompletionDate(oWOL, form.SelectedDate);
 						bRet = true;
 					}
-					for (int i = 0; i < oWOL.Count; i++)
+					for (int i = 0; bRet && i < oWOL.Count; i++)
 					{
 						WorkOrder order = oWOL[i];
 						order.CompletedDate = form.SelectedDate;
