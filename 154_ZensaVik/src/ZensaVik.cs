@@ -181,6 +181,11 @@ namespace ZensaVik
                         }
                     }
 
+                    if (intNumerator == precisionLevel)
+                    {
+                        return (value.Trim().StartsWith("-") ? intWhole - 1 : intWhole + 1).ToString();
+                    }
+
                     // The fraction is reduced by the GCD. 6/16 has a GCD of 2, giving 3/8, so
                     // "2.37" with 16 returns "2-3/8".
                     int intReducedNumerator = intNumerator / GreatestCommonDivisor(intNumerator, precisionLevel);
@@ -188,7 +193,7 @@ namespace ZensaVik
 
                     if (intWhole == 0)
                     {
-                        return intReducedNumerator.ToString() + '/' + intReducedDenominator.ToString();
+                        return (value.Trim().StartsWith("-") ? "-" : "") + intReducedNumerator.ToString() + '/' + intReducedDenominator.ToString();
                     }
                     else
                     {
@@ -1044,8 +1049,10 @@ public static DataTable ExecuteQuery(string procedureName)
                 // Invalid base64 or image data is swallowed and null is returned.
                 byte[] arrImageBytes = Convert.FromBase64String(base64);
                 MemoryStream msBase64 = new MemoryStream(arrImageBytes);
-                oOutput = Image.FromStream(msBase64, true);
-                Image.FromStream(msBase64, true);
+                using (Image imgTemp = Image.FromStream(msBase64, true))
+                {
+                    oOutput = new Bitmap(imgTemp);
+                }
                 msBase64.Close();
             }
             catch { }
@@ -1058,7 +1065,7 @@ public static DataTable ExecuteQuery(string procedureName)
 
             SqlConnection objConn;
             SqlCommand objCmd;
-            SqlDataReader objRdr;
+            SqlDataReader objRdr = null;
 
             // The control must be a RichTextBox, or this cast throws InvalidCastException.
             RichTextBox objRTB = (RichTextBox)ctl;
@@ -1070,6 +1077,8 @@ public static DataTable ExecuteQuery(string procedureName)
 
             objConn = new SqlConnection(GetFENMEROConnectionString("Milenix"));
             objConn.Open();
+            try
+            {
 
             objCmd = new SqlCommand("GetReportInstructions", objConn);
             objCmd.CommandType = CommandType.StoredProcedure;
@@ -1254,8 +1263,12 @@ public static DataTable ExecuteQuery(string procedureName)
                     sequence = Convert.ToInt32(objRdr["ID"]); // sets us up to check that the next record is new and not a duplicate from a join
                 }
             }
-            objRdr.Close();
-            objConn.Close();
+            }
+            finally
+            {
+                if (objRdr != null) objRdr.Close();
+                objConn.Close();
+            }
             if (objRTB.Text.Length > 0)
             {
                 // Every rendered row ends with a separator, so the last one is cut off by its
@@ -1278,13 +1291,15 @@ public static DataTable ExecuteQuery(string procedureName)
 
             SqlConnection objConn;
             SqlCommand objCmd;
-            SqlDataReader objRdr;
+            SqlDataReader objRdr = null;
             bool bFirstRec = false;
 
             RichTextBox objRTB = (RichTextBox)ctl;
 
             objConn = new SqlConnection(GetFENMEROConnectionString("Milenix"));
             objConn.Open();
+            try
+            {
 
             objCmd = new SqlCommand("GetReportInstructions", objConn);
             objCmd.CommandType = CommandType.StoredProcedure;
@@ -1447,8 +1462,12 @@ public static DataTable ExecuteQuery(string procedureName)
                     sequence = Convert.ToInt32(objRdr["ID"]); // sets us up to check that the next record is new and not a duplicate from a join
                 }
             }
-            objRdr.Close();
-            objConn.Close();
+            }
+            finally
+            {
+                if (objRdr != null) objRdr.Close();
+                objConn.Close();
+            }
             if (bFirstRec == true)
             {
                 objRTB.Text = objRTB.Text.Substring(0, objRTB.Text.Length - this.sInstructionSeparator.Length); //remove the extra separator that was added at the end
@@ -1564,9 +1583,9 @@ public static DataTable ExecuteQuery(string procedureName)
 
             if (sViewName.IndexOf("-") != -1)
             {
-                // This keeps the text up to one character before the hyphen, which assumes a space
-                // precedes it. "1234 - Assembly" gives "1234".
-                sOut = sViewName.Substring(0, (sViewName.IndexOf("-") - 1)).Trim();
+                // This keeps the text before the first hyphen, trimmed. "1234 - Assembly" gives
+                // "1234".
+                sOut = sViewName.Substring(0, sViewName.IndexOf("-")).Trim();
             }
             else
             {
