@@ -97,15 +97,15 @@ namespace WeltaRia.BaseCampDealerIntegration
             }
 
             // Files from the client directory are copied into the current directory before the
-            // configuration and version files are read. File.Copy is called without overwrite, so
-            // a file already present at the destination raises an IOException.
+            // configuration and version files are read. File.Copy is called with overwrite, so
+            // a file already present at the destination is replaced.
             foreach (string sCopy in GetFilesToCopy())
             {
                 string sClientPath = System.IO.Path.Combine(AssemblyResolver.ClientDirectory, sCopy);
 
                 if (System.IO.File.Exists(sClientPath))
                 {
-                    System.IO.File.Copy(sClientPath, System.IO.Path.Combine(AssemblyResolver.CurrentDirectory, sCopy));
+                    System.IO.File.Copy(sClientPath, System.IO.Path.Combine(AssemblyResolver.CurrentDirectory, sCopy), true);
                 }
             }
 
