@@ -23,6 +23,8 @@ namespace ZALDETIA.InventoryManager
 		{
 			// output data
 			XmlTextWriter writer = new XmlTextWriter(OutputFile, null);
+			try
+			{
 			writer.Formatting = Formatting.Indented;
 
 			// start document
@@ -389,9 +391,12 @@ namespace ZALDETIA.InventoryManager
 			writer.WriteEndElement();
 
 			writer.Flush();
-			// Close also closes the file. An exception thrown earlier leaves the file open and
-			// partly written, since no try/finally surrounds the writer.
+			}
+			finally
+			{
+			// Close also closes the file, and runs even when an exception is thrown earlier.
 			writer.Close();
+			}
 		}
 
 	}
