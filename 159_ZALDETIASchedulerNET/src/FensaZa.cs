@@ -47,6 +47,7 @@ namespace ZALDETIA.SchedulerNET
             String ParentText;
             foreach (XmlNode childNode in node)
             {
+                if (childNode.Attributes == null) { continue; }
                 foreach (XmlAttribute attribute in childNode.Attributes)
                 {
                     // Prefix
