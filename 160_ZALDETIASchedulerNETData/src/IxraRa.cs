@@ -152,7 +152,7 @@ namespace ZALDETIA.SchedulerNET.Data
 
 			SqlDataReader reader = null;
 			// "0" is the failure marker for this schema. It survives only when no result row
-			// carries a lock ID (no rows, a null first column, or a swallowed exception), and
+			// carries a lock ID (no rows or a null first column), and
 			// callers test for exactly "0".
 			string lockID = "0";
 			LockInfo info = new LockInfo();
@@ -195,7 +195,7 @@ namespace ZALDETIA.SchedulerNET.Data
 					info.UserID = Convert.ToString(reader["UserID"]);
 				}
 			}
-			catch {}
+			catch { throw; }
 			finally
 			{
 				if(reader != null)
@@ -313,7 +313,7 @@ namespace ZALDETIA.SchedulerNET.Data
 					info.UserID = Convert.ToString(reader["UserID"]);
 				}
 			}
-			catch{}
+			catch{ throw; }
 			finally
 			{
 				if(reader != null)
@@ -598,7 +598,7 @@ namespace ZALDETIA.SchedulerNET.Data
 			if (info.LockID == "0")
 			{
 				// Give user a chance to Unlock
-				string lockUserName = IxraRa.GetUserName(info.UserID, FENMEROConnection, false);
+				string lockUserName = IxraRa.GetUserName(info.UserID, FENMEROConnection, true);
 
 				if (allowUnlock && (info.ExistingLockID != "0"))
 				{
