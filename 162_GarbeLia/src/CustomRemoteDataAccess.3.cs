@@ -452,7 +452,7 @@ namespace GarbeLia
 								FROM CNR.DiscountEffectiveDate
 								INNER JOIN CNR.Discounts2Clients ON CNR.DiscountEffectiveDate.ClientCompanyDiscountID = CNR.Discounts2Clients.ClientCompanyDiscountID
 								WHERE NOT StartDate > @EffectiveDate 
-								AND NOT EndDate < @EffectiveDate
+								AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
 								AND CNR.Discounts2Clients.ClientCompanyDiscountID IN ('" + string.Join("','", clientCompanyDiscountIDs.ToArray()) + "')", conn))
                 {
                     discountEffectiveDatesCommand.Parameters.Add(new SqlParameter("EffectiveDate", effectiveDate));
@@ -726,21 +726,24 @@ namespace GarbeLia
                     StringBuilder strCustomBld = new StringBuilder(" OR ( 1 = 1 ");
                     if (filters.StartDate1 != DateTime.MinValue)
                     {
-                        // The date is formatted with the current culture's default DateTime
-                        // format, so the server must be able to parse that format.
-                        strCustomBld.AppendLine(string.Format(" AND CDE.StartDate >= '{0}'", filters.StartDate1));
+                        // The date is passed as a typed parameter, so no text format is involved.
+                        strCustomBld.AppendLine(" AND CDE.StartDate >= @StartDate1");
+                        filterParameters.Add(new SqlParameter("@StartDate1", filters.StartDate1));
                     }
                     if (filters.StartDate2 != DateTime.MinValue)
                     {
-                        strCustomBld.AppendLine(string.Format(" AND CDE.StartDate <= '{0}'", filters.StartDate2));
+                        strCustomBld.AppendLine(" AND CDE.StartDate <= @StartDate2");
+                        filterParameters.Add(new SqlParameter("@StartDate2", filters.StartDate2));
                     }
                     if (filters.EndDate1 != DateTime.MinValue)
                     {
-                        strCustomBld.AppendLine(string.Format(" AND CDE.EndDate >= '{0}'", filters.EndDate1));
+                        strCustomBld.AppendLine(" AND CDE.EndDate >= @EndDate1");
+                        filterParameters.Add(new SqlParameter("@EndDate1", filters.EndDate1));
                     }
                     if (filters.EndDate2 != DateTime.MinValue)
                     {
-                        strCustomBld.AppendLine(string.Format(" AND CDE.EndDate <= '{0}'", filters.EndDate2));
+                        strCustomBld.AppendLine(" AND CDE.EndDate <= @EndDate2");
+                        filterParameters.Add(new SqlParameter("@EndDate2", filters.EndDate2));
                     }
                     strCustomBld.Append(" ) ");
                     strBldOR.Append(strCustomBld.ToString());
