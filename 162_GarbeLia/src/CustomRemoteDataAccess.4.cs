@@ -34,7 +34,7 @@ namespace GarbeLia
                     for (int i = 0; i < datesToDelete.Count; i++)
                     {
                         PrineDex.ImportDiscount disc = datesToDelete[i];
-                        sb.AppendLine(string.Format(" OR ( ClientID ='{0}' AND DiscountID = '{1}' AND StartDate='{2}')", disc.ClientID, disc.DiscountID, disc.StartDate));
+                        sb.AppendLine(string.Format(" OR ( ClientID ='{0}' AND DiscountID = '{1}' AND StartDate='{2}')", disc.ClientID, disc.DiscountID, disc.StartDate.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)));
 
                         PrineDex.DiscountEditorAuditLog dae = new PrineDex.DiscountEditorAuditLog()
                         { Action = PrineDex.AuditLogStatus.Delete, UserID = userID, ClientID = disc.ClientID, DiscountID = disc.DiscountID, Description = string.Format("Record Deleted, {0}: {1} - {2}", Math.Round(disc.Value, 4, MidpointRounding.AwayFromZero).ToString(), disc.StartDate.ToString("M/dd/yyyy"), (disc.EndDate == DateTime.MaxValue ? "" : disc.EndDate.ToString("M/dd/yyyy"))) };
