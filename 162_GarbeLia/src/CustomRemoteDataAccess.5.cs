@@ -123,7 +123,7 @@ namespace GarbeLia
             var deletedOrphanDateRanges = new StringBuilder(@"
                 SELECT
 	                D.DiscountID, D.DiscountName,D.Description, ADF.BackOffice, ADF.PriceMethod, ED.ClientID, ED.DiscountPercent, ED.PresetDiscountID, ED.PresetDiscountName, ED.PresetDiscountPercent,
-                    ED.StartDate, ED.EndDate, ED.Value AS EffDatePercent, ED.PresetDiscountID AS EffDatePresetDiscountID, ED.EffDatePresetDiscountName, ED.EffDatePresetDiscountPercent,
+                    ED.StartDate, ED.EndDate, ED.Value AS EffDatePercent, ED.EffDatePresetDiscountID, ED.EffDatePresetDiscountName, ED.EffDatePresetDiscountPercent,
                     NULL AS ClientCompanyDiscountID, NULL AS CompanyID, NULL AS CompanyName, NULL AS IntegrationID2, 1 AS Deleted, NULL AS DeletedDiscountID
                 FROM Discounts AS D
                 INNER JOIN Discounts2Clients AS D2C ON D2C.DiscountID = D.DiscountID
