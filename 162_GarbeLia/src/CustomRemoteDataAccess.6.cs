@@ -55,9 +55,9 @@ namespace GarbeLia
                     // needed so both branches of the conditional share one type.
                     cmd.Parameters.Add(new SqlParameter("PresetId", newDiscountData.SelectedPresetDiscount == null ? SqlGuid.Null : (SqlGuid)newDiscountData.SelectedPresetDiscount.PresetDiscountID));
                     cmd.Parameters.Add(new SqlParameter("ClientCompanyDiscountID", newDiscountData.ClientCompanyDiscountID));
-                    cmd.Parameters.Add(new SqlParameter("CompanyID", newDiscountData.Company.CompanyID));
-                    cmd.Parameters.Add(new SqlParameter("CompanyName", newDiscountData.Company.CompanyName));
-                    cmd.Parameters.Add(new SqlParameter("IntegrationID2", newDiscountData.Company.IntegrationID2));
+                    cmd.Parameters.Add(new SqlParameter("CompanyID", newDiscountData.Company == null ? (object)DBNull.Value : newDiscountData.Company.CompanyID));
+                    cmd.Parameters.Add(new SqlParameter("CompanyName", newDiscountData.Company == null ? (object)DBNull.Value : newDiscountData.Company.CompanyName));
+                    cmd.Parameters.Add(new SqlParameter("IntegrationID2", newDiscountData.Company == null ? (object)DBNull.Value : newDiscountData.Company.IntegrationID2));
 
                     // Only the INSERT names @ClientId; the UPDATE never changes the owning client.
                     if (!existingDiscount)
