@@ -108,9 +108,9 @@ namespace GarbeLia
             string sIdColumn = deleted ? "DeletedClients2DiscountsID" : "ClientCompanyDiscountID";
 
             // The LEFT JOIN keeps ranges without a preset; for those, PresetName and
-            // DiscountPercent are NULL and are never read because the PresetDiscountID check
-            // fails.
-            string sQuery = $@"SELECT cded.*, pd.PresetName, pd.DiscountPercent 
+            // JoinedPresetDiscountPercent are NULL and are never read because the PresetDiscountID
+            // check fails.
+            string sQuery = $@"SELECT cded.*, pd.PresetName, pd.DiscountPercent AS JoinedPresetDiscountPercent 
                                         FROM  {sTable} cded LEFT JOIN PresetDiscounts pd on cded.PresetDiscountID = pd.PresetDiscountID WHERE cded.{sIdColumn} = @ClientDiscountID";
 
             using (var conn = new SqlConnection(brabeRenConnectionString))
@@ -134,7 +134,7 @@ namespace GarbeLia
                             {
                                 PresetDiscount pd = new PresetDiscount((Guid)dr["PresetDiscountID"]);
                                 pd.PresetDiscountName = dr["PresetName"].ToString();
-                                pd.DiscountPercent = Convert.ToSingle(dr["DiscountPercent"]);
+                                pd.DiscountPercent = Convert.ToSingle(dr["JoinedPresetDiscountPercent"]);
                                 effDate.PresetDiscount = pd;
                             }
                             o = dr["StartDate"];
