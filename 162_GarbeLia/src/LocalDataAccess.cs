@@ -199,14 +199,13 @@ namespace GarbeLia
             {
 
                 // The date test is inclusive on both ends: a row with StartDate 2024-01-01 and
-                // EndDate 2024-01-31 matches an effective date of 2024-01-31. A NULL EndDate makes
-                // "NOT EndDate < @EffectiveDate" unknown, so such rows are not returned by this
-                // WHERE.
+                // EndDate 2024-01-31 matches an effective date of 2024-01-31. A NULL EndDate is
+                // open-ended, so such rows match any effective date on or after StartDate.
                 var sqlFormat = @"SELECT DiscountID, Value, CNR.DiscountEffectiveDate.PresetDiscountID, StartDate, EndDate
                                 FROM CNR.DiscountEffectiveDate
                                 INNER JOIN CNR.Discounts2Clients ON CNR.DiscountEffectiveDate.ClientCompanyDiscountID = CNR.Discounts2Clients.ClientCompanyDiscountID
                                 WHERE NOT StartDate > @EffectiveDate
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND CNR.DiscountEffectiveDate.ClientCompanyDiscountID IN (@DiscountIds)";
 
                 var delimDiscountIds = new StringBuilder();
