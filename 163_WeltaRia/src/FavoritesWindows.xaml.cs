@@ -662,6 +662,8 @@ namespace WeltaRia
                 m_oFavorite.ClientName = frmSelClient.SelectedClientNameGuid.ClientName;
             }
 
+            frmSelClient.Dispose();
+
         }
 
         private void btnSave_Click(object sender, RoutedEventArgs e)
