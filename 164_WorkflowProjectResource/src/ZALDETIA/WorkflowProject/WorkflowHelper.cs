@@ -334,6 +334,7 @@ namespace ZALDETIA.WorkflowProject
                 }
             }
             oEditTask.PreviewTaskChange -= this.PreviewNotifications;
+            oEditTask.Dispose();
             return bRetValue;
         } 
 
@@ -388,6 +389,7 @@ namespace ZALDETIA.WorkflowProject
                         bRetValue = true;
                     }
                     oEditNotes.Accept -= this.CompleteNotifications;
+                    oEditNotes.Dispose();
                 }
             }
             return bRetValue;    
@@ -442,7 +444,9 @@ namespace ZALDETIA.WorkflowProject
                     }
                     else
                         bResult = false;
+                    oEditTask.Dispose();
                 }
+                oSelectTask.Dispose();
             } while (!bResult);
 
             return bRetValue;       
@@ -550,6 +554,7 @@ namespace ZALDETIA.WorkflowProject
             FormViewNotifications oEditNotes = new FormViewNotifications(oQuote, alNotes, true);
             oEditNotes.Icon = this.Icon;
             oEditNotes.ShowDialog();
+            oEditNotes.Dispose();
         }
 
         #endregion
