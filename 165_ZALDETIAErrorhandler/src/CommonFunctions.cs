@@ -50,8 +50,14 @@ namespace ZALDETIA.Errorhandler
             string S = "";
             // Encoding is detected from a byte order mark, else UTF-8 is used.
             StreamReader Rdr = new StreamReader(FileName);
-            S = Rdr.ReadToEnd();
-            Rdr.Close();
+            try
+            {
+                S = Rdr.ReadToEnd();
+            }
+            finally
+            {
+                Rdr.Close();
+            }
             return S;
         }
 
@@ -60,8 +66,14 @@ namespace ZALDETIA.Errorhandler
             // false overwrites an existing file. This constructor writes UTF-8 without a byte
             // order mark.
             StreamWriter Wtr = new StreamWriter(FileName, false);
-            Wtr.Write(Data);
-            Wtr.Close();
+            try
+            {
+                Wtr.Write(Data);
+            }
+            finally
+            {
+                Wtr.Close();
+            }
         }
 	}
 }
