@@ -44,8 +44,8 @@ namespace ZALDETIA.Errorhandler
 			ReportBuilder builder = new ReportBuilder(reportDocument);
 			//add page header to report
 			builder.AddPageHeader("Error Information", String.Empty, "page %p");
-			//start layout going horizontal
-			builder.StartLinearLayout( Direction.Horizontal );
+			//start layout going vertical
+			builder.StartLinearLayout( Direction.Vertical );
 
 			//add heading
 			builder.AddText("General", TextStyle.Heading1);
