@@ -246,7 +246,8 @@ namespace BrataTec
             }
             catch (Exception exc)
             {
-                throw exc;
+                m_sCurrentMessage = Environment.NewLine + exc.Message;
+                tbStatus.Dispatcher.BeginInvoke(DispatcherPriority.Normal, new Action(UpdateStatusTextBox));
             }
             finally
             {
@@ -538,6 +539,10 @@ namespace BrataTec
                     {
                         foreach (TormeVex.Quotation.clsLineItemMaster lim in deferredScreensChildQuote.LineItemMasters)
                         {
+                            if (oHashIDsToUpdate.Contains(lim.LineItemMasterID))
+                            {
+                                continue;
+                            }
                             childQuote.AddLineItemMaster(lim);
                             oHashIDsToUpdate.Add(lim.LineItemMasterID);
                         }
@@ -546,8 +551,10 @@ namespace BrataTec
                 }
                 // A top-most, centered Windows Forms form is handed to RunUpdatePK for any UI it
                 // shows. This is why the thread must be STA.
-                System.Windows.Forms.Form form = new System.Windows.Forms.Form() { StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen, TopMost = true };
-                UpdatePKStatic.RunUpdatePK(childQuote, oHashIDsToUpdate, m_oAppObject, m_oProgrammingPoints, false, false, true, false, form);
+                using (System.Windows.Forms.Form form = new System.Windows.Forms.Form() { StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen, TopMost = true })
+                {
+                    UpdatePKStatic.RunUpdatePK(childQuote, oHashIDsToUpdate, m_oAppObject, m_oProgrammingPoints, false, false, true, false, form);
+                }
                 foreach(clsLineItemMaster lim in childQuote.LineItemMasters)
                 {
                     foreach(clsLineItem li in lim.LineItems)
