@@ -79,6 +79,7 @@ namespace BrataTec
                     // Snapshot the selection before locking; failed quotes are removed from this
                     // list so that only quotes this user actually locked are later unlocked or
                     // released.
+                    UnlockAllQuotes(m_lockedQuotes);
                     m_lockedQuotes = this.pgcSearchControl.SelectedResults.ToList(); ;
 
                     // Every selected quote is attempted even after a failure, so some may stay
