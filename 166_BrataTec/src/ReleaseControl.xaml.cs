@@ -37,12 +37,9 @@ namespace BrataTec
                 lbQuoteSelection.SelectedItem = quoteInformation[0];
             }
 
-            // Listeners are told nothing is selected as soon as new data arrives; the selection
+            // Listeners are told the real selection state as soon as new data arrives; the selection
             // change above may already have raised the event with the real state.
-            if (OnLineItemSelectionChange != null)
-            {
-                OnLineItemSelectionChange(false);
-            }
+            LineItemSelectionChanged();
         }
 
         public bool ValidateSelections()
