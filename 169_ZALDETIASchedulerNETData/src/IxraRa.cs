@@ -153,13 +153,14 @@ namespace ZALDETIA.SchedulerNET.Data
             }
             catch
             {
+                throw;
             }
             finally
             {
                 if (dr != null) //avoid DataReader an open or closed reader exists for this command error when an exception has been thrown
                     dr.Close();
             }
-            // If the call throws or returns no rows, LockID stays zero and the host fields keep
+            // If the call returns no rows, LockID stays zero and the host fields keep
             // this computer's values.
             li.HostIP = s_HostIP;
             li.HostName = s_HostName;
