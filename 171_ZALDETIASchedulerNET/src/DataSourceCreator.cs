@@ -340,9 +340,8 @@ namespace ZALDETIA.SchedulerNET
 								writer.WriteEndElement();
 							}
 							// The check comes after the write. A type that has more than max
-							// matches can therefore emit max + 1 numbered elements before the loop
-							// stops.
-							if (curCount > max)
+							// matches stops once max numbered elements have been written.
+							if (curCount >= max)
 							{
 								break;
 							}
