@@ -132,9 +132,15 @@ namespace ZALDETIA.SchedulerNET
 			{
 				if (report.GenerateDataSourceOnly && !string.IsNullOrEmpty(m_oConfig.ReportDataSourcePath) )
 				{
-					// Data-source-only reports are generated here, straight to the configured
+					// Data-source-only reports are generated here and saved to the configured
 					// path. They are skipped by the print loop below.
-					this.GetDataSource(m_oConfig.ReportDataSourcePath, report);
+					string dataSourcePath = CreateXMLFromReport(report);
+					ReportingHelper.SaveReportDataSourceAndAddDataSourceInfo(report, m_oConfig.ReportDataSourcePath, dataSourcePath, this.m_oUser, this.m_oDA);
+					FileInfo finTempXML = new FileInfo(dataSourcePath);
+					if (finTempXML.Exists)
+					{
+						finTempXML.Delete();
+					}
 				}
 				else
 				{
