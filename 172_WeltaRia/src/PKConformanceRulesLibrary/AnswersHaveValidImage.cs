@@ -355,6 +355,10 @@ namespace PKConformanceRulesLibrary
 
             // From the starting point, find the end of the string
             int secondIndex = script.IndexOf("\r\n", firstIndex);
+            if (secondIndex < 0)
+            {
+                secondIndex = script.Length - 1;
+            }
 
             // Using the two index values that we found, substring the line
             // where the constant was declared.
