@@ -265,9 +265,8 @@ namespace PKConformanceRulesLibrary
                                             {
                                                 // Any load error, such as a file that is not an
                                                 // image, is recorded as a loading failure instead of
-                                                // being thrown. The Bitmap is not disposed, so the
-                                                // image file may stay locked until the object is
-                                                // finalized.
+                                                // being thrown. The Bitmap is disposed once its
+                                                // resolution has been read.
                                                 wI = new Bitmap(Path.Combine(pkImagesDirInfo.FullName, imageName));
                                             }
                                             catch
@@ -282,6 +281,7 @@ namespace PKConformanceRulesLibrary
                                                 else if (MaxVerticalResolution.HasValue && wI.VerticalResolution > MaxVerticalResolution.Value) { failedCrit = true; }
                                                 else if (MinHorizontalResolution.HasValue && wI.HorizontalResolution < MinHorizontalResolution.Value) { failedCrit = true; }
                                                 else if (MaxHorizontalResolution.HasValue && wI.HorizontalResolution > MaxHorizontalResolution.Value) { failedCrit = true; }
+                                                wI.Dispose();
                                             }
 
                                             if (failedCrit || failedLoading)
