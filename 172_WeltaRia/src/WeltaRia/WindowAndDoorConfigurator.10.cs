@@ -711,14 +711,17 @@ namespace WeltaRia
                 {                   
                     ConstructAssessmentUnit(oParams.AssessmentNomenclatureID, m_iCurrentBrandID, out lim_wg, out lim_ws);
                 }
-                // Both groups take their number, quantity, id and context from
-                // oParams.LineItemMaster, so that line must be set whenever a group comes back.
+                // Both groups take their number, quantity and id from oParams.LineItemMaster when
+                // that line is set.
                 if (lim_wg != null)
                 {
-                    lim_wg.BaseNumber = oParams.LineItemMaster.Number;
-                    lim_wg.Quantity = oParams.LineItemMaster.Quantity;
-                    lim_wg.CallConfiguratorOnQtyChange = oParams.LineItemMaster.CallConfiguratorOnQtyChange;
-                    lim_wg.LineItemMasterID = oParams.LineItemMaster.LineItemMasterID;
+                    if (oParams.LineItemMaster != null)
+                    {
+                        lim_wg.BaseNumber = oParams.LineItemMaster.Number;
+                        lim_wg.Quantity = oParams.LineItemMaster.Quantity;
+                        lim_wg.CallConfiguratorOnQtyChange = oParams.LineItemMaster.CallConfiguratorOnQtyChange;
+                        lim_wg.LineItemMasterID = oParams.LineItemMaster.LineItemMasterID;
+                    }
                     lim_wg.Context = WindowGroupContexts.CartAdd;
                     lim_wg.ScreensRequired = bScreensRequired;
                 }
