@@ -104,7 +104,7 @@ namespace WeltaRia
                         this.AssessmentConfiguratorController.Site(frm);
 
                         //HACK - Jira 11083 - Record performance, but the UX AssessmentConfigurator doesn't update the oActivePerformanceRecords of m_ConfigAppObject as it can't access it
-                        if (m_ConfigAppObject != null && (m_ConfigAppObject.RecordPerformanceData && PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null))
+                        if (oAssessmentWG != null && m_ConfigAppObject != null && (m_ConfigAppObject.RecordPerformanceData && PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null))
                         {
                             // The recorded span runs from method start to form creation, not
                             // through the user's session in the form.
@@ -354,6 +354,7 @@ namespace WeltaRia
 					            lom.AddLineItem(new clsLineItem());
 					        }
 					        lom.LineItems[0].ConfiguratorType = dec.TypeForSwitch;
+							frm.Dispose();
 							return DecDialogResults.Switch;
 						} else {
 							pfrm = null;
