@@ -173,8 +173,8 @@ namespace WeltaRia
 
                 // Builds the assessment window group only when the line's configurator ID matches
                 // the assessment's and the assessment brand's data access is loaded.
-                // oLIM.TouchQuote is dereferenced here.
                 if (!transformVcr                                                   // We are converting or transforming directly from AVSA
+                    && oLIM.TouchQuote != null
                     && oLIM.TouchQuote.HasAssessmentUnitConfiguration()             // There is information about an assessment
                     && oLIM.ConfiguratorID == oLIM.TouchQuote.AssessmentConfiguratorID      // Did the line have the same config id?                       
                     && m_dctDataAccess.All.TryGetValue(oLIM.TouchQuote.AssessmentBrandID, out assessmentDataAccess))
