@@ -504,7 +504,7 @@ namespace WeltaRia
                                     }
                                 }
                             }
-                            for (int x = 0; x < wsNew.Windows.Count; x++)
+                            for (int x = 0; x < wsNew.Windows.Count && x < wsExisting.Windows.Count; x++)
                             {
                                 AWindow winNew = wsNew.Windows[x];
                                 AWindow winExisting = wsExisting.Windows[x];
@@ -578,7 +578,7 @@ namespace WeltaRia
                         wgNew.ResetMullToWindowReferences();
                         wgNew.CalculateStartYs();
                         //Sync up the grillepatterns window by window
-                        foreach (AWindowset ws in wgExisting.WindowSets)
+                        foreach (AWindowset ws in wgNew.WindowSets)
                         {
                             foreach (AWindow w in ws.Windows)
                             {
@@ -927,14 +927,16 @@ namespace WeltaRia
                 #region Windows
                 AWindow wNew = null;
                 AWindow wOld = null;
+                bWindowIsNewAndUnanswered = false;
                 for (int j = 0; j < wsNew.Windows.Count; j++)
                 {
                     wNew = wsNew.Windows[j];
-                    // Once set, this flag is never cleared, including across later windowsets, so
-                    // every remaining window goes through as new and unanswered.
+                    // Once set, this flag stays set for the rest of this windowset, so
+                    // every remaining window in it goes through as new and unanswered.
                     if ((bWindowSetIsNewAndUnanswered || wgOld.WindowSets[i].Windows.Count == j))
                     {
                         bWindowIsNewAndUnanswered = true;
+                        wOld = null;
                     }
                     if (!bWindowIsNewAndUnanswered)
                     {
