@@ -252,6 +252,7 @@ namespace WeltaRia
             for (int iSub = 0; iSub < oNewWindow.SubUnits.Count; iSub++)
             {
                 oNewSubWindow = oNewWindow.SubUnits[iSub];
+                oOldSubWindow = null;
                 // The count check keeps the index inside the old list when the new unit has more
                 // sub-units than the old one.
                 if ((oOldWindow != null)
@@ -496,7 +497,7 @@ namespace WeltaRia
                 {
                     sMessage = "Preference Applied";
                 }
-                UpdateGlobalChangesResult(oXmlTextWriter, "Grille Pattern", oNewWindow.Grillepattern.DisplayName, "Could Not Sync", sMessage);
+                UpdateGlobalChangesResult(oXmlTextWriter, "Grille Pattern", oNewWindow.Grillepattern != null ? oNewWindow.Grillepattern.DisplayName : string.Empty, "Could Not Sync", sMessage);
             }
             return bApplied;
         }
