@@ -269,6 +269,7 @@ namespace WeltaRia
                         result.BrandID, null, false, false);
                     if (matchWindowset == null) {
                         parameters.AddResult(GlobalChangeResult.NoProductMatchesFoundMatchingChanges);
+                        return false;
                     }
 
                     WeltaRia.BusinessLogic.BusinessLogicLayoutQuestions logic = new
