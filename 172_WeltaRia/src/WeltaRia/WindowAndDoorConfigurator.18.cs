@@ -51,7 +51,7 @@ namespace WeltaRia
                 // not keep the source dimension's ID.
                 if (displayOnly == true)
                 {
-                    temp1.DimensionID = new Guid();
+                    temp1.DimensionID = Guid.NewGuid();
                     temp1.Locked = true;
                 }
                 listToFill.Add(temp1);
