@@ -82,6 +82,7 @@ namespace WeltaRia
 					m_bUpdated = true;
 					BomXML = oModifyBomFrm.XML;
 				} 
+				oModifyBomFrm.Dispose();
 			}
 			else
 			{ // use standard 
@@ -91,6 +92,7 @@ namespace WeltaRia
 					m_bUpdated = true;
 					BomXML = oModifyBomFrm.BillOfMaterials;
 				} 
+				oModifyBomFrm.Dispose();
 			}	
 
 			return m_bUpdated;
