@@ -725,7 +725,7 @@ namespace WeltaRia
         {
             clsLineItemMaster oLineItemMaster = new clsLineItemMaster();
             oLineItemMaster.LoadSerialization(sLIM);
-            bool result = NewLineItemMasterFromStockUnit(ref oLineItemMaster);
+            bool result = LoadNewLineItemMasterFromUnitConfig(ref oLineItemMaster);
             if (oLineItemMaster != null)
                 sLIM = oLineItemMaster.GetSerialization();
             return result;
