@@ -115,7 +115,7 @@ namespace WeltaRia
             var PKData = new CommonLibrary.NameValue.NameGuidValueList();
             PKData.LoadSerialization(Data);
 
-            // bRet is never set to true, so callers always receive false. Exceptions are
+            // bRet is set to true only when the update completes. Exceptions are
             // swallowed, and in that case Data keeps its input value.
             var bRet = false;
 
@@ -140,6 +140,7 @@ namespace WeltaRia
                                 }
 
                 Data = PKData.GetSerialization();
+                bRet = true;
             }
             catch
             {
