@@ -213,6 +213,7 @@ namespace WeltaRia
 
 
             //now questions
+            questionsToRemove = new System.Collections.ArrayList();
             foreach (QuestionGroup oQG in m_oW.ParentWrapping.QuestionGroups)
             {
                 foreach (Question oQ in oQG.Questions)
