@@ -300,7 +300,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					productDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
 					productDataAdapter.Fill(productDataSet, "Quotes");
 
-					DataRow productDataRow = productDataSet.Tables[0].Rows[0];
+					DataRow productDataRow = productDataSet.Tables[0].Rows.Count > 0 ? productDataSet.Tables[0].Rows[0] : null;
 
 					if (productDataRow != null)
 					{
@@ -360,7 +360,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				productDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
 				productDataAdapter.Fill(productDataSet, TableName);
 
-				DataRow productDataRow = productDataSet.Tables[0].Rows[0];
+				DataRow productDataRow = productDataSet.Tables[0].Rows.Count > 0 ? productDataSet.Tables[0].Rows[0] : null;
 
 				if (productDataRow != null)
 				{
