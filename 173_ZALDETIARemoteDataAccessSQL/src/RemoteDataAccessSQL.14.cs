@@ -184,8 +184,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             cmdDuplicateCheck.Parameters.AddWithValue("@ExtraField13", client.ExtraFields[12]);
                             break;
                         case "clients.extrafield14":
-                            if (String.IsNullOrEmpty(client.ExtraFields[STD_LIM_FIELDS])) { continue; }
-                            cmdDuplicateCheck.Parameters.AddWithValue("@ExtraField14", client.ExtraFields[STD_LIM_FIELDS]);
+                            if (String.IsNullOrEmpty(client.ExtraFields[13])) { continue; }
+                            cmdDuplicateCheck.Parameters.AddWithValue("@ExtraField14", client.ExtraFields[13]);
                             break;
                         case "clients.extrafield15":
                             if (String.IsNullOrEmpty(client.ExtraFields[14])) { continue; }
@@ -299,7 +299,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // Every parameter has been added by now. Any procedure parameter left out keeps
                 // its declared default.
-                SqlDataReader reader = cmdDuplicateCheck.ExecuteReader();
+                using (cmdDuplicateCheck)
+                using (SqlDataReader reader = cmdDuplicateCheck.ExecuteReader())
                 while (reader.Read())
                 {
                     DuplicateClient dupClient = new DuplicateClient();
