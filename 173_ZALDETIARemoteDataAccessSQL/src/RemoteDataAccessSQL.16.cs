@@ -457,9 +457,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			DataRow userRow;
 
 			using (var pplusConn = GetSqlConnection())
+			using (var transaction = pplusConn.BeginTransaction())
 			{
 				using (var deleteCommand = new SqlCommand("DELETE FROM " + strTableName + " WHERE UserID = @UserID", pplusConn))
 				{
+					deleteCommand.Transaction = transaction;
 					deleteCommand.CommandType = CommandType.Text;
 					deleteCommand.Parameters.AddWithValue("@UserID", UserID);
 					deleteCommand.ExecuteNonQuery();
@@ -467,6 +469,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 				using (var userDBAdapter = new SqlCommand("SELECT * FROM " + strTableName + " WHERE UserID = @UserID", pplusConn))
 				{
+					userDBAdapter.Transaction = transaction;
 					userDBAdapter.CommandType = CommandType.Text;
 					userDBAdapter.Parameters.AddWithValue("@UserID", UserID);
 					using (var userAdapter = new SqlDataAdapter(userDBAdapter))
@@ -494,6 +497,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						}
 					}
 				}
+				transaction.Commit();
 			}
 		}
 
