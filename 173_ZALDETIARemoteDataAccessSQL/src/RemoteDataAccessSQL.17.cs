@@ -572,7 +572,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 FROM ClientShipAddrDiscountEffectiveDates
                                 WHERE ClientShipAddrID=@ShipId
                                 AND NOT StartDate > @EffectiveDate
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND DiscountID IN ('" + string.Join("','", discountIds.ToArray()) + @"')";
                 using (SqlCommand myCommand = new SqlCommand(sql, conn))
                 {
@@ -636,8 +636,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // effective dates.
             using (SqlConnection pplusConn = GetSqlConnection())
             {
+                SqlTransaction tx = pplusConn.BeginTransaction();
                 using (SqlCommand nonqueryComm = new SqlCommand(@"DELETE FROM ClientShipAddrDiscountEffectiveDates WHERE ClientShipAddrID = @ClientShipAddrID and DiscountID = @DiscountID", pplusConn))
                 {
+                    nonqueryComm.Transaction = tx;
                     nonqueryComm.CommandType = CommandType.Text;
                     nonqueryComm.Parameters.AddWithValue("@ClientShipAddrID", clientShipAddrID);
                     nonqueryComm.Parameters.AddWithValue("@DiscountID", discountID);
@@ -649,6 +651,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // column for the builder to work.
                 using (SqlCommand myCommand = new SqlCommand("select * from ClientShipAddrDiscountEffectiveDates", pplusConn))
                 {
+                    myCommand.Transaction = tx;
                     myCommand.CommandType = CommandType.Text;
 
                     SqlDataAdapter myDataAdapter = new SqlDataAdapter(myCommand);
@@ -687,6 +690,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         myDataset.Tables[0].Rows.Add(data);
                     }
                     myDataAdapter.Update(myDataset, "ClientShipAddrDiscountEffectiveDates");
+                    tx.Commit();
                     return true;
                 }
             }
@@ -713,8 +717,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // rows.
             using (SqlConnection pplusConn = GetSqlConnection())
             {
+                SqlTransaction tx = pplusConn.BeginTransaction();
                 using (SqlCommand nonqueryComm = new SqlCommand(@"DELETE FROM ClientDiscountEffectiveDates WHERE ClientID = @ClientID and DiscountID = @DiscountID", pplusConn))
                 {
+                    nonqueryComm.Transaction = tx;
                     nonqueryComm.CommandType = CommandType.Text;
                     nonqueryComm.Parameters.AddWithValue("@ClientID", clientID);
                     nonqueryComm.Parameters.AddWithValue("@DiscountID", discountID);
@@ -725,6 +731,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // generated INSERT.
                 using (SqlCommand myCommand = new SqlCommand("SELECT * FROM ClientDiscountEffectiveDates", pplusConn))
                 {
+                    myCommand.Transaction = tx;
                     myCommand.CommandType = CommandType.Text;
 
                     SqlDataAdapter myDataAdapter = new SqlDataAdapter(myCommand);
@@ -759,6 +766,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         myDataset.Tables[0].Rows.Add(data);
                     }
                     myDataAdapter.Update(myDataset, "ClientDiscountEffectiveDates");
+                    tx.Commit();
                     return true;
                 }
             }
@@ -800,10 +808,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         while (reader.Read())
                         {
                             DiscountEffectiveDate oDiscountEffectiveDate = new DiscountEffectiveDate();
-                            // Each row takes the argument's discountID rather than the column
-                            // value. When Guid.Empty was passed, every returned row carries
-                            // Guid.Empty.
-                            oDiscountEffectiveDate.DiscountID = discountID;
+                            // Each row takes its DiscountID from the column value, so rows
+                            // returned for Guid.Empty keep their own discount.
+                            oDiscountEffectiveDate.DiscountID = (Guid)reader["DiscountID"];
                             oDiscountEffectiveDate.Percent = Convert.ToSingle(reader["Value"]);
                             if (reader["PresetDiscountID"] != DBNull.Value)
                             {
