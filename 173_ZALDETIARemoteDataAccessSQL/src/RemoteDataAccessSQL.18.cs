@@ -7,6 +7,7 @@ using System.Text;
 using System.Linq;
 using TormeVex;
 using System.Data.SqlTypes;
+using System.Globalization;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
@@ -50,10 +51,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         while (dataReader.Read())
                         {
                             PresetDiscountEffectiveDate presetDiscountEffectiveDate = new PresetDiscountEffectiveDate();
-                            // Every row gets the requested ID, not the stored one; when the ID is
-                            // Guid.Empty the query is unfiltered and all rows come back tagged
-                            // with Guid.Empty.
-                            presetDiscountEffectiveDate.PresetDiscountID = presetDiscountID;
+                            // Every row gets its stored ID; when the ID is Guid.Empty the query
+                            // is unfiltered and all rows come back, each with its own ID.
+                            presetDiscountEffectiveDate.PresetDiscountID = (Guid)dataReader["PresetDiscountID"];
                             presetDiscountEffectiveDate.Percent = Convert.ToSingle(dataReader["Value"]);
 
                             object value = dataReader["StartDate"];
@@ -95,7 +95,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 FROM ClientDiscountEffectiveDates
                                 WHERE ClientID = @ClientId 
                                 AND NOT StartDate > @EffectiveDate 
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND DiscountID IN ('" + String.Join<Guid>("','", discountIds.ToArray()) + "')";
             using (var command = new SqlCommand(sql, conn))
             {
@@ -450,13 +450,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // names are the same either way.
                 if (SwitchToLatestDBSchemaVersion)
                 {
-                    // The timestamp is written as a 12-hour US-format text literal, which SQL
-                    // Server converts using its session language and date format settings.
-                    sql = "update LineItemsSpecialOrderUnit set SpecialOrderEmailSent = '" + timestamp.ToString("MM/dd/yyyy hh:mm:ss tt") + "' where lineitemid = '" + LineItemID.ToString() + "'";
+                    // The timestamp is written as an ISO 8601 text literal, which SQL Server
+                    // reads the same under any session language and date format settings.
+                    sql = "update LineItemsSpecialOrderUnit set SpecialOrderEmailSent = '" + timestamp.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) + "' where lineitemid = '" + LineItemID.ToString() + "'";
                 }
                 else
                 {
-                    sql = "update lineitems set SpecialOrderEmailSent = '" + timestamp.ToString("MM/dd/yyyy hh:mm:ss tt") + "' where lineitemid = '" + LineItemID.ToString() + "'";
+                    sql = "update lineitems set SpecialOrderEmailSent = '" + timestamp.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) + "' where lineitemid = '" + LineItemID.ToString() + "'";
                 }
                 using (SqlCommand comm = new SqlCommand(sql, pplusConn))
                 {
