@@ -48,7 +48,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 {
                     SendDeleteMessage(SeparationMode.ApiMessageKeyType.ClientContactClient, oClientContact.ClientContactID.ToString(), string.Format("fenmero/v1/clienttoclientcontact?clientId={0}&clientContactId={1}", clientID, oClientContact.ClientContactID));
                 }
-                SendDeleteMessage(SeparationMode.ApiMessageKeyType.ClientContactClient, oClientContact.ClientContactID.ToString(), "fenmero/v1/clientcontact/" + oClientContact.ClientContactID.ToString());
+                SendDeleteMessage(SeparationMode.ApiMessageKeyType.ClientContact, oClientContact.ClientContactID.ToString(), "fenmero/v1/clientcontact/" + oClientContact.ClientContactID.ToString());
             }
         }
        
