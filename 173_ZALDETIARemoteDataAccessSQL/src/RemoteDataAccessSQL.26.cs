@@ -331,11 +331,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
             clsUser user = new clsUser();
             user.UserID = (Guid)reader["UserID"];
             user.UserName = (string)reader["UserName"];
-            // The Salt column is written to HashedPassword first and then overwritten whenever
-            // HashedPassword is not null, so the Salt value survives in that property only when
-            // HashedPassword is null.
+            // The Salt column is stored in Salt and the HashedPassword column in HashedPassword.
             if (reader["Salt"] != DBNull.Value)
-              user.HashedPassword = (byte[])reader["Salt"];
+              user.Salt = (byte[])reader["Salt"];
             if (reader["HashedPassword"] != DBNull.Value)
               user.HashedPassword = (byte[])reader["HashedPassword"];
             if (reader["Email"] != DBNull.Value)

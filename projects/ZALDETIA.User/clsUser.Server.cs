@@ -44,6 +44,7 @@ namespace ZALDETIA.User
         public string IntegrationID { get; set; }
         public bool ManufacturerRestrictedClients { get; set; }
         public byte[] HashedPassword { get; set; }
+        public byte[] Salt { get; set; }
         public string PerformanceProfile { get; set; }
         public int RemoteSQLServerID { get; set; }
         public string CellPhoneNumber { get; set; }
