@@ -294,7 +294,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 sqlConnection.ConnectionString = sDataBaseLocation;
                 sqlConnection.Open();
                 using (var selectCommand = new SqlCommand(
-                    "select ID from ClientsShipAddresses where IntegrationID = @IntegrationID",
+                    "select ClientID from Clients where IntegrationID = @IntegrationID",
                     sqlConnection))
                 {
                     selectCommand.Parameters.AddWithValue("@IntegrationID", (object) IntegrationID ?? (object) string.Empty);
