@@ -22,13 +22,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
         private byte[] EnCrypt(string DataToEncrypt)
         {
             TripleDESCryptoServiceProvider Provider = new TripleDESCryptoServiceProvider();
-            char[] _DataToEncrypt = DataToEncrypt.ToCharArray();
+            byte[] _DataToEncrypt = Encoding.UTF8.GetBytes(DataToEncrypt);
 
             MemoryStream memStreamEncryptedData = new MemoryStream();
             CryptoStream myEncryptor = new CryptoStream(memStreamEncryptedData, Provider.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
-            for (int i = 0; i < DataToEncrypt.Length; i++)
+            for (int i = 0; i < _DataToEncrypt.Length; i++)
             {
-                myEncryptor.WriteByte(Convert.ToByte(_DataToEncrypt[i]));
+                myEncryptor.WriteByte(_DataToEncrypt[i]);
             }
             myEncryptor.FlushFinalBlock();
             memStreamEncryptedData.Flush();
@@ -64,12 +64,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
         //------------------------------------------------------------------------
         private void UpdateLastQuoteHeaderChange(Guid quoteID, SqlConnection pplusConn)
         {
-            SqlCommand cmd = new SqlCommand("UPDATE Quotes SET LastQuoteHeaderChange = getdate() WHERE QuoteID = @QuoteID", pplusConn);
-
-            SqlParameter paramQuoteID = new SqlParameter("@QuoteID", SqlDbType.UniqueIdentifier);
-            paramQuoteID.Value = quoteID;
-            cmd.Parameters.Add(paramQuoteID);
-            cmd.ExecuteNonQuery();
+            using (SqlCommand cmd = new SqlCommand("UPDATE Quotes SET LastQuoteHeaderChange = getdate() WHERE QuoteID = @QuoteID", pplusConn))
+            {
+                SqlParameter paramQuoteID = new SqlParameter("@QuoteID", SqlDbType.UniqueIdentifier);
+                paramQuoteID.Value = quoteID;
+                cmd.Parameters.Add(paramQuoteID);
+                cmd.ExecuteNonQuery();
+            }
         }
     }
 }
