@@ -378,13 +378,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public IDataAccess.IDataAccess GetPKVendorDataAccess(int vendorID)
         {
             //  Return the already created DA object for the vendor if there is one
-            if (m_oPKVendorClientDAs != null)
+            lock (m_oLockObject)
             {
-                // This check reads the cache without taking m_oLockObject, unlike the overload it
-                // falls back to, which does all its cache work under the lock.
-                if (m_oPKVendorClientDAs.ContainsKey(vendorID))
+                if (m_oPKVendorClientDAs != null)
                 {
-                    return m_oPKVendorClientDAs[vendorID];
+                    // This check reads the cache under m_oLockObject, like the overload it
+                    // falls back to, which does all its cache work under the lock.
+                    if (m_oPKVendorClientDAs.ContainsKey(vendorID))
+                    {
+                        return m_oPKVendorClientDAs[vendorID];
+                    }
                 }
             }
             //  User did not already have the DA object created for the client.
