@@ -740,10 +740,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmd.Parameters.AddWithValue("@PKVersion", PKVersion);
                         using (SqlDataReader dr = cmd.ExecuteReader())
                         {
-                            // Only the first matching row is read, so the list holds at most one
-                            // brand.
-                            if (dr.Read() && !dr.IsDBNull(0))
-                                brandIDs.Add(dr.GetInt32(0));
+                            // Every matching row is read, and NULL brand IDs are skipped.
+                            while (dr.Read())
+                            {
+                                if (!dr.IsDBNull(0))
+                                    brandIDs.Add(dr.GetInt32(0));
+                            }
                             dr.Close();
                             sqlConn.Close();
                         }
