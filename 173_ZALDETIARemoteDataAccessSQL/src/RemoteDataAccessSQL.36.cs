@@ -377,12 +377,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                         if (!AlreadyChecked.Contains(RelevantPKVersion))
                                         {
                                             AlreadyChecked.Add(RelevantPKVersion);
-                                            // The recursive call gets a fresh empty AlreadyChecked
-                                            // list, so protection against repeats only covers
-                                            // versions added at this level. A deep cycle is still
-                                            // stopped, because each inner level excludes its own
-                                            // requested version from its results.
-                                            PKBrandDependenciesList oDependencyPKList = GetUsedPKVersions(ConfiguratorID, new int[] { RelevantPKVersion }, new List<int>(), BrandsToCheck);
+                                            // The recursive call shares the same AlreadyChecked
+                                            // list, so each version is expanded at most once across
+                                            // all levels and a cycle is stopped.
+                                            PKBrandDependenciesList oDependencyPKList = GetUsedPKVersions(ConfiguratorID, new int[] { RelevantPKVersion }, AlreadyChecked, BrandsToCheck);
 
                                             // Make sure that we properly combine the results into the PK Version collection
                                             // For repeated PKVersions perform a Brand Union...
