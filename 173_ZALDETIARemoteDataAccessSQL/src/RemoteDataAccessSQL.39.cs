@@ -180,9 +180,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 foreach (TormeVex.Quotation.TouchQuoteProductCategory cat in categories)
                 {
 
-                        // This command is not disposed here, unlike the other commands in the
-                        // file.
-                        SqlCommand sqlCmd = new SqlCommand("SaveZALRINEXProductCategoryToQuoteMappings", FENMEROConnection);
+                        using (SqlCommand sqlCmd = new SqlCommand("SaveZALRINEXProductCategoryToQuoteMappings", FENMEROConnection))
+                        {
                         sqlCmd.CommandType = CommandType.StoredProcedure;
 
                         sqlCmd.Parameters.AddWithValue("@MappingID", cat.ID);
@@ -196,6 +195,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // Every mapping, new or existing, lands in the keep list; if a new mapping
                         // got no positive ID back, its unchanged ID is what goes in the list.
                         CategoryKeepers = CategoryKeepers + cat.ID.ToString() + ",";
+                        }
 
                 }
 
@@ -210,11 +210,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private void DeleteTouchQuoteProductCategroies(Guid QuoteID, SqlConnection FENMEROConnection, string IDs)
         {
-            SqlCommand sqlCmd = new SqlCommand("DeleteZALRINEXProductCategoryToQuoteMappings", FENMEROConnection);
-            sqlCmd.Parameters.AddWithValue("@QuoteID", QuoteID);
-            sqlCmd.Parameters.AddWithValue("@IDs", IDs);
-            sqlCmd.CommandType = CommandType.StoredProcedure;
-            sqlCmd.ExecuteNonQuery();
+            using (SqlCommand sqlCmd = new SqlCommand("DeleteZALRINEXProductCategoryToQuoteMappings", FENMEROConnection))
+            {
+                sqlCmd.Parameters.AddWithValue("@QuoteID", QuoteID);
+                sqlCmd.Parameters.AddWithValue("@IDs", IDs);
+                sqlCmd.CommandType = CommandType.StoredProcedure;
+                sqlCmd.ExecuteNonQuery();
+            }
         }
 
         private void DeleteTouchQuoteLineOptions(Guid QuoteID, SqlConnection pplusConn, string IDs)
