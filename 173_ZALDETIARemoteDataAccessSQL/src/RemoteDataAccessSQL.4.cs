@@ -395,14 +395,17 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmdWhere.Parameters.AddWithValue("@ParentClientID", parentClientID);
                         where += "AND EXISTS (SELECT ChildClientID FROM ClientsToClients WITH (NOLOCK) WHERE (ClientsToClients.Deleted IS NULL OR ClientsToClients.Deleted = 0) AND ClientsToClients.ClientID = @ParentClientID AND Clients.ClientID = ClientsToClients.ChildClientID) ";
 
-                        if (!(excludeParent))
+                        if (excludeParent)
                         {
                             cmdWhere.Parameters.AddWithValue("@ClientID", parentClientID);
-                            where += "AND Clients.ClientID = @ClientID ";
+                            where += "AND Clients.ClientID <> @ClientID ";
                         }
 
-                        cmdWhere.Parameters.AddWithValue("@UserID", UserID);
-                        where += "AND UsersToClients.UserID = @UserID ";
+                        if (!isManufacturer && !cmdWhere.Parameters.Contains("@UserID"))
+                        {
+                            cmdWhere.Parameters.AddWithValue("@UserID", UserID);
+                            where += "AND UsersToClients.UserID = @UserID ";
+                        }
                     }
 
                     where += "ORDER BY Clients.IntegrationID";
