@@ -576,6 +576,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 foreach (WorkflowStatus wsi in wsl)
                 {
+                    if (wsi.StatusID > statusID)
+                    {
+                        statusID = wsi.StatusID;
+                    }
                     if (wsi.StatusOrder == 0)
                     {
                         if (wsi.StatusType == Convert.ToInt32(WorkflowStatusType.ProjectStatus))
@@ -592,8 +596,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 {
                     DataRow row = ds.Tables[0].NewRow();
 
-                    // A status with ID 0 gets one more than the highest ID seen so far in the
-                    // list. For example, IDs 4 then 0 store 4 then 5.
+                    // A status with ID 0 gets one more than the highest ID in the list or already
+                    // assigned. For example, IDs 4 then 0 store 4 then 5.
                     if (wsi.StatusID == 0)
                     {
                         wsi.StatusID = statusID + 1;
