@@ -452,7 +452,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             WorkflowStepList steps = new WorkflowStepList();
 
             SqlCommand pplusCmd = null;
-            pplusCmd = new SqlCommand("SELECT * from WorkflowSteps WHERE WorkflowID = @WorkflowID", pplusConn);
+            pplusCmd = new SqlCommand("SELECT * from WorkflowSteps WHERE WorkflowID = @WorkflowID ORDER BY WorkflowStepID", pplusConn);
             pplusCmd.Parameters.AddWithValue("@WorkflowID", workflowID);
             pplusCmd.CommandType = CommandType.Text;
             pplusCmd.CommandTimeout = CommandTimeOut;
@@ -467,8 +467,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 WorkflowStep step = new WorkflowStep();
                 // Each step starts where the previous one ended, so StartDay is the running total
                 // of NumDays in reader order. With NumDays 3, 5 and 2, the steps start on days 0,
-                // 3 and 8. Rows come back in whatever order the query returns them, because the
-                // SELECT has no ORDER BY.
+                // 3 and 8. Rows come back ordered by WorkflowStepID, which holds the step's
+                // Order.
                 step.Order = (int)r["WorkflowStepID"];
                 step.Name = (string)r["Name"];
                 step.NumDays = (int)r["NumDays"];
