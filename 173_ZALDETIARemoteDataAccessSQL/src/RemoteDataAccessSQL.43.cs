@@ -35,7 +35,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 // This updates the row whose ID equals the task's Instance. If no row has that ID,
                 // it falls back to a row of the same quote, task and line item that shares its Row
-                // or Status. OUTPUT INSERTED.ID returns the ID of every row it changed.
+                // value. OUTPUT INSERTED.ID returns the ID of every row it changed.
                 SqlCommand sqlComand = new SqlCommand(@"UPDATE QuoteWFTasks 
                              SET WorkflowGroupID = @WorkflowGroupID, 
                                  WorkflowStep    = @WorkflowStep, 
@@ -59,7 +59,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                              OUTPUT INSERTED.ID 
                              WHERE ID = @ID OR
                                     (NOT EXISTS (SELECT ID FROM QuoteWFTasks WHERE ID = @ID) AND
-                                     ((Row = @Row OR Status = @Status) AND 
+                                     (Row = @Row AND 
                                       QuoteID = @QuoteID AND 
                                       TaskID = @TaskID AND 
                                       LineItemID = @LineItemID))",
