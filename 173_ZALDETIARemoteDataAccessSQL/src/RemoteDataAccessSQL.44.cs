@@ -607,7 +607,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             WorkflowStepList WFStepList = new WorkflowStepList();
 
             cmd = "SELECT * from QuoteSteps ";
-            cmd = cmd + "WHERE QuoteID = @QuoteID";
+            cmd = cmd + "WHERE QuoteID = @QuoteID ";
+            cmd = cmd + "ORDER BY WorkflowStepID";
 
             SqlCommand myCommand = new SqlCommand(cmd, pplusConn);
             myCommand.CommandType = CommandType.Text;
