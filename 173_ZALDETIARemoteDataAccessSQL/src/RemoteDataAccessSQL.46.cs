@@ -244,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					{
 						while (rdr.Read())
 						{
-							if (Convert.ToDouble(rdr[0]) != Price)
+							if (rdr[0] != DBNull.Value && Convert.ToDouble(rdr[0]) != Price)
 								return true;
 						}
 					}
@@ -400,7 +400,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 			// Set update commands
 			da.UpdateBatchSize = 0; // unlimited
-			da.InsertCommand = new SqlCommand("dbo.SaveLineItemSpecialOrderAttachment");
+			da.InsertCommand = new SqlCommand("dbo.SaveLineItemSpecialOrderAttachment", pplusConn);
 			da.InsertCommand.CommandType = CommandType.StoredProcedure;
 			da.InsertCommand.UpdatedRowSource = UpdateRowSource.None;
 			da.InsertCommand.Parameters.AddRange(new SqlParameter[] {
