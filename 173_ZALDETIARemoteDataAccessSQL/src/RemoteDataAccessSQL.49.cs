@@ -206,16 +206,17 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 CustomerPriceItem newItem = oQD.CustomerPriceItems.FirstOrDefault(cpi => cpi.ID.ToString() == item);
                 if (newItem == null || newItem.ManuallyApplied == false)
                 {
-                    using (SqlCommand delete = new SqlCommand("DeleteQuoteManualCustomerPriceItem", pplusConn))
+                    using (SqlCommand delete = new SqlCommand("delete from QuoteManualCustomerPriceItems where quoteid = @QuoteID and CustomerPriceItemID = @CustomerPriceItemID", pplusConn))
                     {
-                        delete.CommandType = CommandType.StoredProcedure;
+                        delete.CommandType = CommandType.Text;
+                        delete.CommandTimeout = CommandTimeOut;
 
-                        // The delete procedure is keyed on the price item ID only, not on the
-                        // quote ID.
+                        // The delete is keyed on both the price item ID and the quote ID.
+                        delete.Parameters.Add("@QuoteID", SqlDbType.UniqueIdentifier).Value = oQD.QuotationID;
                         delete.Parameters.Add("@CustomerPriceItemID", SqlDbType.Int);
 
                         // The stored string came from Convert.ToString of the column, so it
-                        // converts back to the same integer used by the delete procedure.
+                        // converts back to the same integer used by the delete statement.
                         delete.Parameters["@CustomerPriceItemID"].Value = Convert.ToInt32(item);
 
                         delete.ExecuteNonQuery();
