@@ -613,6 +613,8 @@ where CG.ClientGroupingID = @groupID ";
         /// <param name="userName"></param>
         public override void UpdateBrandVersionRulesConditionDescription(System.Data.DataTable ruleDataTable, string userName)
         {
+            if (ruleDataTable.Rows.Count == 0)
+                return;
             StringBuilder sb1 = new StringBuilder();
             sb1.Append("SELECT * FROM BrandVersionFilteringRules WHERE RuleID IN (");
 
@@ -703,6 +705,8 @@ where CG.ClientGroupingID = @groupID ";
         /// <param name="ruleDataTable"></param>
         public override void UpdateCentralizedProductFilterRulesConditionDescription(System.Data.DataTable ruleDataTable)
         {
+            if (ruleDataTable.Rows.Count == 0)
+                return;
             StringBuilder sb1 = new StringBuilder();
             sb1.Append("SELECT * FROM CentralizedProductFilterRules WHERE RuleID IN (");
 
