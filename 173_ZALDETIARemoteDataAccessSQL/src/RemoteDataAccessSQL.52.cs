@@ -81,9 +81,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
             cmd.Parameters.Add("@Quantity", SqlDbType.Float).Value = oIM.Quantity;
             cmd.Parameters.Add("@QuantityCanHaveDecimalTiny", SqlDbType.TinyInt).Value = Convert.ToInt32(oIM.QuantityCanHaveDecimal);
             cmd.Parameters.Add("@ItemID", SqlDbType.Int).Value = oIM.ItemID;
-            // The price is narrowed to float (single precision) before going into a SQL float
-            // parameter, so digits past about seven significant figures are lost.
-            cmd.Parameters.Add("@TotalPrice", SqlDbType.Float).Value = (float)oIM.Price;
+            // The price is converted to double before going into a SQL float parameter, so its
+            // full double precision is kept.
+            cmd.Parameters.Add("@TotalPrice", SqlDbType.Float).Value = Convert.ToDouble(oIM.Price);
             cmd.Parameters.Add("@LeadTime", SqlDbType.Int).Value = oIM.LeadTime;
             cmd.Parameters.Add("@PurchasingLeadTime", SqlDbType.Int).Value = oIM.PurchasingLeadTime;
             cmd.Parameters.Add("@LineNumber", SqlDbType.Int).Value = oIM.Number;
