@@ -162,9 +162,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 }
                             }
                         }
-                        // When no flag leads to a grant, the group is left with no rows and no ERP
-                        // update is sent. This also means withdrawn rights are not reported in
-                        // that case.
+                        // When no flag leads to a grant, the group is left with no rows and no
+                        // insert runs. Withdrawn rights are still reported to ERP in that case.
+                        if (sSQL.Length == 0 && lstRemovedList.Count > 0 && AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
+                        {
+                            SendGroupToApplicationUpdate(GroupID, lstGrantList, lstRemovedList);
+                        }
                         if (sSQL.Length > 0)
                         {
                             using (SqlCommand cmd = new SqlCommand(sSQL, oConn))
@@ -327,7 +330,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 }
                             }
                         }
-                        // When nothing is granted, no insert runs and no ERP update is sent.
+                        // When nothing is granted, no insert runs, but withdrawn rights are still
+                        // reported to ERP.
+                        if (sSQL.Length == 0 && lstRemovedList.Count > 0 && AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
+                        {
+                            SendUserToAppUpdate(UserID, lstGrantList, lstRemovedList);
+                        }
                         if (sSQL.Length > 0)
                         {
                             using (SqlCommand cmd = new SqlCommand(sSQL, oConn))
