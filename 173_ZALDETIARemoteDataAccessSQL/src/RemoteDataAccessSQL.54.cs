@@ -422,9 +422,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 using (SqlCommand DataCommand = new SqlCommand("UpdateMessageOfTheDay", myConnection))
                 {
                     DataCommand.CommandType = CommandType.StoredProcedure;
-                    // An empty ID is sent as a freshly generated Guid. That Guid is passed only to
-                    // the procedure; MOTD.ID itself is not changed.
-                    DataCommand.Parameters.AddWithValue("@MessageID", MOTD.ID == Guid.Empty ? Guid.NewGuid() : MOTD.ID);
+                    // An empty ID is replaced by a freshly generated Guid. MOTD.ID is set to it,
+                    // so the links saved below use the same ID.
+                    if (MOTD.ID == Guid.Empty)
+                    {
+                        MOTD.ID = Guid.NewGuid();
+                        if (MOTD.MessagesToApplications.ContainsKey(Guid.Empty))
+                            MOTD.MessagesToApplications[MOTD.ID] = MOTD.MessagesToApplications[Guid.Empty];
+                    }
+                    DataCommand.Parameters.AddWithValue("@MessageID", MOTD.ID);
 
                     // Optional values are omitted when they are empty, negative or
                     // DateTime.MinValue. In that case the procedure's own parameter defaults
