@@ -105,9 +105,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     command.Parameters.AddWithValue("@ClientID", clientID);
                 }
                 command.Parameters.AddWithValue("@BusSegID", busSegID);
-                // A null marketSegID is sent with AddWithValue, which leaves a null value. Pass a
-                // string so the parameter has a value.
-                command.Parameters.AddWithValue("@MarketSegID", marketSegID);
+                // A null marketSegID is sent as DBNull so the parameter still has a value.
+                command.Parameters.AddWithValue("@MarketSegID", (object)marketSegID ?? DBNull.Value);
                 using (SqlDataReader reader = command.ExecuteReader())
                 {
                     while (reader.Read())
