@@ -610,6 +610,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				{
 					if (((currentPage - 1) * contactsPerPage) + contactsPerPage > maxContacts)
 					{
+						currentPage = Math.Min(currentPage, Math.Max(1, maxPage));
 						int diffContacts = maxContacts - (((currentPage - 2) * contactsPerPage) + contactsPerPage);
 						stmt.Append("SELECT * FROM ( SELECT TOP " + diffContacts.ToString() + " * FROM ( SELECT DISTINCT TOP " + ((currentPage - 1) * contactsPerPage + contactsPerPage).ToString());
 					}
