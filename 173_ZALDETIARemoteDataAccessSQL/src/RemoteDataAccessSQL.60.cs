@@ -60,7 +60,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                         // Both ends must be set, or the date filter is skipped entirely. The range
                         // is inclusive at both ends.
-                        sSQL += " IntegrationLog.CreationDate >= '" + search.CreationDateStart.ToString() + "' and IntegrationLog.CreationDate <= '" + search.CreationDateEnd.ToString() + "'";
+                        sSQL += " IntegrationLog.CreationDate >= @CreationDateStart and IntegrationLog.CreationDate <= @CreationDateEnd";
+                        parameters.Add(new SqlParameter("@CreationDateStart", search.CreationDateStart));
+                        parameters.Add(new SqlParameter("@CreationDateEnd", search.CreationDateEnd));
                     }
 
 
