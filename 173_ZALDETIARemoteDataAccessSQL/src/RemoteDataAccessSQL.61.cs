@@ -511,13 +511,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 // This sets the flag on members who have no explicit "0" override of their own.
                 sSQL =
-                    @"UPDATE Users SET Engineer=1 WHERE GroupId=@GroupID AND SecurityXML Not Like '%<Engineer value=""0"" />%'";
+                    @"UPDATE Users SET Engineer=1 WHERE GroupId=@GroupID AND (SecurityXML IS NULL OR SecurityXML Not Like '%<Engineer value=""0"" />%')";
             }
             else
             {
                 // This clears the flag on members who have no explicit "1" override of their own.
                 sSQL =
-                    @"UPDATE Users SET Engineer=0 WHERE GroupId=@GroupID AND SecurityXML Not Like '%<Engineer value=""1"" />%'";
+                    @"UPDATE Users SET Engineer=0 WHERE GroupId=@GroupID AND (SecurityXML IS NULL OR SecurityXML Not Like '%<Engineer value=""1"" />%')";
             }
 
             // Unlike the count query above, this update uses the default command timeout.
