@@ -82,10 +82,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             var index = 0;
 
-            // Counts the tables whose Generation is null at the start of the list, which are the
-            // driving tables. The scan has no bound, so the list must contain at least one entry
-            // with a non-null Generation, or indexing runs past the end. Example: with Generation
-            // null at positions 0 to 3 and set at 4, index ends at 4.
+            // Counts the tables with a Generation at the start of the list, which are the driving
+            // tables: GetTablesToArchive sorts them to the front. The scan has no bound, so the
+            // list must contain at least one entry with a null Generation, or indexing runs past
+            // the end. Example: with Generation set at positions 0 to 3 and null at 4, index ends
+            // at 4.
             for (; tableList[index].Generation != null; index++) ;
 
             stringBuilder.AppendLine(indent + "-- Verify the quote is still archived");
@@ -321,10 +322,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             stringBuilder.AppendLine(indent + "-- Try to get the lock to insert into unit configuration hashes table");
             stringBuilder.AppendLine(indent + "DECLARE @UnitConfigLockResult INT");
-            // The lock is taken in Shared mode, so several restores can insert hashes at the same
-            // time. It is owned by the session, so it must be released explicitly here and in the
+            // The lock is taken in Exclusive mode, so only one restore at a time can insert
+            // hashes. It is owned by the session, so it must be released explicitly here and in the
             // CATCH.
-            stringBuilder.AppendLine(indent + "EXEC @UnitConfigLockResult = sp_getapplock @Resource = 'UnitConfigurationHashesLock',@LockMode = 'Shared',@LockOwner = 'Session';");
+            stringBuilder.AppendLine(indent + "EXEC @UnitConfigLockResult = sp_getapplock @Resource = 'UnitConfigurationHashesLock',@LockMode = 'Exclusive',@LockOwner = 'Session';");
             // The flag is set right after the request, even when the lock was not granted. The
             // CATCH may then call release on a lock it does not hold.
             stringBuilder.AppendLine(indent + "SET @NeedReleaseUnitConfigHashesLock = 1;");
@@ -400,7 +401,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             stringBuilder.AppendLine(indent + "-- Try to get the lock to insert into unit drawing hashes table");
             stringBuilder.AppendLine(indent + "DECLARE @DrawingLockResult INT");
-            stringBuilder.AppendLine(indent + "EXEC @DrawingLockResult = sp_getapplock @Resource = 'UnitDrawingHashesLock',@LockMode = 'Shared',@LockOwner = 'Session';");
+            stringBuilder.AppendLine(indent + "EXEC @DrawingLockResult = sp_getapplock @Resource = 'UnitDrawingHashesLock',@LockMode = 'Exclusive',@LockOwner = 'Session';");
             stringBuilder.AppendLine(indent + "SET @NeedReleaseUnitDrawingHashesLock = 1;");
             stringBuilder.AppendLine(string.Empty);
             stringBuilder.AppendLine(indent + "-- Make sure we successfully acquired the lock");
