@@ -50,7 +50,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				//Load the Quotes Table
 
 				SqlCommand oComm = new SqlCommand("Select Quotes.QuoteID, UserID, SkipCreditHold, Rush, Hold, Quotes.ClientID, Note,"
-                    + " PONumber, CPRNumber, CustomerDeliveryDate, DealerPONumber, Quotes.IntegrationID, JobSiteID, ReadOnly, "
+                    + " PONumber, CPRNumber, CustomerDeliveryDate, DealerPONumber, Quotes.IntegrationID, Quotes.IntegrationID2, Quotes.IntegrationIDINT, Quotes.IntegrationIDINT2, JobSiteID, ReadOnly, "
 					+ " TrackingNumber, CreationDate, TotalSalesTax, TotalFreightCharges, HasNoManufacturerLines, " 
 					+ " DepositRequired, DepositReceived, Preferences, ErrorStatus, " 
 					+ " ErrorStatusMessage, FlagStatus, FlagMessage, LastServerUpdate, ExpirationDate, " 
