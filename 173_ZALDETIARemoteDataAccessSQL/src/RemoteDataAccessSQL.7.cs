@@ -205,10 +205,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                         clientGroupingChangeLog.ClientGroupChangeActionType = ClientGroupingChangeActionType.GroupTypeUpdated;
                                 }
                                 bool bOldExcludeFromVendorExport = false;
-                                // A NULL previous flag reads as an empty string and fails
-                                // TryParse, which leads to NoChange. A parsed flag that did not
-                                // change leaves the type untouched.
-                                if (Boolean.TryParse(reader[4].ToString(), out bOldExcludeFromVendorExport) == true)
+                                // A NULL previous flag is read as false, because false is stored
+                                // as NULL. A flag that did not change leaves the type untouched.
+                                if (reader.IsDBNull(4) || Boolean.TryParse(reader[4].ToString(), out bOldExcludeFromVendorExport) == true)
                                 {
                                     if (rec.ExcludeFromVendorExport == true && bOldExcludeFromVendorExport == false)    // checking old VendorExport value is false and the new value is true 
                                     {
@@ -231,10 +230,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     clientGroupingChangeLog.ExcludeFromVendorExportChangedType = ExcludeFromVendorExportChangedType.NoChange;
 
                                 bool bOlddeleted = false;
-                                // As with the exclude flag, a NULL previous Deleted value fails
-                                // TryParse, so neither a restore nor a deletion is logged. This
-                                // matters because false is stored as NULL.
-                                if (Boolean.TryParse(reader[5].ToString(), out bOlddeleted) == true)            // checking old delete value
+                                // As with the exclude flag, a NULL previous Deleted value is read
+                                // as false, because false is stored as NULL.
+                                if (reader.IsDBNull(5) || Boolean.TryParse(reader[5].ToString(), out bOlddeleted) == true)            // checking old delete value
                                 {
                                     // Restored means the old row was deleted and the incoming
                                     // record is not. GroupAddedBack takes the possibly truncated
@@ -349,11 +347,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                             }
                                                         }
 
-                                                        // The log is looked up by the record's suggested ID,
-                                                        // while GroupID holds the ID returned by the
-                                                        // procedure. A log is only found when the procedure
-                                                        // kept the suggested ID.
-                                                        ClientGroupingChangeLog clientGroupingChangeLog = clientGroupingChangeLogs.Where(obj => obj.GroupID.Equals(oRecord.ClientGroupingID)).FirstOrDefault();
+                                                        // The log is looked up by the ID returned by the
+                                                        // procedure, which is what GroupID holds.
+                                                        ClientGroupingChangeLog clientGroupingChangeLog = clientGroupingChangeLogs.Where(obj => obj.GroupID.Equals(clientGroupingID)).FirstOrDefault();
                                                         if (clientGroupingChangeLog != null)
                                                         {
                                                             #region For Child Group
@@ -487,8 +483,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                             #endregion For Store Log entry
 
                                                             #region For Version Log changed
-                                                            // Any existing version history flags VersionChanged,
-                                                            // even when the new version equals the old one. The
+                                                            // Existing version history flags VersionChanged only
+                                                            // when the new version differs from the old one. The
                                                             // first entry in the list is taken as the old
                                                             // version.
                                                             clientGroupingVersionList = GetAllClientVersions(clientGroupingChangeLog.GroupID);
@@ -500,10 +496,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                                 if (oRecord.Version != null)
                                                                     clientGroupingChangeLog.NewVersion = oRecord.Version.ToString();
 
-                                                                if ((clientGroupingChangeLog.ClientGroupChangeActionType & ClientGroupingChangeActionType.ClientGroupImportLog) != ClientGroupingChangeActionType.ClientGroupImportLog)
-                                                                    clientGroupingChangeLog.ClientGroupChangeActionType |= ClientGroupingChangeActionType.VersionChanged;
-                                                                else
-                                                                    clientGroupingChangeLog.ClientGroupChangeActionType = ClientGroupingChangeActionType.VersionChanged;
+                                                                if (!string.Equals(clientGroupingChangeLog.OldVersion, clientGroupingChangeLog.NewVersion))
+                                                                {
+                                                                    if ((clientGroupingChangeLog.ClientGroupChangeActionType & ClientGroupingChangeActionType.ClientGroupImportLog) != ClientGroupingChangeActionType.ClientGroupImportLog)
+                                                                        clientGroupingChangeLog.ClientGroupChangeActionType |= ClientGroupingChangeActionType.VersionChanged;
+                                                                    else
+                                                                        clientGroupingChangeLog.ClientGroupChangeActionType = ClientGroupingChangeActionType.VersionChanged;
+                                                                }
                                                             }
                                                             #endregion For Version Log changed
                                                         }
