@@ -508,6 +508,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 cmdQuote.Parameters.Clear();
                 if (AppConfig.EnableSoldToSearch.Contains("Shipping"))
                 {
+                    if (Quote.clientinfo != null)
+                    {
                     if (!String.IsNullOrEmpty(Quote.clientinfo.ShipName))
                         cmdQuote.Parameters.AddWithValue("@Name", Quote.clientinfo.ShipName);
                     if (!String.IsNullOrEmpty(Quote.clientinfo.ShipAddr1))
@@ -526,6 +528,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmdQuote.Parameters.AddWithValue("@MobilePhone", Quote.clientinfo.ShipMobilePhone);
                     if (!String.IsNullOrEmpty(Quote.clientinfo.ShipEmail))
                         cmdQuote.Parameters.AddWithValue("@Email", Quote.clientinfo.ShipEmail);
+                    }
                     // The parameter count is checked before the quote ID is added, so it counts
                     // only address fields: with none filled, the address is deleted instead of
                     // saved.
@@ -541,6 +544,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 if (AppConfig.EnableSoldToSearch.Contains("Billing"))
                 {
                     cmdQuote.Parameters.Clear();
+                    if (Quote.clientinfo != null)
+                    {
                     if (!String.IsNullOrEmpty(Quote.clientinfo.BillName))
                         cmdQuote.Parameters.AddWithValue("@Name", Quote.clientinfo.BillName);
                     if (!String.IsNullOrEmpty(Quote.clientinfo.BillAddr1))
@@ -559,6 +564,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmdQuote.Parameters.AddWithValue("@MobilePhone", Quote.clientinfo.BillMobilePhone);
                     if (!String.IsNullOrEmpty(Quote.clientinfo.BillEmail))
                         cmdQuote.Parameters.AddWithValue("@Email", Quote.clientinfo.BillEmail);
+                    }
                     // As for shipping, the count excludes the quote ID, so a billing address with
                     // no filled fields is deleted.
                     if (cmdQuote.Parameters.Count != 0)
@@ -572,6 +578,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 if (AppConfig.EnableSoldToSearch.Contains("Job Info"))
                 {
                     cmdQuote.Parameters.Clear();
+                    if (Quote.clientinfo != null)
+                    {
                     if (!String.IsNullOrEmpty(Quote.clientinfo.JobName))
                         cmdQuote.Parameters.AddWithValue("@Name", Quote.clientinfo.JobName);
                     if (!String.IsNullOrEmpty(Quote.clientinfo.JobAddress))
@@ -590,6 +598,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmdQuote.Parameters.AddWithValue("@MobilePhone", Quote.clientinfo.JobMobilePhone);
                     if (!String.IsNullOrEmpty(Quote.clientinfo.JobEmail))
                         cmdQuote.Parameters.AddWithValue("@Email", Quote.clientinfo.JobEmail);
+                    }
                     // As for shipping, the count excludes the quote ID, so job info with no filled
                     // fields is deleted.
                     if (cmdQuote.Parameters.Count != 0)
