@@ -175,7 +175,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // Owner fields are read only when the quote has a project owner.
             if (oQuote.ProjectOwner != null)
             {
-                if (oQuote.ProjectOwner.ShipName != null && oQuote.ProjectOwner.ShipName.Length > 0)
+                if (oQuote.ProjectOwner.ShipName != null && oQuote.ProjectOwner.ShipName.Trim().Length > 0)
                 {
                     // The first space-separated word becomes the first name. All later words are
                     // joined with no separator to form the last name. For example, "Mary Ann
