@@ -580,8 +580,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     colorTypeAdded = true;
                 }
 
-                // If no type condition was added and SearchString is empty, the statement ends in
-                // "where " with nothing after it.
+                // If no type condition was added and SearchString is empty, an always-true
+                // condition follows "where ".
                 if (SearchString != string.Empty)
                 {
                     if (whereAdded == true)
@@ -612,6 +612,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     {
                         sql += " = @SearchString";
                     }
+                }
+                else if (whereAdded == false)
+                {
+                    sql += " 1 = 1 ";
                 }
 
                 
