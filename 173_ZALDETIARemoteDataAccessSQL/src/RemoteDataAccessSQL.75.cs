@@ -21,10 +21,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
       {
         oConn.ConnectionString = sDataBaseLocation;
         oConn.Open();
+        SqlTransaction oTrans = oConn.BeginTransaction();
 
         using (SqlCommand oCommand = new SqlCommand("DeleteReasonCodes", oConn))
         {
           oCommand.CommandType = CommandType.StoredProcedure;
+          oCommand.Transaction = oTrans;
           oCommand.ExecuteNonQuery();
         }
 
@@ -32,6 +34,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         using (SqlCommand oCommand = new SqlCommand("SELECT * FROM reasoncodes WHERE 1=0", oConn))
         {
           oCommand.CommandType = CommandType.Text;
+          oCommand.Transaction = oTrans;
           SqlDataAdapter oDA = new SqlDataAdapter(oCommand);
           oDA.MissingSchemaAction = MissingSchemaAction.AddWithKey;
 
@@ -77,6 +80,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
           }
 
           oDA.Update(dsSave, "ReasonCodes");
+          oTrans.Commit();
         }
 
 
@@ -444,10 +448,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
         oConn.ConnectionString = sDataBaseLocation;
         oConn.Open();
 
+        SqlTransaction oTrans = oConn.BeginTransaction();
+
         // Delete first
         using (SqlCommand oCommand = new SqlCommand("delete from ClientsToInstallers where InstallerID = @InstallerID", oConn))
         {
           oCommand.CommandType = CommandType.Text;
+          oCommand.Transaction = oTrans;
           oCommand.Parameters.AddWithValue("@InstallerID", InstallerID);
           oCommand.ExecuteNonQuery();
         }
@@ -456,6 +463,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         using (SqlCommand oCommand = new SqlCommand("select * from ClientsToInstallers where 1 = 0", oConn))
         {
           oCommand.CommandType = CommandType.Text;
+          oCommand.Transaction = oTrans;
           SqlDataAdapter oDA = new SqlDataAdapter(oCommand);
           oDA.MissingSchemaAction = MissingSchemaAction.AddWithKey;
           SqlCommandBuilder oCB = new SqlCommandBuilder(oDA);
@@ -477,6 +485,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
           }
           oDA.Update(ds, "ClientsToInstallers");
+          oTrans.Commit();
         }
 
         UpdateUsersLastServerUpdate(oConn, true);
@@ -676,10 +685,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
         oConn.ConnectionString = sDataBaseLocation;
         oConn.Open();
 
+        SqlTransaction oTrans = oConn.BeginTransaction();
+
         // Delete first
         using (SqlCommand oCommand = new SqlCommand("delete from ClientsLockup where ClientID = @ClientID", oConn))
         {
           oCommand.CommandType = CommandType.Text;
+          oCommand.Transaction = oTrans;
           oCommand.Parameters.AddWithValue("@ClientID", oCL.ClientID);
           oCommand.ExecuteNonQuery();
         }
@@ -688,6 +700,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         using (SqlCommand oCommand = new SqlCommand("select * from ClientsLockup where 1 = 0", oConn))
         {
           oCommand.CommandType = CommandType.Text;
+          oCommand.Transaction = oTrans;
           SqlDataAdapter oDA = new SqlDataAdapter(oCommand);
           oDA.MissingSchemaAction = MissingSchemaAction.AddWithKey;
           SqlCommandBuilder oCB = new SqlCommandBuilder(oDA);
@@ -701,6 +714,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
           dr["ExpirationDate"] = oCL.ExpirationDate.ToString();
           ds.Tables[0].Rows.Add(dr);
           oDA.Update(ds, "ClientsLockup");
+          oTrans.Commit();
         }
       }
     }
