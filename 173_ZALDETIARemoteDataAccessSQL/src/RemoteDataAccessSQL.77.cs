@@ -226,8 +226,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oRule.RuleID = RuleID;
                         oRule.AllClients = (bool) oData["AllClients"];
                         oRule.BrandVersion = Convert.ToInt32(oData["BrandVersion"]);
-                        oRule.StartDate = Convert.ToDateTime(oData["StartDate"]);
-                        oRule.EndDate = Convert.ToDateTime(oData["EndDate"]);
+                        if (oData["StartDate"] != System.DBNull.Value)
+                        {
+                            oRule.StartDate = Convert.ToDateTime(oData["StartDate"]);
+                        }
+                        if (oData["EndDate"] != System.DBNull.Value)
+                        {
+                            oRule.EndDate = Convert.ToDateTime(oData["EndDate"]);
+                        }
                     }
                 }
             }
@@ -389,8 +395,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
              // The rule is loaded before the delete because its client and grouping lists are
              // needed afterwards to mark users; once deleted they could not be read back. If no
-             // row exists, oRule is null and the AllClients check below throws after the delete
-             // has run.
+             // row exists, oRule is null and user marking is skipped after the delete has run.
              VersionFilterRule oRule = LoadBrandVersionFilterRule(RuleID, false, oConn);
             
                 using (SqlCommand oCmd = new SqlCommand("DeleteBrandVersinFilterRule", oConn))
@@ -403,6 +408,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 //since we've made a change to a client/clientgrouping, need to see what PKVersions can be purged
                 MarkPKBrandVersionsForPurging();
+
+                if (oRule == null)
+                {
+                    return;
+                }
 
                 //Now update user information to mark user updates needed
                 if (oRule.AllClients)
