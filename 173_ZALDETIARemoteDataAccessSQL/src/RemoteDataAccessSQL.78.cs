@@ -16,6 +16,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             bool isNewRule = (oRule.RuleID == -1);
 
             using (SqlConnection conn = GetSqlConnection())
+            using (SqlTransaction tran = conn.BeginTransaction())
             {
 
                 // write rule to DB
@@ -23,6 +24,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 {
                     // save the rule
                     comm.CommandType = CommandType.StoredProcedure;
+                    comm.Transaction = tran;
 
                     comm.Parameters.AddWithValue("@RuleID", oRule.RuleID);
                     comm.Parameters.AddWithValue("@BrandID", BrandID);
@@ -70,6 +72,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         using (SqlCommand comm = new SqlCommand("DeleteAllCentralizedProductFilterRuleAssociations", conn))
                         {
                             comm.CommandType = CommandType.StoredProcedure;
+                            comm.Transaction = tran;
                             comm.Parameters.AddWithValue("@RuleID", oRule.RuleID);
                             comm.ExecuteNonQuery();
                         }
@@ -82,6 +85,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             using (SqlCommand comm = new SqlCommand("AddCentralizedProductFilterRuleClient", conn))
                             {
                                 comm.CommandType = CommandType.StoredProcedure;
+                                comm.Transaction = tran;
                                 comm.Parameters.AddWithValue("@RuleID", oRule.RuleID);
                                 comm.Parameters.Add("@ClientID", SqlDbType.UniqueIdentifier);
 
@@ -98,6 +102,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             using (SqlCommand comm = new SqlCommand("AddCentralizedProductFilterRuleClientGrouping", conn))
                             {
                                 comm.CommandType = CommandType.StoredProcedure;
+                                comm.Transaction = tran;
                                 comm.Parameters.AddWithValue("@RuleID", oRule.RuleID);
                                 comm.Parameters.Add("@ClientGroupingID", SqlDbType.UniqueIdentifier);
 
@@ -110,6 +115,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                     }
                 }
+
+                tran.Commit();
             }
 
             return RuleID;
