@@ -209,7 +209,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 strIDsSpecified = " OR Promotions.ID IN (" + HelperFunctions.ConvertIntListToCommaDelimitedList(forcedPromotions) + ")";
             }
 
-            SqlCommand oCommand = new SqlCommand("SELECT Promotions.* " +
+            using SqlCommand oCommand = new SqlCommand("SELECT Promotions.* " +
                                                  "FROM Promotions " +
                                                  "INNER JOIN PromotionsToClients ON Promotions.ID = PromotionsToClients.PromotionID " +
                                                  "WHERE Promotions.Deleted=0 AND PromotionsToClients.ClientID = @ClientID and (Promotions.SelectedOnQuoteHeader <> 1" + strIDsSpecified + ")",
