@@ -777,9 +777,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         sConfigParams += ",@ConfiguratorID" + i;
                     }
 
-                    // AppConfig is dereferenced here without a null check, unlike the checks in
+                    // AppConfig is checked for null here, like the checks in
                     // GetPreferencesGlobalChanges.
-                    if (this.AppConfig.EnableConfiguratorPreferencesHashcodeLogging)
+                    if (this.AppConfig != null && this.AppConfig.EnableConfiguratorPreferencesHashcodeLogging)
                     {
                         string sLogDir = System.Reflection.Assembly.GetAssembly(typeof(RemoteDataAccessSQL)).Location;
                         // Cuts the assembly path back to its folder, so the log file sits next to
@@ -828,7 +828,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
             else
             {
-                if (this.AppConfig.EnableConfiguratorPreferencesHashcodeLogging)
+                if (this.AppConfig != null && this.AppConfig.EnableConfiguratorPreferencesHashcodeLogging)
                 {
                     string sLogDir = System.Reflection.Assembly.GetAssembly(typeof(RemoteDataAccessSQL)).Location;
                     sLogDir = sLogDir.Substring(0, sLogDir.LastIndexOf("\\"));
