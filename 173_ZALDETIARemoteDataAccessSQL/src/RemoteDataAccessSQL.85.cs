@@ -153,11 +153,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					aCommandTranslation.Parameters.Add("@LCID", SqlDbType.Int);
 					aCommandTranslation.Parameters.Add("@TranslatedDescription", SqlDbType.NVarChar);
 
-					int iPromotionID = 0;
-
 					foreach (AppliedCustomerPromotion appliedPromo in lineitem.AppliedCustomerPromotions)
 					{
-						aCommand.Parameters["@PromotionID"].Value = iPromotionID;
+						aCommand.Parameters["@PromotionID"].Value = appliedPromo.PromotionID;
 						aCommand.Parameters["@Description"].Value = appliedPromo.DefaultDescription;
 						// smalldatetime cannot hold dates past its upper limit, so later dates are
 						// clamped to MaxValueForSmallDateTime() rather than failing the insert. An
@@ -184,15 +182,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								// Translation rows are keyed by the same PromotionID value just
 								// written for the parent promotion. They must be saved after it,
 								// within the same loop pass.
-								aCommandTranslation.Parameters["@PromotionID"].Value = iPromotionID;
+								aCommandTranslation.Parameters["@PromotionID"].Value = appliedPromo.PromotionID;
 								aCommandTranslation.Parameters["@LCID"].Value = iLCID;
 								aCommandTranslation.Parameters["@TranslatedDescription"].Value = strTranslatedDescription;
 
 								aCommandTranslation.ExecuteNonQuery();
 							}
 						}
-
-						iPromotionID++;
 					}
 				}
 			}
