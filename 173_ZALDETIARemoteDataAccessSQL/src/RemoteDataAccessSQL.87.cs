@@ -60,6 +60,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // at least one was written.
                         if (QuotePrintHeader.RelatedUsers.Count > 0)
                             sbMultiHeaderDeletionList.Remove(sbMultiHeaderDeletionList.Length - 1, 1);
+                        else
+                            // With no related users an empty subquery keeps the list valid, so every link of the header is removed.
+                            sbMultiHeaderDeletionList.Append("SELECT NULL WHERE 1=0");
                         sbMultiHeaderDeletionList.Append(") AND QuotePrintHeaderID=@QuotePrintHeaderID");
                         // Establish the multBrand deletion list.
                         using (SqlCommand cmdCollection = new SqlCommand(sbMultiHeaderDeletionList.ToString(), oConnection))
@@ -795,8 +798,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         {
             List<ShippingCalendarRow> rows = new List<ShippingCalendarRow>();
             Guid shippingCalendarID = Guid.Empty;
-            // These locals live outside the loop, so a NULL column in one row carries over the
-            // value from the previous row.
+            // These locals live outside the loop and are reset for each row, so a NULL column
+            // gives the empty value.
             int manufacturingBranchID = -1;
             DateTime completionDate = DateTime.MinValue, loadDate = DateTime.MinValue, shippingDate = DateTime.MinValue;
 
@@ -816,6 +819,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             //Read through the rows until all of the information has been read.
                             while (reader.Read())
                             {
+                                shippingCalendarID = Guid.Empty;
+                                manufacturingBranchID = -1;
+                                completionDate = loadDate = shippingDate = DateTime.MinValue;
                                 if (reader["ID"] != DBNull.Value)
                                 {
                                     shippingCalendarID = (Guid)reader["ID"];
@@ -870,13 +876,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             // reports it only as false.
                             cmd.ExecuteScalar();
                             result = true;
+                            // Complete is called only when the procedure succeeded, so a failure
+                            // rolls the scope back.
+                            scope.Complete();
                         }
                         catch (Exception)
                         {
                         }
-                        // Complete is called whether or not the procedure failed, so the scope is
-                        // always marked complete.
-                        scope.Complete();
                     }
                 }
             }
