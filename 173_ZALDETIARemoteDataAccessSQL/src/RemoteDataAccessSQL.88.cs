@@ -38,10 +38,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						cmd.Parameters.Add(new SqlParameter("ClientShipAddressID", ClientShipAddressID));
 						using (SqlDataReader dr = cmd.ExecuteReader())
 						{
-							// The locals are declared outside the loop and are not reset for each
-							// row. A NULL column therefore keeps the value from the previous row.
+							// The locals are declared outside the loop and are reset for each
+							// row. A NULL column therefore gives an empty Guid.
 							while (dr.Read())
 							{
+								ClientID = Guid.Empty;
+								ShippingCalendarAssociationKey = Guid.Empty;
+								ShipBranchID = Guid.Empty;
+								clientShipAddressID1 = Guid.Empty;
 								if (dr["ClientID"] != DBNull.Value)
 									ClientID = (Guid)dr["ClientID"];
 								if (dr["ShippingCalendarID"] != DBNull.Value)
@@ -75,13 +79,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						{
 							cmd.ExecuteScalar();
 							Success = true;
+							transactionScope.Complete();
 						}
-						catch (Exception)
+						catch (Exception ex)
 						{
+							System.Diagnostics.Trace.TraceError(ex.ToString());
 						}
-						// Complete is reached whether or not the procedure call threw, and the
-						// result is reported only through the return value.
-						transactionScope.Complete();
+						// Complete is reached only when the procedure call succeeded, and the
+						// result is reported through the return value.
 					}
 				}
 			}
@@ -440,18 +445,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				{
 					if (DateTime.Now < rule.EndDate && DateTime.Now > rule.StartDate)
 					{
-						// The shortcut that returns every client of the brand is taken only while
-						// no exclusion has been collected yet. Rules are visited in list order, so
-						// an exclusion found by a later rule is not applied once this return has
-						// happened.
-						if (rule.AllClients && clientIDsWithPKsNotToSend.Count == 0)
-						{
-							return GetClientsForBrand(brandID);
-						}
-						else
-						{
-							versionFilterRuleActives.Add(rule);
-						}
+						// The shortcut that returns every client of the brand is taken only after
+						// all rules have been visited and no exclusion was collected.
+						versionFilterRuleActives.Add(rule);
 					}
 				}
 			}
@@ -459,6 +455,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			if (versionFilterRuleActives.Count == 0)
 			{
 				return clientEmails;
+			}
+			if (clientIDsWithPKsNotToSend.Count == 0 && versionFilterRuleActives.Exists(r => r.AllClients))
+			{
+				return GetClientsForBrand(brandID);
 			}
 
 			List<Clients> copyClientEmails = GetClientsForBrand(brandID);
