@@ -225,10 +225,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 first = false;
             }
 
-            // This filter on LCID follows a LEFT JOIN. A base row that has a translation only in
-            // another language matches neither condition and is left out. LCID is unqualified, so
-            // it must exist in only one of the two tables.
-            strBldg.AppendFormat(" WHERE  (LCID = '{0}' OR LCID IS NULL)", culture.LCID);
+            // The LCID filter is part of the LEFT JOIN condition, so a base row that has a
+            // translation only in another language is still returned with null translation columns.
+            strBldg.AppendFormat(" AND {0}.LCID = '{1}' WHERE 1 = 1", translationsSqlTable, culture.LCID);
 
             // Only the Features table gets the Status filter, so only Features rows with null or 0
             // status are listed.
@@ -684,13 +683,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Deletes the profile and its associations in one batch, then stamps users. By then the
-        /// associations are gone, so the procedure can no longer reach users through them.
+        /// Stamps users, then deletes the profile and its associations in one batch. The stamp
+        /// runs first so the procedure can still reach users through the associations.
         /// </summary>
         public override bool DeletePricingProfile(int ProfileID)
         {
             using (SqlConnection conn = GetSqlConnection())
             {
+                UpdateUserLastServerUpdateForPricingPofile(conn, ProfileID);
                 using (SqlCommand comm = new SqlCommand(@"DELETE FROM PricingProfiles WHERE ProfileID = @ProfileID;
                                 DELETE FROM PricingProfileAssociations WHERE ProfileID = @ProfileID;", conn))
                 {
@@ -698,7 +698,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     comm.Parameters.AddWithValue("@ProfileID", ProfileID);
                     comm.ExecuteNonQuery();
                 }
-                UpdateUserLastServerUpdateForPricingPofile(conn, ProfileID);
             }
             return true;
         }
