@@ -349,8 +349,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // This second query adds the notes whose ClientNoteTypes row has the given enum
                 // value, matched through the type table, to the list filled by the stored
-                // procedure above. A note can come back from both queries, and CNL is not
-                // de-duplicated before the sort.
+                // procedure above. A note that the procedure already returned is not added
+                // again before the sort.
+                System.Collections.Generic.HashSet<Guid> noteIDs = new System.Collections.Generic.HashSet<Guid>();
+                foreach (CommonLibrary.ClientNote existingNote in CNL)
+                {
+                    noteIDs.Add(existingNote.ID);
+                }
                 string str = "select ClientNotes.ID, ClientNotes.Note, ClientNotes.NoteType, ClientNotes.EntryDate, " +
                     "ClientNotes.ExtraField1, ClientNoteTypes.ID as TypeID " +
                     "from ClientNotes inner join ClientNoteTypes on ClientNoteTypes.ID = ClientNotes.NoteType " +
@@ -376,7 +381,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             {
                                 ClientNote.ExtraField1 = (string)rdr["ExtraField1"];
                             }
-                            CNL.Add(ClientNote);
+                            if (noteIDs.Add(ClientNote.ID))
+                            {
+                                CNL.Add(ClientNote);
+                            }
                         }
                         // Sorting covers the rows from both queries, so the final order comes from
                         // the ClientNoteList comparison, not from the ORDER BY clauses.
@@ -670,11 +678,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             foreach (Guid ID in QuoteIDs)
             {
-                // The check runs before a quote is loaded and compares with ">", so up to
-                // numberOfQuotesLimit + 1 requested quotes that return rows are processed; for
-                // example a limit of 2 lets three through. Any value below zero, such as -1,
+                // The check runs before a quote is loaded and compares with ">=", so up to
+                // numberOfQuotesLimit requested quotes that return rows are processed; for
+                // example a limit of 2 lets two through. Any value below zero, such as -1,
                 // disables the limit.
-                if (numberOfQuotesLimit > -1 && count > numberOfQuotesLimit)
+                if (numberOfQuotesLimit > -1 && count >= numberOfQuotesLimit)
                 {
                     break;
                 }
