@@ -449,6 +449,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                                   UPDATE ProductBuilderSKURecords
                                   SET Description = @Description,
+                                  FilterOption1 = @FilterOption1,
+                                  FilterOption2 = @FilterOption2,
+                                  FilterOption3 = @FilterOption3,
+                                  FilterOption4 = @FilterOption4,
                                   SKUIdentifier = @SKUIdentifier,
                                   CustomerPrice = @CustomerPrice,
                                   GrossMarginPercent = @GrossMarginPercent,
@@ -561,6 +565,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     }
                 }
             }
+            bResult = true;
             return bResult;
 
         }
@@ -695,7 +700,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         sql = @"SELECT LineItemMasterID FROM LineItemMaster LIM
                                         INNER JOIN Quotes Q ON LIM.QuoteID = Q.QuoteID
                                         WHERE ClientID = @ClientID
-                                        AND LIM.LineItemMasterID IN {0}";
+                                        AND LIM.LineItemMasterID IN ({0})";
                         command.Parameters.Clear();
                         command.Parameters.AddWithValue("ClientID", clientID);
                         StringBuilder stringBuilder = new StringBuilder();
@@ -703,20 +708,32 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             if (i > 0)
                             {
-                                stringBuilder.Append(", id" + i);
+                                stringBuilder.Append(", @id" + i);
                             }
                             else
                             {
-                                stringBuilder.Append("id" + i);
+                                stringBuilder.Append("@id" + i);
                             }
                             command.Parameters.AddWithValue("id" + i, lineItemMasterIDs[i]);
                         }
                         sql = String.Format(sql, stringBuilder.ToString());
                         command.CommandText = sql;
+                        lineItemMasterIDs.Clear();
+                        using (SqlDataReader clientRead = command.ExecuteReader())
+                        {
+                            while (clientRead.Read())
+                            {
+                                lineItemMasterIDs.Add((Guid)clientRead[0]);
+                            }
+                        }
                     }
                 }
             }
 
+            if (lineItemMasterIDs.Count > 0)
+            {
+                selectedLineItemMaster.LineItemMasterID = lineItemMasterIDs[0];
+            }
             LoadLineItemMaster(ref selectedLineItemMaster);
             LineLoadingOptions options = new LineLoadingOptions();
             options.LoadUnitConfigurations = true;
