@@ -417,12 +417,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // Inserts a row only when no lock exists for the client, then always reads back
                 // whichever row is there. The caller holds the lock only if the returned UserID
                 // matches its own, so a second user gets the first holder's name and time instead.
-                string strSQL = @"IF NOT EXISTS (SELECT ClientID FROM ClientLocks WHERE ClientID = @ClientID)
+                string strSQL = @"
                 BEGIN
                                    INSERT INTO ClientLocks 
                                    (ClientID, UserID, LockedTime)
-                                   VALUES
-                                   (@ClientID, @UserID, @LockedTime)
+                                   SELECT @ClientID, @UserID, @LockedTime
+                                   WHERE NOT EXISTS (SELECT ClientID FROM ClientLocks WITH (UPDLOCK, HOLDLOCK) WHERE ClientID = @ClientID)
                 END                
                                 SELECT @LockedUserName = U.UserName, @LockedUserID = Cl.UserID, @LockedTime = CL.LockedTime
                                 FROM ClientLocks CL
