@@ -101,6 +101,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 while (readerLineItems.Read())
                 {
                     aMaster = new StandardLineItemMaster();
+                    nLineItemMasterFieldCount = STD_LIM_FIELDS;
 
                     // The ID column must be non-null, because the direct cast throws
                     // InvalidCastException on DBNull.
@@ -201,7 +202,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     {
                         var lstExtendedProps = new AdditionalFieldList();
 
-                        for (int nCurrField = STD_QUOTE_FIELDS; nCurrField < nReaderFieldCount; nCurrField++)
+                        for (int nCurrField = nLineItemMasterFieldCount; nCurrField < nReaderFieldCount; nCurrField++)
                         {
                             if (readerLineItems[nCurrField] != DBNull.Value)
                             {
@@ -283,6 +284,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 while (readerLineItems.Read())
                 {
                     aLineItem = new StandardLineItem();
+                    nLineItemFieldCount = STD_LI_FIELDS;
                     aLineItem.LineItemID = (Guid)readerLineItems["LineItemID"];
                     // Each value is assigned only when it parses. A NULL or unparsable column
                     // leaves the property at whatever a new StandardLineItem starts with.
@@ -535,7 +537,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     {
                         var lstExtendedProps = new AdditionalFieldList();
 
-                        for (int nCurrField = STD_QUOTE_FIELDS; nCurrField < nReaderFieldCount; nCurrField++)
+                        for (int nCurrField = nLineItemFieldCount; nCurrField < nReaderFieldCount; nCurrField++)
                         {
                             if (readerLineItems[nCurrField] != DBNull.Value)
                             {
