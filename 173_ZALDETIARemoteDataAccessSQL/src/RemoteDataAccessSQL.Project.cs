@@ -305,6 +305,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						// There is at least one row, so pick the first
 						if (reader.Read())
 						{
+							retVal = true;
 							// The columns are read by position: LastServerUpdate first, HashCode
 							// second. The hash is stored as text and parsed back to an int.
 							if (reader["LastServerUpdate"] != DBNull.Value)
