@@ -419,6 +419,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             TormeVex.CentralizedProductFiltering.CentralizedProductFilterRule FilteringRule = new TormeVex.CentralizedProductFiltering.CentralizedProductFilterRule();
                             FilteringRule.RuleID = (int)reader["RuleID"];
+                            FilteringRule.AllClients = (bool)reader["AllClients"];
                             // Nullable object IDs map DBNull to null. The unboxing casts require
                             // the stored types to be uniqueidentifier and int.
                             FilteringRule.ObjectIDGuid1 = reader["ObjectIDGuid1"] != DBNull.Value ? (Guid?)reader["ObjectIDGuid1"] : null;
@@ -443,8 +444,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // unless MARS is enabled.
                 foreach (TormeVex.CentralizedProductFiltering.CentralizedProductFilterRule rule in FilteringRules)
                 {
-                    // AllClients is never read from the rule-set result, so it holds whatever the
-                    // type's default is when deciding whether to load client and grouping lists.
+                    // AllClients is read from the rule-set result and decides whether to load
+                    // client and grouping lists.
                     if (!rule.AllClients)
                     {
                         using (SqlCommand cmd = new SqlCommand("GetCentralizedProductFilterRuleClients", conn))
