@@ -209,6 +209,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // whether the hash and quote timestamp below are touched.
             bool bHasDirty = false;
 
+            try
+            {
             sqlCmd = new SqlCommand("InstallationLineLevelChargesSave", pplusConn);
             sqlCmd.CommandType = CommandType.StoredProcedure;
             sqlCmd.Parameters.AddWithValue("@LineItemID", LineItemID);
@@ -465,6 +467,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // dimension is a real number, even when no charge was dirty.
             if (!double.IsNaN(InstallationCharges.WidthOverride) || !double.IsNaN(InstallationCharges.HeightOverride))
             {
+                sqlCmd.Dispose();
                 sqlCmd = new SqlCommand("LineItemInstallationChargeDimensionOverridesSave", pplusConn);
                 sqlCmd.CommandType = CommandType.StoredProcedure;
                 sqlCmd.Parameters.Add(new SqlParameter("@LineItemID", LineItemID));
@@ -484,6 +487,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // quote timestamp changes.
             if (bHasDirty && UpdateLIMHashCode && LineItemMasterID != Guid.Empty && !string.IsNullOrEmpty(HashCode))
             {
+                sqlCmd.Dispose();
                 sqlCmd = new SqlCommand("UpdateLIMHashCode", pplusConn);
                 sqlCmd.CommandType = CommandType.StoredProcedure;
                 sqlCmd.Parameters.AddWithValue("@LineItemMasterID", LineItemMasterID);
@@ -492,6 +496,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // The timestamp comes from the server clock through this same connection, not from
                 // the client machine.
+                sqlCmd.Dispose();
                 sqlCmd = new SqlCommand("UpdateLastServerUpdate", pplusConn);
                 sqlCmd.CommandType = CommandType.StoredProcedure;
                 // The invariant culture and a fixed pattern keep the text the same on every client
@@ -503,6 +508,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // record shows where it came from.
                 sqlCmd.Parameters.AddWithValue("@AdditionalDetail", "SaveLineLevelInstallationCharges");
                 sqlCmd.ExecuteNonQuery();
+            }
+            }
+            finally
+            {
+                if (sqlCmd != null)
+                    sqlCmd.Dispose();
             }
         }
 
