@@ -82,9 +82,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // Links are replaced wholesale: all of the client's rows are deleted first, then
                 // the dictionary is inserted, so a book left out of the dictionary loses its link.
-                // The delete and the inserts run without a transaction, so a failed insert leaves
-                // the client with no links.
-                using (SqlCommand SQLCommand = new SqlCommand("DELETE FROM ClientsToPriceBooks WHERE ClientID = '" + ClientID.ToString() + "'", oConnection))
+                // The delete and the inserts run in one transaction, so a failed insert leaves
+                // the client's links as they were.
+                SqlTransaction oTransaction = oConnection.BeginTransaction();
+                using (SqlCommand SQLCommand = new SqlCommand("DELETE FROM ClientsToPriceBooks WHERE ClientID = '" + ClientID.ToString() + "'", oConnection, oTransaction))
                 {
                     SQLCommand.ExecuteNonQuery();
                 }
@@ -93,7 +94,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // the table schema and key so the command builder can generate the insert.
                 if (PriceBooks.Count > 0)
                 {
-                    using (SqlCommand SQLCommand = new SqlCommand("SELECT * FROM ClientsToPriceBooks where ClientID = '" + ClientID.ToString() + "'", oConnection))
+                    using (SqlCommand SQLCommand = new SqlCommand("SELECT * FROM ClientsToPriceBooks where ClientID = '" + ClientID.ToString() + "'", oConnection, oTransaction))
                     {
                         SQLCommand.CommandType = CommandType.Text;
                         SQLCommand.CommandTimeout = CommandTimeOut;
@@ -113,9 +114,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             row["IsDefault"] = Convert.ToBoolean(PB.Value);
                             DS.Tables[0].Rows.Add(row);
                         }
+                        DA.InsertCommand = cmdBuilder.GetInsertCommand();
+                        DA.InsertCommand.Transaction = oTransaction;
                         DA.Update(DS, "ClientsToPriceBooks");
                     }
                 }
+
+                oTransaction.Commit();
 
                 // Runs even when nothing was inserted, so clearing a client's links still counts
                 // as a server update.
@@ -426,7 +431,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         /// <summary>
         /// Updates or inserts by template.ID. For a new row the generated TemplateID is read back
-        /// into template.ID by QuoteID, so it relies on QuoteID picking out the new template.
+        /// into template.ID as the highest TemplateID with the template's QuoteID.
         /// Always returns true; errors surface as exceptions.
         /// </summary>
         public override bool SaveTemplate(clsTemplate template)
@@ -470,7 +475,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // select.
                         if (newRow)
                         {
-                            using (SqlCommand SQLCommand = new SqlCommand("SELECT TemplateID FROM Templates WHERE QuoteID = @QuoteID", oConnection))
+                            using (SqlCommand SQLCommand = new SqlCommand("SELECT TemplateID FROM Templates WHERE QuoteID = @QuoteID ORDER BY TemplateID DESC", oConnection))
                             {
                                 SQLCommand.CommandType = CommandType.Text;
                                 SQLCommand.Parameters.AddWithValue("@QuoteID", template.QuoteID);
@@ -479,7 +484,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     while (oReader.Read())
                                     {
                                         template.ID = oReader.GetInt32(0);
-                                        // Takes the first match only, if several templates share
+                                        // Takes the newest match only, if several templates share
                                         // the QuoteID.
                                         break;
                                     }
