@@ -173,7 +173,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // The database name in the WHERE clause is one of two fixed literals chosen by the
             // flag. UsedWhenArchivingMPOnly is 1 when the table has no entry under the other
             // database name, or when it is invoices.
-            SqlCommand sqlCommand = new SqlCommand("SELECT AW.TableName, AW.ColumnName, AW.ParentRelatedTable, AW.DrivingTableIDColumn, AW.Generation, case when AC.tablename is null or AC.tablename = 'invoices' then 1 else 0 end as UsedWhenArchivingMPOnly FROM TablesToArchive AW left join tablestoarchive AC on AC.tablename = AW.tablename and AC.databasename = '[Braberen]' WHERE AW.DatabaseName = '" + (IsCalnovioEnvironment ? "[FENMERO]" : "[Braberen]") + "'", oArchiveDatabaseConnection);
+            SqlCommand sqlCommand = new SqlCommand("SELECT AW.TableName, AW.ColumnName, AW.ParentRelatedTable, AW.DrivingTableIDColumn, AW.Generation, case when AC.tablename is null or AC.tablename = 'invoices' then 1 else 0 end as UsedWhenArchivingMPOnly FROM TablesToArchive AW left join tablestoarchive AC on AC.tablename = AW.tablename and AC.databasename = '" + (IsCalnovioEnvironment ? "[Braberen]" : "[FENMERO]") + "' WHERE AW.DatabaseName = '" + (IsCalnovioEnvironment ? "[FENMERO]" : "[Braberen]") + "'", oArchiveDatabaseConnection);
             TableToArchive oTableToArchive;
             object oTemp;
 
