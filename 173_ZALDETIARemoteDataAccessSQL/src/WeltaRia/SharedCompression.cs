@@ -130,7 +130,7 @@ namespace WeltaRia
 
 				var compressionRatio = (int)Math.Round((double)(100 * newLength) / originalLength);
 
-				currentCash.TryAdd(mesagetKey, (compressionRatio < 80));
+				currentCash.TryAdd(mesagetKey, (compressionRatio <= Ratio));
 
 				
 			}
