@@ -15,9 +15,10 @@ namespace FENMERO.UnitConfigurationDataAccess
             // Null history data skips the stored procedure, so no call is made.
             if (data != null)
             {
-                SqlCommand cmd = new SqlCommand("UpdateAttributeHistoryXMLHash",
+                using (SqlCommand cmd = new SqlCommand("UpdateAttributeHistoryXMLHash",
                     conn)
-                { CommandTimeout = DefaultTimeout, CommandType = CommandType.StoredProcedure };
+                { CommandTimeout = DefaultTimeout, CommandType = CommandType.StoredProcedure })
+                {
 
                 // Add Parameters
                 cmd.Parameters.AddWithValue("@HashCode", hashCode);
@@ -26,6 +27,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 
                 // Execute Query
                 cmd.ExecuteNonQuery();
+                }
             }
         }
 
@@ -55,8 +57,9 @@ namespace FENMERO.UnitConfigurationDataAccess
         internal static void AddUnitConfigHash(string hashCode, int checkDigit, byte[] unitConfiguration,
             byte[] historyData, SqlConnection pplusConn, int commandTimeOut, string oldHashCode, int oldCheckSum)
         {
-            SqlCommand cmd = new SqlCommand("InsertUnitConfigurationHash", pplusConn)
-            { CommandTimeout = commandTimeOut, CommandType = CommandType.StoredProcedure };
+            using (SqlCommand cmd = new SqlCommand("InsertUnitConfigurationHash", pplusConn)
+            { CommandTimeout = commandTimeOut, CommandType = CommandType.StoredProcedure })
+            {
 
             // Add Parameters
             cmd.Parameters.Add(new SqlParameter("@HashCode", hashCode)
@@ -77,6 +80,7 @@ namespace FENMERO.UnitConfigurationDataAccess
                 });
             cmd.Parameters.AddWithValue("@OldCheckSum", oldCheckSum);
             cmd.ExecuteNonQuery();
+            }
         }
     }
 }
