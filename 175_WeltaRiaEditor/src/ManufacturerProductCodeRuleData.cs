@@ -168,7 +168,7 @@ namespace WeltaRiaEditor
                     HandleSaveExtraCode(Rule, null, WorkingManufacturerProductCode);
                     if (Rule.DoReplacement)
                     {
-                        WorkingManufacturerProductCode = Rule.ReplacementValue;
+                        WorkingManufacturerProductCode = Rule.ReplacementValue ?? string.Empty;
                     }
                 }
             }
