@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Text;
 
 using ZALDETIA.Controls.RenderControl;
@@ -45,12 +46,12 @@ namespace TalsaVel
 
             const int dimensionFlag = 0;
 
-            sb.Append(" " + (10).ToString() + "\n" + m_x2.ToString() + "\n");
-            sb.Append(" " + (20).ToString() + "\n" + m_y2.ToString() + "\n");
+            sb.Append(" " + (10).ToString() + "\n" + m_x2.ToString(CultureInfo.InvariantCulture) + "\n");
+            sb.Append(" " + (20).ToString() + "\n" + m_y2.ToString(CultureInfo.InvariantCulture) + "\n");
             sb.Append(" " + (30).ToString() + "\n0.0\n");
 
-            sb.Append(" " + (11).ToString() + "\n" + Px.ToString() + "\n");
-            sb.Append(" " + (21).ToString() + "\n" + Py.ToString() + "\n");
+            sb.Append(" " + (11).ToString() + "\n" + Px.ToString(CultureInfo.InvariantCulture) + "\n");
+            sb.Append(" " + (21).ToString() + "\n" + Py.ToString(CultureInfo.InvariantCulture) + "\n");
             sb.Append(" " + (31).ToString() + "\n0.0\n");
             sb.Append(" " + (70).ToString() + "\n" + "    " + dimensionFlag.ToString() + "\n");
 
@@ -71,21 +72,21 @@ namespace TalsaVel
             // The text rotation follows the line direction in degrees. For example, a line going
             // straight up gives 90.
             double angleRadiansToNormal = PrimeHelper.ConvertRadiansToDegrees(Math.Atan2(m_y2 - m_y1, m_x2 - m_x1));
-            sb.Append((50).ToString() + "\n" + angleRadiansToNormal.ToString() + "\n");
+            sb.Append((50).ToString() + "\n" + angleRadiansToNormal.ToString(CultureInfo.InvariantCulture) + "\n");
 
             sb.Append("100\nAcDbAlignedDimension\n");
 
-            sb.Append((13).ToString().PadLeft(3) + "\n" + m_x1.ToString() + "\n");
-            sb.Append((23).ToString().PadLeft(3) + "\n" + m_y1.ToString() + "\n");
+            sb.Append((13).ToString().PadLeft(3) + "\n" + m_x1.ToString(CultureInfo.InvariantCulture) + "\n");
+            sb.Append((23).ToString().PadLeft(3) + "\n" + m_y1.ToString(CultureInfo.InvariantCulture) + "\n");
             sb.Append((33).ToString().PadLeft(3) + "\n0.0\n");
 
-            sb.Append((14).ToString().PadLeft(3) + "\n" + m_x2.ToString() + "\n");
-            sb.Append((24).ToString().PadLeft(3) + "\n" + m_y2.ToString() + "\n");
+            sb.Append((14).ToString().PadLeft(3) + "\n" + m_x2.ToString(CultureInfo.InvariantCulture) + "\n");
+            sb.Append((24).ToString().PadLeft(3) + "\n" + m_y2.ToString(CultureInfo.InvariantCulture) + "\n");
             sb.Append((34).ToString().PadLeft(3) + "\n0.0\n");
 
             // Extended data for the ACAD application sets the text height (code 140) from m_fSize.
             sb.Append("1001\nACAD\n1000\nDimensionTextStyle\n1002\n{\n");
-            sb.Append("1070\n140\n1040\n" + m_fSize.ToString() + "\n");
+            sb.Append("1070\n140\n1040\n" + m_fSize.ToString(CultureInfo.InvariantCulture) + "\n");
             sb.Append("1070\n    73\n1070\n     0\n1070\n    74\n1070\n     0\n");
             sb.Append("1002\n}\n");
         }
