@@ -369,7 +369,7 @@ namespace TalsaVel
                                         oDrawArc.LineColor,
                                         oDrawArc.LineStyle);
                                     oNewDrawArc.Group = oDrawArc.Group;
-                                    oNewDrawArc.PolyGroup = oDrawArc.Group;
+                                    oNewDrawArc.PolyGroup = oDrawArc.PolyGroup;
                                     oNewDrawArc.KeepColorWhenSelected = oDrawArc.KeepColorWhenSelected;
                                     oNewDrawArc.DrawOrder = oDrawArc.DrawOrder;
                                     oNewDrawArc.ID = oDrawArc.ID;
