@@ -69,11 +69,13 @@ namespace TalsaVel
                         {
                             // File.Create overwrites an existing file with the same name without
                             // prompting.
-                            FileStream fileStream = File.Create(Path.Combine(directoryName, String.Format("{0}{1}{2}", fileNameWithoutExtension, lineItemMaster.Number.ToString(), extension)));
-                            // A border is always used for per-item export, whatever useBorder
-                            // says.
-                            CreateDXFFile(primeContainers, visibilityLayers, quote, lineItemMaster, true, fileStream);
-                            fileStream.Close();
+                            using (FileStream fileStream = File.Create(Path.Combine(directoryName, String.Format("{0}{1}{2}", fileNameWithoutExtension, lineItemMaster.Number.ToString(), extension))))
+                            {
+                                // A border is always used for per-item export, whatever useBorder
+                                // says.
+                                CreateDXFFile(primeContainers, visibilityLayers, quote, lineItemMaster, true, fileStream);
+                                fileStream.Close();
+                            }
                         }
                     }
                 }
@@ -119,9 +121,11 @@ namespace TalsaVel
                     }
                     
                     // Closing the writer also closes the stream it wraps.
-                    StreamWriter oSWx = new StreamWriter(DXFStream);
-                    oSWx.Write(dxf);
-                    oSWx.Close();
+                    using (StreamWriter oSWx = new StreamWriter(DXFStream))
+                    {
+                        oSWx.Write(dxf);
+                        oSWx.Close();
+                    }
                 }
             }
             catch
