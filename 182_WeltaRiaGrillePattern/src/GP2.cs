@@ -223,6 +223,8 @@ namespace WeltaRia.GrillePattern
 						if (hasSurround)
 						{
 							surroundSegments = new SegmentList();
+							exteriorSurround = null;
+							internalSurround = null;
 							if (JoineryI.ExteriorGrilles.SurroundSettings.HasSurround)
 							{
 								// The coping offsets are moved into the surround offsets and then
@@ -405,7 +407,7 @@ namespace WeltaRia.GrillePattern
 						{
 							// "Custom Aligned" copies point positions from earlier panes; a plain
 							// "Yes" copies the earlier vertical bars.
-							if (Operators.CompareString(pane.Questions["Bring Vertical Bars Through"].CurrentStringValue, "Custom Aligned", false) == 0)
+							if (pane.Questions["Bring Vertical Bars Through"] != null && Operators.CompareString(pane.Questions["Bring Vertical Bars Through"].CurrentStringValue, "Custom Aligned", false) == 0)
 							{
 								previousVerticalBars = GetPreviousPoints(pane);
 							}
@@ -786,7 +788,7 @@ namespace WeltaRia.GrillePattern
 															break;
 														}
 														GrilleBar leftLeg = GetGenericLineGrilleBar(legX - thickness / 2f, doStartY, legX - thickness / 2f, doStartY + doHeight, thickness, pane, doGlass, regionGlass, ref JoineryI);
-														GrilleBar rightLeg = GetGenericLineGrilleBar(window.StartX + window.Width - (legX - thickness / 2f), doStartY, window.StartX + window.Width - (legX - thickness / 2f), doStartY + doHeight, thickness, pane, doGlass, regionGlass, ref JoineryI);
+														GrilleBar rightLeg = GetGenericLineGrilleBar(2f * window.StartX + window.Width - (legX - thickness / 2f), doStartY, 2f * window.StartX + window.Width - (legX - thickness / 2f), doStartY + doHeight, thickness, pane, doGlass, regionGlass, ref JoineryI);
 														float barShift = -(Grilleapp.BarThickness / 2f);
 														GrilleBar springBar;
 														// With full supports, one springline bar spans the
@@ -1122,7 +1124,7 @@ namespace WeltaRia.GrillePattern
 															leftSupport.StartTouch = true;
 															GrilleBar rightSupport = GetLineGrilleBar(pane.DOStartX + pane.DOWidth - thickness, springY + thickness, 0f, Grilleapp.BarThickness, false, rightLeg, pane, doGlass, regionGlass, ref JoineryI);
 															rightSupport.GrilleBarType = GrilleBarTypes.HorizontalLine;
-															rightSupport.StartTouch = true;
+															rightSupport.EndTouch = true;
 															// A support is kept only when it has segments,
 															// because an empty support would give the vertical
 															// bars nothing to stop on.
@@ -1332,7 +1334,7 @@ namespace WeltaRia.GrillePattern
 												else
 												{
 													bool splitSill = false;
-													if (JoineryI.SplitSillBar && sizedSegments[sizedIndex].Orientation == CSOrientation.Sill)
+													if (JoineryI.SplitSillBar && sizedSegments[sizedIndex].Orientation == CSOrientation.Sill && headBars.Count > 0)
 													{
 														splitSill = true;
 													}
@@ -1344,7 +1346,7 @@ namespace WeltaRia.GrillePattern
 													{
 														// A split sill bar is cut in two at the last head
 														// bar. This needs a head bar from pass 0; with none,
-														// the index is -1 and an exception is thrown.
+														// the sill bar is drawn whole.
 														GrilleBar lastHead = headBars[headBars.Count - 1];
 														glassBars.Add(GetLineGrilleBar(midX, midY, (float)barAngle, Grilleapp.BarThickness, true, lastHead, pane, doGlass, regionGlass, ref JoineryI));
 														if (glassBars.Count > 0)
@@ -1424,6 +1426,8 @@ namespace WeltaRia.GrillePattern
 						if (JoineryI.PatternType == PatternTypes.Frank)
 						{
 							FLWType standardFrankType = JoineryI.FrankSettings.StandardFrankType;
+							fullHorizontal = false;
+							fullVertical = false;
 							question = pane.Questions["Full Horizontal Bar"];
 							if (question != null && Operators.CompareString(question.CurrentStringValue, "Yes", false) == 0)
 							{
@@ -1435,6 +1439,7 @@ namespace WeltaRia.GrillePattern
 								fullVertical = true;
 							}
 							float windowHeight = window.Height;
+							frankLiteSize = 0f;
 							question = pane.Questions["Frank Lite Size"];
 							if (question != null)
 							{
@@ -1454,10 +1459,10 @@ namespace WeltaRia.GrillePattern
 								frankLiteSize += window.StartY + windowHeight - (doHeight + doStartY);
 								break;
 							case FrankDivisionStartPoint.Based_From_Glass:
-								frankLiteSize += window.StartY + windowHeight - (pane.Height - pane.StartY);
+								frankLiteSize += window.StartY + windowHeight - (pane.Height + pane.StartY);
 								break;
 							case FrankDivisionStartPoint.Based_From_True_DLO:
-								frankLiteSize += window.StartY + windowHeight - (pane.DOHeight - pane.DOStartY);
+								frankLiteSize += window.StartY + windowHeight - (pane.DOHeight + pane.DOStartY);
 								break;
 							}
 							if (JoineryI.FrankSettings.FrankDivEndPoint == FrankDivisionEndPoint.DLO)
@@ -1635,6 +1640,7 @@ namespace WeltaRia.GrillePattern
 						}
 						GrilleBarList spokeBars = new GrilleBarList();
 						SegmentList arcSegments = new SegmentList();
+						parentSpoke = null;
 						if (pane.Questions["Number of Spokes"] != null)
 						{
 							foreach (ISegment segment in pane.DOSegments)
@@ -1727,9 +1733,8 @@ namespace WeltaRia.GrillePattern
 											foreach (GrilleBar existingBar in glassBars)
 											{
 												// A spoke hub is an existing spoke bar centred near
-												// this arc's centre. The test is one-sided, so any
-												// bar to the left or below also matches.
-												if (existingBar.GrilleBarType == GrilleBarTypes.Spoke && existingBar.CenterX - spokeSegment.CenterX <= 0.03125 && existingBar.CenterY - spokeSegment.CenterY <= 0.03125)
+												// this arc's centre, within 1/32 unit either way.
+												if (existingBar.GrilleBarType == GrilleBarTypes.Spoke && Math.Abs(existingBar.CenterX - spokeSegment.CenterX) <= 0.03125 && Math.Abs(existingBar.CenterY - spokeSegment.CenterY) <= 0.03125)
 												{
 													parentSpoke = existingBar;
 												}
@@ -1744,12 +1749,13 @@ namespace WeltaRia.GrillePattern
 											{
 												if (existingBar.GrilleBarType == GrilleBarTypes.VerticalLine || existingBar.GrilleBarType == GrilleBarTypes.HorizontalLine)
 												{
-													spokeBar = GetLineGrilleBar(spokeSegment.CenterX, spokeSegment.CenterY, (float)spokeAngle, Grilleapp.BarThickness, false, existingBar, pane, doGlass, regionGlass, ref JoineryI);
+													GrilleBar straightSpoke = GetLineGrilleBar(spokeSegment.CenterX, spokeSegment.CenterY, (float)spokeAngle, Grilleapp.BarThickness, false, existingBar, pane, doGlass, regionGlass, ref JoineryI);
 													// A spoke counts as drawn when it got a start or any
 													// segments. With full supports, the spoke tries each
 													// straight bar and falls back to the hub.
-													if (spokeBar.DrawStartX != 0f || spokeBar.GrilleBarSegments.Count != 0)
+													if (straightSpoke.DrawStartX != 0f || straightSpoke.GrilleBarSegments.Count != 0)
 													{
+														spokeBar = straightSpoke;
 														spokeDrawn = true;
 														break;
 													}
