@@ -118,13 +118,14 @@ namespace WeltaRia
         #region " PK Cache Functions "
         /// <summary>
         /// Builds a new cache for every brand in brandsToCache, or for brand 0 when no brands are
-        /// given, and returns it without installing it on this instance. The current brand folder
-        /// and ID are saved and restored, because GeneratePKCacheForBrand overwrites m_sBrandFolder
-        /// for each brand.
+        /// given, and returns it without installing it on this instance. The current brand folder,
+        /// prefix and ID are saved and restored, because GeneratePKCacheForBrand overwrites
+        /// m_sBrandFolder and m_sBrandDllPrefix for each brand.
         /// </summary>
         public object GeneratePKCache(List<PKDLLTypes> lstPKCacheExclusion, BrandList brandsToCache, clsApplicationConfiguration appConfig, object MRUInformation, bool allowLimitedCache)
         {
             string sBrandFolderTempHolder = m_sBrandFolder;
+            string sBrandDllPrefixTempHolder = m_sBrandDllPrefix;
             int iBrandIDTempHolder = m_iCurrentBrandID;
             PKDataCache oPKDataCache = new PKDataCache(m_eTraceLog);
 
@@ -183,6 +184,7 @@ namespace WeltaRia
             }
 
             m_sBrandFolder = sBrandFolderTempHolder;
+            m_sBrandDllPrefix = sBrandDllPrefixTempHolder;
             m_iCurrentBrandID = iBrandIDTempHolder;
 
             return (object)oPKDataCache;
@@ -282,16 +284,18 @@ namespace WeltaRia
 
         /// <summary>
         /// Loads the assemblies of one brand into pkCache, skipping excluded DLL types and entries
-        /// belonging to other brands. It sets m_sBrandFolder as a side effect, which
-        /// LoadVBNETAssembly reads to build paths.
+        /// belonging to other brands. It sets m_sBrandFolder and m_sBrandDllPrefix as a side effect,
+        /// which LoadVBNETAssembly reads to build paths and lookup keys.
         /// </summary>
         private void GeneratePKCacheForBrand(List<PKDLLTypes> lstPKCacheExclusion, Brand oCurrentBrand, PKCachedData pkCache, PKDataCache dataCache)
         {
             m_sBrandFolder = string.Empty;
+            m_sBrandDllPrefix = string.Empty;
             int iBrandID = 0;
             
             if (oCurrentBrand != null)
             {
+                m_sBrandDllPrefix = string.IsNullOrEmpty(oCurrentBrand.BackendName) ? string.Empty : oCurrentBrand.BackendName + ".";
                 m_sBrandFolder = string.IsNullOrEmpty(oCurrentBrand.BackendName) ? string.Empty : "\\" + oCurrentBrand.BackendName;
                 iBrandID = oCurrentBrand.BrandID;
             }
