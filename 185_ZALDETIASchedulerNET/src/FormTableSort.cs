@@ -1116,6 +1116,7 @@ namespace ZALDETIA.SchedulerNET
 					// master list's duplicate check is not applied here, and the current sort
 					// order is not reapplied.
 					this.panel2.Controls.Remove(m_oHotBox);
+					m_oHotBox.Dispose();
 					m_oHotBox = null;
 					// ClearTables uses m_iNumTables only to decide whether to ask for
 					// confirmation, so it must stay in step with the tables in panel2.
@@ -1462,6 +1463,7 @@ namespace ZALDETIA.SchedulerNET
 					if (oControl is ListView)
 					{
 						panel2.Controls.Remove(oControl);
+						oControl.Dispose();
 						i--;
 					}
 				}
