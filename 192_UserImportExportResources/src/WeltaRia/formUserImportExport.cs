@@ -437,31 +437,41 @@ namespace WeltaRia
 
 
 			ppconn = new System.Data.OleDb.OleDbConnection(AppObject.LocalDataAccess.ConnectionString);
-			ppconn.Open();
-			pplusConn = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=<db-password>;Data Source=" + 
-				savePath + ";");
-			pplusConn.Open();
-			accessSchema = GetAccessSchema(ppconn.ConnectionString);
-			sqlSchema = GetAccessSchema(pplusConn.ConnectionString);
-			// Data is copied only when both databases report at least one table; otherwise the
-			// archive holds the empty template.
-			if (accessSchema.Rows.Count > 0 && sqlSchema.Rows.Count > 0)
-			{
-				CopyData(ppconn, pplusConn, accessSchema, sqlSchema, UserID);
-			}
-			ppconn.Close();
-			pplusConn.Close();
-			ppconn.Dispose();
-			ppconn = null;
-			pplusConn.Dispose();
 			pplusConn = null;
+			try
+			{
+				ppconn.Open();
+				pplusConn = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=<db-password>;Data Source=" + 
+					savePath + ";");
+				pplusConn.Open();
+				accessSchema = GetAccessSchema(ppconn.ConnectionString);
+				sqlSchema = GetAccessSchema(pplusConn.ConnectionString);
+				// Data is copied only when both databases report at least one table; otherwise the
+				// archive holds the empty template.
+				if (accessSchema.Rows.Count > 0 && sqlSchema.Rows.Count > 0)
+				{
+					CopyData(ppconn, pplusConn, accessSchema, sqlSchema, UserID);
+				}
+			}
+			finally
+			{
+				ppconn.Close();
+				ppconn.Dispose();
+				ppconn = null;
+				if (pplusConn != null)
+				{
+					pplusConn.Close();
+					pplusConn.Dispose();
+					pplusConn = null;
+				}
+			}
 
 
 			if (IsTerminalServerUser)
 			{
 			    // The temp database is copied under the name the archive is expected to hold,
 			    // since ValidFile later checks for exactly that entry name.
-			    File.Copy(savePath, sBlankDBPath + @"\" + ZipFileName);
+			    File.Copy(savePath, sBlankDBPath + @"\" + ZipFileName, true);
                 ZALDETIAFileCompressorLib fileCompressor = new ZALDETIAFileCompressorLib(sBlankDBPath, null);
 			    fileCompressor.AddFile(sBlankDBPath + @"\" + ZipFileName, FileName, cPassword);
 				//delete temp files
@@ -479,7 +489,7 @@ namespace WeltaRia
 			}
 			else
 			{
-			    File.Copy(savePath, sAppPath + @"\" + ZipFileName);
+			    File.Copy(savePath, sAppPath + @"\" + ZipFileName, true);
                 ZALDETIAFileCompressorLib fileCompressor = new ZALDETIAFileCompressorLib(sAppPath, null);
 			    fileCompressor.AddFile(sAppPath + @"\" + ZipFileName, FileName, cPassword);
 				//delete temp files
@@ -793,30 +803,40 @@ namespace WeltaRia
 				if (fileCompressor.UnZipWithMemoryCache(FileNameAndPath, sBlankDBPath, cPassword))
 				{
 					ppconn = new System.Data.OleDb.OleDbConnection(AppObject.LocalDataAccess.ConnectionString);
-					ppconn.Open();
-					pplusConn = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=<db-password>;Data Source=" + 
-						sBlankDBPath + @"\User.mdb;");
-					pplusConn.Open();
-					accessSchema = GetAccessSchema(pplusConn.ConnectionString);
-					sqlSchema = GetAccessSchema(ppconn.ConnectionString);
-					if (accessSchema.Rows.Count > 0 && sqlSchema.Rows.Count > 0)
-					{
-						CopyDataForImport(pplusConn, ppconn, accessSchema, sqlSchema);
-					}
-					pplusConn.Close();
-					ppconn.Close();
-					pplusConn.Dispose();
 					pplusConn = null;
-					ppconn.Dispose();
-					ppconn = null;
-					//delete temp files
 					try
 					{
-						File.Delete(sBlankDBPath + @"\User.mdb");
+						ppconn.Open();
+						pplusConn = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=<db-password>;Data Source=" + 
+							sBlankDBPath + @"\User.mdb;");
+						pplusConn.Open();
+						accessSchema = GetAccessSchema(pplusConn.ConnectionString);
+						sqlSchema = GetAccessSchema(ppconn.ConnectionString);
+						if (accessSchema.Rows.Count > 0 && sqlSchema.Rows.Count > 0)
+						{
+							CopyDataForImport(pplusConn, ppconn, accessSchema, sqlSchema);
+						}
 					}
-					catch (Exception)
+					finally
 					{
-						// failure is not a concern
+						if (pplusConn != null)
+						{
+							pplusConn.Close();
+							pplusConn.Dispose();
+							pplusConn = null;
+						}
+						ppconn.Close();
+						ppconn.Dispose();
+						ppconn = null;
+						//delete temp files
+						try
+						{
+							File.Delete(sBlankDBPath + @"\User.mdb");
+						}
+						catch (Exception)
+						{
+							// failure is not a concern
+						}
 					}
 				}
 			}
@@ -826,30 +846,40 @@ namespace WeltaRia
                 if (fileCompressor.UnZipWithMemoryCache(FileNameAndPath, sAppPath, cPassword))
 				{
 					ppconn = new System.Data.OleDb.OleDbConnection(AppObject.LocalDataAccess.ConnectionString);
-					ppconn.Open();
-					pplusConn = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=<db-password>;Data Source=" + 
-						sAppPath + @"\User.mdb;");
-					pplusConn.Open();
-					accessSchema = GetAccessSchema(pplusConn.ConnectionString);
-					sqlSchema = GetAccessSchema(ppconn.ConnectionString);
-					if (accessSchema.Rows.Count > 0 && sqlSchema.Rows.Count > 0)
-					{
-						CopyDataForImport(pplusConn, ppconn, accessSchema, sqlSchema);
-					}
-					pplusConn.Close();
-					ppconn.Close();
-					pplusConn.Dispose();
 					pplusConn = null;
-					ppconn.Dispose();
-					ppconn = null;
-					//delete temp files
 					try
 					{
-						File.Delete(sAppPath + @"\User.mdb");
+						ppconn.Open();
+						pplusConn = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=<db-password>;Data Source=" + 
+							sAppPath + @"\User.mdb;");
+						pplusConn.Open();
+						accessSchema = GetAccessSchema(pplusConn.ConnectionString);
+						sqlSchema = GetAccessSchema(ppconn.ConnectionString);
+						if (accessSchema.Rows.Count > 0 && sqlSchema.Rows.Count > 0)
+						{
+							CopyDataForImport(pplusConn, ppconn, accessSchema, sqlSchema);
+						}
 					}
-					catch (Exception)
+					finally
 					{
-						// failure is not a concern
+						if (pplusConn != null)
+						{
+							pplusConn.Close();
+							pplusConn.Dispose();
+							pplusConn = null;
+						}
+						ppconn.Close();
+						ppconn.Dispose();
+						ppconn = null;
+						//delete temp files
+						try
+						{
+							File.Delete(sAppPath + @"\User.mdb");
+						}
+						catch (Exception)
+						{
+							// failure is not a concern
+						}
 					}
 				}
 			}
