@@ -1685,9 +1685,9 @@ namespace ResourceSchedulingDataAccess
                         oCmd.Parameters["@UserContext"].Value = userContext;
                         oCmd.Parameters.Add("@IncludeReturns", SqlDbType.Bit);
                         oCmd.Parameters["@IncludeReturns"].Value = this.m_oConfig.ReturnsAvailable;
-                        // This passes the enum value SqlDbType.Bit as the parameter's value, not a
-                        // boolean taken from config.
-                        oCmd.Parameters.AddWithValue("@IncludeQuoteNotes", SqlDbType.Bit);
+                        // Quote notes are requested when any appointment note field is configured
+                        // or when any note config is visible at the quote level.
+                        oCmd.Parameters.AddWithValue("@IncludeQuoteNotes", (this.m_oConfig.QuoteNoteFieldsForAppointments != ResourceSchedulingAppointmentNoteFields.None || (this.m_oConfig.QuoteNoteConfigs != null && this.m_oConfig.QuoteNoteConfigs.Any(NoteConfig => NoteConfig.VisibleAtQuoteLevel))));
 
                         using (SqlDataAdapter oData = new SqlDataAdapter(oCmd))
                         {
@@ -2581,12 +2581,17 @@ namespace ResourceSchedulingDataAccess
 
                 // Each line item ID is quoted and followed by a comma, and the trailing ",)" is
                 // then replaced with ")". For example, two IDs produce "('a','b')". With no line
-                // items the text becomes "()".
+                // items the list holds NULL, which matches no rows.
                 Quote.LineItems.ForEach(delegate(LineItemInformation li)
                 {
                     sbCommand.Append("'" + li.LineItemID.ToString() + "',");
                 }
                 );
+
+                if (Quote.LineItems.Count == 0)
+                {
+                    sbCommand.Append("NULL");
+                }
 
                 sbCommand.Append(")");
                 sbCommand.Replace(",)", ")");
@@ -2754,9 +2759,11 @@ namespace ResourceSchedulingDataAccess
                                     wos.Append(oReader["LineItemID"]);
                                     FirstTime = false;
                                 }
-
-                                wos.Append(",");
-                                wos.Append(oReader["LineItemID"]);
+                                else
+                                {
+                                    wos.Append(",");
+                                    wos.Append(oReader["LineItemID"]);
+                                }
                             }
                         }
                     }
@@ -4185,7 +4192,7 @@ namespace ResourceSchedulingDataAccess
             {
                 connection.Open();
                 // The IDs are written into the IN list as quoted GUID text. An empty list produces
-                // "IN ()".
+                // "IN (NULL)", which matches no rows.
                 string cmdText = "SELECT QuoteID, note FROM dbo.QuoteNotes WITH (NOLOCK) WHERE QuoteID IN (";
 
                 string ids = "";
@@ -4198,7 +4205,7 @@ namespace ResourceSchedulingDataAccess
                     ids += "'" + quoteID.ToString() + "'";
                 }
 
-                cmdText += ids + ")";
+                cmdText += (ids.Length > 0 ? ids : "NULL") + ")";
 
                 using (SqlCommand cmd = new SqlCommand(cmdText, connection))
                 {
