@@ -51,7 +51,7 @@ namespace ZALDETIA.Contacts
             // mirrors shipping.
             this.shippingControl1.QuoteSetDirty += new ShippingControl.OnQuoteSetDirtyHandler(SetShippingQuoteDirty);
             // This subscription is undone in GeneralVisible when General is set visible, and
-            // redone when it is set hidden. The handler therefore runs twice per shipping event if
+            // redone when it is set hidden. The handler still runs once per shipping event if
             // GeneralVisible is set to false.
             this.shippingControl1.ContactOkToSave += new ShippingControl.OnContactOkToSave(ContactToSave);
             this.generalControl1.ContactOkToSave += new GeneralControl.OnContactOkToSave(ContactToSave);
@@ -344,8 +344,8 @@ namespace ZALDETIA.Contacts
         }
 
         /// <summary>
-        /// The handler is added when General is hidden and removed when it is shown. Each call adds
-        /// or removes one more subscription. The -= is a no-op if no subscription exists.
+        /// The handler is added when General is hidden and removed when it is shown. At most one
+        /// subscription is kept. The -= is a no-op if no subscription exists.
         /// </summary>
         public bool GeneralVisible
         {
@@ -355,6 +355,7 @@ namespace ZALDETIA.Contacts
                 if (!m_bGeneralVisible)
                 {
                     RemoveContactsControlTab(ContactsControlTab.General);
+                    this.shippingControl1.ContactOkToSave -= new ShippingControl.OnContactOkToSave(ContactToSave);
                     this.shippingControl1.ContactOkToSave += new ShippingControl.OnContactOkToSave(ContactToSave);
                 }
                 else
