@@ -29,7 +29,8 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
         /// <summary>A remoting call's message: its method name and signature key the compression choice.</summary>
         private class Call : IMessage
         {
-            private readonly Hashtable m_oProperties = new Hashtable { { "__MethodName", "LoadQuote" }, { "__MethodSignature", new[] { typeof(Guid) } } };
+            private readonly Hashtable m_oProperties;
+            public Call(string methodName = "LoadQuote") { m_oProperties = new Hashtable { { "__MethodName", methodName }, { "__MethodSignature", new[] { typeof(Guid) } } }; }
             public IDictionary Properties { get { return m_oProperties; } }
         }
 
@@ -221,6 +222,25 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
             Assert.Equal(true, CallContext.GetData("EncryptionMissing"));
             Assert.Equal(Payload, echo.Received);
             Assert.Null(responseHeaders["E"]);
+        }
+
+        [Fact]
+        public void ConfiguredRatioDecidesWhetherAMethodStaysCompressed()
+        {
+            // Random bytes do not shrink: zipped they are about 100% of their size, above the
+            // default 80 but within the configured 200, so the method's later calls are zipped too.
+            Wire wire = new Wire();
+            CompressionClientSink client = new CompressionClientSink(Settings("compressiontype", (int)CompressionTypes.Zip, "compressionratio", 200)) { NextClientSink = wire };
+            byte[] noise = new byte[4000];
+            new Random(7).NextBytes(noise);
+            for (int call = 0; call < 2; call++)
+            {
+                ITransportHeaders responseHeaders;
+                Stream response;
+                client.ProcessMessage(new Call("LoadNoise"), new TransportHeaders(), new MemoryStream(noise), out responseHeaders, out response);
+                Assert.Equal("1", wire.SentHeaders["Z"]);
+                Assert.Equal(noise, ReadAll(response));
+            }
         }
 
         [Fact]
