@@ -619,15 +619,15 @@ namespace WeltaRia.Data
         public List<List<string>> LookupFilteringTable(int GroupID)
         {
             // This cache lives for the instance, with no expiry and no effective date in its key.
-            if (m_QuestionFilteringLookupTable == null)
-                m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
-
             List<List<string>> val_rows = null;
-            bool bLookup = !m_QuestionFilteringLookupTable.TryGetValue(GroupID, out val_rows);
-
-            if (bLookup)
+            lock (m_oLocker)
             {
-                lock (m_oLocker)
+                if (m_QuestionFilteringLookupTable == null)
+                    m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
+
+                bool bLookup = !m_QuestionFilteringLookupTable.TryGetValue(GroupID, out val_rows);
+
+                if (bLookup)
                 {
                     val_rows = DataAccessStatic.LookupQAFilteringTableLegacy(pplusConn, GroupID, CurrentSchemaVersion, m_oCache, m_oCacheSettings);
                     m_QuestionFilteringLookupTable.Add(GroupID, val_rows);
