@@ -19,19 +19,17 @@ namespace WeltaRia.Data
         [Obsolete("Use LookupQAFilteringTable to get the table data in rows instead of columns")]
         public List<List<String>> LookupFilteringTable(int GroupID)
         {
-            // Lazy creation without the lock: two first calls racing here can each create a
-            // dictionary, and one will replace the other.
-            if (m_QuestionFilteringLookupTable == null)
-            {
-                m_QuestionFilteringLookupTable = new Dictionary<int,List<List<String>>>();
-            }
-
             List<List<String>> oQuestionResults = null;
-            // This read happens outside the lock. A second caller missing the same GroupID also
-            // queries, and its Add then throws on the duplicate key.
-            if(!m_QuestionFilteringLookupTable.TryGetValue(GroupID, out oQuestionResults))
+            // The creation, the lookup and the Add all run under the lock, so a second caller
+            // missing the same GroupID finds the first caller's entry.
+            lock (m_sLocker)
             {
-                lock (m_sLocker)
+                if (m_QuestionFilteringLookupTable == null)
+                {
+                    m_QuestionFilteringLookupTable = new Dictionary<int,List<List<String>>>();
+                }
+
+                if(!m_QuestionFilteringLookupTable.TryGetValue(GroupID, out oQuestionResults))
                 {
                     using(SqlConnection oConnection = GetSQLConnection())
                     {
