@@ -580,20 +580,20 @@ namespace WeltaRia.Data
                                     alReturn.Add(oResultRow);
                                 }
                                 // Zero or a negative value turns this filter off. Otherwise only
-                                // spacers whose parsed Thickness equals fSpacerMaxThickness
-                                // exactly are kept, and all others are removed after loading. The
-                                // run goes over the list already built, so it sees every row the
-                                // query returned.
+                                // spacers whose parsed Thickness is at most fSpacerMaxThickness
+                                // are kept, and all others are removed after loading. The run goes
+                                // over the list already built, so it sees every row the query
+                                // returned.
                                 if (fSpacerMaxThickness > 0)
                                 {
                                     for (int m = 0; m < alReturn.Count; m++)
                                     {
-                                        if ((float)SGFunctions.GetDecimal(((Spacer)alReturn[m]).Thickness) != fSpacerMaxThickness)
+                                        if ((float)SGFunctions.GetDecimal(((Spacer)alReturn[m]).Thickness) > fSpacerMaxThickness)
                                         {
                                             // Stepping m back after RemoveAt keeps the loop on the
                                             // element that just shifted into this slot. For
-                                            // thicknesses [0.25, 0.5, 0.25] with 0.25 requested,
-                                            // index 1 is removed, m goes back to 0 and then
+                                            // thicknesses [0.25, 0.5, 0.25] with a maximum of
+                                            // 0.25, index 1 is removed, m goes back to 0 and then
                                             // forward to 1, which now holds the third spacer, so
                                             // nothing is skipped.
                                             alReturn.RemoveAt(m--);
