@@ -794,7 +794,7 @@ namespace WeltaRia.Data
                 sSQL += "TOP 1 ";
             }
 
-            sSQL += FieldName + " FROM " + TableName + " WHERE " + FilterField + " = " + Criteria;
+            sSQL += FieldName + " FROM " + TableName + " WHERE " + FilterField + " = @Criteria";
 
             if (m_ProviderType == DataProviderType.SqlServerCe)
             {
@@ -804,6 +804,7 @@ namespace WeltaRia.Data
             using (DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, sSQL, pplusConn))
             {
                 oCommand.CommandType = CommandType.Text;
+                oCommand.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@Criteria", (object)Criteria ?? DBNull.Value));
 
                 try
                 {
