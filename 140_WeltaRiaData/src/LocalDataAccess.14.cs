@@ -173,7 +173,16 @@ namespace WeltaRia.Data {
 
       // load remaining
       if (toLoad.Count > 0) {
-        Dictionary<Guid, List<EntryDoorGlassDefinition>> uncached = GetEntryDoorGlassDefinitionsUncached(QuestionID, toLoad, GroupID);
+        Dictionary<Guid, List<EntryDoorGlassDefinition>> uncached;
+        try {
+          uncached = GetEntryDoorGlassDefinitionsUncached(QuestionID, toLoad, GroupID);
+        }
+        catch {
+          // The empty placeholders are taken back, so a later call queries these answers again.
+          foreach (Guid answerID in toLoad)
+            cache.Remove(answerID);
+          throw;
+        }
         foreach (KeyValuePair<Guid, List<EntryDoorGlassDefinition>> keyValue in uncached) {
           foreach (EntryDoorGlassDefinition definition in keyValue.Value) {
             // Every key here came from the IN list built from toLoad, so its placeholder list
