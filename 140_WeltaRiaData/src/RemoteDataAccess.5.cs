@@ -213,7 +213,7 @@ namespace WeltaRia.Data
             }
             else
             {
-                cmd.Parameters["@PriceCode"].Value = SafeString(PriceCode);
+                cmd.Parameters["@PriceCode"].Value = PriceCode;
             }
 
             // PriceGroup is a string bound to an Int parameter, so it must hold an integer or
