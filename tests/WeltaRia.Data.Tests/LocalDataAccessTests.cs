@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data.SQLite;
 using System.IO;
+using System.Linq;
 using TormeVex;
 using TormeVex.Brands;
 using TormeVex.CentralizedProductFiltering;
@@ -774,6 +775,51 @@ public class LocalDataAccessTests : IDisposable
 
             Assert.Equal(2, glass.Count);
             Assert.All(glass, definition => Assert.Equal("rain.png", Assert.Single(definition.Images).ImageFileName));
+        }
+    }
+
+    [Fact]
+    public void AnEntryDoorGlassReadThatFailedIsReadAgainByTheNextCall()
+    {
+        Guid question = Guid.NewGuid(), clear = Guid.NewGuid();
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.v2_4, "@Q", question.ToString(), "@A", clear.ToString() },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE EntryDoorGlassDefinitions (ID int, Name text, GroupID int)",
+                "INSERT INTO EntryDoorGlassDefinitions VALUES (4, 'Rain', 0)",
+                "CREATE TABLE EntryDoorGlassDefinitionToAnswer (GlassDefinitionID int, QuestionID text, AnswerID text)",
+                "INSERT INTO EntryDoorGlassDefinitionToAnswer VALUES (4, @Q, @A)");
+        using (LocalDataAccess data = Open())
+        {
+            // The images table is missing, so the first read fails.
+            Assert.ThrowsAny<Exception>(() => data.GetEntryDoorGlassDefinitions(question, new System.Collections.Generic.List<Guid> { clear }, 0));
+            Execute("CREATE TABLE EntryDoorGlassDefinitionToImage (GlassDefinitionID int, ImageIndex int, Height real, Width real, ImageFileName text)");
+
+            Assert.Equal("Rain", Assert.Single(data.GetEntryDoorGlassDefinitions(question, new System.Collections.Generic.List<Guid> { clear }, 0)).Name);
+        }
+    }
+
+    [Fact]
+    public void SpacersUpToTheMaximumThicknessAreListedAndThickerOnesLeftOut()
+    {
+        Execute("CREATE TABLE SG_Spacer (Type text, Width text, Thickness text, Name text)",
+                "INSERT INTO SG_Spacer VALUES ('Flat', '5/8', '1/4', 'Thin'), ('Flat', '5/8', '1/2', 'Half'), ('Flat', '5/8', '3/4', 'Thick')");
+        using (LocalDataAccess data = Open())
+        {
+            ArrayList spacers = data.GetSGSpacerList("Flat", "5/8", 0.5f);
+
+            Assert.Equal(new[] { "Half", "Thin" }, spacers.Cast<Spacer>().Select(spacer => spacer.PartName).OrderBy(name => name));
+        }
+    }
+
+    [Fact]
+    public void AFieldIsLookedUpByACriteriaValueHoldingAQuote()
+    {
+        Execute("CREATE TABLE Customers (Name text, Path text)",
+                "INSERT INTO Customers VALUES ('O''Brien', 'bars/obrien')");
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal("bars/obrien", data.GetFieldForTable("Path", "Customers", "Name", "O'Brien"));
         }
     }
 
