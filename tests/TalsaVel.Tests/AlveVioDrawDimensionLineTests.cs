@@ -39,5 +39,23 @@ namespace TalsaVel.Tests
             Assert.Equal("Frame Radius = 12 1/16", Value(radius, "1"));
             Assert.Equal("Width", Value(Write(new DrawDimensionLine(0, 0, 5, 0, 1, "Width", 1, Color.Black, "Arial", 0, DimensionOrientation.Horizontal), "0"), "1"));
         }
+
+        [Fact]
+        public void DrawThisPrimeDXF_WritesPointsWithADecimalPointOnAMachineThatUsesACommaForIt()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            try
+            {
+                var lines = Write(new DrawDimensionLine(0.5f, 0, 0.5f, 36.5f, 1, "36.5", 1, Color.Black, "Arial", 0, DimensionOrientation.Vertical), "0");
+                Assert.Equal("0.5", Value(lines, "13"));
+                Assert.Equal("18.25", Value(lines, "21"));
+                Assert.Equal("0.125", Value(lines, "1040"));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
     }
 }
