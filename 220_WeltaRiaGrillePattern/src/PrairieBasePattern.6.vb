@@ -712,7 +712,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                                                 fVertX += fBarThickness / 2
                                                         End Select
                                                         leftVertical = GetGrilleBarRoutines.GetGenericLineGrilleBar(fVertX - fBarThickness / 2, fDOStartY, fVertX - fBarThickness / 2, fDOStartY + fDOHeight, fBarThickness, oGlass, interiorGlass, internalGlass, joineryInfo)
-                                                        rightVertical = GetGrilleBarRoutines.GetGenericLineGrilleBar(window.StartX + window.Width - (fVertX - fBarThickness / 2), fDOStartY, window.StartX + window.Width - (fVertX - fBarThickness / 2), fDOStartY + fDOHeight, fBarThickness, oGlass, interiorGlass, internalGlass, joineryInfo)
+                                                        rightVertical = GetGrilleBarRoutines.GetGenericLineGrilleBar(2 * window.StartX + window.Width - (fVertX - fBarThickness / 2), fDOStartY, 2 * window.StartX + window.Width - (fVertX - fBarThickness / 2), fDOStartY + fDOHeight, fBarThickness, oGlass, interiorGlass, internalGlass, joineryInfo)
                                                         ' A negative half bar is subtracted, so the first
                                                         ' support sits half a bar higher. The sign is
                                                         ' flipped before the second support.
@@ -993,7 +993,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                                             leftSupport.StartTouch = True
                                                             rightSupport = GetGrilleBarRoutines.GetLineGrilleBar(oGlass.DOStartX + oGlass.DOWidth - fBarThickness, fHalfSupportY + fBarThickness, 0, Grilleapp.BarThickness, False, rightHalfGuide, oGlass, interiorGlass, internalGlass, joineryInfo)
                                                             rightSupport.GrilleBarType = GrilleBarTypes.Horizontal
-                                                            rightSupport.StartTouch = True
+                                                            rightSupport.EndTouch = True
                                                             ' A half-round support is kept for trimming only if
                                                             ' it produced segments.
                                                             If leftSupport.GrilleBarSegments.Count > 0 Then
@@ -1302,9 +1302,9 @@ Partial Public MustInherit Class PrairieBasePattern
                     Case FrankDivisionStartPoint.Based_From_DaylightOpening
                         fLiteSize += window.StartY + fWindowHeight - (fDOHeight + fDOStartY)
                     Case FrankDivisionStartPoint.Based_From_Glass
-                        fLiteSize += window.StartY + fWindowHeight - (oGlass.Height - oGlass.StartY)
+                        fLiteSize += window.StartY + fWindowHeight - (oGlass.Height + oGlass.StartY)
                     Case FrankDivisionStartPoint.Based_From_True_DLO
-                        fLiteSize += window.StartY + fWindowHeight - (oGlass.DOHeight - oGlass.DOStartY)
+                        fLiteSize += window.StartY + fWindowHeight - (oGlass.DOHeight + oGlass.DOStartY)
                 End Select
                 Select Case joineryInfo.FrankSettings.FrankDivEndPoint
                     Case FrankDivisionEndPoint.DLO
@@ -1567,7 +1567,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                     For Each bar In barList
                                         ' The last radius bar in barList that passes this
                                         ' centre test becomes the arc that spokes end on.
-                                        If bar.GrilleBarType = GrilleBarTypes.Radius AndAlso bar.CenterX - radSeg.CenterX <= 0.03125 AndAlso bar.CenterY - radSeg.CenterY <= 0.03125 Then
+                                        If bar.GrilleBarType = GrilleBarTypes.Radius AndAlso Math.Abs(bar.CenterX - radSeg.CenterX) <= 0.03125 AndAlso Math.Abs(bar.CenterY - radSeg.CenterY) <= 0.03125 Then
                                             arcBar = bar
                                         End If
                                     Next
