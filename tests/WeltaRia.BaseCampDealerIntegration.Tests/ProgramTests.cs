@@ -82,11 +82,15 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
 
         /// <summary>
         /// Runs Main with a credentials server on a fresh pipe; returns Outputs.xml's ReturnCode and Error.
-        /// The files the program copies from the client folder are removed first, as in a fresh folder.
+        /// The files the program copies from the client folder are removed first, as in a fresh folder,
+        /// unless a run after another is asked for.
         /// </summary>
-        string[] Run(string sPassword = "s3cret")
+        string[] Run(string sPassword = "s3cret", bool bFreshFolder = true)
         {
-            DeleteCopies();
+            if (bFreshFolder)
+            {
+                DeleteCopies();
+            }
             string sPipe = "bcdi-" + Guid.NewGuid().ToString("N");
             Thread oCredentials = new Thread(() =>
             {
@@ -159,6 +163,9 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             Assert.Equal("1900-01-01T12:00:00", oStandard.SelectSingleNode("/StandardQuote/RequestDate").InnerText);
             Assert.Equal(m_gMaster.ToString(), oStandard.SelectSingleNode("/StandardQuote/LineItemMasters/StandardLineItemMaster/LineItemMasterID").InnerText);
             Assert.Contains("UpdateQuoteDealerIntegrationFlag userID=" + m_gUser + " quoteID=" + m_gQuote + " flag=0", RemoteLog());
+
+            // The next run finds this run's copies of the client's files beside the program.
+            Assert.Equal(new[] { "0", string.Empty }, Run(bFreshFolder: false));
         }
 
         [Fact]
