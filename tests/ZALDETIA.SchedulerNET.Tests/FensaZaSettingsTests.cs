@@ -20,6 +20,11 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Directory.SetCurrentDirectory(folder);
                 FensaZa.loadConfig();
                 Assert.True(FensaZa.getDebugFlag());
+
+                new TormeVex.Security.Encryption().Encrypt("<CONFIGURATION><GlobalSettings><!-- none yet --></GlobalSettings><Applications><Application Key=\"FensaZa\">"
+                    + "<Setting Debug=\"false\"/></Application></Applications></CONFIGURATION>", Path.Combine(folder, "MilenixSettings.config.enc"));
+                FensaZa.loadConfig();
+                Assert.False(FensaZa.getDebugFlag());
             }
             finally
             {

@@ -77,10 +77,12 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(date, open.PlanShipDate);
 
             data.Writes.Clear();
+            DateTime shipped = released.ShipDate;
             MessageBoxCloser.Answer(() => changed = manager.ChangeShipDateNoGui(date, new WorkOrderList { released }, true, ""), box => DialogResult.Cancel);
 
             Assert.False(changed);
             Assert.Empty(data.Writes);
+            Assert.Equal(shipped, released.ShipDate);
         }
 
         [Fact]
