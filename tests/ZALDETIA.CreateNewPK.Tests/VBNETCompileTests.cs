@@ -57,9 +57,11 @@ namespace ZALDETIA.CreateNewPK.Tests
             ConfiguratorFolderWithTheFramework();
             var compiler = new VBNETCompile(1020, false, true, true);
 
-            var error = Assert.Throws<ApplicationException>(() => compiler.CompileAndSave(Code.Replace("Return Width + Height", "Return Width.Area"), Project, "PKBroken", OutputFolder(), null, null, false));
+            string folder = OutputFolder();
+            var error = Assert.Throws<ApplicationException>(() => compiler.CompileAndSave(Code.Replace("Return Width + Height", "Return Width.Area"), Project, "PKBroken", folder, null, null, false));
 
             Assert.Contains("Area", error.Message);
+            Assert.Empty(Directory.GetFiles(folder));
         }
 
         [Fact]

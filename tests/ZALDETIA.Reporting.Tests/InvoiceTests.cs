@@ -46,6 +46,19 @@ namespace ZALDETIA.Reporting.Tests
         }
 
         [Fact]
+        public void DisplayReport_DataFileMissing_ShowsTheErrorAndReportsNothingShown()
+        {
+            using (Invoice invoice = new Invoice())
+            {
+                bool bShown = true;
+                List<string> dialogs = Fixture.ClosingDialogs(() => bShown = invoice.DisplayReport(Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml"), "Missing", Fixture.Definition,
+                    "", Fixture.AllReports(), ActiveReportLayoutType.ActiveReportsTwo, new List<ScriptReference>()));
+                Assert.False(bShown);
+                Assert.Single(dialogs);
+            }
+        }
+
+        [Fact]
         public void DisplayReport_RunLongerThanTheActiveReportsTimeoutInMilliseconds_ShowsTheTimeout()
         {
             // The data comes through a pipe whose writer is 1.5 s late: a 300 (ms) timeout ends the run.

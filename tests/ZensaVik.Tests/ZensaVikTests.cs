@@ -34,6 +34,8 @@ namespace ZensaVik.Tests
             Assert.Equal("2-3/8", ZensaVik.Dec2Frac("2.37", 16));
             Assert.Equal("1/4", ZensaVik.Dec2Frac(".01", 4));
             Assert.Equal("-1-1/2", ZensaVik.Dec2Frac("-1.5", 2));
+            Assert.Equal("-1/2", ZensaVik.Dec2Frac("-0.5", 2));
+            Assert.Equal("3", ZensaVik.Dec2Frac("2.99", 16));
             Assert.Equal("4", ZensaVik.Dec2Frac("4.0", 8));
             Assert.Equal("3", ZensaVik.Dec2Frac("3", 8));
         }
@@ -93,6 +95,10 @@ namespace ZensaVik.Tests
                 XMLDataSource plain = new XMLDataSource { FileURL = file };
                 Assert.Equal("Plain", z.GetReportName(ref plain));
                 Assert.Equal("####", z.GetReportNumber(ref plain));
+
+                File.WriteAllText(file, "<ViewReportXml><ViewName>1234-Assembly</ViewName></ViewReportXml>");
+                XMLDataSource unspaced = new XMLDataSource { FileURL = file };
+                Assert.Equal("1234", z.GetReportNumber(ref unspaced));
             }
             finally { File.Delete(file); }
         }
