@@ -37,6 +37,32 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        /// <summary>A line loaded from its unit configuration crosses the domain as its serialization and is made again from that configuration at quantity 1, not run through the stock unit copy.</summary>
+        [Fact]
+        public void ALineLoadedFromItsUnitConfigurationInItsOwnAppDomainStartsAtQuantityOne()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
+                line.Quantity = 5;
+                Assert.True(callConfigurator.LoadNewLineItemMasterFromUnitConfig(ref line, Guid.Empty));
+                Assert.Equal(1f, line.Quantity);
+                Assert.Contains("<wid Value=\"12\" />", line.UnitConfiguration);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
         [Fact]
         public void TheBOMTheConfiguratorWritesInItsOwnAppDomainComesBackOnTheLinesSerialization()
         {
