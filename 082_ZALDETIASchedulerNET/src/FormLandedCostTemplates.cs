@@ -75,23 +75,7 @@ namespace ZALDETIA.SchedulerNET
             dgvTemplates.Rows.Clear();
             m_oDataTable = GetLandedCostTemplates();
             dgvTemplates.DataSource = m_oDataTable;
-            foreach (DataGridViewRow dr in dgvTemplates.Rows)
-            {
-                // On load, rows whose cost type is not Auto get a locked rate type. Manual rows
-                // also get a locked, cleared cost, matching EnableAppropriateCells.
-                if (dr.Cells["CostType"].Value != System.DBNull.Value && (LandedCostCostType)dr.Cells["CostType"].Value != LandedCostCostType.Auto)
-                {
-                    dr.Cells["RateType"].ReadOnly = true;
-                    dr.Cells["RateType"].ToolTipText = "This field is disabled when the cost type is not Auto";
-                    if ((LandedCostCostType)dr.Cells["CostType"].Value == LandedCostCostType.Manual)
-                    {
-                        dr.Cells["Cost"].Style.BackColor = System.Drawing.Color.LightGray;
-                        dr.Cells["Cost"].ToolTipText = "This field is disabled when the cost type is Manual";
-                        dr.Cells["Cost"].Value = System.DBNull.Value;
-                        dr.Cells["Cost"].ReadOnly = true;
-                    }
-                }
-            }
+            RestoreRowStates();
         }
 
         private void SetupLandedCostDGVColumns()
@@ -439,8 +423,9 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>
-        /// The grid rebuilds its rows when the view changes, so rows flagged by Delete are hidden
-        /// again and the cell locks from load are applied again.
+        /// Runs on load and again whenever the view changes, as the grid then rebuilds its rows:
+        /// rows flagged by Delete are hidden, rows whose cost type is not Auto get a locked rate
+        /// type, and Manual rows also get a locked, cleared cost, matching EnableAppropriateCells.
         /// </summary>
         private void RestoreRowStates()
         {
