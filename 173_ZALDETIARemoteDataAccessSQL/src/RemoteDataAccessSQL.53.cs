@@ -164,10 +164,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                         // When no flag leads to a grant, the group is left with no rows and no
                         // insert runs. Withdrawn rights are still reported to ERP in that case.
-                        if (sSQL.Length == 0 && lstRemovedList.Count > 0 && AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
-                        {
-                            SendGroupToApplicationUpdate(GroupID, lstGrantList, lstRemovedList);
-                        }
                         if (sSQL.Length > 0)
                         {
                             using (SqlCommand cmd = new SqlCommand(sSQL, oConn))
@@ -188,6 +184,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     SendGroupToApplicationUpdate(GroupID, lstGrantList, lstRemovedList);
                                 }
                             }
+                        }
+                        else if (lstRemovedList.Count > 0 && AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
+                        {
+                            SendGroupToApplicationUpdate(GroupID, lstGrantList, lstRemovedList);
                         }
                     }
                 }
@@ -332,10 +332,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                         // When nothing is granted, no insert runs, but withdrawn rights are still
                         // reported to ERP.
-                        if (sSQL.Length == 0 && lstRemovedList.Count > 0 && AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
-                        {
-                            SendUserToAppUpdate(UserID, lstGrantList, lstRemovedList);
-                        }
                         if (sSQL.Length > 0)
                         {
                             using (SqlCommand cmd = new SqlCommand(sSQL, oConn))
@@ -355,6 +351,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     SendUserToAppUpdate(UserID, lstGrantList, lstRemovedList);
                                 }
                             }
+                        }
+                        else if (lstRemovedList.Count > 0 && AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
+                        {
+                            SendUserToAppUpdate(UserID, lstGrantList, lstRemovedList);
                         }
                     }
                 }
