@@ -352,10 +352,10 @@ namespace ZALDETIA.Autoloader
                                         if (pkRequiresNGENProcess)
                                         {
                                             //Escape check for regex
-                                            string escapePath = m_sRootDirectory.Replace("\\", "\\\\");
+                                            string escapePath = Regex.Escape(m_sRootDirectory);
 
-                                            // Backslashes in the root are doubled; nothing else in
-                                            // it is escaped. A line qualifies when its folder
+                                            // The root is escaped so every character in it matches
+                                            // literally. A line qualifies when its folder
                                             // matches any listed DLL's folder, regardless of file
                                             // name. Example: root C:\App and an unbranded Library
                                             // DLL give
@@ -378,7 +378,7 @@ namespace ZALDETIA.Autoloader
                                             ngenLog.WriteLine("Following File has Native Images and needs to be NGEN uninstalled: " + validOutputPath);
                                             // The trimmed display line is passed as the assembly
                                             // to uninstall.
-                                            ngenSuccess = RunNGENProcess(ngenPath, NGEN_UNINSTALL, validOutputPath);
+                                            ngenSuccess = RunNGENProcess(ngenPath, NGEN_UNINSTALL, "\"" + validOutputPath + "\"");
                                             ngenLog.WriteLine("NGEN Uninstall ExitCode: " + ngenSuccess.ToString());
                                         }
 
