@@ -58,7 +58,7 @@ namespace ZALDETIA.Autoloader
         {
             // The whole file is read into one byte array because Decrypt takes the complete
             // encrypted content at once.
-            BinaryReader br = new BinaryReader(System.IO.File.Open(filePath, FileMode.Open));
+            BinaryReader br = new BinaryReader(System.IO.File.Open(filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite));
             byte[] arrEnc = br.ReadBytes((int)br.BaseStream.Length);
             br.Close();
 
