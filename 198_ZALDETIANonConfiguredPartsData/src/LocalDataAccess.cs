@@ -5,6 +5,7 @@ using System.Collections;
 using System.IO;
 using System.Drawing;
 using System.Text;
+using System.Globalization;
 using ZALDETIA.NonConfiguredParts;
 using TormeVex;
 namespace ZALDETIA.NonConfiguredParts.Data
@@ -217,6 +218,8 @@ namespace ZALDETIA.NonConfiguredParts.Data
 
 			// Only the first row is read. ID, ItemNumber and Price are read without a null check,
 			// so a null in any of them throws.
+			try
+			{
 			if(sqlReader.Read())
 			{
 				if (sqlReader["Class"] != System.DBNull.Value)
@@ -297,8 +300,11 @@ namespace ZALDETIA.NonConfiguredParts.Data
 					results.Taxable = false;
 				}
 			}
-
-			sqlReader.Close();
+			}
+			finally
+			{
+				sqlReader.Close();
+			}
 			return results;
 		}
 
@@ -472,15 +478,15 @@ namespace ZALDETIA.NonConfiguredParts.Data
 		}
 		
 		/// <summary>
-		/// Jet date literal in #...# form. MinValue stands for "use today". ToShortDateString
-		/// follows the current culture, so the literal's field order depends on locale.
+		/// Jet date literal in #...# form. MinValue stands for "use today". The literal is always
+		/// written month first, as Jet expects, whatever the current culture.
 		/// </summary>
 		private string FormatCurrentDate()
 		{
 			if (m_dtEffectiveDate == DateTime.MinValue)
-				return "#" + System.DateTime.Today.ToShortDateString() + "#";
+				return "#" + System.DateTime.Today.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) + "#";
 			else
-				return "#" + m_dtEffectiveDate.ToShortDateString() + "#";
+				return "#" + m_dtEffectiveDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) + "#";
 		}
 	}
 }
