@@ -154,6 +154,8 @@ namespace  ZALDETIA.SchedulerNET
             // An existing file at Path is overwritten. WriteStartDocument is never called, so no
             // XML declaration is written.
             XmlTextWriter writer = new XmlTextWriter(Path, null);
+            try
+            {
             writer.Formatting = Formatting.Indented;
 
             writer.WriteStartElement("MBSReport");
@@ -553,7 +555,11 @@ namespace  ZALDETIA.SchedulerNET
             writer.WriteEndElement();
 
             writer.Flush();
-            writer.Close( );
+            }
+            finally
+            {
+                writer.Close( );
+            }
             
         }
 
