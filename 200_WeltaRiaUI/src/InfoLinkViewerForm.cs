@@ -113,6 +113,7 @@ namespace WeltaRia.UI
                 // of this form.
                 NativeWindow nativeWindow = new NativeWindow();
                 nativeWindow.AssignHandle(new System.Windows.Interop.WindowInteropHelper(parentWindow).Handle);
+                frmLinkForm.FormClosed += (s, args) => nativeWindow.ReleaseHandle();
                 frmLinkForm.Show(nativeWindow);
             }
             else if (ParentForm != null)
