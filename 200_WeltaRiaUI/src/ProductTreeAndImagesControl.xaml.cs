@@ -593,15 +593,18 @@ namespace WeltaRia.UI {
             // This calls the parent's handler on the worker thread. The handler must not touch UI
             // elements, and it is invoked without a null check because GotFocus only starts a load
             // when a subscriber exists.
-            oInformationForWindowSetBackgroundLoad.LoadedWindowset = GetWindowsetForImageNumberWideDisplay((WindowSetImages)oInformationForWindowSetBackgroundLoad.ImageObject);
             e.Result = oInformationForWindowSetBackgroundLoad;
+            try {
+                oInformationForWindowSetBackgroundLoad.LoadedWindowset = GetWindowsetForImageNumberWideDisplay((WindowSetImages)oInformationForWindowSetBackgroundLoad.ImageObject);
+            } catch {
+                //windowset could not be retrieved, so no number wide buttons are shown
+            }
         }
 
         /// <summary>
         /// Mark image as finished loaded, and potentially display number wide answers.
         /// </summary>
         private void BackgroundWindowsetLoading_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e) {
-            // If DoWork throws, reading e.Result raises an exception here on the UI thread.
             InformationForWindowSetBackgroundLoad oInformationForWindowSetBackgroundLoad = (InformationForWindowSetBackgroundLoad)e.Result;
             ProductTreeImage oImageControl = oInformationForWindowSetBackgroundLoad.ImageControl;
             oImageControl.WindowSetForNumberWideDisplay = oInformationForWindowSetBackgroundLoad.LoadedWindowset;
@@ -911,7 +914,9 @@ namespace WeltaRia.UI {
                         // the stream is rewound to position 0, so that WPF's BitmapImage can
                         // decode it. Without the rewind, EndInit would read from the end of the
                         // stream and fail.
-                        oBitmap.Save(oImageStream, ImageFormat.Png);
+                        using (oBitmap) {
+                            oBitmap.Save(oImageStream, ImageFormat.Png);
+                        }
                         oImageStream.Position = 0;
                         //must load the image on the UI thread
                         BitmapImage oBitmapImage = new BitmapImage();
