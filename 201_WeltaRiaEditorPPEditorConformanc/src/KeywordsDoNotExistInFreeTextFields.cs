@@ -93,7 +93,7 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
 
                 DataSet tablesAndColumns = new DataSet();
                 StringBuilder commText = new StringBuilder();
-                commText.AppendLine("SELECT DISTINCT TABLE_NAME ");
+                commText.AppendLine("SELECT DISTINCT TABLE_SCHEMA, TABLE_NAME ");
                 commText.AppendLine("FROM INFORMATION_SCHEMA.COLUMNS");
                 commText.AppendLine("WHERE DATA_TYPE IN ('varchar', 'nvarchar', 'text') ");
                 commText.AppendLine("ORDER BY TABLE_NAME ");
@@ -101,7 +101,7 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                 // Both SELECTs run as one batch, and Fill loads them as Tables[0] and Tables[1].
                 // The second set holds every text column across all tables and is filtered per
                 // table in memory.
-                commText.AppendLine("SELECT COLUMN_NAME, TABLE_NAME ");
+                commText.AppendLine("SELECT COLUMN_NAME, TABLE_SCHEMA, TABLE_NAME ");
                 commText.AppendLine("FROM INFORMATION_SCHEMA.COLUMNS");
                 commText.AppendLine("WHERE DATA_TYPE IN ('varchar', 'nvarchar', 'text') ");
                 commText.AppendLine("ORDER BY COLUMN_NAME ");
@@ -114,10 +114,11 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                         foreach (DataRow tableRow in tablesAndColumns.Tables[0].Rows)
                         {
                             string tableName = (string)tableRow["TABLE_NAME"];
+                            string tableSchema = (string)tableRow["TABLE_SCHEMA"];
                             string columns = null;
                             // Quotes are doubled because tableName is embedded in a DataTable
                             // filter expression, not in SQL.
-                            System.Data.DataRow[] getColumns = tablesAndColumns.Tables[1].Select("TABLE_NAME = '" + tableName.Replace("'", "''") + "'");
+                            System.Data.DataRow[] getColumns = tablesAndColumns.Tables[1].Select("TABLE_SCHEMA = '" + tableSchema.Replace("'", "''") + "' AND TABLE_NAME = '" + tableName.Replace("'", "''") + "'");
                             List<string> selectedColumns = new List<string>();
 
                             // skip any column-table pairs in the keysToExclude list
@@ -147,11 +148,12 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                             {
                                 // The same command object is reused with new text. This works only
                                 // because the adapter has already finished filling.
-                                command.CommandText = "SELECT " + columns + " FROM [" + tableName.Replace("]", "]]") + "]";
+                                command.CommandText = "SELECT " + columns + " FROM [" + tableSchema.Replace("]", "]]") + "].[" + tableName.Replace("]", "]]") + "]";
                                 SqlDataReader getColumnsReader = command.ExecuteReader();
 
                                 while (getColumnsReader.Read())
                                 {
+                                    bool recordFailed = false;
                                     for (int i = 0; i < getColumnsReader.FieldCount; i++)
                                     {
                                         string columnName = getColumnsReader.GetName(i);
@@ -163,13 +165,14 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                                         {
                                             // Only these separators split words, so a keyword
                                             // followed by a comma or quote will not match.
-                                            string[] words = Convert.ToString(value).Split(new string[] { " ", "!", ".", "/", "\\", "(", ")", ":", ";" }, StringSplitOptions.RemoveEmptyEntries);
+                                            string[] words = Convert.ToString(value).Split(new string[] { " ", "!", ".", "/", "\\", "(", ")", ":", ";", "\r", "\n", "\t" }, StringSplitOptions.RemoveEmptyEntries);
+                                            HashSet<string> foundKeywords = new HashSet<string>();
 
                                             foreach (string word in words)
                                             {
                                                 foreach (string keyword in this.DisallowedKeywords)
                                                 {
-                                                    if (word.Equals(keyword, StringComparison.InvariantCultureIgnoreCase))
+                                                    if (word.Equals(keyword, StringComparison.InvariantCultureIgnoreCase) && foundKeywords.Add(keyword))
                                                     {
                                                         ColumnKeyword columnKeyword = new ColumnKeyword(columnName, keyword);
 
@@ -195,11 +198,16 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                                                             tableResults.Add(tableName, columnsResults);
                                                         }
 
-                                                        failedRecordCount += 1;
+                                                        recordFailed = true;
                                                     }
                                                 }
                                             }
                                         }
+                                    }
+
+                                    if (recordFailed)
+                                    {
+                                        failedRecordCount += 1;
                                     }
                                 }
 
