@@ -56,13 +56,20 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                 {
                     System.DateTime Now = System.DateTime.Now;
                     bool PastFutureFound = false;
+                    object CurrentNomenclatureID = null;
 
-                    // The loop adds every row dated after Now, then adds the first row dated
-                    // before Now and stops. Because of the break, rows after that first past
-                    // version are never read, even for other NomenclatureID values. A row whose
-                    // EffectiveFrom equals Now exactly is neither added nor stops the loop.
+                    // For each NomenclatureID, the loop adds every row dated after Now, then adds
+                    // the first row dated before Now and skips that nomenclature's older rows.
+                    // A row whose EffectiveFrom equals Now exactly is neither added nor ends the
+                    // search for its nomenclature.
                     while (reader.Read())
                     {
+                        if (!object.Equals(reader.GetValue(3), CurrentNomenclatureID))
+                        {
+                            CurrentNomenclatureID = reader.GetValue(3);
+                            PastFutureFound = false;
+                        }
+
                         // Dictionary.Add throws if the same version ID appears twice, so ID must
                         // be unique in NomenclatureVersions.
                         if (reader.GetDateTime(2) > Now)
@@ -73,7 +80,7 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                             {
                                 NomenclatureVersions.Add(reader.GetInt32(0), reader.GetString(1));
                                 PastFutureFound = true;
-                                break;
+                                continue;
                             }
                     }
                 }
