@@ -47,9 +47,7 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                 this.FormatEnsureAllQuestionsExistInQuestionsToAnswersTableSQLString(sbComm, "QuestionID", "RoomQuestions", "RoomQuestionsToRoomAnswers");
                 this.FormatEnsureAllQuestionsExistInQuestionsToAnswersTableSQLString(sbComm, "DimensionID", "WindowDimensions", "WindowDimensionsToDimensionAnswers");
                 this.FormatEnsureAllQuestionsExistInQuestionsToAnswersTableSQLString(sbComm, "DimensionID", "WindowGroupDimensions", "WindowGroupDimensionsToDimensionAnswers");
-                // Nine queries are appended here but only eight BuildMessage calls follow. The
-                // Questions set is read under the Wrapping label and the WrappingQuestions set is
-                // never read.
+                // Nine queries are appended here and nine BuildMessage calls follow, one per set.
                 this.FormatEnsureAllQuestionsExistInQuestionsToAnswersTableSQLString(sbComm, "QuestionID", "Questions", "WindowQuestionsToAnswers");
                 this.FormatEnsureAllQuestionsExistInQuestionsToAnswersTableSQLString(sbComm, "QuestionID", "WrappingQuestions", "WrapQuestionsToAnswers");
 
@@ -78,6 +76,9 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                         failedRecordCount += localFailedRecordCount;
 
                         this.BuildMessage(sbMsg, reader, Strings.WindowGroup, out localFailedRecordCount);
+                        failedRecordCount += localFailedRecordCount;
+
+                        this.BuildMessage(sbMsg, reader, Strings.Window, out localFailedRecordCount);
                         failedRecordCount += localFailedRecordCount;
 
                         this.BuildMessage(sbMsg, reader, Strings.Wrapping, out localFailedRecordCount);
