@@ -44,25 +44,23 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                 StringBuilder strbQuery = new StringBuilder();
                 strbQuery.AppendLine("SELECT Q.DisplayName, EV.FieldName, EV.Value from QuestionExtraValues EV ");
                 strbQuery.AppendLine("JOIN Questions Q on EV.QuestionID = Q.QuestionID ");
-                // The allowed list is every FieldValue of every extra field, not only the values
-                // of the field named in EV.FieldName. A value that is valid for any field passes
-                // here.
-                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID) ");
+                // The allowed list is only the FieldValues of the field named in EV.FieldName.
+                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID WHERE EF.FieldName = EV.FieldName) ");
                 strbQuery.AppendLine();
                 strbQuery.AppendLine("SELECT Q.DisplayName, EV.FieldName, EV.Value from QuestionExtraValues EV ");
                 strbQuery.AppendLine("JOIN WrappingQuestions Q on EV.QuestionID = Q.QuestionID ");
-                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID) ");
+                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID WHERE EF.FieldName = EV.FieldName) ");
                 strbQuery.AppendLine();
                 strbQuery.AppendLine("SELECT D.DisplayName, EV.FieldName, EV.Value from QuestionExtraValues EV ");
                 // Extra values for dimensions share the QuestionExtraValues table, keyed by
                 // DimensionID in the QuestionID column. This only works while dimension IDs and
                 // question IDs don't collide.
                 strbQuery.AppendLine("JOIN WindowDimensions D on EV.QuestionID = D.DimensionID ");
-                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID) ");
+                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID WHERE EF.FieldName = EV.FieldName) ");
                 strbQuery.AppendLine();
                 strbQuery.AppendLine("SELECT D.DisplayName, EV.FieldName, EV.Value from QuestionExtraValues EV ");
                 strbQuery.AppendLine("JOIN Dimensions D on EV.QuestionID = D.DimensionID ");
-                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID) ");
+                strbQuery.AppendLine("WHERE EV.Value NOT IN (SELECT EFV.FieldValue FROM QuestionExtraFieldValues EFV JOIN QuestionExtraFields EF ON  EFV.QuestionExtraFieldID = EF.QuestionExtraFieldID WHERE EF.FieldName = EV.FieldName) ");
                 strbQuery.AppendLine();
                 strbQuery.AppendLine("SELECT Q.DisplayName, EF.FieldName FROM Questions Q ");
                 strbQuery.AppendLine("CROSS JOIN QuestionExtraFields EF ");
