@@ -75,12 +75,12 @@ namespace ZALDETIA.MessageManagement
 								sValue = Convert.ToString( att.Value );
 								if (sValue.Equals( sObjectType ))
 								{
-									// Reuses root for the child, so the outer loop's NextSibling
-									// continues from the child, not the message.
-									root = root.FirstChild;
-									if (root != null)
+									// Reads the child through its own variable, so the outer
+									// loop's NextSibling continues from the message.
+									XmlNode child = root.FirstChild;
+									if ((child != null) && (child.Attributes != null))
 									{
-										IEnumerator enum2 = root.Attributes.GetEnumerator();
+										IEnumerator enum2 = child.Attributes.GetEnumerator();
 										enum2.Reset ();
 										// Only attribute order counts: the first is read as the
 										// status and the second as the info text, whatever their
@@ -92,7 +92,7 @@ namespace ZALDETIA.MessageManagement
 
 											if (sValue.Equals( "pass" ))
 											{
-												sXMLObject = root.InnerXml ;
+												sXMLObject = child.InnerXml ;
 												rtn.fReturn = true;
 
 											}
@@ -108,7 +108,7 @@ namespace ZALDETIA.MessageManagement
 											// status attribute; otherwise it stays null.
 											format = provider;
 											// Leaves the attribute loop only; the outer loop stops
-											// because fReturn is true, or moves to the child's
+											// because fReturn is true, or moves to the message's
 											// sibling.
 											break;
 										}
@@ -161,10 +161,10 @@ namespace ZALDETIA.MessageManagement
 				{
 					if (root.Name.Equals( "ZALDETIAMessage" ))
 					{
-						root = root.FirstChild;
-						if ((root != null) && root.Name.Equals( "messagedata" ))
+						XmlNode child = root.FirstChild;
+						if ((child != null) && child.Name.Equals( "messagedata" ))
 						{
-							IEnumerator enum1 = root.Attributes.GetEnumerator();
+							IEnumerator enum1 = child.Attributes.GetEnumerator();
 							enum1.Reset ();
 							if ( enum1.MoveNext() )
 							{
@@ -174,7 +174,7 @@ namespace ZALDETIA.MessageManagement
 								// overwrites it with the info text.
 								if (sValue.Equals( "pass" ))
 								{
-									rtn.sAdditionalInfo = root.InnerXml ;
+									rtn.sAdditionalInfo = child.InnerXml ;
 									rtn.fReturn = true;
 								}
 								if ( enum1.MoveNext() )
@@ -188,7 +188,7 @@ namespace ZALDETIA.MessageManagement
 							}
 						}
 					}
-					// After a ZALDETIAMessage, root points at its child, so this walks the child's
+					// root still points at the message, so this walks the message's
 					// siblings.
 					root = root.NextSibling;
 				}
@@ -256,10 +256,10 @@ namespace ZALDETIA.MessageManagement
 				{
 					if ( root.Name.Equals( "ZALDETIAMessage" ) )
 					{
-						root = root.FirstChild ;
-						if ( root != null )
+						XmlNode child = root.FirstChild ;
+						if ( (child != null) && (child.Attributes != null) )
 						{
-							IEnumerator enum1 = root.Attributes.GetEnumerator();
+							IEnumerator enum1 = child.Attributes.GetEnumerator();
 							enum1.Reset ();
 							while ( enum1.MoveNext() )
 							{
