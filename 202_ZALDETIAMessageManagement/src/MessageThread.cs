@@ -51,6 +51,7 @@ namespace ZALDETIA.MessageManagement
 				Stop();
 			}
 			fKill = false;
+			this.oTimer.Enabled = true;
 			t = new Thread( new ThreadStart( this.Cycle ) );
 			t.Start();
 		}
@@ -59,6 +60,7 @@ namespace ZALDETIA.MessageManagement
 		{
 			// tell the thread's cycle loop that it's time to end
 			fKill = true;
+			this.oTimer.Enabled = false;
 
 			// kick the thread
 			eMRE.Set();
