@@ -512,7 +512,7 @@ namespace ZALDETIA.EvlaRa
             }
             finally
             {
-                if ((socketData != null) && (socketData.Connected))
+                if (socketData != null)
                 {
                     socketData.Close();
                 }
@@ -693,7 +693,7 @@ namespace ZALDETIA.EvlaRa
             }
             finally
             {
-                if ((socketData != null) && (socketData.Connected))
+                if (socketData != null)
                 {
                     socketData.Close();
                 }
@@ -871,7 +871,7 @@ namespace ZALDETIA.EvlaRa
             }
             finally
             {
-                if ((socketData != null) && (socketData.Connected))
+                if (socketData != null)
                 {
                     socketData.Close();
                 }
@@ -1027,9 +1027,10 @@ namespace ZALDETIA.EvlaRa
             LogInfo("Client socket receive timeout: " + m_oClientSocket.ReceiveTimeout.ToString());
             LogInfo("Client socket send timeout: " + m_oClientSocket.SendTimeout.ToString());
 
-            // Only the first address the resolver returns is tried. The socket is IPv4-only, so a
-            // host that resolves to an IPv6 address first fails to connect.
-            IPEndPoint oIPEndPoint = new IPEndPoint(Dns.GetHostAddresses(m_sRemoteHost)[0], m_iRemotePort);
+            // The socket is IPv4-only, so the first IPv4 address the resolver returns is used,
+            // falling back to the first address when there is none.
+            IPAddress[] oAddresses = Dns.GetHostAddresses(m_sRemoteHost);
+            IPEndPoint oIPEndPoint = new IPEndPoint(Array.Find(oAddresses, a => a.AddressFamily == AddressFamily.InterNetwork) ?? oAddresses[0], m_iRemotePort);
 
             try
             {
@@ -1037,6 +1038,7 @@ namespace ZALDETIA.EvlaRa
             }
             catch (Exception e)
             {
+                this.CleanUp();
                 throw new System.IO.IOException("In Login, couldn't connect to remote server " + e.ToString());
             }
 
@@ -1285,8 +1287,8 @@ namespace ZALDETIA.EvlaRa
             if (!System.IO.File.Exists(LocalFileName))
             {
                 // An empty local file is created first so that FileMode.Open below always
-                // succeeds. Without Resume, an existing file is opened but not truncated, so if it
-                // is longer than the download its old trailing bytes remain after the new data.
+                // succeeds. Without Resume, an existing file is opened with FileMode.Create, which
+                // truncates its old content.
                 System.IO.Stream OutputTarget = System.IO.File.Create(LocalFileName);
                 OutputTarget.Close();
             }
@@ -1299,7 +1301,7 @@ namespace ZALDETIA.EvlaRa
             bool bTransferOkay2 = false;
             try
             {
-                LocalFileStream = new System.IO.FileStream(LocalFileName,System.IO.FileMode.Open);
+                LocalFileStream = new System.IO.FileStream(LocalFileName, Resume ? System.IO.FileMode.Open : System.IO.FileMode.Create);
 
                 // We open up the data socket before telling the server where to send this data.
                 // Adopting a push mentality toward the data.  Telling the socket to sit and 
@@ -1326,11 +1328,11 @@ namespace ZALDETIA.EvlaRa
                         {
                             if (!string.IsNullOrEmpty(s))
                             {
-                                // Resume goes ahead only if the reply to REST contains the text
-                                // "rest supported". A reply with only the code 350 causes the
+                                // Resume goes ahead if the reply to REST starts with 350 or
+                                // contains the text "rest supported". Any other reply causes the
                                 // download to start again from 0 while the stream stays at the
                                 // start, which overwrites the file.
-                                if (s.ToLower().Contains(REST_SUPPORTED))
+                                if (s.ToLower().Contains(REST_SUPPORTED) || s.StartsWith(FILE_ACTION_PENDING_FURTHER_INFO))
                                 {
                                     bFileRestarted = true;
                                 }
@@ -1417,7 +1419,7 @@ namespace ZALDETIA.EvlaRa
                     LocalFileStream.Close();
                 }
 
-                if ((socketData != null) && (socketData.Connected))
+                if (socketData != null)
                 {
                     socketData.Close();
                 }
@@ -1439,6 +1441,7 @@ namespace ZALDETIA.EvlaRa
 
                 if (lFileSize != oFileInfo.Length)
                 {
+                    CleanUp();
                     throw new IOException("The size of the local file " + LocalFileName + " [" + oFileInfo.Length.ToString() + "] does not match the size of the file " + m_sRemotePath + RemoteFileName + " found on the server [" + lFileSize.ToString() + "]");
                 }
 
@@ -1533,6 +1536,10 @@ namespace ZALDETIA.EvlaRa
                         lCurrentFileSize = 0;
                     }
                 }
+                else
+                {
+                    SetBinaryMode(m_bBinaryMode);
+                }
                 if (lCurrentFileSize > 0)
                 {
                     SendCommand("REST " + lCurrentFileSize);
@@ -1541,7 +1548,7 @@ namespace ZALDETIA.EvlaRa
                     {
                         if (!string.IsNullOrEmpty(s))
                         {
-                            if (s.ToLower().Contains(REST_SUPPORTED))
+                            if (s.ToLower().Contains(REST_SUPPORTED) || s.StartsWith(FILE_ACTION_PENDING_FURTHER_INFO))
                             {
                                 bFileRestarted = true;
                             }
@@ -1584,7 +1591,7 @@ namespace ZALDETIA.EvlaRa
                     throw new System.IO.IOException(sErrorMessage);
                 }
 
-                LocalFileStream = new System.IO.FileStream(FileName, System.IO.FileMode.Open);
+                LocalFileStream = new System.IO.FileStream(FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read);
                 
                 // This is a resumption of where we last left off from a file upload.
                 if (lCurrentFileSize != 0)
@@ -1629,7 +1636,7 @@ namespace ZALDETIA.EvlaRa
             {
                 // The data socket must be closed before the final reply is read. For STOR the
                 // server sends 226 only after it sees end-of-data.
-                if ((socketData != null) && (socketData.Connected))
+                if (socketData != null)
                 {
                     socketData.Close();
                 }
@@ -1848,9 +1855,8 @@ namespace ZALDETIA.EvlaRa
             {
                 if (!string.IsNullOrEmpty(s))
                 {
-                    // RMD is checked only for "226", through TRANSFER_OKAY. A plain "250 RMD
-                    // successful" reply does not match, so it is reported as an error.
-                    if (s.ToLower().Contains(TRANSFER_OKAY))
+                    // RMD success is "250"; "226", through TRANSFER_OKAY, is accepted as well.
+                    if (s.ToLower().Contains(TRANSFER_OKAY) || s.ToLower().Contains(FILE_DELETED_SUCCESSFULLY))
                     {
                         bCommandOkay = true;
                     }
@@ -2005,6 +2011,12 @@ namespace ZALDETIA.EvlaRa
                     }
                     this.LogInfo(sSocketError);
                     throw new System.IO.IOException(sSocketError);
+                }
+                if ((this.m_iBytes == 0) && string.IsNullOrEmpty(m_sMessage))
+                {
+                    string sClosedError = "ReadLine(): The control connection was closed by the server.";
+                    this.LogInfo(sClosedError);
+                    throw new System.IO.IOException(sClosedError);
                 }
                 m_sMessage = m_sMessage + ASCII.GetString(this.m_oBuffer, 0, this.m_iBytes);
                 this.LogInfo("ReadLine(): SocketError: " + oSocketError.ToString());
@@ -2230,7 +2242,8 @@ namespace ZALDETIA.EvlaRa
                 // in the PASV reply. A server behind NAT often advertises a private address that
                 // cannot be reached from here. The address from the reply is used only when the
                 // DNS lookup throws.
-                oIPEndPoint = new IPEndPoint(Dns.GetHostAddresses(m_sRemoteHost)[0], port);
+                IPAddress[] oAddresses = Dns.GetHostAddresses(m_sRemoteHost);
+                oIPEndPoint = new IPEndPoint(Array.Find(oAddresses, a => a.AddressFamily == AddressFamily.InterNetwork) ?? oAddresses[0], port);
             }
             catch (Exception)
             {
@@ -2242,6 +2255,7 @@ namespace ZALDETIA.EvlaRa
             }
             catch (Exception e)
             {
+                socketClient.Close();
                 throw new System.IO.IOException("Can't connect to remote server " + e.ToString());
             }
             // The data connection is opened here, before LIST, RETR or STOR is sent. The server
