@@ -39,9 +39,11 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			if(dr == DialogResult.OK)
 			{
 				m_alSearchResults = m_oDataAccess.SearchShippingWO(fWO.Status, fWO.ShipDateSearchType, fWO.ShipDate, fWO.ClientSearchType, fWO.ExceptionalClients, fWO.ShipZoneSearchType, fWO.ExceptionalShipZones);
+				fWO.Dispose();
 			}
 			else
 			{
+				fWO.Dispose();
 				return;
 			}
 
@@ -52,6 +54,7 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			frmWOShippingSummary.Initialize(m_alSearchResults, m_oDataAccess, m_oDataProvider);
 
 			frmWOShippingSummary.ShowDialog();
+			frmWOShippingSummary.Dispose();
 		}
         #endregion
     }
