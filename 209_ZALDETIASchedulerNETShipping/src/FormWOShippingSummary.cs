@@ -108,9 +108,11 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			if (formSearchWO.DialogResult == System.Windows.Forms.DialogResult.OK)
 			{
 				oSelectedWorkOrder = formSearchWO.AddedWorkOrder;
+				formSearchWO.Dispose();
 			}
 			else
 			{
+				formSearchWO.Dispose();
 				return;
 			}
 
@@ -176,6 +178,7 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			}
 			else
 			{
+				oSelectForm.Dispose();
 				return;
 			}
 
