@@ -528,9 +528,13 @@ namespace WeltaRia
             // Validate the splitlist
             if (AreEqual) 
 		    {
-                foreach (SubUnitTypes SUT in cObj.SplitList)
+                SubUnitTypes[] mine = m_lSplitList.ToArray();
+                SubUnitTypes[] theirs = cObj.SplitList;
+                Array.Sort(mine);
+                Array.Sort(theirs);
+                for (int i = 0; i < mine.Length; i++)
                 {
-                    if (!(m_lSplitList.Contains(SUT)))
+                    if (mine[i] != theirs[i])
                         AreEqual = false;
                 }
             }
@@ -541,7 +545,9 @@ namespace WeltaRia
             // The key text joins enum names with "|" and split entries as numbers followed by ",";
             // for example a series of 12 begins "12|...".
             string hash = m_iSeriesID.ToString() + "|" + m_iPType.ToString() + "|" + m_iShape.ToString() + "|" + m_iSubUnitType.ToString() + "|" + m_iBasePType.ToString() + "|" + m_iPConf.ToString() + "|";
-            foreach (SubUnitTypes SUT in m_lSplitList)
+            List<SubUnitTypes> sortedSplits = new List<SubUnitTypes>(m_lSplitList);
+            sortedSplits.Sort();
+            foreach (SubUnitTypes SUT in sortedSplits)
             {
                 hash += ((int)SUT).ToString() + ",";
             }
