@@ -438,7 +438,7 @@ namespace ZALDETIA.SchedulerNET
 											}
 										}
 										oBom.MBOM = new MBOMItemList();
-										MBOMItemsNode = BOMItemNode.SelectSingleNode("MBOMItems");
+										MBOMItemsNode = BOMItemNode.SelectSingleNode("MBomItems");
 										if (MBOMItemsNode != null)
 										{
 											// Enumerating the node itself walks its child nodes.
@@ -479,7 +479,7 @@ namespace ZALDETIA.SchedulerNET
 											}
 										}
 										oBom.MBOM = new MBOMItemList();
-										MBOMItemsNode = BOMItemNode.SelectSingleNode("MBOMItems");
+										MBOMItemsNode = BOMItemNode.SelectSingleNode("MBomItems");
 										if (MBOMItemsNode != null)
 										{
 											foreach(System.Xml.XmlNode MBomNode in  MBOMItemsNode)
@@ -673,8 +673,8 @@ namespace ZALDETIA.SchedulerNET
 											}
 										}
 										oBom.MBOM = new MBOMItemList();
-										// Here MBOM entries are looked up as MBomItems, unlike the
-										// MBOMItems used for common items and in the glass BOM.
+										// Here MBOM entries are looked up as MBomItems, like the
+										// glass BOM and unlike the MBOMItems used for common items.
 										// Only the exact case matches.
 										MBOMItemsNode = BOMItemNode.SelectSingleNode("MBomItems");
 										if (MBOMItemsNode != null)
