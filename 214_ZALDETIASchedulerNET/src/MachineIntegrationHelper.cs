@@ -96,7 +96,7 @@ namespace ZALDETIA.SchedulerNET
                                 // "012", giving "AB12345012". A non-numeric LIMNumber throws, and
                                 // the whole call then returns "".
                                 sOrderNumber = oP.JobName.Replace("-", "");
-                                if (sOrderNumber.Length > 7)
+                                if (sOrderNumber.Trim().Length > 7)
                                 {
                                     oCutPart.OrderNumber = sOrderNumber.Trim().Substring(0, 7) + Convert.ToString(Convert.ToInt32(oP.LIMNumber) / 100).PadLeft(3, '0');
                                 }
