@@ -435,9 +435,9 @@ namespace ZALDETIA.SchedulerNET
         {
             // A clone is a fresh load of the same files, not a copy of this instance. Values
             // changed through public setters after loading are lost. A FENMERO override given to
-            // the three-argument constructor is not carried over, and the clone always starts from
-            // the 300-iteration default set by the two-argument path.
-            return new SchedulerConfiguration(sConfigFilePath, sBraberenConfigFilePath);
+            // the three-argument constructor is carried over, and the clone always starts from
+            // the 300-iteration default set by the path-based constructors.
+            return new SchedulerConfiguration(sConfigFilePath, sBraberenConfigFilePath, m_sOverrideFENMEROConnectionString);
         }
 
         private void InitVariables()
