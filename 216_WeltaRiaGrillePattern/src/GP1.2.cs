@@ -141,7 +141,7 @@ namespace WeltaRia.GrillePattern
                                 // pattern name for colonial styles. Other fiberglass styles fall
                                 // back to "K-Door Std". This check does not require the question
                                 // to be visible, while the "Typical 1" check below does.
-                                if (window.QuestionGroups["Unit"].Questions["Panel Style"].CurrentAnswer.HelpDescription.Contains("COLONIAL"))
+                                if (QuestPanelStyle.CurrentAnswer.HelpDescription != null && window.QuestionGroups["Unit"].Questions["Panel Style"].CurrentAnswer.HelpDescription.Contains("COLONIAL"))
                                 {
                                     GetDefaultLitePattern(window.QuestionGroups["Unit"].Questions["Panel Style"].CurrentAnswer.HelpDescription, SourceGlass, ref dTypical);
                                 }
