@@ -47,9 +47,9 @@ namespace WeltaRia.GrillePattern
                     {
                         iStdNumWide = checked((int)Math.Round(Conversions.ToSingle(strarr2[0])));
                     }
-                    // This index is read even when the "W" split gave one element. Keep that in
-                    // mind when changing the guard above.
-                    if (Versioned.IsNumeric(strarr2[1]))
+                    // This index is read only when the "W" split gave more than one element. Keep
+                    // that in mind when changing the guard above.
+                    if (Information.UBound(strarr2, 1) > 0 && Versioned.IsNumeric(strarr2[1]))
                     {
                         iStdNumHigh = checked((int)Math.Round(Conversions.ToSingle(strarr2[1])));
                     }
