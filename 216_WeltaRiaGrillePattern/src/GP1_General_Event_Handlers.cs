@@ -455,7 +455,7 @@ namespace WeltaRia.GrillePattern
 								{
 									if (i_Q == 1 | i_Q == b_Vchg.GetUpperBound(0)) 
 									{
-										f_TotalSpecified = f_TotalSpecified + f_BarThick[i_Q - 1] / 2;
+										f_TotalSpecified = f_TotalSpecified + f_BarThick[i_Q == 1 ? 0 : f_BarThick.GetUpperBound(0)] / 2;
 									}
 									else 
 									{
@@ -490,7 +490,7 @@ namespace WeltaRia.GrillePattern
 							//  in either case, start over
 
 							b_Vchg = new bool[iNumSpans + 1];
-							for (i_Q = 0; i_Q <= b_Vchg.GetUpperBound(0); i_Q++) 
+							for (i_Q = 0; i_Q < b_Vchg.GetUpperBound(0); i_Q++) 
 							{
 								oGlass.Questions["Vertical Changed " + (i_Q + 1).ToString()].CurrentStringValue = "False";
 							}
@@ -688,7 +688,7 @@ namespace WeltaRia.GrillePattern
 								{
 									if (i_Q == 1 | i_Q == b_Hchg.GetUpperBound(0)) 
 									{
-										f_TotalSpecified = f_TotalSpecified + f_BarThick[i_Q - 1] / 2;
+										f_TotalSpecified = f_TotalSpecified + f_BarThick[i_Q == 1 ? 0 : f_BarThick.GetUpperBound(0)] / 2;
 									}
 									else 
 									{
@@ -717,7 +717,7 @@ namespace WeltaRia.GrillePattern
 							//	pass (before sorting)
 
 							b_Hchg = new bool[iNumBars + 1];
-							for (i_Q = 0; i_Q <= b_Hchg.GetUpperBound(0); i_Q++) 
+							for (i_Q = 0; i_Q < b_Hchg.GetUpperBound(0); i_Q++) 
 							{
 								oGlass.Questions["Horizontal Changed " + (i_Q + 1).ToString()].CurrentStringValue = "False";
 							}
@@ -948,11 +948,11 @@ namespace WeltaRia.GrillePattern
 						{
 							if (((int)Strings.InStr(sCSType, "Glass") > 0)) 
 							{
-								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + oGlass.StartX - DOLeft - f_BarThick[i_Q - 1] / 2;
+								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + oGlass.StartY - DOTop - f_BarThick[i_Q - 1] / 2;
 							}
 							else 
 							{
-								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + window.StartX - DOLeft - f_BarThick[i_Q - 1] / 2;
+								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + window.StartY - DOTop - f_BarThick[i_Q - 1] / 2;
 							}
 						}
 						else 
@@ -1005,13 +1005,13 @@ namespace WeltaRia.GrillePattern
 							f_ChgValAmnt = (DOBottom - f_MaxBarThickness) / (oGlass.Questions["Number High"].CurrentFloatValue + 1);
 						}
 	        
-						oGlass.Questions["Horizontal Specify 1"].CurrentFloatValue = f_ChgValAmnt - oGlass.StartX + DOLeft;
+						oGlass.Questions["Horizontal Specify 1"].CurrentFloatValue = f_ChgValAmnt - oGlass.StartY + DOTop;
 						for (i_Q = 2; i_Q <= b_Hchg.GetUpperBound(0); i_Q++) 
 						{
 							/// assign cascaded number for equal amounts
 							if (i_Q == b_Hchg.GetUpperBound(0)) 
 							{
-								oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue = oGlass.Questions["Horizontal Specify " + (i_Q - 1).ToString()].CurrentFloatValue + f_ChgValAmnt - (DOLeft + DORight) + oGlass.StartX + oGlass.Width;
+								oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue = oGlass.Questions["Horizontal Specify " + (i_Q - 1).ToString()].CurrentFloatValue + f_ChgValAmnt - (DOTop + DOBottom) + oGlass.StartY + oGlass.Height;
 							}
 							else 
 							{
@@ -1122,11 +1122,11 @@ namespace WeltaRia.GrillePattern
 						{
 							if (((int)Strings.InStr(sCSType, "Glass") > 0)) 
 							{
-								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + oGlass.StartX - DOLeft - f_BarThick[i_Q - 1] / 2;
+								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + oGlass.StartY - DOTop - f_BarThick[i_Q - 1] / 2;
 							}
 							else 
 							{
-								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + window.StartX - DOLeft - f_BarThick[i_Q - 1] / 2;
+								f_Specify[i_Q] = oGlass.Questions["Horizontal Specify " + i_Q.ToString()].CurrentFloatValue + window.StartY - DOTop - f_BarThick[i_Q - 1] / 2;
 							}
 						}
 						else 
