@@ -999,9 +999,9 @@ namespace WeltaRia.GrillePattern
                         bool withBlock = false;
                         GetNumberCSQuestionsVisibleWideHigh(oHubSettings.oGlass, ref NumberWide, ref NumberHigh, TempJI, ref withBlock);
                     }
-                    // For odd counts this is one past the rounded-up half, and for even counts it
-                    // is the half. For example, 5 gives 3 + 1 = 4 and 4 gives 2 + 0 = 2.
-                    CenterWDO = (int)System.Math.Round((double)GeneralMath.Round((float)(NumberWide / 2d), 0, GeneralMath.RoundDirection.Up) + (NumberWide % 2));
+                    // For odd counts this is the rounded-up half, which is the middle column, and
+                    // for even counts it is the half. For example, 5 gives 3 and 4 gives 2.
+                    CenterWDO = (int)System.Math.Round((double)GeneralMath.Round((float)(NumberWide / 2d), 0, GeneralMath.RoundDirection.Up));
                     switch (oHubSettings.HubShape)
                     {
                         case WindowTypes.QuarterRound:
