@@ -469,10 +469,10 @@ namespace WeltaRia.GrillePattern
         {
             foreach (Answer a in oQ.Answers)
             {
-                // An answer matches either by reference or by string value, with null string
-                // values treated as "". Only the first match is examined, because the method
-                // returns after it.
-                if ((oQ.CurrentAnswer != null && oQ.CurrentAnswer == a) || (oQ.CurrentStringValue ?? "") == (a.StringValue ?? ""))
+                // An answer matches by reference when a current answer is set, otherwise by string
+                // value, with null string values treated as "". Only the first match is examined,
+                // because the method returns after it.
+                if (oQ.CurrentAnswer != null ? oQ.CurrentAnswer == a : (oQ.CurrentStringValue ?? "") == (a.StringValue ?? ""))
                 {
                     if (!a.Visible)
                     {
