@@ -823,7 +823,7 @@ namespace WeltaRia.GrillePattern
 								else
 								{
 									origthickness = Vertical_arr[i - 1];
-									if (i > 0)
+									if (i > 1)
 									{
 										prevArg = Vertical_arr[i - 2];
 									}
@@ -906,10 +906,10 @@ namespace WeltaRia.GrillePattern
 									// the same gap is evaluated again with that value.
 									if (vert_changed_welded && !(oPrevChangedQ is null))
 									{
-										if (Operators.CompareString(oPrevChangedQ.BackendName, "Vertical Specify " + Conversions.ToString(i), false) == 0 && oGlass.Questions["Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue != oPrevChangedQ.CurrentFloatValue)
+										if (Operators.CompareString(oPrevChangedQ.BackendName, arrLoc_type + "Vertical Specify " + Conversions.ToString(i), false) == 0 && oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue != oPrevChangedQ.CurrentFloatValue)
 										{
 											//forces the question to be back to the valid value entered e.g. 0
-											oGlass.Questions["Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oPrevChangedQ.CurrentFloatValue;
+											oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oPrevChangedQ.CurrentFloatValue;
 											i--;
 										}
 									}
@@ -978,8 +978,8 @@ namespace WeltaRia.GrillePattern
 							{
 								var forEnd = Information.UBound(off_arr, 1);
 								// This runs from 0, so it writes "Changed 1" through "Changed
-								// arrLoc+1".
-								for (i = 0; i <= forEnd; i++)
+								// arrLoc".
+								for (i = 0; i < forEnd; i++)
 								{
 									oGlass.Questions[arrLoc_type + "Vertical Changed " + Conversions.ToString(i + 1)].CurrentStringValue = "False";
 								}
@@ -1040,7 +1040,7 @@ namespace WeltaRia.GrillePattern
 									else
 									{
 										origthickness = Vertical_arr[i - 1];
-										if (i > 0)
+										if (i > 1)
 										{
 											prevArg = Vertical_arr[i - 2];
 										}
@@ -1251,7 +1251,7 @@ namespace WeltaRia.GrillePattern
 							else
 							{
 								origthickness = Horizontal_arr[i - 1];
-								if (i > 0)
+								if (i > 1)
 								{
 									prevArg = Horizontal_arr[i - 2];
 								}
@@ -1366,7 +1366,7 @@ namespace WeltaRia.GrillePattern
 						Hor_off_arr = new bool[arrLoc + 1];
 						{
 							var forEnd = Information.UBound(Hor_off_arr, 1);
-							for (i = 0; i <= forEnd; i++)
+							for (i = 0; i < forEnd; i++)
 							{
 								oGlass.Questions["Horizontal Changed " + Conversions.ToString(i + 1)].CurrentStringValue = "False";
 							}
@@ -1429,7 +1429,7 @@ namespace WeltaRia.GrillePattern
 								else
 								{
 									origthickness = up_Horizontal_arr[i - 1];
-									if (i > 0)
+									if (i > 1)
 									{
 										prevArg = up_Horizontal_arr[i - 2];
 									}
@@ -1581,7 +1581,7 @@ namespace WeltaRia.GrillePattern
 								else
 								{
 									origthickness = Vertical_arr[i - 1];
-									if (i > 0)
+									if (i > 1)
 									{
 										prevArg = Vertical_arr[i - 2];
 									}
@@ -1616,10 +1616,10 @@ namespace WeltaRia.GrillePattern
 									}
 									if (vert_changed_welded && !(oPrevChangedQ is null))
 									{
-										if (Operators.CompareString(oPrevChangedQ.BackendName, "Vertical Specify " + Conversions.ToString(i), false) == 0 && oGlass.Questions["Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue != oPrevChangedQ.CurrentFloatValue)
+										if (Operators.CompareString(oPrevChangedQ.BackendName, arrLoc_type + "Vertical Specify " + Conversions.ToString(i), false) == 0 && oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue != oPrevChangedQ.CurrentFloatValue)
 										{
 											//forces the question to be back to the valid value entered e.g. 0
-											oGlass.Questions["Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oPrevChangedQ.CurrentFloatValue;
+											oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oPrevChangedQ.CurrentFloatValue;
 											i--;
 										}
 									}
@@ -1728,7 +1728,7 @@ namespace WeltaRia.GrillePattern
 							else
 							{
 								origthickness = Horizontal_arr[i - 1];
-								if (i > 0)
+								if (i > 1)
 								{
 									prevArg = Horizontal_arr[i - 2];
 								}
@@ -1841,20 +1841,20 @@ namespace WeltaRia.GrillePattern
 					{
 						if (JoineryI.NumberHighReference == WideHighReference.Daylight_Opening)
 						{
-							t = (NEGDO_height - Lower_Vertical_Bar_Constraint) / oGlass.Questions["Number High"].CurrentFloatValue;
+							t = (NEGDO_height - Lower_Horizontal_Bar_Constraint) / oGlass.Questions["Number High"].CurrentFloatValue;
 						}
 						else
 						{
-							t = (NEGDO_height - Lower_Vertical_Bar_Constraint) / (oGlass.Questions["Number High"].CurrentFloatValue + 1);
+							t = (NEGDO_height - Lower_Horizontal_Bar_Constraint) / (oGlass.Questions["Number High"].CurrentFloatValue + 1);
 						}
-						oGlass.Questions["Horizontal Specify 1"].CurrentFloatValue = t - oGlass.StartX + NEGDO_StartX;
+						oGlass.Questions["Horizontal Specify 1"].CurrentFloatValue = t - oGlass.StartY + NEGDO_StartY;
 						{
 							var forEnd = Information.UBound(Hor_off_arr, 1);
 							for (i = 2; i <= forEnd; i++)
 							{
 								if (i == Information.UBound(Hor_off_arr, 1))
 								{
-									oGlass.Questions["Horizontal Specify " + Conversions.ToString(i)].CurrentFloatValue = oGlass.Questions["Horizontal Specify " + Conversions.ToString(i - 1)].CurrentFloatValue + t - (NEGDO_StartX + NEGDO_width) + oGlass.StartX + oGlass.Width;
+									oGlass.Questions["Horizontal Specify " + Conversions.ToString(i)].CurrentFloatValue = oGlass.Questions["Horizontal Specify " + Conversions.ToString(i - 1)].CurrentFloatValue + t - (NEGDO_StartY + NEGDO_height) + oGlass.StartY + oGlass.Height;
 								}
 								else
 								{
@@ -1916,7 +1916,7 @@ namespace WeltaRia.GrillePattern
 								else
 								{
 									origthickness = Vertical_arr[i - 1];
-									if (i > 0)
+									if (i > 1)
 									{
 										prevArg = Vertical_arr[i - 2];
 									}
@@ -1949,10 +1949,10 @@ namespace WeltaRia.GrillePattern
 									}
 									if (vert_changed_welded && !(oPrevChangedQ is null))
 									{
-										if (Operators.CompareString(oPrevChangedQ.BackendName, "Vertical Specify " + Conversions.ToString(i), false) == 0 && oGlass.Questions["Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue != oPrevChangedQ.CurrentFloatValue)
+										if (Operators.CompareString(oPrevChangedQ.BackendName, arrLoc_type + "Vertical Specify " + Conversions.ToString(i), false) == 0 && oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue != oPrevChangedQ.CurrentFloatValue)
 										{
 											//forces the question to be back to the valid value entered e.g. 0
-											oGlass.Questions["Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oPrevChangedQ.CurrentFloatValue;
+											oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oPrevChangedQ.CurrentFloatValue;
 											i--;
 										}
 									}
@@ -1993,9 +1993,9 @@ namespace WeltaRia.GrillePattern
 								var forEnd = Information.UBound(off_arr, 1) - 1;
 								for (i = 2; i <= forEnd; i++)
 								{
-									// Each coordinate adds the step plus the previous bar and half
-									// of the next bar.
-									oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i - 1)].CurrentFloatValue + t + Vertical_arr[i - 2] + Vertical_arr[i - 1] / 2;
+									// Each coordinate adds the step plus half of the previous bar
+									// and half of the next bar.
+									oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i)].CurrentFloatValue = oGlass.Questions[arrLoc_type + "Vertical Specify " + Conversions.ToString(i - 1)].CurrentFloatValue + t + Vertical_arr[i - 2] / 2 + Vertical_arr[i - 1] / 2;
 								}
 							}
 						}
@@ -2053,7 +2053,7 @@ namespace WeltaRia.GrillePattern
 							else
 							{
 								origthickness = Horizontal_arr[i - 1];
-								if (i > 0)
+								if (i > 1)
 								{
 									prevArg = Horizontal_arr[i - 2];
 								}
@@ -2167,7 +2167,7 @@ namespace WeltaRia.GrillePattern
 						}
 						else
 						{
-							t = (NEGDO_height - Lower_Horizontal_Bar_Constraint * oGlass.Questions["Number High"].CurrentFloatValue) / (oGlass.Questions["Number High"].CurrentFloatValue + 1);
+							t = (NEGDO_height - Lower_Horizontal_Bar_Constraint) / (oGlass.Questions["Number High"].CurrentFloatValue + 1);
 						}
 						// The first horizontal coordinate is the daylight start plus one step plus
 						// half a bar.
