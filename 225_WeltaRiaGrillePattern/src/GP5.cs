@@ -452,7 +452,7 @@ namespace WeltaRia.GrillePattern
 			{
 				foreach (Answer A in oGlass.Questions["Number Wide"].Answers) 
 				{
-					if ((A.FloatValue > minWide)) 
+					if ((A.FloatValue > maxWide)) 
 					{
 						A.Visible = false;
 					}
@@ -472,7 +472,7 @@ namespace WeltaRia.GrillePattern
 			{
 				foreach (Answer A in oGlass.Questions["Number High"].Answers) 
 				{
-					if ((A.FloatValue > minHigh)) 
+					if ((A.FloatValue > maxHigh)) 
 					{
 						A.Visible = false;
 					}
@@ -691,9 +691,8 @@ namespace WeltaRia.GrillePattern
 			if ((JoineryI.CraftsmanCheckRail && 
 				(JoineryI.CheckRailSetup == CheckRailSetups.SelectperBar))) 
 			{
-				// index doubles each pass (1, 2, 4, …), so only those applied-bar positions are
-				// refreshed.
-				for (index = 1; index < divisionsHigh; index = (index + index)) 
+				// index steps by one each pass, so every applied-bar position is refreshed.
+				for (index = 1; index < divisionsHigh; index = (index + 1)) 
 				{
 					if (!(oGlass.Questions["Horizontal Applied " + index] == null)) 
 					{
@@ -705,7 +704,7 @@ namespace WeltaRia.GrillePattern
 						}
 					}
 				}
-				for (index = 1; index < divisionsWide; index = (index + index)) 
+				for (index = 1; index < divisionsWide; index = (index + 1)) 
 				{
 					if (!(oGlass.Questions["Vertical Applied " + index] == null)) 
 					{
