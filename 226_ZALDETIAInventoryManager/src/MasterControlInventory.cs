@@ -75,6 +75,7 @@ namespace ZALDETIA.InventoryManager
 		/// Written by the UI thread when Cancel is clicked, and read by the worker after each row.
 		/// </summary>
 		private bool m_CancelUpdate = false;
+		private Thread m_UpdateThread = null;
 		private bool m_bInventoryItemAdd;
 		private bool m_bInventoryGroupAdd;
 		private bool m_bInventoryReorderPointView;
@@ -411,6 +412,7 @@ namespace ZALDETIA.InventoryManager
 			{
 				ZALDETIA.BaseControls.TagObject obj = new ZALDETIA.BaseControls.TagObject(itm.ItemID, item.Location);
 				control.AddTabStripPanelJournal(itm.Code, -1, obj, transctrlJournal);
+				control.TabPageClose -= new EventHandler(CloseJournalTab);
 				control.TabPageClose += new EventHandler(CloseJournalTab);
 			}
 		}
@@ -432,6 +434,7 @@ namespace ZALDETIA.InventoryManager
 				// journals for one item exist side by side.
 				ZALDETIA.BaseControls.TagObject obj = new ZALDETIA.BaseControls.TagObject(itm.ItemID, "Item Master");
 				control.AddTabStripPanelJournal(itm.Code, -1, obj, transctrlJournal);
+				control.TabPageClose -= new EventHandler(CloseJournalTab);
 				control.TabPageClose += new EventHandler(CloseJournalTab);
 			}
 		}
@@ -451,6 +454,7 @@ namespace ZALDETIA.InventoryManager
 			{
 				ZALDETIA.BaseControls.TagObject obj = new ZALDETIA.BaseControls.TagObject(itm.ItemID, "All Locations");
 				control.AddTabStripPanelJournal(itm.Code, -1, obj, transctrlJournal);
+				control.TabPageClose -= new EventHandler(CloseJournalTab);
 				control.TabPageClose += new EventHandler(CloseJournalTab);
 			}
 		}
@@ -465,6 +469,7 @@ namespace ZALDETIA.InventoryManager
 			// starting one.
 			frmChart.Initialize(item.Code, item.ItemID, itm.ItemLocations, itemLoc.Branch);
 			frmChart.ShowDialog(this);
+			frmChart.Dispose();
 		}
 		private void miBelowThreshold_Click(object sender, System.EventArgs e)
 		{
@@ -661,6 +666,7 @@ namespace ZALDETIA.InventoryManager
 			ZALDETIA.ItemMasterControl.FormAddInventoryGroup oFormAddInventoryGroup = new ZALDETIA.ItemMasterControl.FormAddInventoryGroup();
 			oFormAddInventoryGroup.InitializeAdditionalData(m_oDA, oItemGroup, oAppObject);
 			oFormAddInventoryGroup.ShowDialog();
+			oFormAddInventoryGroup.Dispose();
 		}
 
 
@@ -859,6 +865,8 @@ namespace ZALDETIA.InventoryManager
 
             this.Cursor = Cursors.Default;
 			frmReport.ShowDialog(this);
+			frmReport.ViewReport -= new ChooseReport.OnViewReportHandler(ViewReport);
+			frmReport.Dispose();
 		}
 
 		private void btnSearch_Click(object sender, System.EventArgs e)
@@ -933,6 +941,7 @@ namespace ZALDETIA.InventoryManager
 
 				this.Cursor = Cursors.Default;
 			}
+			ownd.Dispose();
 		}
 
 		private void weeklyUsageToolStripMenuItem_Click(object sender, EventArgs e)
@@ -981,6 +990,9 @@ namespace ZALDETIA.InventoryManager
 		#region Update Manufactured Item Costs
 		private void miCalculateRollupCosts_Click(object sender, EventArgs e)
 		{
+			if (m_UpdateThread != null && m_UpdateThread.IsAlive)
+				return;
+
 			DialogResult dr = MessageBox.Show("This will update the cost for all manufactured parts and will run in the background.  " + "\n"
 				+ "You can cancel at any time by clicking the 'Cancel Update' button in the toolbar" + "\n"
 				+ "Would you like to continue?", this.ParentForm.Text, MessageBoxButtons.YesNo);
@@ -1001,6 +1013,7 @@ namespace ZALDETIA.InventoryManager
 				// closes.
 				childthread.IsBackground = true;
 				childthread.Start();
+				m_UpdateThread = childthread;
 			}
 
 		}
@@ -1046,6 +1059,8 @@ namespace ZALDETIA.InventoryManager
 				if (m_CancelUpdate)
 					break;
 			}
+			if (dsItemMasters.Tables[0].Rows.Count == 0)
+				OnProgressBarUpdate(0, 0);
 			// Reset here so the next run does not stop on its first row.
 			m_CancelUpdate = false;
 
