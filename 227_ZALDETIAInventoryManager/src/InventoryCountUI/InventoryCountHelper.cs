@@ -54,6 +54,10 @@ namespace InventoryCountUI
             bool exceeds = false;
             foreach (DataRow drPart in dtParts.Rows)
             {
+                if (drPart.RowState == DataRowState.Deleted || drPart.RowState == DataRowState.Detached)
+                {
+                    continue;
+                }
                 // The second condition runs only when filtering. The || short-circuits, so the
                 // problem check is skipped when every part is written.
                 if (OnlyIncludeProblemParts == false ||
