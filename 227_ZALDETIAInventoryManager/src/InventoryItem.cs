@@ -279,6 +279,7 @@ namespace ZALDETIA.InventoryManager
                 PUOMConversionFactor  = this.PUOMConversionFactor,
                 ReorderPoint = this.ReorderPoint,
                 MaximumOrderQuantity = this.MaximumOrderQuantity,
+                MinimumReorderQuantity = this.MinimumReorderQuantity,
                 QtyBelowReorderPoint = this.QtyBelowReorderPoint,
                 SalesTax = this.SalesTax,
                 PurchaseTax = this.PurchaseTax,
