@@ -148,12 +148,12 @@ namespace ZALDETIA.InventoryManager
         }
 
         /// <summary>
-        /// Throws a NullReferenceException until a sort column has been added or cleared, because
+        /// Returns zero until a sort column has been added or cleared, because
         /// the list is created lazily.
         /// </summary>
         public int SortOrderCount
         {
-            get { return alSortOrder.Count; }
+            get { return alSortOrder == null ? 0 : alSortOrder.Count; }
         }
 
 
