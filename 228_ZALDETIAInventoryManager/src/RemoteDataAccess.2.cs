@@ -18,8 +18,8 @@ namespace ZALDETIA.InventoryManager
         /// </summary>
         public void CreateJournalForWONotYetRelease(ITransaction transaction)
         {
-            // Declared outside both branches and never reset, so a date read for one work order
-            // carries into the check for the next when a later row or lookup has no date.
+            // Declared outside both branches and reset for each work order, so a date read for
+            // one work order does not carry into the check for the next.
             DateTime changedDate = DateTime.MinValue;
             if (this.m_oSchedulerConfig.UseFENMEROSchema)
             {
@@ -38,12 +38,11 @@ namespace ZALDETIA.InventoryManager
                     while (reader.Read())
                     {
                         workOrderID = "";
-                        if (reader["ChangedDate"] != DBNull.Value)
+                        changedDate = DateTime.MinValue;
+                        if (reader["WorkOrderID"] != DBNull.Value)
                         {
-                            // The work order ID is taken from the ChangedDate column, so this
-                            // branch relies on that column holding a string as well as the
-                            // DateTime cast below.
-                            workOrderID = (string)reader["ChangedDate"];
+                            // The work order ID is taken from the WorkOrderID column.
+                            workOrderID = Convert.ToString(reader["WorkOrderID"]);
                         }
                         if (reader["ChangedDate"] != DBNull.Value)
                         {
@@ -87,22 +86,33 @@ namespace ZALDETIA.InventoryManager
                 // 23:59 yesterday already gives 1.
                 string sql = "SELECT WorkOrderID FROM WorkOrders WHERE WorkOrderID IN (SELECT WorkOrderToMasterSchedule.WorkOrderID FROM WorkOrderToMasterSchedule INNER JOIN AssemblySequence ON WorkOrderToMasterSchedule.WorkOrderID = AssemblySequence.WorkOrderID INNER JOIN Assembly ON AssemblySequence.AssemblyID = Assembly.AssmID INNER JOIN Part ON Assembly.AssmID = Part.ParentAssmID WHERE Part.PartID = @PartID AND WorkOrderToMasterSchedule.Status = 0 AND (DATEDIFF(day, WorkOrderToMasterSchedule.StartDate, GETDATE()) >= 0) AND WorkOrderToMasterSchedule.StartDate IS NOT NULL)";
                 SqlConnection schedulerConnection = new SqlConnection(this.m_sSchedulerConnString);
-                // This connection and its reader are closed only on the normal path; an exception
-                // in this branch leaves them to be collected and is not caught here.
-                schedulerConnection.Open();
-                SqlCommand workOrderCommand = new SqlCommand(sql, schedulerConnection);
-                workOrderCommand.Parameters.AddWithValue("@PartID", transaction.ItemID.ToString());
-                workOrderCommand.CommandTimeout = this.CommandTimeOut;
-                SqlDataReader workOrderReader = workOrderCommand.ExecuteReader();
-                while (workOrderReader.Read())
+                // This connection and its reader are closed in the finally block; an exception
+                // in this branch is not caught here.
+                SqlDataReader workOrderReader = null;
+                try
                 {
-                    if (workOrderReader["WorkOrderID"] != DBNull.Value)
+                    schedulerConnection.Open();
+                    SqlCommand workOrderCommand = new SqlCommand(sql, schedulerConnection);
+                    workOrderCommand.Parameters.AddWithValue("@PartID", transaction.ItemID.ToString());
+                    workOrderCommand.CommandTimeout = this.CommandTimeOut;
+                    workOrderReader = workOrderCommand.ExecuteReader();
+                    while (workOrderReader.Read())
                     {
-                        workOrderIDs.Add(Convert.ToString(workOrderReader["WorkOrderID"]));
+                        if (workOrderReader["WorkOrderID"] != DBNull.Value)
+                        {
+                            workOrderIDs.Add(Convert.ToString(workOrderReader["WorkOrderID"]));
+                        }
                     }
                 }
-                workOrderReader.Close();
-                schedulerConnection.Close();
+                finally
+                {
+                    if (workOrderReader != null)
+                    {
+                        workOrderReader.Close();
+                    }
+                    schedulerConnection.Close();
+                    schedulerConnection.Dispose();
+                }
                 // With no matching work orders nothing is journaled and the method returns without
                 // saving.
                 if (workOrderIDs.Count != 0)
@@ -111,6 +121,7 @@ namespace ZALDETIA.InventoryManager
                     {
                         // Runs against m_oConn rather than the scheduler connection, because
                         // InventoryTransaction lives in the inventory database.
+                        changedDate = DateTime.MinValue;
                         sql = "SELECT ChangedDate FROM InventoryTransaction WHERE ItemID = @ItemID AND WorkOrderID = @WorkOrderID";
                         SqlCommand dateCommand = new SqlCommand(sql, this.m_oConn);
                         dateCommand.Parameters.AddWithValue("@ItemID", transaction.ItemID.ToString());
@@ -229,22 +240,31 @@ namespace ZALDETIA.InventoryManager
                 command.Parameters.AddWithValue("@ItemMasterID", ItemID.ToString());
                 command.Parameters.AddWithValue("@BranchName", BranchName.ToString());
                 command.CommandTimeout = this.CommandTimeOut;
-                SqlDataReader reader = command.ExecuteReader();
-                while (reader.Read())
+                SqlDataReader reader = null;
+                try
                 {
-                    if (reader["GLAccountNumber"] != DBNull.Value)
+                    reader = command.ExecuteReader();
+                    while (reader.Read())
                     {
-                        accountNumber = Convert.ToString(reader["GLAccountNumber"]);
-                    }
-                    else
-                    {
-                        accountNumber = string.Empty;
+                        if (reader["GLAccountNumber"] != DBNull.Value)
+                        {
+                            accountNumber = Convert.ToString(reader["GLAccountNumber"]);
+                        }
+                        else
+                        {
+                            accountNumber = string.Empty;
+                        }
                     }
                 }
-                // Neither the reader nor the connection is closed if the query throws, since this
-                // overload has no try/finally.
-                reader.Close();
-                this.CloseConnection();
+                finally
+                {
+                    // The reader and the connection are closed even if the query throws.
+                    if (reader != null)
+                    {
+                        reader.Close();
+                    }
+                    this.CloseConnection();
+                }
                 result = accountNumber;
             }
             return result;
