@@ -287,15 +287,6 @@ namespace ZALDETIA.InventoryManager
                                 }
                             }
                         }
-                        catch (Exception ex)
-                        {
-                            // A failure while executing the save is shown in a dialog and then
-                            // swallowed. Execution continues with the branch and transaction
-                            // steps, using whatever ItemID the item already had.
-                            ErrorHandler oErr = new ZALDETIA.Errorhandler.ErrorHandler(ex);
-                            oErr.ShowDialog();
-                            oErr.Dispose();
-                        }
                         finally
                         {
                             if (dr != null)
@@ -320,6 +311,7 @@ namespace ZALDETIA.InventoryManager
                             // to 255. Any other value throws.
                             CreateParams(ref oCmdTemp, "@BranchID", SqlDbType.TinyInt, Convert.ToByte(NewItem.SelectedItemLocation));
 
+                            oCmdTemp.CommandType = CommandType.StoredProcedure;
                             SetCommandTimeout(ref oCmdTemp);
 
                             oAdapter = new SqlDataAdapter(oCmdTemp);
@@ -336,6 +328,8 @@ namespace ZALDETIA.InventoryManager
                             {
                                 // Add new item location record if not found
                                 oRow = oDs.Tables[0].NewRow();
+                                oRow["ItemMasterID"] = Convert.ToInt32(NewItem.ItemID);
+                                oRow["BranchID"] = Convert.ToByte(NewItem.SelectedItemLocation);
                             }
                             else
                             {
@@ -409,11 +403,12 @@ namespace ZALDETIA.InventoryManager
                     }
                     catch (Exception ex)
                     {
-                        // Errors on this path are reported in a dialog and not rethrown, so the
-                        // caller cannot tell whether the save succeeded.
+                        // Errors on this path are reported in a dialog and then rethrown, so the
+                        // caller can tell that the save did not succeed.
                         ErrorHandler oErr = new ZALDETIA.Errorhandler.ErrorHandler(ex);
                         oErr.ShowDialog();
                         oErr.Dispose();
+                        throw;
                     }
                     finally
                     {
@@ -720,6 +715,8 @@ namespace ZALDETIA.InventoryManager
                             {
                                 // Add new item location record if not found
                                 oRow = oDs.Tables[0].NewRow();
+                                oRow["ItemMasterID"] = NewItem.ItemID;
+                                oRow["BranchID"] = NewItem.SelectedItemLocation;
                             }
                             else
                             {
