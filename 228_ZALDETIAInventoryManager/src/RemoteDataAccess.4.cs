@@ -623,10 +623,11 @@ namespace ZALDETIA.InventoryManager
                         }
                         else if (rowCount == 0)
                         {
-                            // No row matched, so nothing is updated and the transaction is neither
-                            // committed nor rolled back here.
+                            // No row matched, so nothing is updated and the transaction is
+                            // committed only to keep the audit entry.
                             AddAuditEntry("Couldn't find item " + oIC.Code + " for LineItemID " + LineItemID.ToString() + ".  Should have allocated " + oIC.Quantity.ToString() + " units.",
                                 cmd.Transaction, conn);
+                            cmd.Transaction.Commit();
                         }
                         else
                         {
