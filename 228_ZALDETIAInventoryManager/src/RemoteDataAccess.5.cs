@@ -81,6 +81,7 @@ namespace ZALDETIA.InventoryManager
 					{
 						AddAuditEntry("Couldn't find item " + oIC.Code + " for LineItemID " + LineItemID.ToString()
 							+ ".  Should have allocated " + oIC.Quantity + " units.", myCommand.Transaction, m_oConn);
+						myCommand.Transaction.Commit();
 					}
 					else
 					{
@@ -106,9 +107,12 @@ namespace ZALDETIA.InventoryManager
 						+ " for lineitem ID " + LineItemID.ToString() + ".  Should have allocated "
 						+ oIC.Quantity + " units.\nMessage: " + e.Message);
 				}
-				// The connection is closed only after the catch, so it also closes when the
-				// transaction rolled back.
-				CloseConnection();
+				finally
+				{
+					// The connection is closed only after the catch, so it also closes when the
+					// transaction rolled back.
+					CloseConnection();
+				}
 			}
 		}
 
@@ -215,6 +219,7 @@ namespace ZALDETIA.InventoryManager
                             + oIC.Quantity + " units.",
                             myCommand.Transaction,
                             oPMPConn);
+                        myCommand.Transaction.Commit();
                     }
                     else
                     {
@@ -239,7 +244,7 @@ namespace ZALDETIA.InventoryManager
                 {
                     // The command is still null if the connection or command setup threw, so there
                     // is no transaction to roll back.
-                    if (myCommand != null)
+                    if (myCommand != null && myCommand.Transaction != null)
                         myCommand.Transaction.Rollback();
                     AddAuditEntry("Exception occurred while allocating inventory item " + oIC.Code
                         + " for lineitem ID " + LineItemID.ToString() + "from location [" + itemLoc.Branch + "-"
@@ -325,6 +330,7 @@ namespace ZALDETIA.InventoryManager
                         AddAuditEntry("Couldn't find item " + oIC.Code + " for LineItemID " + LineItemID.ToString()
                             + "from location [" + itemLoc.Branch + "-" + itemLoc.BinLocation + "].  Should have allocated "
                             + oIC.Quantity + " units.", myCommand.Transaction, m_oConn);
+                        myCommand.Transaction.Commit();
                     }
                     else
                     {
@@ -353,7 +359,10 @@ namespace ZALDETIA.InventoryManager
                             + itemLoc.BinLocation + "].  Should have allocated "
                         + oIC.Quantity + " units.\nMessage: " + e.Message);
                 }
-                CloseConnection();
+                finally
+                {
+                    CloseConnection();
+                }
             }
 		}
 
@@ -471,6 +480,7 @@ namespace ZALDETIA.InventoryManager
                             + ".  Should have relieved " + oIC.Quantity + " units.",
                             myCommand.Transaction,
                             oPMPConn);
+                        myCommand.Transaction.Commit();
                     }
                     else
                     {
@@ -514,7 +524,7 @@ namespace ZALDETIA.InventoryManager
                 {
                     // The command is still null if the connection or command setup threw, so there
                     // is no transaction to roll back.
-                    if (myCommand != null)
+                    if (myCommand != null && myCommand.Transaction != null)
                         myCommand.Transaction.Rollback();
                     AddAuditEntry("Exception occurred while relieving inventory item " + oIC.Code
                         + " for lineitem ID " + LineItemID.ToString() + ".  Should have relieved "
@@ -612,6 +622,7 @@ namespace ZALDETIA.InventoryManager
 					{
 						AddAuditEntry("Couldn't find item " + oIC.Code + " for LineItemID " + LineItemID.ToString()
 							+ ".  Should have relieved " + oIC.Quantity + " units.", myCommand.Transaction, m_oConn);
+						myCommand.Transaction.Commit();
 					}
 					else
 					{
@@ -654,9 +665,12 @@ namespace ZALDETIA.InventoryManager
 						+ " for lineitem ID " + LineItemID.ToString() + ".  Should have relieved "
 						+ oIC.Quantity + " units.\nMessage: " + e.Message);
 				}
-				// The connection is closed only after the catch, so it also closes when the
-				// transaction rolled back.
-				CloseConnection();
+				finally
+				{
+					// The connection is closed only after the catch, so it also closes when the
+					// transaction rolled back.
+					CloseConnection();
+				}
 			}
         }
 
