@@ -110,6 +110,7 @@ namespace ZALDETIA.InventoryManager
 					{
 						//No rec found at all! - Log a message that the item was not in inventory at all!!!
 						AddAuditEntry("Couldn't find item " + oIC.Code + " for LineItemID " + LineItemID.ToString() + " from location [" + itemLoc.Branch + "-" + itemLoc.BinLocation + "]. Should have relieved " + oIC.Quantity + " units.", oCommand.Transaction, oConn);
+						oCommand.Transaction.Commit();
 					}
 					else
 					{
@@ -166,7 +167,7 @@ namespace ZALDETIA.InventoryManager
 				{
 					// oCommand is only null when GetFENMEROConn or the command constructor threw. If
 					// the throw came before BeginTransaction, Transaction is still null here.
-					if (oCommand != null)
+					if (oCommand != null && oCommand.Transaction != null)
 					{
 						oCommand.Transaction.Rollback();
 					}
@@ -278,6 +279,7 @@ namespace ZALDETIA.InventoryManager
 					{
 						//No rec found at all! - Log a message that the item was not in inventory at all!!!
 						AddAuditEntry("Couldn't find item " + oIC.Code + " for LineItemID " + LineItemID.ToString() + " from location [" + itemLoc.Branch + "-" + itemLoc.BinLocation + "]. Should have relieved " + oIC.Quantity + " units.", oCommand.Transaction, m_oConn);
+						oCommand.Transaction.Commit();
 					}
 					else
 					{
@@ -331,10 +333,12 @@ namespace ZALDETIA.InventoryManager
 					oCommand.Transaction.Rollback();
 					AddAuditEntry("Exception occurred while relieving inventory item " + oIC.Code + " for lineitem ID " + LineItemID.ToString() + " from location [" + itemLoc.Branch + "-" + itemLoc.BinLocation + "]. Should have relieved " + oIC.Quantity + " units.\nMessage: " + e.Message);
 				}
-
-				// This is reached on success and after a handled exception, but not when
-				// OpenConnection or the SELECT setup throws.
-				CloseConnection();
+				finally
+				{
+					// This is reached on success and after any exception in the try, but not when
+					// OpenConnection or the SELECT setup throws.
+					CloseConnection();
+				}
 			}
 		}
 
@@ -394,6 +398,8 @@ namespace ZALDETIA.InventoryManager
 				SqlCommand oCommand;
 
 				OpenConnection();
+				try
+				{
 
 				strSQL = "INSERT INTO Audit (ID, Source, Message, MessageTime) VALUES (@ID, @Source, @Message, @MessageTime)";
 				oCommand = new SqlCommand(strSQL, m_oConn);
@@ -405,8 +411,11 @@ namespace ZALDETIA.InventoryManager
 				oCommand.Parameters.AddWithValue("@MessageTime", System.DateTime.Now);
 				oCommand.CommandTimeout = CommandTimeOut;
 				oCommand.ExecuteNonQuery();
-
-				CloseConnection();
+				}
+				finally
+				{
+					CloseConnection();
+				}
 			}
 		}
 
@@ -451,15 +460,21 @@ namespace ZALDETIA.InventoryManager
 				}
 
 				OpenConnection();
-				AddAuditEntry(Message, Source, Transaction, m_oConn);
-				CloseConnection();
+				try
+				{
+					AddAuditEntry(Message, Source, Transaction, m_oConn);
+				}
+				finally
+				{
+					CloseConnection();
+				}
 			}
 		}
 
 		/// <summary>
 		/// Both branches set Transaction on the command, and ADO.NET requires that transaction to
-		/// belong to the command's connection. In the FENMERO branch the command runs on a new
-		/// connection, so only a null transaction or none fits it.
+		/// belong to the command's connection. In the FENMERO branch the command runs on the
+		/// connection of a live Transaction, or else on a new connection with no transaction.
 		/// </summary>
 		private void AddAuditEntry(string Message, TransactionSources Source, SqlTransaction Transaction, SqlConnection conn)
 		{
@@ -470,13 +485,13 @@ namespace ZALDETIA.InventoryManager
 				try
 				{
 					wconn = GetFENMEROConn();
-					cmd = new SqlCommand("AddAuditEntry",wconn);
+					cmd = new SqlCommand("AddAuditEntry",(Transaction != null && Transaction.Connection != null) ? Transaction.Connection : wconn);
 					cmd.CommandType = CommandType.StoredProcedure;
 					CreateParams(ref cmd,"@Source",SqlDbType.TinyInt,Convert.ToByte(Source));
 					CreateParams(ref cmd,"@Message",SqlDbType.VarChar,Message);
 					CreateParams(ref cmd,"@MessageTime",SqlDbType.DateTime,DateTime.Now);
 					SetCommandTimeout(ref cmd);
-					cmd.Transaction = Transaction;
+					cmd.Transaction = (cmd.Connection == wconn) ? null : Transaction;
 					cmd.ExecuteNonQuery();
 				}
 				catch(Exception exc)
@@ -584,10 +599,12 @@ namespace ZALDETIA.InventoryManager
 			{
 				string strSQL;
 				SqlCommand oCommand;
-				SqlDataReader oDataReader;
+				SqlDataReader oDataReader = null;
 				double dOnHand, dOrdered, dConvFactor;
 
 				OpenConnection();
+				try
+				{
 
 				dOnHand = 0;
 				dOrdered = 0;
@@ -622,8 +639,15 @@ namespace ZALDETIA.InventoryManager
 				oCommand.Parameters.AddWithValue("@ID", itemID.ToString());
 				oCommand.CommandTimeout = CommandTimeOut;
 				oCommand.ExecuteNonQuery();
-
-				CloseConnection();
+				}
+				finally
+				{
+					if (oDataReader != null)
+					{
+						oDataReader.Close();
+					}
+					CloseConnection();
+				}
 			}
 		}
 
@@ -694,10 +718,12 @@ namespace ZALDETIA.InventoryManager
 			{
 				string strSQL;
 				SqlCommand oCommand;
-				SqlDataReader oDataReader;
+				SqlDataReader oDataReader = null;
 				double dOnHand, dOrdered;
 
 				OpenConnection();
+				try
+				{
 
 				dOnHand = 0;
 				dOrdered = 0;
@@ -734,8 +760,15 @@ namespace ZALDETIA.InventoryManager
 				oCommand.Parameters.AddWithValue("@BranchID", itemLoc.BranchID.ToString());
 				oCommand.CommandTimeout = CommandTimeOut;
 				oCommand.ExecuteNonQuery();
-
-				CloseConnection();
+				}
+				finally
+				{
+					if (oDataReader != null)
+					{
+						oDataReader.Close();
+					}
+					CloseConnection();
+				}
 			}
 		}
 	}
