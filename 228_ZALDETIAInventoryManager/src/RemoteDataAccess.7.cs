@@ -62,7 +62,7 @@ namespace ZALDETIA.InventoryManager
 			{
 				string SQLStatement;
 				SqlCommand DataCommand;
-				SqlDataReader reader;
+				SqlDataReader reader = null;
 				bool closecon = false;
 				// Reuses the shared connection if it is already open. It is closed at the end only
 				// when it was opened here, so a caller that holds it open keeps it open.
@@ -74,17 +74,24 @@ namespace ZALDETIA.InventoryManager
 				SQLStatement = "GetServerTime";
 				DataCommand = new SqlCommand(SQLStatement,m_oConn);
 				DataCommand.CommandTimeout = CommandTimeOut;
-				// If this throws, the shared connection opened above is left open, because this
-				// path has no try/finally.
-				reader = DataCommand.ExecuteReader();
-				if(reader.Read())
+				// If this throws, the reader is closed and the shared connection opened above is
+				// closed in the finally block.
+				try
 				{
-					returnDate = reader.GetDateTime(0);
+					reader = DataCommand.ExecuteReader();
+					if(reader.Read())
+					{
+						returnDate = reader.GetDateTime(0);
+					}
 				}
-				reader.Close();
-				if(closecon == true)
+				finally
 				{
-					CloseConnection();
+					if(reader != null)
+						reader.Close();
+					if(closecon == true)
+					{
+						CloseConnection();
+					}
 				}
 			}
 			return returnDate;
@@ -245,7 +252,7 @@ namespace ZALDETIA.InventoryManager
 		
 			string SQLStatement;
 			SqlCommand DataCommand;
-			SqlDataReader reader;
+			SqlDataReader reader = null;
 			ArrayList returnList = new ArrayList();
 			string Filter = string.Empty;
 			// Each clause is added only when its argument is not "". The matching parameter below
@@ -265,26 +272,33 @@ namespace ZALDETIA.InventoryManager
 			SQLStatement = "SELECT ItemMaster.*, InventoryItemGroup.Name AS GroupName, ItemLocation.OnhandQuantity AS OnhandQuantityLoc, ItemLocation.OrderedQuantity AS OrderedQuantityLoc, ItemLocation.AllocatedQuantity AS AllocatedQuantityLoc, ItemLocation.AvailableQuantity AS AvailableQuantityLoc " + 
 				"FROM ItemMaster WITH (NOLOCK) INNER JOIN ItemLocation WITH (NOLOCK) ON ItemLocation.ItemMasterID = ItemMaster.ID AND ItemLocation.BranchID = '"+ BranchID + "' " + 
 				"INNER JOIN InventoryItemGroup WITH (NOLOCK) ON InventoryItemGroup.GroupID = ItemMaster.GroupID " + Filter + "ORDER BY Code";
-			// This always opens and closes the shared connection. It is not closed if the query
+			// This always opens and closes the shared connection. It is also closed if the query
 			// throws.
 			OpenConnection();
-			DataCommand = new SqlCommand(SQLStatement,m_oConn);
-			if(GroupID != "")
-				DataCommand.Parameters.AddWithValue("@GroupID", GroupID ?? string.Empty);
-			if(Category != "")
-				DataCommand.Parameters.AddWithValue("@Category", Category + "%");
-			if(ProductCode != "")
-				DataCommand.Parameters.AddWithValue("@ProductCode", ProductCode + "%");
-			DataCommand.CommandTimeout = CommandTimeOut;
-			reader = DataCommand.ExecuteReader();
-			while(reader.Read())
+			try
 			{
-				InventoryItem item = new InventoryItem(m_oSchedulerConfig.UseFENMEROSchema);
-				FillInventoryItemRows(item,reader,null,true);
-				returnList.Add(item);					
+				DataCommand = new SqlCommand(SQLStatement,m_oConn);
+				if(GroupID != "")
+					DataCommand.Parameters.AddWithValue("@GroupID", GroupID ?? string.Empty);
+				if(Category != "")
+					DataCommand.Parameters.AddWithValue("@Category", Category + "%");
+				if(ProductCode != "")
+					DataCommand.Parameters.AddWithValue("@ProductCode", ProductCode + "%");
+				DataCommand.CommandTimeout = CommandTimeOut;
+				reader = DataCommand.ExecuteReader();
+				while(reader.Read())
+				{
+					InventoryItem item = new InventoryItem(m_oSchedulerConfig.UseFENMEROSchema);
+					FillInventoryItemRows(item,reader,null,true);
+					returnList.Add(item);					
+				}
 			}
-			reader.Close();
-			CloseConnection();
+			finally
+			{
+				if(reader != null)
+					reader.Close();
+				CloseConnection();
+			}
 			return returnList;
 		}
 
