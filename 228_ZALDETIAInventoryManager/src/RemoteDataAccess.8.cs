@@ -132,7 +132,10 @@ namespace ZALDETIA.InventoryManager
 						                   "ORDER BY c.ContainerCode ASC";
 					SqlCommand sqlComm = new SqlCommand(commandString,m_oConn);
 					sqlComm.CommandTimeout = this.CommandTimeOut;
-					SqlDataReader dReader = sqlComm.ExecuteReader();
+					SqlDataReader dReader = null;
+					try
+					{
+					dReader = sqlComm.ExecuteReader();
 
 					while( dReader.Read() )
 					{
@@ -177,10 +180,15 @@ namespace ZALDETIA.InventoryManager
 						this.m_alParent.Add(tmpContainer.ParentContainerID);
 						containers.Add(tmpContainer);
 					}
-					// The reader and connection are closed only on the success path. An exception
-					// here propagates to the caller and no dialog is shown.
-					dReader.Close();
-					CloseConnection();
+					}
+					finally
+					{
+						// The reader and connection are closed on every path. An exception
+						// here propagates to the caller and no dialog is shown.
+						if (dReader != null)
+							dReader.Close();
+						CloseConnection();
+					}
 
 					return containers;
                 }
@@ -246,7 +254,9 @@ namespace ZALDETIA.InventoryManager
             else
             {
                 this.OpenConnection();
-                SqlDataReader dReader;
+                SqlDataReader dReader = null;
+                try
+                {
 
                 // This layout uses its own stored procedure and takes the number from the first
                 // column of the first row. It does not call SetCommandTimeout, so the command
@@ -265,9 +275,13 @@ namespace ZALDETIA.InventoryManager
                     throw new System.Exception("Error in GetNextInventoryTransferNumber, no value returned");
                 }            
 
-                if(!dReader.IsClosed)
-                    dReader.Close();
-                this.CloseConnection();
+                }
+                finally
+                {
+                    if(dReader != null && !dReader.IsClosed)
+                        dReader.Close();
+                    this.CloseConnection();
+                }
 
                 return number;
             }
