@@ -126,6 +126,11 @@ namespace ZALDETIA.InventoryManager
                     if (bNew) oDSSQL.Tables["Items"].Rows.Add(oRow);
 
                     oSQLAdapter.Update(oDSSQL, "Items");
+                    bSave = true;
+                }
+                catch { }
+                finally
+                {
                     if (oSQLAdapter != null)
                     {
                         oSQLAdapter.Dispose();
@@ -143,9 +148,7 @@ namespace ZALDETIA.InventoryManager
                     }
                     CloseConnection();
                 }
-                catch { }
 
-                bSave = true;
                 return bSave;
             }
         }
@@ -226,7 +229,9 @@ namespace ZALDETIA.InventoryManager
 					int iGrandParentIndex = iIndex; 
 
 					// This writes the proposed parent into the shared m_alParent list. The change
-					// stays after the method returns, whatever the result.
+					// stays after the method returns only when no cycle is found.
+					int iOrigIndex = iIndex;
+					object oOldParent = m_alParent[iIndex];
 					m_alParent.RemoveAt(iIndex);
 					m_alParent.Insert(iGrandParentIndex, oParent.ContainerID);
 
@@ -247,6 +252,10 @@ namespace ZALDETIA.InventoryManager
 							bCircular = false;
 							break;
 						}
+					}
+					if (bCircular)
+					{
+						m_alParent[iOrigIndex] = oOldParent;
 					}
 				}
 				else
