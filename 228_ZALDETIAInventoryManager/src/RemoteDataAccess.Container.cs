@@ -63,6 +63,7 @@ namespace ZALDETIA.InventoryManager {
 			) {
 			SqlConnection oConnection = null;
 			OpenConnection(ref oConnection, m_sConnectionString);
+			try {
 			SqlCommand oCommand = new SqlCommand("SaveContainerToItem", oConnection);
 
 			oCommand.Parameters.Add("@ItemID", SqlDbType.UniqueIdentifier).Value = ItemID;
@@ -76,8 +77,9 @@ namespace ZALDETIA.InventoryManager {
 			oCommand.CommandTimeout = CommandTimeOut;
 			oCommand.CommandType = CommandType.StoredProcedure;
 			oCommand.ExecuteNonQuery();
-
-			CloseConnection(ref oConnection);
+			} finally {
+				CloseConnection(ref oConnection);
+			}
 		}
 
 		/// <summary>
@@ -539,6 +541,7 @@ namespace ZALDETIA.InventoryManager {
 			if (oSqlConnection == null)
 				OpenConnection(ref sqlConn,m_sConnectionString);
 			SqlCommand sqlCmd = null;
+			try {
 			OpenCommand(ref sqlCmd,sqlConn);
 			sqlCmd.CommandText = "UpdateWorkOrderProperty";
 			sqlCmd.Parameters.Add("@ItemID", SqlDbType.UniqueIdentifier).Value = ItemId; 
@@ -552,9 +555,12 @@ namespace ZALDETIA.InventoryManager {
 			sqlCmd.CommandType = CommandType.StoredProcedure;
 			sqlCmd.CommandTimeout = CommandTimeOut;
 			sqlCmd.ExecuteNonQuery();
-			CloseCommand(ref sqlCmd);
+			} finally {
+			if (sqlCmd != null)
+				CloseCommand(ref sqlCmd);
 			if (oSqlConnection == null)
 				CloseConnection(ref sqlConn);
+			}
 		} 
 		#endregion Data Access Helper Methods
         
@@ -656,10 +662,10 @@ namespace ZALDETIA.InventoryManager {
 				ocDataTable = new DataTable();
 				oCmd = new SqlCommand("GetCostHistory", oConn);
 				oCmd.CommandType = CommandType.StoredProcedure;
-				// The M/d/yyyy format drops the time of day, so both bounds reach the procedure as
+				// Only the date part is sent, so both bounds reach the procedure as
 				// midnight of their dates.
-				CreateParams(ref oCmd, "@StartDate", SqlDbType.DateTime, StartDate.ToString("M/d/yyyy"));
-				CreateParams(ref oCmd, "@EndDate", SqlDbType.DateTime, EndDate.ToString("M/d/yyyy"));
+				CreateParams(ref oCmd, "@StartDate", SqlDbType.DateTime, StartDate.Date);
+				CreateParams(ref oCmd, "@EndDate", SqlDbType.DateTime, EndDate.Date);
 				CreateParams(ref oCmd, "@ItemMasterID", SqlDbType.Int, ItemID);
 				SetCommandTimeout(ref oCmd);
 				cmd = new SqlDataAdapter(oCmd);
