@@ -476,7 +476,7 @@ namespace InventoryCountUI
                     // A UOM that does not parse leaves the factor at 1.
                     if (int.TryParse(cellUom.Value.ToString(), out selectedUnitID))
                     {
-                        conversionFactor = GetConversionFactorForUnitOfMeasureID(selectedUnitID);
+                        conversionFactor = GetConversionFactorForUnitOfMeasureID(selectedUnitID, Convert.ToInt32(((DataRowView)dgvPartsRow.DataBoundItem).Row["ItemMasterID"]));
                     }
 
                     if (cellMinTolerance.Value != null)
@@ -728,8 +728,12 @@ namespace InventoryCountUI
                                 if (!string.IsNullOrWhiteSpace(cells[j]))
                                     c.Value = (cells[j].EndsWith("%") ? Convert.ToDecimal(cells[j].Replace("%", "")) : Convert.ToDecimal(cells[j])) / 100;
                             }
-                            else
-                                c.Value = cells[j];
+                            else if (!c.ReadOnly)
+                            {
+                                object usesTags = ((DataRowView)dgvParts.Rows[selectedRowStart + i].DataBoundItem).Row["UsesTags"];
+                                if (cell_col != chCount.Index || usesTags == null || usesTags == DBNull.Value || !Convert.ToBoolean(usesTags))
+                                    c.Value = cells[j];
+                            }
                         }
                     }
                     haveIPastedAnything = true;
@@ -1096,16 +1100,17 @@ namespace InventoryCountUI
         }
 
         /// <summary>
-        /// Returns the factor of the first row with this UnitID, whichever item it belongs to.
+        /// Returns the factor of the row with this UnitID for this item.
         /// Returns 1 when no table exists or no row matches.
         /// </summary>
-        private decimal GetConversionFactorForUnitOfMeasureID(int unitID)
+        private decimal GetConversionFactorForUnitOfMeasureID(int unitID, int itemMasterID)
         {
             if (m_dtUnitsOfMeasure != null)
             {
                 foreach (DataRow dr in m_dtUnitsOfMeasure.Rows)
                 {
-                    if (Convert.ToInt32(dr["UnitID"]) == unitID)
+                    if (Convert.ToInt32(dr["UnitID"]) == unitID
+                        && Convert.ToInt32(dr["ItemMasterID"]) == itemMasterID)
                     {
                         return Convert.ToDecimal(dr["ConversionFactor"]);
                     }
@@ -1135,7 +1140,7 @@ namespace InventoryCountUI
                         {
                             decimal conversionFactor = 1;
 
-                            conversionFactor = GetConversionFactorForUnitOfMeasureID(iUoMID);
+                            conversionFactor = GetConversionFactorForUnitOfMeasureID(iUoMID, Convert.ToInt32(dr["ItemMasterID"]));
 
                             if (convertToStock)
                                 dr["PartCount"] = dPartCount * conversionFactor;
@@ -1353,7 +1358,7 @@ namespace InventoryCountUI
                 int iCurrentUoMID;
                 if (int.TryParse(cell.Value.ToString(), out iCurrentUoMID))
                 {
-                    previousUoM[strItemMasterID + "." + strBranchID] = iCurrentUoMID;
+                    previousUoM[strItemMasterID + "-" + strBranchID] = iCurrentUoMID;
                 }
 
                 this.m_bsFilteredUnitsOfMeasure.RemoveFilter();
