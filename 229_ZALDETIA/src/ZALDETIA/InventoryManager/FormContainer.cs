@@ -846,7 +846,7 @@ namespace ZALDETIA.InventoryManager
                     oldContainerForBubbleUp = m_oDataAccess.GetContainer(m_oCurrentContainer.ParentContainerID, true);
                     if (oldContainerForBubbleUp != null)
                     {
-                        currentParents = m_oDataAccess.GetContainerAndAllParents(oldContainerForBubbleUp.ContainerID);
+                        currentParents = m_oDataAccess.GetContainerAndAllParents(oldContainerForBubbleUp.ParentContainerID);
                     }
                     currentParents.Add(oldContainerForBubbleUp);
                 }
@@ -1414,12 +1414,14 @@ namespace ZALDETIA.InventoryManager
                     /*Create location transaction thru FormUnloadItemContainer.*/
                     this.Cursor = Cursors.WaitCursor;
                     BranchList allLocations = m_oDataAccess.GetAllLocation(m_oCurrentContainer.LocationID);
-                    FormUnloadItemContainer selectBranch = new FormUnloadItemContainer(this.txtContainerCode.Text,
-                        ((Container)m_oCurrentContainer).BranchName, allLocations);
-                    if (selectBranch.ShowDialog(this) == DialogResult.OK)
+                    using (FormUnloadItemContainer selectBranch = new FormUnloadItemContainer(this.txtContainerCode.Text,
+                        ((Container)m_oCurrentContainer).BranchName, allLocations))
                     {
-                        UnloadContainer((ItemContainer)lstItems.Items[lstItems.SelectedItems[0].Index].Tag,
-                            selectBranch.SelectedBranch, isUnloadChildren);
+                        if (selectBranch.ShowDialog(this) == DialogResult.OK)
+                        {
+                            UnloadContainer((ItemContainer)lstItems.Items[lstItems.SelectedItems[0].Index].Tag,
+                                selectBranch.SelectedBranch, isUnloadChildren);
+                        }
                     }
 
                     // The list is reloaded even when the branch dialog is cancelled.
@@ -1751,6 +1753,7 @@ namespace ZALDETIA.InventoryManager
                         UnloadItemFromExistingContainer(addedItem.ItemID, addedItem.Code, addedItem.ItemType);
 
                         ListViewItem lvi = new ListViewItem(addedItem.Code);
+                        lvi.SubItems.Add(addedItem.ItemType.ToString());
                         lvi.SubItems.Add(addedItem.QtyOnHand.ToString());
                         lvi.Tag = addedItem;
                         lstItems.Items.Add(lvi);
@@ -1890,12 +1893,12 @@ namespace ZALDETIA.InventoryManager
                         CreateContainerTransaction(containerTransactionTitle, itemContainer);
 
                         // Get the parents of the container to be recalculated for its quantity
-                        var alOrg = m_oDataAccess.GetContainerAndAllParents(m_oCurrentContainer.ContainerID);
+                        var alOrg = m_oDataAccess.GetContainerAndAllParents(m_oCurrentContainer.ParentContainerID);
                         m_oDataAccess.SaveContainerToItem(c.ContainerID, m_oCurrentContainer.ContainerID,
                             ItemTypeInventoryTransfer.Container, 1, m_oCurrentContainer.LocationID);
 
                         m_lOriginalItemContainer = m_oDataAccess.GetAllItemsForContainer(m_oCurrentContainer.ContainerID);
-                        var alCurr = m_oDataAccess.GetContainerAndAllParents(m_oCurrentContainer.ContainerID);
+                        var alCurr = m_oDataAccess.GetContainerAndAllParents(m_oCurrentContainer.ParentContainerID);
                         m_oDataAccess.BubbleUpContainerTransaction(m_oCurrentContainer.ContainerID, containerTransactionTitle
                             + " in container " + m_oCurrentContainer.ContainerCode, alOrg, alCurr);
                     }
@@ -2006,12 +2009,14 @@ namespace ZALDETIA.InventoryManager
                         }
                     }
 
+                    bool isUnloadChildren = newDialog.chkInclude.Checked;
+                    newDialog.Dispose();
+
                     if (isConfirmed)
                     {
                         this.Cursor = Cursors.WaitCursor;
                         ItemContainer item;
                         bool isLocationChanged = false;
-                        bool isUnloadChildren = newDialog.chkInclude.Checked;
                         foreach (object obj in lstItems.Items)
                         {
                             item = (ItemContainer)((ListViewItem)obj).Tag;
@@ -2037,6 +2042,7 @@ namespace ZALDETIA.InventoryManager
                                     this.UnloadContainer((ItemContainer)obj.Tag, selectBranch.SelectedBranch, isUnloadChildren);
                                 }
                             }
+                            selectBranch.Dispose();
                         }
                         else
                         {
@@ -2101,6 +2107,7 @@ namespace ZALDETIA.InventoryManager
                             }
                             DialogResult = DialogResult.OK;
                         }
+                        selectBranch.Dispose();
                     }
                     else
                     {
@@ -2114,6 +2121,7 @@ namespace ZALDETIA.InventoryManager
 
                     this.Cursor = Cursors.Default;
                 }
+                newDialog.Dispose();
             }
         }
         #endregion
@@ -2169,14 +2177,15 @@ namespace ZALDETIA.InventoryManager
             cboLocation.Enabled = !readOnly;
             txtDescription.ReadOnly = readOnly;
             cboType.Enabled = !readOnly;
-            btnEdit.Enabled = !readOnly;
+            bool canEdit = BaseDataAccess.GetUserSecurity(m_oAppObject.User, "TPContainer" + m_eStatus.ToString());
+            btnEdit.Enabled = !readOnly && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "TPContainerTypeView");
             cboParent.Enabled = !readOnly;
             chkInternal.Enabled = !readOnly;
-            btnSave.Enabled = !readOnly;
-            tbbAdd.Enabled = !readOnly;
-            tbbEdit.Enabled = !readOnly;
-            tbbDelete.Enabled = !readOnly;
-            tbbUnloadAll.Enabled = !readOnly;
+            btnSave.Enabled = !readOnly && canEdit;
+            tbbAdd.Enabled = !readOnly && canEdit;
+            tbbEdit.Enabled = !readOnly && canEdit;
+            tbbDelete.Enabled = !readOnly && canEdit;
+            tbbUnloadAll.Enabled = !readOnly && canEdit;
         }
         private void mnuPrintLabel_Click(object sender, System.EventArgs e)
         {
