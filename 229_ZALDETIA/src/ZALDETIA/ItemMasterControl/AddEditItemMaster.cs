@@ -797,7 +797,7 @@ namespace ZALDETIA.ItemMasterControl
                 // DTD processing is prohibited on the preference file.
                 reader.DtdProcessing = DtdProcessing.Prohibit;
                 XmlDocument xmlDocument = new XmlDocument();
-                xmlDocument.Load(reader);
+                try { xmlDocument.Load(reader); } finally { reader.Close(); }
                 XmlElement root = xmlDocument.DocumentElement;
 
                 // A missing node leaves the current toggle state unchanged.
@@ -2598,7 +2598,7 @@ namespace ZALDETIA.ItemMasterControl
                     XmlTextReader reader = new XmlTextReader(m_sPreferenceFile);
                     reader.DtdProcessing = DtdProcessing.Prohibit;
                     XmlDocument xmlDocument = new XmlDocument();
-                    xmlDocument.Load(reader);
+                    try { xmlDocument.Load(reader); } finally { reader.Close(); }
                     XmlElement root = xmlDocument.DocumentElement;
 
                     bool.TryParse(root.SelectSingleNode("BomViewerMaximized")?.InnerText, out _bomViewerMaximized);
@@ -3003,6 +3003,7 @@ namespace ZALDETIA.ItemMasterControl
             FormLinkedParts frmLinkedParts = new FormLinkedParts();
             frmLinkedParts.Initialize(m_oItemMaster.ItemID, m_oItemMaster.Code, m_oDataAccess, m_clsAppObject, ParentForm.Icon);
             frmLinkedParts.ShowDialog();            
+            frmLinkedParts.Dispose();
             
             this.Cursor = Cursors.Default;
         }
