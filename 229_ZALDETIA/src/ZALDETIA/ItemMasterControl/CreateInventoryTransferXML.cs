@@ -37,11 +37,12 @@ namespace ZALDETIA.ItemMasterControl
 
 			String fileName = path + "\\" + sGuid + ".xml";
 
-			System.IO.StreamWriter writer = new System.IO.StreamWriter(fileName, false);
-
-			writer.Write(strReportXml);
-			writer.Flush();
-			writer.Close();
+			using (System.IO.StreamWriter writer = new System.IO.StreamWriter(fileName, false))
+			{
+				writer.Write(strReportXml);
+				writer.Flush();
+				writer.Close();
+			}
 			return fileName;
 		}
 
