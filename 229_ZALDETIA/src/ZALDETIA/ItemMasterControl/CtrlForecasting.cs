@@ -267,11 +267,13 @@ namespace ZALDETIA.ItemMasterControl
                 // per item in list order.
                 data = GetForecastDataForInventoryItem(_itemsToDisplay[m_iCurrentTab]);
                 oTabPage.Tag = data;
-                CtrlForecastingPartInfo ctrl = GetForecastControlForData(data);
                 oTabPage.Controls.Clear();
-
-                ctrl.Parent = oTabPage;
-                ctrl.Dock = DockStyle.Fill;
+                if (data != null)
+                {
+                    CtrlForecastingPartInfo ctrl = GetForecastControlForData(data);
+                    ctrl.Parent = oTabPage;
+                    ctrl.Dock = DockStyle.Fill;
+                }
             }
             this.Cursor = System.Windows.Forms.Cursors.Default;
         }
@@ -291,6 +293,11 @@ namespace ZALDETIA.ItemMasterControl
             System.TimeSpan timeSpan = new System.TimeSpan(this.dtTo.Value.Ticks - this.dtFrom.Value.Ticks);
             // This assumes DisplayTabDataForCurrentTab has already filled this tab's Tag.
             ForecastChartingData data = (ForecastChartingData)this.tcMain.TabPages[m_iCurrentTab].Tag;
+            if (data == null)
+            {
+                this.chartNew.Series.Clear();
+                return;
+            }
 
             string sUOM = "";
             if (!String.IsNullOrEmpty(data.Item.UnitOfStock))
@@ -386,7 +393,12 @@ namespace ZALDETIA.ItemMasterControl
         private void RefreshCurrentTabData()
         {
             // This relies on the part info control being the only child of the tab page, as both
-            // loaders leave it.
+            // loaders leave it; a tab whose data failed to load has no child.
+            if (m_iCurrentTab < 0 || m_iCurrentTab >= this.tcMain.TabPages.Count
+                || this.tcMain.TabPages[m_iCurrentTab].Controls.Count == 0)
+            {
+                return;
+            }
             CtrlForecastingPartInfo ctrl = ((CtrlForecastingPartInfo)this.tcMain.TabPages[m_iCurrentTab].Controls[0]);
             ctrl.MaxDate = this.dtTo.Value;
             ctrl.StartDate = this.dtFrom.Value;
@@ -424,7 +436,7 @@ namespace ZALDETIA.ItemMasterControl
                 return;
             }
             
-            if (!this.m_Loading)
+            if (!this.m_Loading && m_iCurrentTab >= 0 && m_iCurrentTab < this.tcMain.TabPages.Count)
             {
                 this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                 TabPage oTabPage = this.tcMain.TabPages[m_iCurrentTab];
@@ -436,11 +448,13 @@ namespace ZALDETIA.ItemMasterControl
                 // cached data until the From date changes while they are selected.
                 data = GetForecastDataForInventoryItem(_itemsToDisplay[m_iCurrentTab]);
                 oTabPage.Tag = data;
-                CtrlForecastingPartInfo ctrl = GetForecastControlForData(data);
                 oTabPage.Controls.Clear();
-
-                ctrl.Parent = oTabPage;
-                ctrl.Dock = DockStyle.Fill;
+                if (data != null)
+                {
+                    CtrlForecastingPartInfo ctrl = GetForecastControlForData(data);
+                    ctrl.Parent = oTabPage;
+                    ctrl.Dock = DockStyle.Fill;
+                }
                 this.Cursor = System.Windows.Forms.Cursors.Default;
                 RefreshCurrentTabData();
                 DisplayChartData();
