@@ -539,7 +539,9 @@ namespace ZALDETIA.ItemMasterControl {
 		private bool ValidateForm()
 		{
 			float conversionFactor = 1;
-			if (this.txtNew.Text.Trim() == "")
+			double dParsedQty;
+			if (this.txtNew.Text.Trim() == "" ||
+				!double.TryParse(CommonLibrary.SQLHelper.MakeSQLStatementSafeNoQuotes(txtNew.Text.Trim()), out dParsedQty))
 			{
 				if (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHandQuantity)
 				{
@@ -699,6 +701,7 @@ namespace ZALDETIA.ItemMasterControl {
 				this.DialogResult = System.Windows.Forms.DialogResult.OK;
 				this.Close();
 			}
+			fmultiadj.Dispose();
 		}
 
         private void FormAdjustItemLocation_Shown(object sender, EventArgs e)
