@@ -119,6 +119,7 @@ namespace ZALDETIA.ItemMasterControl
 
         private bool ValidateLeadTimes()
         {
+            Dictionary<int, int> pending = new Dictionary<int, int>();
             foreach (DataGridViewRow row in dgvLocationVendors.Rows)
             {
                 if (row.Cells["LeadTime"] != null && 
@@ -132,17 +133,20 @@ namespace ZALDETIA.ItemMasterControl
                     {
                         // VendorID is held as a string in the table, so it is converted to get the
                         // int dictionary key.
-                        m_oItemLocation.VendorPartLeadTimes[Convert.ToInt32(row.Cells["VendorID"].Value)] = leadTime;
+                        pending[Convert.ToInt32(row.Cells["VendorID"].Value)] = leadTime;
                     }
                     else
                     {
                         MessageBox.Show("Lead Times must be positive integers.", "Lead Time Error", MessageBoxButtons.OK);
-                        // Stops at the first bad row. Rows before it have already been written
-                        // into the location's lead times.
+                        // Stops at the first bad row. No lead times are written into the
+                        // location unless every row is valid.
                         return false;
                     }
                 }
             }
+
+            foreach (KeyValuePair<int, int> kv in pending)
+            { m_oItemLocation.VendorPartLeadTimes[kv.Key] = kv.Value; }
 
             return true;
         }
