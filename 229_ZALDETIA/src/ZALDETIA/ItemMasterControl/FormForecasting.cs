@@ -80,12 +80,12 @@ namespace ZALDETIA.ItemMasterControl
 
                 ScanPreferences oFormHeightPref = new ScanPreferences();
                 oFormHeightPref.Name = PREF_FORM_HEIGHT;
-                oFormHeightPref.Value = this.Height.ToString();
+                oFormHeightPref.Value = (this.WindowState == FormWindowState.Normal ? this.Height : this.RestoreBounds.Height).ToString();
                 _preferences.Add(oFormHeightPref);
 
                 ScanPreferences oFormWidthPref = new ScanPreferences();
                 oFormWidthPref.Name = PREF_FORM_WIDTH;
-                oFormWidthPref.Value = this.Width.ToString();
+                oFormWidthPref.Value = (this.WindowState == FormWindowState.Normal ? this.Width : this.RestoreBounds.Width).ToString();
                 _preferences.Add(oFormWidthPref);
 
                 ScanPreferences oFormMaximizedPref = new ScanPreferences();
@@ -96,15 +96,18 @@ namespace ZALDETIA.ItemMasterControl
 
                 ScanPreferences oFormLeftPref = new ScanPreferences();
                 oFormLeftPref.Name = PREF_FORM_LEFT;
-                oFormLeftPref.Value = this.Left.ToString();
+                oFormLeftPref.Value = (this.WindowState == FormWindowState.Normal ? this.Left : this.RestoreBounds.Left).ToString();
                 _preferences.Add(oFormLeftPref);
 
                 ScanPreferences oFormTopPref = new ScanPreferences();
                 oFormTopPref.Name  = PREF_FORM_TOP;
-                oFormTopPref.Value = this.Top.ToString();
+                oFormTopPref.Value = (this.WindowState == FormWindowState.Normal ? this.Top : this.RestoreBounds.Top).ToString();
                 _preferences.Add(oFormTopPref);
 
-                m_oDA.SavePreferencesScanning(_preferences);
+                if (m_oDA != null)
+                {
+                    m_oDA.SavePreferencesScanning(_preferences);
+                }
             }
         }
 
@@ -142,9 +145,11 @@ namespace ZALDETIA.ItemMasterControl
                             }
                             break;
                         case PREF_FORM_LEFT:
+                            this.StartPosition = FormStartPosition.Manual;
                             this.Left = Convert.ToInt32(pref.Value);
                             break;
                         case PREF_FORM_TOP:
+                            this.StartPosition = FormStartPosition.Manual;
                             this.Top = Convert.ToInt32(pref.Value);
                             break;
                     }
