@@ -245,10 +245,15 @@ namespace ZALDETIA.ItemMasterControl
                     aForm.NameFOB = aFOB.Name;
                     if (aForm.ShowDialog() == DialogResult.OK)
                     {
+                        string sOldName = aFOB.Name;
                         aFOB.Name = aForm.NameFOB;
                         if (m_oDataAccess.SaveFreeOnBoard(aFOB))
                         {
                             lstDetail.SelectedItems[0].Text = aFOB.Name;
+                        }
+                        else
+                        {
+                            aFOB.Name = sOldName;
                         }
                     }
                     aForm.Close();
