@@ -1111,6 +1111,61 @@ namespace ZALDETIA.ItemMasterControl
 			subLocationCell.Value = sublocID;
 		}
 
+		/// <summary>
+		/// Points a row at the item of a part code pasted into it, refreshing its locations and unit.
+		/// </summary>
+		private void SetItemForPastedPartCode(int iRowIndex, string PartCode)
+		{
+			DataGridViewRow Row = dgvTags.Rows[iRowIndex];
+			RowTag ThisRowTag = (RowTag)Row.Tag;
+			int ItemID = string.IsNullOrEmpty(PartCode) ? 0 : Math.Max(0, m_oBaseDataAccess.GetInventoryItemIDByCode(PartCode));
+			DataRowView RowView = (DataRowView)Row.DataBoundItem;
+			if (RowView != null)
+			{
+				RowView.Row["ID"] = (ItemID == 0) ? DBNull.Value : (object)ItemID;
+			}
+			if (ItemID == ThisRowTag.ItemMasterID)
+			{
+				return;
+			}
+			ThisRowTag.ItemMasterID = ItemID;
+			ThisRowTag.AvailableLocations = (ItemID == 0) ? new ItemLocationList() : m_oBaseDataAccess.GetItemLocation(ItemID);
+			DataGridViewComboBoxCell LocationCell = (DataGridViewComboBoxCell)Row.Cells[colLocation.Index];
+			bool bFoundIt = false;
+			if (LocationCell.Value != null && LocationCell.Value != DBNull.Value)
+			{
+				int BranchID = Convert.ToInt32(LocationCell.Value);
+				foreach (ItemLocation Data in ThisRowTag.AvailableLocations)
+				{
+					if (Data.BranchID == BranchID)
+					{
+						bFoundIt = true;
+						break;
+					}
+				}
+			}
+			if (!bFoundIt)
+			{
+				LocationCell.Value = 0;
+			}
+			if (ItemID > 0)
+			{
+				MergeUnitsOfMeasure(ItemID);
+				m_bsFilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
+				m_bsUnfilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
+				m_bsFilteredUnitsOfMeasure.Filter = String.Format("ItemMasterID = {0}", ItemID);
+				foreach (DataRowView View in m_bsFilteredUnitsOfMeasure.List)
+				{
+					if (Convert.ToBoolean(View["IsStockUoM"]))
+					{
+						Row.Cells[cbcUom.Index].Value = Convert.ToInt32(View["UnitID"]);
+						break;
+					}
+				}
+			}
+			ValidateSubLocationFromLocation(iRowIndex);
+		}
+
 		#region Virtual Methods
 		/// <summary>
 		/// Clean up any resources being used.
@@ -1441,7 +1496,7 @@ namespace ZALDETIA.ItemMasterControl
 						newRow["TagNumber"] = RowContent.Length > colTagNumber.Index ? RowContent[colTagNumber.Index] : null;
 						// Pasted counts are taken as display-unit values, since NewTagInfo holds
 						// display values until Accept.
-						newRow["TagCount"] = RowContent.Length > colCount.Index ? RowContent[colCount.Index] : null;
+						newRow["TagCount"] = RowContent.Length > colCount.Index && !string.IsNullOrWhiteSpace(RowContent[colCount.Index]) ? (object)RowContent[colCount.Index] : DBNull.Value;
 						newRow["TagNotes"] = RowContent.Length > colNotes.Index ? RowContent[colNotes.Index] : null;
 						int itemId = m_oBaseDataAccess.GetInventoryItemIDByCode(RowContent[colPartCode.Index]);
 						// Stored even when the code is not found; DataIsValid treats any ID at or
@@ -1596,7 +1651,7 @@ namespace ZALDETIA.ItemMasterControl
 									// Uses the location already in this row. A line covering both
 									// columns sets the location first, because columns are written
 									// left to right.
-									List<SubLocation> subLocations = GetSubLocationsForLocation(Convert.ToInt32(dgvTags.Rows[rowIndex + i].Cells[colLocation.Index].Value));
+									List<SubLocation> subLocations = GetSubLocationsForLocation(dgvTags.Rows[rowIndex + i].Cells[colLocation.Index].Value == DBNull.Value ? 0 : Convert.ToInt32(dgvTags.Rows[rowIndex + i].Cells[colLocation.Index].Value));
 									int SubLocationID = 0;
 									foreach (var subLocationCandidate in subLocations)
 									{
@@ -1619,6 +1674,10 @@ namespace ZALDETIA.ItemMasterControl
 								else
 								{
 									dgvTags.Rows[rowIndex + i].Cells[iCurrentColumnIndex].Value = RowCells[j];
+									if (iCurrentColumnIndex == colPartCode.Index)
+									{
+										SetItemForPastedPartCode(rowIndex + i, RowCells[j]);
+									}
 								}
 							}
 						}
@@ -1629,6 +1688,10 @@ namespace ZALDETIA.ItemMasterControl
 				DataIsValid();
 			}
 			catch (FormatException)
+			{
+				MessageBox.Show("The data you pasted is in wrong format for the cells.");
+			}
+			catch (ArgumentException)
 			{
 				MessageBox.Show("The data you pasted is in wrong format for the cells.");
 			}
@@ -1653,6 +1716,9 @@ namespace ZALDETIA.ItemMasterControl
 		#region Method to handle the undo:
 		private void undoPasteToolStripMenuItem_Click(object sender, EventArgs e)
 		{
+			NewTagInfo.ColumnChanging -= NewTagInfo_ColumnChanging;
+			NewTagInfo = tempTagInfo;
+			NewTagInfo.ColumnChanging += NewTagInfo_ColumnChanging;
 			BindingSource bs = new BindingSource();
 			bs.DataSource = new DataView(tempTagInfo);
 			this.dgvTags.DataSource = bs;
