@@ -109,8 +109,8 @@ namespace ZALDETIA.ItemMasterControl
 		private void cboParentLocation_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			this.dgvSubLocations.Rows.Clear();
-			// Index 0 leaves the grid empty; rows are built only for a later entry.
-			if (this.cboParentLocation.SelectedIndex > 0)
+			// No selection leaves the grid empty; index 0 lists all locations.
+			if (this.cboParentLocation.SelectedIndex >= 0)
 			{
 				ParentLocationInfo parentLoc = (ParentLocationInfo)this.cboParentLocation.SelectedItem;
 				bool displayAll = parentLoc.ForAllLocations;
@@ -136,6 +136,7 @@ namespace ZALDETIA.ItemMasterControl
 																				   subLocation.Quantity.ToString() });
 
 							DataGridViewRow row = this.dgvSubLocations.Rows[iIndex];
+							row.Tag = subLocation;
 							if (subLocation.SubLocationIsDeleted)
 							{
 								// Red marks sub-locations flagged deleted that are still linked to
@@ -232,9 +233,10 @@ namespace ZALDETIA.ItemMasterControl
 			if (!System.IO.File.Exists(this.m_sPreferenceFile))
 				return;
 
+			XmlTextReader reader = null;
 			try
 			{
-				XmlTextReader reader = new XmlTextReader(this.m_sPreferenceFile);
+				reader = new XmlTextReader(this.m_sPreferenceFile);
 				reader.DtdProcessing = DtdProcessing.Prohibit;
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.Load(reader);
@@ -256,6 +258,11 @@ namespace ZALDETIA.ItemMasterControl
 			{
 				Console.WriteLine(ex.Message);
 			}
+			finally
+			{
+				if (reader != null)
+					reader.Close();
+			}
 		}
 
 		private void tsbUnlink_Click(object sender, EventArgs e)
@@ -267,9 +274,8 @@ namespace ZALDETIA.ItemMasterControl
 				return;
 			}
 
-			// The row is matched by the Name in column 1. If several sub-locations share a name,
-			// the first in the list is taken. First throws if none matches.
-			SubLocationForItem selectedItem = m_oItemInfo.First(ii => ii.Name == selectedDataGrid.Cells[1].Value.ToString());
+			// The row carries the sub-location it was built from in its Tag.
+			SubLocationForItem selectedItem = (SubLocationForItem)selectedDataGrid.Tag;
 			// Only Yes proceeds; No and Cancel both abort.
 			if (System.Windows.Forms.MessageBox.Show((selectedItem.Quantity != 0 ? string.Format("A quantity of {0} still remains in the selected sub location. Are you sure you want to unlink this part from sub location {1}?", selectedItem.Quantity, selectedItem.Name) : string.Format("Are you sure you want to unlink this part from sub location {0}?", selectedItem.Name))
 													 + Environment.NewLine + Environment.NewLine 
