@@ -204,11 +204,16 @@ namespace ZALDETIA.ItemMasterControl
 					newForm.NameShipMethod = item.Name;
 					if(newForm.ShowDialog()==DialogResult.OK)
 					{
+						string oldName = item.Name;
 						item.Name = newForm.NameShipMethod;
 						if(m_oDataAccess.SavePOShipMethod(item))
 						{
 							// The list text changes only when the save reports success.
 							lstDetail.SelectedItems[0].Text = item.Name;
+						}
+						else
+						{
+							item.Name = oldName;
 						}
 					}
 					newForm.Close();
