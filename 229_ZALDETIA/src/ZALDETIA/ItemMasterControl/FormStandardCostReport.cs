@@ -704,7 +704,16 @@ namespace ZALDETIA.ItemMasterControl
             if (this.CheckFilterCriteria())
             {
                 //reset the tab control to blank slate
+                List<TabPage> oOldPages = new List<TabPage>();
+                foreach (TabPage tp in this.tcItems.TabPages)
+                {
+                    oOldPages.Add(tp);
+                }
                 this.tcItems.TabPages.Clear();
+                foreach (TabPage tp in oOldPages)
+                {
+                    tp.Dispose();
+                }
                 this.tcItems.Visible = false;
 
                 this.SearchForParts();
