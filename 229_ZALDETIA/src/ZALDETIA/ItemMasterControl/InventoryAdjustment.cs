@@ -91,7 +91,7 @@ namespace ZALDETIA.ItemMasterControl
                                 default,
                                 userID,
                                 default,
-                                default,
+                                Inventory.IIT,
                                 TransactionSources.WorkOrder,
                                 default,
                                 default,
