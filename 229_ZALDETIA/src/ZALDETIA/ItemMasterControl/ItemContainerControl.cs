@@ -51,8 +51,7 @@ namespace ZALDETIA.ItemMasterControl
 			base.Dispose(disposing);
 		}
 		/// <summary>
-		/// LoadInput appends rows without clearing the list, so a second call shows every row
-		/// twice.
+		/// LoadInput clears the list before adding rows, so a second call replaces the rows.
 		/// </summary>
 		public void Initialize(List<ItemContainer> p_alItem)
 		{
@@ -101,6 +100,7 @@ namespace ZALDETIA.ItemMasterControl
 		/// </summary>
 		private void LoadInput()
 		{
+			this.listView1.Items.Clear();
 			for(int i=0;i< m_alItemContainer.Count;++i)
 			{
 				System.Windows.Forms.ListViewItem lvLocationItem = new System.Windows.Forms.ListViewItem(m_alItemContainer[i].LocationBranchName);
@@ -190,8 +190,12 @@ namespace ZALDETIA.ItemMasterControl
 
 		private void btnJournal_Click(object sender, System.EventArgs e)
 		{
-			// The journal opens for the first entry's ContainerID, so the list must hold at least
-			// one entry.
+			// The journal opens for the first entry's ContainerID; nothing opens when the list is
+			// empty.
+			if (m_alItemContainer.Count == 0)
+			{
+				return;
+			}
 			FormContainerJournal frmContainerJournal = new FormContainerJournal(m_alItemContainer[0].ContainerID, m_oDataAccess);
 			frmContainerJournal.ShowDialog(this);
 			frmContainerJournal.Hide();
