@@ -96,6 +96,8 @@ namespace ZALDETIA.ItemMasterControl
         /// </summary>
         private void InitializeItemMasterControl()
         {
+            if (this.itemMasterControl1 != null)
+                return;
             this.itemMasterControl1 = new ZALDETIA.ItemMasterControl.ItemMasterControl(this.m_clsAppObject);
             this.SuspendLayout();
             // 
@@ -423,7 +425,7 @@ namespace ZALDETIA.ItemMasterControl
 
                 // Rebinding as an edit makes later saves update the record instead of creating it
                 // again.
-                oAEIM.Initialize(true, oAEIM.ModifiedItem, m_alItemMasterGroups, m_oDA);
+                oAEIM.Initialize(true, oAEIM.ModifiedItem, m_oDA.GetAllInventoryItemGroupsComboBox(), m_oDA);
 
                 int iIndex = this.itemMasterControl1.SelectedTabPageIndex;
                 // The tag is rekeyed to the new ItemID so IsPanelItemExist finds the tab and the
@@ -684,6 +686,7 @@ namespace ZALDETIA.ItemMasterControl
                     // The copy runs only when the dialog returned OK with a non-empty code.
                     if (oFormCopyItemMaster.newPartNumber != string.Empty && oFormCopyItemMaster.isOK)
                     CopySelectedControl(oFormCopyItemMaster.CopyLocation, oAEIM.OriginalItem, oFormCopyItemMaster.newPartNumber);
+                    oFormCopyItemMaster.Dispose();
                     break;
                 case "ItemMasterSummary":
                     break;
