@@ -528,7 +528,17 @@ namespace ZALDETIA.PurchasingControl
 			    string reportPath = temp.Substring(0, temp.LastIndexOf("\\")) + "\\" + Guid.NewGuid() + ".xml";
 
 			    // CreateDataSource! Creates the reporting xml file.
-			    CreateDataSource(reportPath);
+			    try
+			    {
+				    CreateDataSource(reportPath);
+			    }
+			    catch
+			    {
+				    this.Cursor = Cursors.Default;
+				    if (System.IO.File.Exists(reportPath))
+					    System.IO.File.Delete(reportPath);
+				    throw;
+			    }
 
 			    ZALDETIA.Reporting.Invoice reportForm = new ZALDETIA.Reporting.Invoice();
 			    reportForm.DisplayReport(reportPath, activeReport.Name, activeReport.Definition, activeReport.RecordSetPattern, new ActiveReportList(m_oBusinessLogic.GetAllPurchaseOrderReports().ToArray(typeof(ActiveReport)))); 
@@ -553,6 +563,8 @@ namespace ZALDETIA.PurchasingControl
 		{
 			// write out the information
 			System.Xml.XmlTextWriter oXml = new System.Xml.XmlTextWriter(Path, null);
+			try
+			{
 			oXml.Formatting = System.Xml.Formatting.Indented;
 
 			// Root Element
@@ -670,6 +682,12 @@ namespace ZALDETIA.PurchasingControl
 			oXml.Flush();
 			oXml.Close();
 			oXml = null;
+			}
+			finally
+			{
+				if (oXml != null)
+					oXml.Close();
+			}
 
 		}
 
