@@ -27,6 +27,7 @@ namespace ZALDETIA.PurchasingControl
 
 		private PurchaseLot					m_oLot;
 		private VendorPart					m_oVendorPart;
+		private InventoryItemLimitedInfo	m_oActivatedItem;
 		private VendorPartList				m_alVendorParts;
 		private ArrayList					m_alItemMasterGroups;
 		#endregion
@@ -589,7 +590,7 @@ namespace ZALDETIA.PurchasingControl
 			
 					// The vendor text boxes stay read-only until an item is activated, so this
 					// flag can only be true after m_oVendorPart has been assigned there.
-					if(m_bVendorPartDirty) 
+					if(m_bVendorPartDirty && m_oActivatedItem == oIILI) 
 					{
 						m_oVendorPart.VendorID			= m_gVendorID;
 						m_oVendorPart.ItemID			= oIILI.ItemID;
@@ -650,6 +651,7 @@ namespace ZALDETIA.PurchasingControl
 				// dropping any unsaved edit.
 				txtQuantity.Text				= m_oLot.QuantityOrdered.ToString();
 
+				m_oActivatedItem				= oIILI;
 				m_oVendorPart					= this.FindVendorPart(oIILI.ItemID);
 
 				if(m_oVendorPart == null) 
