@@ -594,7 +594,6 @@ namespace ZALDETIA.VendorControl
                         m_oDealerVendor.Name = m_oVendor.Name;
                     }
 
-                    m_oDealerVendor.Name = m_oVendor.Name;
                     // The ID is 0 for "<New>" and the existing dealer vendor's ID otherwise.
                     m_oDealerVendor.ID = Convert.ToInt32(cbxDealerVendors.SelectedValue);
                     m_oDealerVendor.Type = (TormeVex.DealerVendor.DealerVendorType)cbxType.SelectedItem;
@@ -1285,7 +1284,9 @@ namespace ZALDETIA.VendorControl
                     // cursor on every path.
                     if (selectedImage.Height != maxSize || selectedImage.Width != maxSize)
                     {
-                        selectedImage = TormeVex.UIHelper.ResizeImage(selectedImage, maxSize, maintainAspectRatio);
+                        System.Drawing.Image resizedImage = TormeVex.UIHelper.ResizeImage(selectedImage, maxSize, maintainAspectRatio);
+                        selectedImage.Dispose();
+                        selectedImage = resizedImage;
                     }
 
                     pctIcon.Image = selectedImage;
