@@ -203,10 +203,9 @@ namespace CydeTro.Charges {
                                 currentanswerid.InnerText = question.answer.ID.ToString();
                         }
                         XmlNode currentstringvalue = node.SelectSingleNode("currentstringvalue/@Value");
-                        // If the node exists but the configured string is null, this falls through
-                        // to the else branch and appends a second currentstringvalue element
-                        // rather than updating the existing one.
-                        if (currentstringvalue != null && question.answer.StringValue != null)
+                        // If the node exists it is updated, even when the configured string is
+                        // null; otherwise a new currentstringvalue element is appended.
+                        if (currentstringvalue != null)
                             currentstringvalue.InnerText = ReplaceWildcards(question.answer.StringValue);
                         else {
                             currentstringvalue = node.AppendChild(LIM_doc.CreateElement("currentstringvalue"));
@@ -214,9 +213,8 @@ namespace CydeTro.Charges {
                             currentstringvalue.Attributes["Value"].Value = ReplaceWildcards(question.answer.StringValue);
                         }
                         XmlNode answername = node.SelectSingleNode("answername/@Value");
-                        // The same fall-through applies here: a null AnswerName with an existing
-                        // answername node appends a duplicate element.
-                        if (answername != null && question.answer.AnswerName != null)
+                        // The same holds for the answer name.
+                        if (answername != null)
                             answername.InnerText = ReplaceWildcards(question.answer.AnswerName);
                         else {
                             answername = node.AppendChild(LIM_doc.CreateElement("answername"));
