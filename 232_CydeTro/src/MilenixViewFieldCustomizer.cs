@@ -87,7 +87,7 @@ namespace CydeTro
                         sConnectionStringMilenix = string.Format("server={0};database={1};", node.Attributes["Server"].Value, node.Attributes["Database"].Value);
 
                         // Credentials are required once a connection setting is found; without
-                        // them the string stays half built but is still non-null.
+                        // them loading fails and the string is reset to null.
                         node = doc.SelectSingleNode("/CONFIGURATION/Credentials/Credential[@Key='FENMERODatabaseAdmin']");
                         if (node == null)
                         {
@@ -106,6 +106,7 @@ namespace CydeTro
                 catch (Exception ex)
                 {
                     // Errors are shown to the user, not rethrown, so construction still succeeds.
+                    sConnectionStringMilenix = null;
                     ShowMessageBox("Error Loading Milenix configuration file: \n\n" + ex.Message, "Programming Points Error", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1);
                 }
             }
