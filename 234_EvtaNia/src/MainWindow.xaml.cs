@@ -552,7 +552,7 @@ namespace EvtaNia
 
             var tasksList = await _GraphAPI.GetListItems(Shared.SiteId, Shared.TasksList.Id,
                 select: $"fields($select=Id,Created,Modified,{String.Join(",", new[] { "CS_x0020_Tasks_x0020_Status", "CS_x0020_Tasks_x0020_Contact", "AssignedTo", "Body", "CS_x0020_Tasks_x0020_Category", "CS_x0020_Tasks_x0020_Tracking_x0" })})",
-                filter: $"fields/{"Associated_x0020_Quote"}Id eq {Shared.QuoteSharePointID}",
+                filter: $"fields/{"Associated_x0020_Quote"}LookupId eq {Shared.QuoteSharePointID}",
                 orderBy: "fields/Created desc",
                 top: 100
                 );
@@ -771,14 +771,22 @@ namespace EvtaNia
             //past all type checks
             btnSubmit.IsEnabled = false;
 
-            // The task is started and never awaited. CreateTask handles its own errors, re-enables
-            // the button and shuts the app down on success, so the empty continuation has nothing
-            // to do.
+            // The task is started and never awaited. CreateTask handles submission errors, re-enables
+            // the button and shuts the app down on success. The continuation reports any other error
+            // and re-enables the button.
             ConfiguredTaskAwaitable task = CreateTask(title, description, type).ConfigureAwait(false);
             ConfiguredTaskAwaitable.ConfiguredTaskAwaiter awaiter = task.GetAwaiter();
             awaiter.OnCompleted(() => 
             {
-                
+                try
+                {
+                    awaiter.GetResult();
+                }
+                catch (Exception ex)
+                {
+                    DisplayMessage("An error occurred during submission.\n\n Please contact ProQuote Support for further assistance.\n\n Error Details:\n" + ex.Message, MessageBoxImage.Error);
+                    Dispatcher.Invoke(() => { btnSubmit.IsEnabled = true; });
+                }
             });
 
         }
@@ -912,8 +920,17 @@ namespace EvtaNia
                 // FillExistingTasks may finish on a thread-pool thread, so BuildTasksView is
                 // marshalled to the UI thread. ExpandWindow starts at once and does not wait for
                 // the data, so the list fills in while the window is still widening.
-                FillExistingTasks().ConfigureAwait(false).GetAwaiter().OnCompleted(() =>
+                var fillAwaiter = FillExistingTasks().ConfigureAwait(false).GetAwaiter();
+                fillAwaiter.OnCompleted(() =>
                 {
+                    try
+                    {
+                        fillAwaiter.GetResult();
+                    }
+                    catch (Exception ex)
+                    {
+                        DisplayMessage("Error retrieving existing tasks. Please contact ProQuote Support. \n\n" + ex.Message, MessageBoxImage.Error, "Quote Help Error");
+                    }
                     Dispatcher.Invoke(() =>
                     {
                         BuildTasksView();
