@@ -148,10 +148,9 @@ namespace ZALDETIA.SchedulerNET.Modeling
                         if (m.StartDate.ToShortDateString() == oCell.CellDate.ToShortDateString()
                             && m.ShiftInstanceData.ShiftInstanceID == si.ShiftInstanceID)
                         {
-                            Bitmap myBitmap = new Bitmap(imageList1.Images[0]);
-                            // GetHicon creates an unmanaged icon handle each time a shift is
-                            // marked. This runs for every marked shift on every calendar reload.
-                            shift.ShiftIcon = Icon.FromHandle(myBitmap.GetHicon());
+                            // The marker icon is created once and shared by every marked shift,
+                            // so calendar reloads do not create further unmanaged icon handles.
+                            shift.ShiftIcon = GetMarkIcon();
                             break;
                         }
                     }
@@ -190,6 +189,21 @@ namespace ZALDETIA.SchedulerNET.Modeling
                 }
             }
             ((Control)myMonthCalendar1).Refresh();
+        }
+
+        private Icon m_oMarkIcon;
+
+        private Icon GetMarkIcon()
+        {
+            if (m_oMarkIcon == null)
+            {
+                using (Image oImage = imageList1.Images[0])
+                using (Bitmap myBitmap = new Bitmap(oImage))
+                {
+                    m_oMarkIcon = Icon.FromHandle(myBitmap.GetHicon());
+                }
+            }
+            return m_oMarkIcon;
         }
 
         /// <summary>
@@ -721,6 +735,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
             myMonthCalendar1.CurrentMonth = dtCompletionDate.Value;
             LoadData();
             LoadShiftsIntoCalender();
+            listDates.Items.Clear();
             if (ScheduleSelected != null)
                 ScheduleSelected(new MasterScheduleData());
         }
