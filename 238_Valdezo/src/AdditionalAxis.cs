@@ -278,9 +278,8 @@ namespace Valdezo
 				if(this.ScaleType != AxisScaleTypes.Log)
 					return value;
 
-				// Logarithmic mapping relies on logMin and logMax, which PreRenderInfo sets only
-				// in its branch for a log scale with a non-value label type. It divides by logMax
-				// - logMin, so equal bounds give infinity or NaN.
+				// Logarithmic mapping relies on logMin and logMax, which PreRenderInfo sets. It
+				// divides by logMax - logMin, so equal bounds give infinity or NaN.
 				double rev = this.GetLogValue(value);
 				if(this.AxisType == AxisTypes.Horizontal)
 				{
@@ -405,9 +404,9 @@ namespace Valdezo
 								this.dataBound, this.XUnitScale);
 							labels = logBuilder.GetInstance();
 
-							// On a log scale, the out range is converted back from exponents to
-							// powers of Logbase. Start rounds down and Stop rounds up, as the
-							// false and true flags select.
+							// On a log scale, the out range is given as the exponents of Logbase
+							// that bound Start and Stop. Start rounds down and Stop rounds up, as
+							// the false and true flags select.
 							if(!test)
 							{
 								outMin = ScaleManager.Log2Power(
@@ -542,9 +541,16 @@ namespace Valdezo
 				}
 				else
 				{
-					// This is the only place logMin and logMax are set, and only for a log scale
-					// whose label type is not ValueLabel. MapValue reads them for the log
-					// ValueLabel case.
+					// logMin and logMax are set here for a log scale whose label type is not
+					// ValueLabel. The log ValueLabel case sets them below for MapValue; on a log
+					// scale GenerateLabel already gives them as exponents.
+					this.logMin = outMin;
+					this.logMax = outMax;
+				}
+
+				if(this.ScaleType == AxisScaleTypes.Log
+					&& this.LabelType == AxisLabelTypes.ValueLabel)
+				{
 					this.logMin = outMin;
 					this.logMax = outMax;
 				}
@@ -699,7 +705,7 @@ namespace Valdezo
 
 			// A percent step of 100 or more would place no minor line between two major ticks, so
 			// nothing is drawn. A zero or negative step would make the loops below run forever.
-			if(unitType == GridScaleType.Percent && unitScale >= 100)
+			if((unitType == GridScaleType.Percent && unitScale >= 100) || unitScale <= 0)
 				return;
 
 			PointF start = PointF.Empty;
@@ -719,6 +725,11 @@ namespace Valdezo
 					// A Unit step is converted into a pixel step measured along the axis.
 					unitScale = plot.World2Screen(unitScale, 0).X
 						- plot.World2Screen(0, 0).X;
+				}
+				if(unitScale <= 0)
+				{
+					pen.Dispose();
+					return;
 				}
 				start.Y = plot.ViewportBound.Top;
 				end.Y = plot.ViewportBound.Bottom;
@@ -756,6 +767,11 @@ namespace Valdezo
 				{
 					unitScale = Math.Abs(plot.World2Screen(0,unitScale).Y
 						- plot.World2Screen(0, 0).Y) ;
+				}
+				if(unitScale <= 0)
+				{
+					pen.Dispose();
+					return;
 				}
 				start.X = plot.ViewportBound.Left;
 				end.X = plot.ViewportBound.Right;
