@@ -237,7 +237,7 @@ namespace Valdezo.Charts.Area{
 					// Turning Series on rebuilds the styles when their count no longer matches the
 					// series count. Turning it off goes through MakeSeriesStyle too, which drops
 					// the collection.
-					if((seriesCollection==null)||(seriesCollection.Count!=this.NumSeries))
+					if(!value||(seriesCollection==null)||(seriesCollection.Count!=this.NumSeries))
 						this.MakeSeriesStyle();
 					OnPropertiesChanged(EventArgs.Empty);
 				}
@@ -308,7 +308,6 @@ namespace Valdezo.Charts.Area{
 					if(WebMode == false)
 						cols[i].FillObject.BackColor = seriesColor[i];
 					else cols[i].FillObjectWeb.BackColor = seriesColor[i];
-					cols[i].ValueChanged += new EventHandler(CollectionProperties_ItemChanged);
 				}
 				// Clear raises no Changed event, so the AddRange that follows sends the only
 				// notification.
@@ -346,6 +345,9 @@ namespace Valdezo.Charts.Area{
 			dropLineColor = Color.Black;
 			outline = true;
 			stacked = true;
+			curve = false;
+			dropLine = false;
+			dashStyle = DashStyle.Solid;
 			// Setting Series to false also drops the series style collection.
 			Series = false;
 		}
@@ -409,7 +411,7 @@ namespace Valdezo.Charts.Area{
 		public BackgroundSeriesStyle this[int index] {
 			get {
 				if(index < 0 || index >= InnerArray.Count)
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+					throw new ArgumentOutOfRangeException("index", index, String.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 				return (BackgroundSeriesStyle)(this.InnerArray[index]);
 			}	
 			set {
@@ -417,7 +419,7 @@ namespace Valdezo.Charts.Area{
 				// OnAdd fails on the cast or the event wiring.
 				if(value == null) throw new ArgumentNullException("value");
 				if(index < 0 || index >= InnerArray.Count)
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+					throw new ArgumentOutOfRangeException("index", index, String.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 				InnerArray[index] = (BackgroundSeriesStyle)value;
 				OnChanged();
 			}
@@ -490,6 +492,7 @@ namespace Valdezo.Charts.Area{
 		public void RemoveAt(int index){
 			if(index < 0 || index >= InnerArray.Count)
 				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+			((BackgroundSeriesStyle)InnerArray[index]).ValueChanged -= changedEvent;
 			InnerArray.RemoveAt(index);
 			OnChanged();
 		}
@@ -501,11 +504,13 @@ namespace Valdezo.Charts.Area{
 
 		public void Insert(int index, object item){
 			if(item == null) throw new ArgumentNullException(String.Format("Invalid Argument {0}: {1}", "value", "null"));
-			// An index equal to Count is rejected, so Insert cannot append. Use Add for that. The
-			// inserted item gets no ValueChanged wiring or WebMode.
-			if(index < 0 || index >= InnerArray.Count)
+			// An index equal to Count appends. The inserted item gets the ValueChanged wiring and
+			// WebMode that Add gives.
+			if(index < 0 || index > InnerArray.Count)
 				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
 			InnerArray.Insert(index,item);
+			((BackgroundSeriesStyle)item).ValueChanged += changedEvent;
+			((ISupportWebMode)item).WebMode = owner.WebMode;
 			OnChanged();
 		}
 
@@ -548,9 +553,10 @@ namespace Valdezo.Charts.Area{
 		}
 
 		void OnAddRange() {
-			// Loops over every item, not just the new ones, so items already present get the
-			// handler attached again and it fires more than once for them.
+			// Loops over every item, not just the new ones; the handler is taken off first, so
+			// items already present keep it once.
 			for(int i = 0; i < Count;i++){
+				((BackgroundSeriesStyle)this[i]).ValueChanged -= changedEvent;
 				((BackgroundSeriesStyle)this[i]).ValueChanged += changedEvent;
 				((ISupportWebMode)this[i]).WebMode = owner.WebMode;
 			}
