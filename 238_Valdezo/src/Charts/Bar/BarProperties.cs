@@ -55,7 +55,7 @@ namespace Valdezo.Charts.Bar
 
 		/// <summary>
 		/// Copies spacing, cylinder, stacked, series and series styles, returning false if any step
-		/// throws. Styles are appended, not replaced, so they duplicate if this already has some.
+		/// throws. Existing styles are replaced by those of the source.
 		/// Setting Series first may already build a fresh style list.
 		/// </summary>
 		public bool Clone(BarProperties barProperties)
@@ -67,6 +67,7 @@ namespace Valdezo.Charts.Bar
 				this.GroupSpacing = barProperties.GroupSpacing;
 				this.Stacked = barProperties.Stacked;
 				this.Series = barProperties.Series;
+				this.SeriesStyle.Clear();
 				// Copies the same style object references into this list.
 				this.SeriesStyle.AddRange((BackgroundSeriesStyle[]) barProperties.SeriesStyle.InnerArray.ToArray(typeof(BackgroundSeriesStyle)));
 				return true;
@@ -347,11 +348,17 @@ namespace Valdezo.Charts.Bar
 		#region public void Reset()
 		public override void Reset()
 		{
+			bool wasStacked = stacked;
 			spaceBetweenGroup = 10;
 			cylinder = false;
 			unitBar = false;
 			barspacing = 0;
 			series = false;
+			stacked = false;
+			roundCorner = 10;
+			if (wasStacked)
+				OnStackedChanged(EventArgs.Empty);
+			OnPropertiesChanged(EventArgs.Empty);
 		}
 		#endregion
 		#endregion
