@@ -33,7 +33,7 @@ namespace Valdezo.Charts.Bar
 			get
 			{	
 				if (index < 0 || index >= InnerArray.Count)
-					throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}", "index", index.ToString());
+					throw new ArgumentOutOfRangeException ("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 
 				return (BackgroundSeriesStyle) InnerArray[index];
 			}
@@ -43,7 +43,7 @@ namespace Valdezo.Charts.Bar
 					throw new ArgumentNullException("value"); 
 
 				if (index < 0 || index >= InnerArray.Count)
-					throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}", "index", index.ToString());
+					throw new ArgumentOutOfRangeException ("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 
 				InnerArray[index] = value;
 
@@ -104,6 +104,7 @@ namespace Valdezo.Charts.Bar
 			if (index < 0 || index >= InnerArray.Count)
 				throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}", "index", index.ToString());
 			
+			this[index].ValueChanged-=this.OnItemValueChanged;
 			InnerArray.RemoveAt(index);
 			OnChanged();
 		}
@@ -120,13 +121,15 @@ namespace Valdezo.Charts.Bar
 			if (item == null)
 				throw new ArgumentNullException (string.Format("Invalid Argument {0}: {1}","value","null"));
 
-			// Inserting at Count is rejected, so Insert cannot append and cannot add to an empty
-			// list.
-			if (index < 0 || index >= InnerArray.Count)
+			// Inserting at Count appends, so Insert can also add to an empty list.
+			if (index < 0 || index > InnerArray.Count)
 				throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}", "index", index.ToString());
 
 			Valdezo.Utils.Debug.MDebug.Log(" Addd ");
 			InnerArray.Insert(index, item);
+			this[index].ValueChanged-=this.OnItemValueChanged;
+			this[index].ValueChanged+=this.OnItemValueChanged;
+			((Valdezo.Glib.Design.ISupportWebMode)this[index]).WebMode = owner.WebMode;
 			OnChanged();
 		}
 
@@ -139,11 +142,12 @@ namespace Valdezo.Charts.Bar
 		}
 
 		/// <summary>
-		/// Clear raises no Changed event and leaves the old items' handlers attached.
+		/// Clear leaves the old items' handlers attached.
 		/// </summary>
 		public void Clear()
 		{
 			InnerArray.Clear();
+			OnChanged();
 		}
 
 		public bool Contains(object item)
@@ -190,19 +194,20 @@ namespace Valdezo.Charts.Bar
 		private void OnAdd()
 		{
 			// Wires the new item to Changed and gives it the owner's web mode.
-			this[this.Count-1].ValueChanged+=this.Changed;
+			this[this.Count-1].ValueChanged-=this.OnItemValueChanged;
+			this[this.Count-1].ValueChanged+=this.OnItemValueChanged;
 			((Valdezo.Glib.Design.ISupportWebMode)this[this.Count-1]).WebMode = owner.WebMode;
 		}
 
 		/// <summary>
-		/// Walks every item, not only the new ones, so items added earlier get Changed attached
-		/// again and fire it once for each time.
+		/// Walks every item, not only the new ones; each item is wired to Changed only once.
 		/// </summary>
 		private void OnAddRange()
 		{
 			for (int i=0; i<this.Count; i++)
 			{
-				this[i].ValueChanged+=this.Changed;
+				this[i].ValueChanged-=this.OnItemValueChanged;
+				this[i].ValueChanged+=this.OnItemValueChanged;
 				((Valdezo.Glib.Design.ISupportWebMode)this[i]).WebMode = owner.WebMode;
 			}
 		}
@@ -211,6 +216,12 @@ namespace Valdezo.Charts.Bar
 		{
 			if (Changed!= null)
 				Changed(this, EventArgs.Empty);
+		}
+
+		private void OnItemValueChanged(object sender, EventArgs e)
+		{
+			if (Changed!= null)
+				Changed(sender, e);
 		}
 	}
 }
