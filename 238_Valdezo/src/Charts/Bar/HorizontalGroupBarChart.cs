@@ -432,6 +432,8 @@ namespace Valdezo.Charts.Bar
 					#endregion
 				}
 			}
+			if(drawLine!=null)
+				drawLine.Dispose();
 		}
 
 		/// <summary>
