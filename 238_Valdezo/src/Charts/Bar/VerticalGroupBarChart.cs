@@ -414,6 +414,8 @@ namespace Valdezo.Charts.Bar
 					}
 				}
 			}
+
+			if (p != null) p.Dispose();
 		}
 
         /// <summary>
