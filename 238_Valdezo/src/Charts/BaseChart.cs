@@ -493,9 +493,9 @@ namespace Valdezo.Charts
 			get{return chartData;}
 			set
 			{
-				// The new data is stored and bound only when a layout exists, the value differs,
-				// and data was already present. Otherwise the assignment is ignored.
-				if(chartDataLayout != null && this.chartData != value && this.chartData != null)
+				// The new data is stored and bound whenever the value differs. Otherwise the
+				// assignment is ignored.
+				if(this.chartData != value)
 				{
 					this.chartData = value;
 					BindData();
@@ -1077,13 +1077,13 @@ namespace Valdezo.Charts
 		protected override void OnPaint(PaintEventArgs pe)
 		{
 			WriteLog(" ( BaseChart ) OnPaint ");
+			Graphics g = null;
+			Bitmap tempBitmap = null;
 			try
 			{
 				//DataProcessing
 				PreRender();
 
-				Graphics g ;
-				Bitmap tempBitmap = null;
 
 				// With double buffering, the chart is drawn into a bitmap the size of the client
 				// area and then copied to the screen in one step.
@@ -1120,16 +1120,15 @@ namespace Valdezo.Charts
 					{ 
 						ImageAttributes attributes = new ImageAttributes();
 
-						// Each input channel row has zero weight, so no output color depends on
-						// the source color. The last row adds 0.5 to red, green and blue, so every
-						// pixel becomes the same mid gray. Alpha passes through with weight 1, so
-						// the shape of what was drawn survives only in its transparency.
+						// Each output channel takes the weighted luminance of the source red,
+						// green and blue, so every pixel becomes its gray equivalent. Alpha passes
+						// through with weight 1.
 						float[][] colorMatrixElements = { 
-															new float[] {0f,  0f,  0f,  0,  0},
-															new float[] {0f,  0f,  0f,  0,  0},
-															new float[] {0f,  0f,  0f,  0,  0}, 
+															new float[] {0.3f,  0.3f,  0.3f,  0,  0},
+															new float[] {0.59f,  0.59f,  0.59f,  0,  0},
+															new float[] {0.11f,  0.11f,  0.11f,  0,  0}, 
 															new float[] {0f,  0f,  0f,  1,  0},       
-															new float[] {0.5f,  0.5f,  0.5f,  0,  1}};
+															new float[] {0f,  0f,  0f,  0,  1}};
            
 						ColorMatrix gray = new ColorMatrix(colorMatrixElements);
 
@@ -1146,10 +1145,6 @@ namespace Valdezo.Charts
 						pe.Graphics.DrawImage(tempBitmap,0,0);
 					}
 
-					// The buffer and its Graphics are released only on the success path. On an
-					// exception they stay undisposed.
-					tempBitmap.Dispose();
-					g.Dispose();
 				}
 
 				Post_Layout();
@@ -1162,6 +1157,16 @@ namespace Valdezo.Charts
 				pe.Graphics.DrawString("Error Occure : \n" + ex.Message.ToString() + " Stack Dump " + ex.StackTrace.ToString(), new Font( "Tahoma", 10 ), Brushes.Red, this.ClientRectangle );
 				if ( !MDebug.showMessage )
 					MDebug.SendError( ex.Message.ToString() + " Stack Dump " + ex.StackTrace.ToString(), MDebug.Level.Red);
+			}
+			finally
+			{
+				// The buffer and its Graphics are released whether or not painting succeeded.
+				if(tempBitmap != null)
+				{
+					if(g != null)
+						g.Dispose();
+					tempBitmap.Dispose();
+				}
 			}
 		}
 
@@ -1235,12 +1240,14 @@ namespace Valdezo.Charts
 
 		public void ExportImage(string filename, System.Drawing.Imaging.ImageFormat format, BackgroundStyle background)
 		{
-			// FileMode.CreateNew throws when the file already exists. The stream is not closed if
-			// exporting throws.
-			Stream stream = new FileStream(filename, FileMode.CreateNew);
-			ExportImage(stream, format, background);
-			stream.Flush();
-			stream.Close();
+			// FileMode.CreateNew throws when the file already exists. The stream is closed even
+			// if exporting throws.
+			using (Stream stream = new FileStream(filename, FileMode.CreateNew))
+			{
+				ExportImage(stream, format, background);
+				stream.Flush();
+				stream.Close();
+			}
 		}
 
 		#region DataBind
@@ -1293,7 +1300,7 @@ namespace Valdezo.Charts
 			// of 40 give (0, 0, 9, 42).
 			if(data.GetDataMin() < 0)
 				range = ApproximateValue(new RectangleF((float)data.GetDataMin(), (float)data.GetDataMin(),
-					data.GetColumnCount() - 1, (float)data.GetDataMax() - (float)ChartData.GetDataMin()) );
+					data.GetColumnCount() - 1, (float)data.GetDataMax() - (float)data.GetDataMin()) );
 			else
 				range = new RectangleF(0, 0,
 					ApproximateSize(data.GetRowCount(), 90),
@@ -1344,10 +1351,13 @@ namespace Valdezo.Charts
 				// bitmap. Nothing on screen changes from this call.
 				bDemoData = true;
 				
-				// The Graphics and bitmap here are never shown or disposed.
-				Graphics graph = Graphics.FromImage(new Bitmap(this.Width,this.Height));
+				// The Graphics and bitmap here are never shown.
+				Bitmap temp = new Bitmap(this.Width,this.Height);
+				Graphics graph = Graphics.FromImage(temp);
 				graph.Clear(Color.White);
 				DrawDataRange(graph);
+				graph.Dispose();
+				temp.Dispose();
 			}		
 		}
 
@@ -1386,6 +1396,8 @@ namespace Valdezo.Charts
 					Graphics graph = Graphics.FromImage(temp);
 					graph.Clear(Color.White);
 					DrawDataRange(graph);
+					graph.Dispose();
+					temp.Dispose();
 					return false;
 				}	
 			}
@@ -1403,7 +1415,7 @@ namespace Valdezo.Charts
 			float increaseX = data.Width  * 0.005f;
 			float increaseY = data.Height * 0.005f;
 
-			return new RectangleF(data.X - increaseX, data.Y - increaseY, data.Width + increaseX, data.Height + increaseX);
+			return new RectangleF(data.X - increaseX, data.Y - increaseY, data.Width + increaseX, data.Height + increaseY);
 		}
 
 		protected virtual float ApproximateSize(float data, float percent)
@@ -1511,7 +1523,8 @@ namespace Valdezo.Charts
 				{
 					// A throwaway bitmap gives a Graphics for text measurement only. In real 3D
 					// the axes measure themselves but take no space from the bound.
-					Graphics graph = Graphics.FromImage(new Bitmap( this.Width, this.Height ));
+					Bitmap measureBitmap = new Bitmap( this.Width, this.Height );
+					Graphics graph = Graphics.FromImage(measureBitmap);
 					graph.SmoothingMode = this.SmoothingMode;
 					graph.TextRenderingHint = this.TextSmoothing;
 				
@@ -1525,6 +1538,7 @@ namespace Valdezo.Charts
 						ZAxis.PreRenderInfo(Plot,graph,RectangleF.Empty);
 
 					graph.Dispose();
+					measureBitmap.Dispose();
 				}
 			}
 			else
@@ -1584,7 +1598,8 @@ namespace Valdezo.Charts
 		private RectangleF DoAxisLayout(RectangleF oldBound)
 		{
 			//graphic for calculate space.
-			Graphics graph = Graphics.FromImage(new Bitmap( this.Width, this.Height ));
+			Bitmap measureBitmap = new Bitmap( this.Width, this.Height );
+			Graphics graph = Graphics.FromImage(measureBitmap);
 			graph.SmoothingMode = this.SmoothingMode;
 			graph.TextRenderingHint = this.TextSmoothing;
 			
@@ -1677,6 +1692,7 @@ namespace Valdezo.Charts
 				Valdezo.Glib.Container.Layout.LayoutUtils.CrossIntersect(this.ClientRectangle,bound,this.YAxis);
 
 			graph.Dispose();
+			measureBitmap.Dispose();
 			return bound;
 		}
 
@@ -2316,13 +2332,13 @@ namespace Valdezo.Charts
 				MDebug.Log( " ( BaseChart ) Set Y - Axis Focus from " + ytop.ToString() + " To " +  yBottom.ToString() );
 
 				// Here yBottom holds Top and ytop holds Bottom. LargeChange takes their difference
-				// when it is above 2 and is 2 otherwise. The scroll value starts from ytop.
-				if(yBottom - ytop > 2)
-					YAxisStyle.ScrollBar.LargeChange = yBottom - ytop;
+				// when it is above 2 and is 2 otherwise. The scroll value starts from yBottom.
+				if(ytop - yBottom > 2)
+					YAxisStyle.ScrollBar.LargeChange = ytop - yBottom;
 				else
 					YAxisStyle.ScrollBar.LargeChange = 2;
 			
-				YAxisStyle.ScrollBar.Value = ytop;
+				YAxisStyle.ScrollBar.Value = yBottom;
 			}
 		}
 		#endregion Operator
