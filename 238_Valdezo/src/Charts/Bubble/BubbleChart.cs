@@ -165,8 +165,8 @@ namespace Valdezo.Charts.Bubble
 
 			for (int i = 0;i < datavalue.Length;i++)
 			{
-				bubblesize[i].Width = (int)(percent[i] * bubblemaxsize.Width / 100.0f);
-				bubblesize[i].Height = (int)(percent[i] * bubblemaxsize.Height / 100.0f);
+				bubblesize[i].Width = dataSum != 0 ? (int)(percent[i] * bubblemaxsize.Width / 100.0f) : 0;
+				bubblesize[i].Height = dataSum != 0 ? (int)(percent[i] * bubblemaxsize.Height / 100.0f) : 0;
 			}
 
 			return bubblesize[index];
@@ -189,7 +189,7 @@ namespace Valdezo.Charts.Bubble
 			for (int i = 0;i < datavalue.Length;i++)
 				percent[i] = (datavalue[i] * 100)/dataSum;
 
-			return percent[index];
+			return dataSum != 0 ? percent[index] : 0;
 		}
 
 		protected override void Render(Graphics g, Plot plot)
@@ -242,12 +242,14 @@ namespace Valdezo.Charts.Bubble
 							filledOutline.Color = Properties.ChartMonoColor;
 							g.DrawEllipse(filledOutline, circle);
 							filledLight.Dispose();
+							filledPathGradient.Dispose();
 
 						}
 						else
 						{
 							SolidBrush filledBrushColor = new SolidBrush(Properties.ChartMonoColor);					
 							g.FillEllipse(filledBrushColor, circle);
+							filledBrushColor.Dispose();
 						}
 					}
 					else
@@ -265,6 +267,7 @@ namespace Valdezo.Charts.Bubble
 							g.FillEllipse(filledPathGradient, circle);
 							g.DrawEllipse(filledOutline, circle);
 							filledLight.Dispose();
+							filledPathGradient.Dispose();
 
 						}
 						else
@@ -279,6 +282,8 @@ namespace Valdezo.Charts.Bubble
 					GraphicsPath drawpath = new GraphicsPath();
 					drawpath.AddEllipse(circle);
 					UpdateToolTip(drawpath, 1, i);
+					filledBrush.Dispose();
+					filledOutline.Dispose();
 				}
 			}
 		}
@@ -335,12 +340,14 @@ namespace Valdezo.Charts.Bubble
 								filledOutline.Color = this.Properties.ChartMonoColor;
 								g.DrawEllipse(filledOutline, circle);
 								filledLight.Dispose();
+								filledPathGradient.Dispose();
 								
 							}
 							else
 							{
 								SolidBrush filledBrushColor = new SolidBrush(Properties.ChartMonoColor);					
 								g.FillEllipse(filledBrushColor, circle);
+								filledBrushColor.Dispose();
 							}
 						}
 						else
@@ -358,6 +365,7 @@ namespace Valdezo.Charts.Bubble
 								g.FillEllipse(filledPathGradient, circle);
 								g.DrawEllipse(filledOutline, circle);
 								filledLight.Dispose();
+								filledPathGradient.Dispose();
 
 							}
 							else
@@ -372,6 +380,8 @@ namespace Valdezo.Charts.Bubble
 						GraphicsPath drawpath = new GraphicsPath();
 						drawpath.AddEllipse(circle);
 						UpdateToolTip(drawpath, 1, i);
+						filledBrush.Dispose();
+						filledOutline.Dispose();
 						
   
 					} //for i	
