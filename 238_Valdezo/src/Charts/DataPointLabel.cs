@@ -321,12 +321,17 @@ namespace Valdezo.Charts
 		/// <param name="point">3Dpoint</param>
 		public virtual bool UpdatePoint(int column,int row,Point3DF point)
 		{
-			// The stored point is only set when the lookup returns an empty DataPoint. In that
-			// case the method returns true.
+			// The stored point is only set when the lookup finds a matching DataPoint. In that
+			// case the method returns true. DataPoint is a struct, so the changed copy is written
+			// back into the list.
 			DataPoint dataPoint=this.Search(column,row);
+			int index=this.datapointItems.LastIndexOf(dataPoint);
 
-			if(dataPoint.IsEmpty)
+			if(index!=-1)
+			{
 				dataPoint.Point=point;
+				this.datapointItems[index]=dataPoint;
+			}
 			else
 				return false;
 
@@ -488,18 +493,18 @@ namespace Valdezo.Charts
 			string txt,Font font,Color color,ValdezoContentAlignment align,float Voffset,float Hoffset,Point3DF pt)
 		{
 
-			// Only the X and Y of the aligned screen-space result are copied back into the 3D
-			// point. Z is kept.
+			// The 3D point is projected to the screen first, so the offsets are applied in
+			// screen space.
 			StringFormat format=new StringFormat();
-			PointF point=new PointF(pt.X,pt.Y);
+			PointF point=this.ConvertPoint(pt.X,pt.Y,pt.Z,plot3D);
 		
 			txt=CustomFormat.ToString(txt);
 			point=DataPointAlignment(point,point,Voffset,Hoffset,align ,format,txt,font,g);
 
-			pt.X=point.X;
-			pt.Y=point.Y;
-
-			plot3D.DrawString3D(g,pt,txt,font,color,format);
+			SolidBrush brush=new SolidBrush(color);
+			g.DrawString(txt,font,brush,point,format);
+			brush.Dispose();
+			format.Dispose();
 		}
 		/// <summary>
 		/// Draw data points
@@ -525,6 +530,7 @@ namespace Valdezo.Charts
 			SolidBrush brush=new SolidBrush(color);
 			g.DrawString(txt,font,brush,pt,format);
 			brush.Dispose();
+			format.Dispose();
 		}
 
 		/// <summary>
@@ -552,6 +558,7 @@ namespace Valdezo.Charts
 			SolidBrush brush=new SolidBrush(color);
 			g.DrawString(txt,font,brush,outpt,format);
 			brush.Dispose();
+			format.Dispose();
 		}
 
 
@@ -576,6 +583,7 @@ namespace Valdezo.Charts
 			SolidBrush brush=new SolidBrush(color);
 			g.DrawString(txt,font,brush,pt,format);
 			brush.Dispose();
+			format.Dispose();
 
 		}
 		/// <summary>
@@ -642,9 +650,12 @@ namespace Valdezo.Charts
 							if (FirstDataPointArray.IndexOf(style.MappingRange[i]) == -1)
 								FirstDataPointArray.Add(style.MappingRange[i]);
 
-							// Unlike the single-style path, the stored point is always converted,
-							// even when empty, and no range check is made.
-							ptWorld = this.ConvertPoint(dataPoint.Point.X, dataPoint.Point.Y, plot2D);
+							// Unlike the single-style path, no range check is made. An empty stored
+							// point falls back to row number on X and value on Y.
+							if (dataPoint.Point.IsEmpty)
+								ptWorld = this.ConvertPoint(dataPoint.RowNumber, dataPoint.Value, plot2D);
+							else
+								ptWorld = this.ConvertPoint(dataPoint.Point.X, dataPoint.Point.Y, plot2D);
 
                             // The connector is drawn before the label, so the label and its
                             // background paint over the line's end.
@@ -702,10 +713,10 @@ namespace Valdezo.Charts
 							
 							}
 
-							// This path formats with the parameterless ToString, not with the
-							// style's format.
+							// This path formats with the configured label format, as the 2D path
+							// does.
 							if(this.FirstDataPoint || dataPoint.RowNumber!=0)
-								this.DrawDataPointWithBackgroud(g,plot3D,style,dataPoint.ToString(),point);
+								this.DrawDataPointWithBackgroud(g,plot3D,style,dataPoint.ToString(format),point);
 						}
 					}
 				}
@@ -738,6 +749,7 @@ namespace Valdezo.Charts
 
 			g.DrawString(txt,style.Font,brush,pointF,format);
 			brush.Dispose();
+			format.Dispose();
 		}
 
 		private void DrawDataPointWithBackgroud(System.Drawing.Graphics g,Valdezo.Glib.Drawing.Drawing3D.Graphics3D plot3D,DataPointStyle style,string txt,Point3DF point)
@@ -747,20 +759,22 @@ namespace Valdezo.Charts
 			txt=CustomFormat.ToString(txt);
 			SizeF txtMeasureSize=g.MeasureString(txt,style.Font);
 
-			// The 3D point is projected here only to size and place the background. The text
-			// itself is drawn from the 3D point by DrawString3D, using the format set during
-			// alignment.
+			// The 3D point is projected to the screen, and the background and the text are both
+			// placed from that screen point.
 			PointF pointF=this.ConvertPoint(point.X,point.Y,point.Z ,plot3D);
 			
-			// Here the bound is taken from the already aligned point, unlike the 2D overload. The
-			// offsets are therefore applied to it a second time.
-			pointF=DataPointAlignment(pointF,pointF,VerticalOffSet,HorizontalOffSet ,style.Alignment ,format ,txt,style.Font,g);
+			// As in the 2D overload, the bound is taken from the unaligned point because
+			// GetDataPointAlignmentBound applies the offsets itself.
 			RectangleF rect=this.GetDataPointAlignmentBound(pointF,txtMeasureSize,VerticalOffSet,HorizontalOffSet  ,style.Alignment);
+			pointF=DataPointAlignment(pointF,pointF,VerticalOffSet,HorizontalOffSet ,style.Alignment ,format ,txt,style.Font,g);
 			
 			style.BackgroundObject.ApplyBackgroundStyle(g,(RectangleF)Rectangle.Round(rect));
 			style.BackgroundObject.BorderObject.ApplyBorder(g,style.BackgroundObject.Alpha ,Rectangle.Round(rect));
 
-			plot3D.DrawString3D(g,point,txt,style.Font,style.ForeColor,format);
+			SolidBrush brush=new SolidBrush(style.ForeColor);
+			g.DrawString(txt,style.Font,brush,pointF,format);
+			brush.Dispose();
+			format.Dispose();
 		}
 
 
