@@ -122,7 +122,11 @@ namespace Valdezo.Charts
 			}
 			set
 			{
+				if(this.datapointFormat!=null)
+					this.datapointFormat.ValueChanged-=new EventHandler(DataPoint_FormatChanged);
 				this.datapointFormat	= value;
+				if(this.datapointFormat!=null)
+					this.datapointFormat.ValueChanged+=new EventHandler(DataPoint_FormatChanged);
 			}
 		}
 
