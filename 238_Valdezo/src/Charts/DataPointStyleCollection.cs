@@ -154,6 +154,8 @@ namespace Valdezo.Charts
 		public int Add(DataPointStyle item)
 		{
 			int retVal = InnerArray.Add(item);
+			if(item!=null)
+				item.ValueChanged+=new EventHandler(this.owner.OnCollectionItemChanged);
 			OnChanged();
 			return retVal;			
 		}
@@ -208,7 +210,10 @@ namespace Valdezo.Charts
 			if(index<0||index>=InnerArray.Count)
 				throw new ArgumentOutOfRangeException
 					("Invalid Argumnet {0}: {1}","index",index.ToString());
+			DataPointStyle removed = InnerArray[index] as DataPointStyle;
 			InnerArray.RemoveAt(index);
+			if(removed!=null)
+				removed.ValueChanged-=new EventHandler(owner.OnCollectionItemChanged);
 			OnChanged();
 		}	
 
@@ -261,8 +266,9 @@ namespace Valdezo.Charts
 		/// </summary>
 		public void Clear()
 		{
-			// Raises no Changed event, unlike the other mutators.
+			// Raises the Changed event, like the other mutators.
 			InnerArray.Clear();
+			OnChanged();
 		}
 
 		/// <summary>
