@@ -384,7 +384,9 @@ using Valdezo.Elements.Background;
 						start += sweep;
 					}
 			}catch{
-				g.DrawString("Not enough space to draw", new Font("Tahoma",8), Brushes.Red, rect);
+				using(Font font = new Font("Tahoma",8)){
+					g.DrawString("Not enough space to draw", font, Brushes.Red, rect);
+				}
 			}
 		}
 
@@ -462,6 +464,7 @@ using Valdezo.Elements.Background;
 				WallSide.Right));
 			GraphicsPath gp = new GraphicsPath();
 			GraphicsPath gpTop = new GraphicsPath();
+			try{
 			PointF p1top,p5top,p7top;
 			PointF p1,p2,p3,p5,p6;
 			RectangleF topBound = bound;
@@ -558,10 +561,12 @@ using Valdezo.Elements.Background;
 				g.DrawPath(pen, gpTop);
 			}
 
-			pen.Dispose();
-			b1.Dispose();
-			gp.Dispose();
-			gpTop.Dispose();
+			}finally{
+				pen.Dispose();
+				b1.Dispose();
+				gp.Dispose();
+				gpTop.Dispose();
+			}
 		}
 
 		/// <summary>
@@ -819,10 +824,14 @@ using Valdezo.Elements.Background;
 					start += sweep;
 				}
 			}catch(Exception e){
-				g.DrawString("Not enough space to draw \n" + e.Message.ToString(),
-					new Font("Tahome",8), Brushes.Red, rect );
+				using(Font font = new Font("Tahoma",8)){
+					g.DrawString("Not enough space to draw \n" + e.Message.ToString(),
+						font, Brushes.Red, rect );
+				}
 			}finally{
 				plot3D.FixBound = true;
+				tmp.Dispose();
+				sf.Dispose();
 			}
 		}
 
