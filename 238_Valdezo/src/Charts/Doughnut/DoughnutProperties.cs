@@ -278,8 +278,7 @@ namespace Valdezo.Charts.Doughnut
             if(series)
             {
                 BackgroundSeriesStyle[] styles = new BackgroundSeriesStyle[nSeries];
-                // Clear raises no Changed event; the single event comes from AddRange after all
-                // styles are added.
+                // Clear and AddRange each raise Changed.
                 SeriesStyle.Clear();
                 for(int i = 0; i < nSeries; i ++)
                 {

@@ -37,7 +37,7 @@ namespace Valdezo.Charts.Doughnut
                 // The exception is built with the message as the parameter name, so callers see
                 // the template text rather than a formatted message.
                 if(index < 0 || index >= InnerArray.Count)
-                    throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+                    throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
                 return (BackgroundSeriesStyle)InnerArray[index];
             }
             set
@@ -45,7 +45,7 @@ namespace Valdezo.Charts.Doughnut
                 if(value == null)
                     throw new ArgumentNullException("value");
                 if(index < 0 || index >= InnerArray.Count)
-                    throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+                    throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
                 InnerArray[index] = value;
                 OnChanged();
             }
@@ -158,11 +158,12 @@ namespace Valdezo.Charts.Doughnut
         }
 
         /// <summary>
-        /// Clear does not raise Changed, unlike the other mutators.
+        /// Clear raises Changed, like the other mutators.
         /// </summary>
         public void Clear()
         {
             InnerArray.Clear();
+            OnChanged();
         }
 
         public bool Contains(object item)
