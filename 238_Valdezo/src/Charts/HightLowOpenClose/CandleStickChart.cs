@@ -99,9 +99,8 @@ namespace Valdezo.Charts.HightLowOpenClose
 		}
 
         /// <summary>
-        /// Starts from cell (0,0) even if it is zero, then scans only columns from 1 onward for
-        /// smaller non-zero values. If (0,0) is zero, no negative value in those columns can
-        /// replace it.
+        /// Starts from cell (0,0), replaced when it is zero, then scans only columns from 1 onward
+        /// for smaller non-zero values.
         /// </summary>
         private double GetDataMinNotZero(IValdezoData data)
         {
@@ -112,7 +111,7 @@ namespace Valdezo.Charts.HightLowOpenClose
                 for(int row = 0 ; row < data.GetRowCount() ; row++)
                 {
                     value = data.GetValue(col,row);
-                    if (value < min && value != 0)
+                    if ((value < min || min == 0) && value != 0)
                         min = value;
                 }
             }
@@ -147,7 +146,7 @@ namespace Valdezo.Charts.HightLowOpenClose
 
 		protected override void Render(Graphics g, Plot plot)
 		{
-			// The GDI+ brushes and pens made in this method are never disposed here.
+			// The GDI+ brushes and pens made in this method are disposed before it returns.
 			SolidBrush drawingBrush = new SolidBrush (Style.ForeColor);
 
 			// Data is mapped lazily on the first render; later renders reuse the cached array.
@@ -216,8 +215,12 @@ namespace Valdezo.Charts.HightLowOpenClose
 						}
 						
 					}
+					drawingPen.Dispose();
+					candleBrush.Dispose();
+					blankBrush.Dispose();
                 }
 			}
+			drawingBrush.Dispose();
 		}
 		
 		protected override void RenderView3D(Graphics g, Plot plot)
