@@ -93,7 +93,7 @@ namespace Valdezo.Charts.HightLowOpenClose
 		}
 
         /// <summary>
-        /// Same scan as in the candlestick chart: the seed is cell (0,0) even when zero, and column
+        /// Same scan as in the candlestick chart: the seed is cell (0,0), replaced when zero, and column
         /// 0 is otherwise skipped.
         /// </summary>
         private double GetDataMinNotZero(IValdezoData data)
@@ -105,7 +105,7 @@ namespace Valdezo.Charts.HightLowOpenClose
                 for(int row = 0 ; row < data.GetRowCount() ; row++)
                 {
                     value = data.GetValue(col,row);
-                    if (value < min && value != 0)
+                    if ((value < min || min == 0) && value != 0)
                         min = value;
                 }
             }
@@ -151,8 +151,8 @@ namespace Valdezo.Charts.HightLowOpenClose
 					Point Close = new Point (0, 0);
 					Point CloseLabel = new Point (0, 0);
 					float xindex, xoffsetopen, xoffsetclose;
-					// Pen color and width come from the chart's properties. The pen is not
-					// disposed here.
+					// Pen color and width come from the chart's properties. The pen is
+					// disposed after drawing.
 					Pen drawingPen = new Pen (Properties.PenColor, Properties.PenSize);
 
 					// draw line for each data point then draw candle for each data point
@@ -179,6 +179,7 @@ namespace Valdezo.Charts.HightLowOpenClose
 						g.DrawLine (drawingPen, Open, OpenLabel);
 						g.DrawLine (drawingPen, Close, CloseLabel);
 					}
+					drawingPen.Dispose();
 				}
 			}
 		}
