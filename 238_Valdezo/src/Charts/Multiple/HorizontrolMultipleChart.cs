@@ -206,15 +206,18 @@ namespace Valdezo.Charts.Multiple
 					graphic.DrawCurve(g, iPen, data, properties.Tension / 100);  				
 				else graphic.DrawLines(g, iPen, data);
 				g.EndContainer(graphicContainer);
+				iRegion.Dispose();
 			}
+			iPen.Dispose();
 		}		
 
 		private void DrawHorizontal2DBarSeries(Graphics g, PointF[] oldData, PointF[] data, int oldCount, int count, int seriesNumber, Color seriesColor, MultipleProperties properties, bool stacked) 
 		{			
 			RectangleF barArea = Rectangle.Empty;
-			// The first bar takes its thickness from the gap between points 0 and 1, so this needs
-			// at least two points; later bars use the gap to the previous point.
-			float barWidth = (float)System.Math.Abs(data[1].Y - data[0].Y);
+			// The first bar takes its thickness from the gap between points 0 and 1, or one Y unit
+			// when there is a single point; later bars use the gap to the previous point.
+			float barWidth = data.Length > 1 ? (float)System.Math.Abs(data[1].Y - data[0].Y)
+											 : (float)System.Math.Abs(Plot.World2Screen(0, 1).Y - Plot.World2Screen(0, 0).Y);
 
 			for(int index = 0; index < data.Length; index++)
 			{
@@ -389,7 +392,7 @@ namespace Valdezo.Charts.Multiple
 					if (properties.MultiColor == true)					
 						graphic.FillPerspectiveCurves(g, data, properties.Tension / 100, BaseChartStyle.Depth, left, right - spacing, BaseChartStyle.ForeColor, BaseChartStyle.OutLineSameColor, BaseChartStyle.ColorPalette.Palettes);					
 					else if (properties.FillStyle.IsDraw == true)
-						graphic.FillPerspectiveCurves(g, data, properties.Tension / 100, BaseChartStyle.Depth, left, right, properties.FillStyle);
+						graphic.FillPerspectiveCurves(g, data, properties.Tension / 100, BaseChartStyle.Depth, left, right - spacing, properties.FillStyle);
 					else 
 						graphic.FillPerspectiveCurves(g, data, properties.Tension / 100, BaseChartStyle.Depth, left, right - spacing, BaseChartStyle.ForeColor, BaseChartStyle.OutLineSameColor, new Color[] { seriesColor});
 				}
@@ -408,7 +411,8 @@ namespace Valdezo.Charts.Multiple
 			int noOfPEvert = BaseChartStyle.Series.Count;
 			float spacing = 100 / noOfPEvert * 0.10F;
 
-			float barWidth = (float)System.Math.Abs(data[1].Y - data[0].Y);
+			float barWidth = data.Length > 1 ? (float)System.Math.Abs(data[1].Y - data[0].Y)
+											 : (float)System.Math.Abs(Plot.World2Screen(0, 1).Y - Plot.World2Screen(0, 0).Y);
 			if ((BaseChartStyle.Series.Count == 1) || (BaseChartStyle.Cluster == false))
 			{
 				left = 0;
