@@ -156,7 +156,7 @@ namespace Valdezo.Charts.Multiple
                 dp = this.DataPointLabel.GetDataPoint(seriesNumber, i);
                 if (dp.IsEmpty == false)
                 {
-                    tp = data[i];
+                    tp = XAxisStyle.Inverted ? data[data.Length - 1 - i] : data[i];
                     System.Drawing.Drawing2D.GraphicsPath gp = new System.Drawing.Drawing2D.GraphicsPath();
                     // Hover target: a 20 px circle centred on each non-empty point.
                     gp.AddEllipse(new RectangleF(tp.X - 10, tp.Y - 10, 20, 20));
@@ -210,7 +210,9 @@ namespace Valdezo.Charts.Multiple
                     plot.DrawLines(g, p, data);
 
                 g.EndContainer(gc);
+                r.Dispose();
             }
+            p.Dispose();
         }
 
         private void Draw2DBarSeries(Graphics g,PointF[] oldData, PointF[] data, int oldCount,
@@ -218,9 +220,10 @@ namespace Valdezo.Charts.Multiple
                                           MultipleProperties properties, bool stacked)
         {
             RectangleF barpoint = RectangleF.Empty;
-            // The first bar's width comes from the gap between the first two points, so data needs
-            // at least two points. Later bars use the gap to the previous point.
-            float barWidth = (float)Math.Abs(data[1].X - data[0].X);
+            // The first bar's width comes from the gap between the first two points, or one X unit
+            // when there is a single point. Later bars use the gap to the previous point.
+            float barWidth = data.Length > 1 ? (float)Math.Abs(data[1].X - data[0].X)
+                                             : (float)Math.Abs(Plot.World2Screen(1, 0).X - Plot.World2Screen(0, 0).X);
 
             for (int i = 0; i < data.Length; i++)
             {
@@ -408,7 +411,7 @@ namespace Valdezo.Charts.Multiple
                         plot.FillPerspectiveCurves(g, data, properties.Tension / 100f, BaseChartStyle.Depth, fromZOrder, toZOrder - barspacing, BaseChartStyle.ForeColor,
                                                       BaseChartStyle.OutLineSameColor, BaseChartStyle.ColorPalette.Palettes);
                     else if (properties.FillStyle.IsDraw ==true )
-                        plot.FillPerspectiveCurves(g, data, properties.Tension / 100f, BaseChartStyle.Depth, fromZOrder, toZOrder, properties.FillStyle);
+                        plot.FillPerspectiveCurves(g, data, properties.Tension / 100f, BaseChartStyle.Depth, fromZOrder, toZOrder - barspacing, properties.FillStyle);
                     else
                         plot.FillPerspectiveCurves(g, data, properties.Tension / 100f, BaseChartStyle.Depth, fromZOrder, toZOrder-barspacing, BaseChartStyle.ForeColor,
                                                       BaseChartStyle.OutLineSameColor, new Color[] { seriesColor });
@@ -427,7 +430,8 @@ namespace Valdezo.Charts.Multiple
             float toZOrder;
             int numofseries = BaseChartStyle.Series.Count;
             float barspacing = (float)(100 / numofseries * 0.1f);
-            float barWidth = (float)Math.Abs(data[1].X - data[0].X);
+            float barWidth = data.Length > 1 ? (float)Math.Abs(data[1].X - data[0].X)
+                                             : (float)Math.Abs(Plot.World2Screen(1, 0).X - Plot.World2Screen(0, 0).X);
 
             if (numofseries == 1 || BaseChartStyle.Cluster == false)
             {
