@@ -4,8 +4,8 @@ namespace Valdezo.Charts.Multiple
 {
  /// <summary>
  /// Ordered list of MultipleProperties series. Changed is raised on edits and whenever a series
- /// raises PropertiesChanged through the handler added on insert. SeriesChanged is raised only from
- /// OnAdd.
+ /// raises PropertiesChanged through the handler added on insert. SeriesChanged is raised only when
+ /// a series is added or set.
  /// </summary>
  public sealed class SeriesCollection:IList,ICollection,IEnumerable
  {
@@ -19,8 +19,8 @@ namespace Valdezo.Charts.Multiple
   {
   }
   /// <summary>
-  /// The webmode flag is pushed into the FillStyle of every series added through Add or the indexer
-  /// setter.
+  /// The webmode flag is pushed into the FillStyle of every series added through Add, Insert or the
+  /// indexer setter.
   /// </summary>
   public SeriesCollection(bool webmode)
   {
@@ -39,7 +39,7 @@ namespace Valdezo.Charts.Multiple
    get
    {
     if (index<0 || index >= InnerArray.Count)
-     throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+     throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
     return (MultipleProperties)InnerArray[index];
    }
    set
@@ -47,9 +47,15 @@ namespace Valdezo.Charts.Multiple
     if (value==null)
      throw new ArgumentNullException("index");
     if (index<0 || index >= InnerArray.Count)
-     throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+     throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
+    this[index].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
     InnerArray[index]=value;
-    OnAdd();
+    value.PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
+    ((Valdezo.Glib.Design.ISupportWebMode)value.FillStyle).WebMode=webMode;
+    if (value.Name==null)
+     value.Name="Series#" + index;
+    OnChanged();
+    OnSeriesChanged(EventArgs.Empty);
    }
   }
   object IList.this[int index]
@@ -111,7 +117,6 @@ namespace Valdezo.Charts.Multiple
   {
    int index=InnerArray.Add(item);
    OnAdd();
-   OnChanged();
    return index;
   }
 
@@ -121,7 +126,6 @@ namespace Valdezo.Charts.Multiple
    // and then fails the cast.
    int index=InnerArray.Add(item);
    OnAdd();
-   OnChanged();
    return index;
   }
 
@@ -134,6 +138,7 @@ namespace Valdezo.Charts.Multiple
   {
    if (index<0 || index >= InnerArray.Count)
     throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+   this[index].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
    InnerArray.RemoveAt(index);
    OnChanged();
   }
@@ -143,7 +148,6 @@ namespace Valdezo.Charts.Multiple
    int ind=InnerArray.IndexOf(item , 0);
    if(ind!= -1)
     RemoveAt(ind);
-   OnChanged();
   }
 
   public void Insert(int index,object item)
@@ -154,6 +158,8 @@ namespace Valdezo.Charts.Multiple
    if (index<0 || index >= InnerArray.Count)
     throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
    InnerArray.Insert(index,item);
+   this[index].PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
+   ((Valdezo.Glib.Design.ISupportWebMode)this[index].FillStyle).WebMode=webMode;
    OnChanged();
   }
 
@@ -167,8 +173,10 @@ namespace Valdezo.Charts.Multiple
 
   public void Clear()
   {
-   // No event is raised, so listeners are not told the list was emptied.
+   for (int i=0;i< Count;i++)
+    this[i].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
    InnerArray.Clear();
+   OnChanged();
   }
 
   public bool Contains(object item)
@@ -191,6 +199,7 @@ namespace Valdezo.Charts.Multiple
   {
    if (index<0 || index >= InnerArray.Count)
     throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+   this[index].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
    InnerArray.RemoveAt(index);
    OnChanged();
   }
@@ -200,7 +209,6 @@ namespace Valdezo.Charts.Multiple
    int ind=InnerArray.IndexOf(item , 0);
    if(ind!= -1)
     RemoveAt(ind);
-   OnChanged();
   }
 
   int IList.Add(object item)
@@ -228,7 +236,10 @@ namespace Valdezo.Charts.Multiple
   private void OnAddRange()
   {
    for (int i=0;i< Count;i++)
+   {
+    this[i].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
     this[i].PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
+   }
   }
   private void OnSeriesChanged(EventArgs e)
   {
