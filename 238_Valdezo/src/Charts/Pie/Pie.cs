@@ -115,8 +115,8 @@ namespace Valdezo.Charts.Pie
    for (int n = 0; n < numberOfPoints; n++)
    {
     // Each slice gets its share of maximumAngle. Values 1 and 3 with 360 give 90 and 270. A total
-    // of zero gives NaN or infinite sweeps.
-    sweepingAngle = (float)(values[n]/tmpsum)*maximumAngle;
+    // of zero gives empty sweeps.
+    sweepingAngle = tmpsum == 0 ? 0f : (float)(values[n]/tmpsum)*maximumAngle;
     PiePiece p = null;
     if(view3D)
      p = new PiePieceV3D(center,radius,startAngle,sweepingAngle);
@@ -137,7 +137,7 @@ namespace Valdezo.Charts.Pie
   public void AlignCenter()
   {
    PointF center = new PointF((bound.Left+bound.Right)/2,(bound.Top+bound.Bottom)/2);
-   for (int i = 0; i < pieces.Count; i++)
+   for (int i = 0; i < Pieces.Count; i++)
    {
     pieces[i].Location = center;
     pieces[i].Status = PiePieceStatus.Center;
@@ -151,8 +151,8 @@ namespace Valdezo.Charts.Pie
   public void Explode(int index, float radius)
   {
    PointF center = new PointF((bound.Left+bound.Right)/2,(bound.Top+bound.Bottom)/2);
-   if (index < 0 || index >= pieces.Count)
-    throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+   if (index < 0 || index >= Pieces.Count)
+    throw new System.ArgumentOutOfRangeException("index", index, "Index is outside the range of pieces.");
    pieces[index].Location = center; // rebind old point
    pieces[index].Location = pieces[index].GetPoint((int)radius); // focus new point
   }
@@ -160,7 +160,7 @@ namespace Valdezo.Charts.Pie
   public void Explode(PiePiece piece, float radius)
   {
    PointF center = new PointF((bound.Left+bound.Right)/2,(bound.Top+bound.Bottom)/2);
-   if (!pieces.Contains(piece))
+   if (!Pieces.Contains(piece))
     throw new System.ArgumentException("Cannot found piece in this pie","piece");
    piece.Location = center; // rebind old point
    piece.Location = piece.GetPoint((int)radius); // focus new point
@@ -169,7 +169,7 @@ namespace Valdezo.Charts.Pie
   public void ExplodeAllSlice(int radius)
   {
    PointF center = new PointF((bound.Left+bound.Right)/2,(bound.Top+bound.Bottom)/2);
-   for (int i = 0; i < pieces.Count; i++)
+   for (int i = 0; i < Pieces.Count; i++)
    {
     pieces[i].Location = center; // rebind old point
     pieces[i].Location = pieces[i].GetPoint(radius);
@@ -187,8 +187,8 @@ namespace Valdezo.Charts.Pie
     if (!Near(pieces[i].Location,center,Max_Error))
     {
      pieces[i].Status = PiePieceStatus.Exploded;
-     // The slice before slice 0 wraps to the last slice, but the slice after the last one does not
-     // wrap to slice 0.
+     // The slice before slice 0 wraps to the last slice, and the slice after the last one wraps
+     // to slice 0.
      if (i > 0)
      {
       if (Near(pieces[i-1].Location,center,Max_Error))
@@ -203,6 +203,11 @@ namespace Valdezo.Charts.Pie
      {
       if (Near(pieces[i+1].Location,center,Max_Error))
        pieces[i+1].Status = PiePieceStatus.PreviousExploded;
+     }
+     else
+     {
+      if (Near(pieces[0].Location,center,Max_Error))
+       pieces[0].Status = PiePieceStatus.PreviousExploded;
      }
     }
    }
@@ -288,7 +293,7 @@ namespace Valdezo.Charts.Pie
    float sweep = 0; // set boundary for new angle
    for (i = 0; i < values.Length; i++)
    {
-    sweep = (float)(values[i]/total) * angle;
+    sweep = total == 0 ? 0f : (float)(values[i]/total) * angle;
     pieces[i].StartAngle = tmpsweep;
     pieces[i].SweepAngle = sweep;
     tmpsweep += sweep;
@@ -297,7 +302,7 @@ namespace Valdezo.Charts.Pie
   }
   public void SetBorder(int width, Color color)
   {
-   for (int i = 0; i < pieces.Count; i++)
+   for (int i = 0; i < Pieces.Count; i++)
    {
     pieces[i].BorderWidth = width;
     pieces[i].BorderColor = color;
@@ -305,12 +310,12 @@ namespace Valdezo.Charts.Pie
   }
   public void SetLightEffect(LightEffect effect)
   {
-   for (int i = 0; i < pieces.Count; i++)
+   for (int i = 0; i < Pieces.Count; i++)
     pieces[i].LightEffect = effect;
   }
   public void SetColors(Color[] colors)
   {
-   for (int i = 0; i < pieces.Count; i++)
+   for (int i = 0; i < Pieces.Count; i++)
    {
     // Colours repeat when there are fewer colours than pieces.
     pieces[i].FillColor = colors[i%(colors.Length)];
@@ -318,7 +323,7 @@ namespace Valdezo.Charts.Pie
   }
   public void ResetHighLight()
   {
-   for (int i = 0; i < pieces.Count; i++)
+   for (int i = 0; i < Pieces.Count; i++)
     pieces[i].HighLightColor = Color.Transparent;
   }
   public void PaintPie(Graphics g)
