@@ -359,10 +359,11 @@ namespace Valdezo.Charts.Pie
 			{
 				// Any failure while drawing the 3D pie is reported inside the drawing area rather
 				// than thrown.
-				g.DrawString("Not enough space to draw \n" + E.Message.ToString(), new Font("Tahome", 8), Brushes.Red, bound);
+				using(Font errorFont = new Font("Tahoma", 8))
+					g.DrawString("Not enough space to draw \n" + E.Message.ToString(), errorFont, Brushes.Red, bound);
 			}
 			finally
-			{	plot3D.FixBound = true;		}
+			{	plot3D.FixBound = true;	leaderline.Dispose(); string_format.Dispose();	}
 		}
 
 		private Point3DF	CalLabelPoint(Point3DF center, float radius, float angle,float height)
