@@ -64,7 +64,7 @@ namespace Valdezo.Charts
 					{
 						// The leader line's clip excludes this measured text box so the line stops
 						// at the label.
-						txt = CustomFormat.ToString(dataPoint.ToString());
+						txt = CustomFormat.ToString(dataPoint.ToString(styles.Format));
 						size = g.MeasureString(txt, styles.Font);
 						rect = this.GetDataPointAlignmentBound(pt,size,
 							this.VerticalOffSet, this.HorizontalOffSet,
