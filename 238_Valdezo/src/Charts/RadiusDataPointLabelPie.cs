@@ -109,6 +109,7 @@ namespace Valdezo.Charts
 						rect = new RectangleF(x,y,width,height);
 						this.DrawDirectLine(g,dataPoint.StartDirecLinePoint.ToPoint2D(),
 												pt2,rect);
+						format.Dispose();
 					}
 					
 					DrawDataPoint(g,plot2D,
