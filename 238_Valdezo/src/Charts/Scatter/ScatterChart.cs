@@ -92,9 +92,8 @@ namespace Valdezo.Charts.Scatter
 			else
 			{
 				// With no negative values, the range is anchored at the origin. Its size comes
-				// only from the first two columns, so the X and Y columns of later series do not
-				// widen it.
-				returnMe = new RectangleF(0, 0, (float)this.GetDataMaxColumn(data, 0), (float)this.GetDataMaxColumn(data, 1));
+				// from the largest values of all X columns and all Y columns.
+				returnMe = new RectangleF(0, 0, (float)this.GetDataMaxColumn(data, "X"), (float)this.GetDataMaxColumn(data, "Y"));
 			}
 
 			// The bounds are cached in fields because rendering and tooltips read them later.
@@ -595,7 +594,8 @@ namespace Valdezo.Charts.Scatter
 						// while the text is drawn with the DataPointLabel font.
 						printplano.Y = drawablearea.Y + (i * stringsize.Height);
 
-						g.DrawString(reginfo[i], this.BaseChartStyle.DataPointLabel.Font,new SolidBrush(this.Style.ForeColor),printplano);
+						brush.Color = this.Style.ForeColor;
+						g.DrawString(reginfo[i], this.BaseChartStyle.DataPointLabel.Font,brush,printplano);
 					}
 				}
 
@@ -901,8 +901,8 @@ namespace Valdezo.Charts.Scatter
 				HitTestInfo hitTest = new HitTestInfo();
 				DataPoint dp = this.DataPointLabel.GetDataPoint(i);
 				// The hit region is a circle of radius datapointRadius in pixels, centred on the
-				// screen position of the raw data point.
-				Point pt = this.Plot.World2Screen(dp.Point.X, dp.Point.Y);
+				// screen position of the axis-mapped data point.
+				Point pt = this.Plot.World2Screen((float)this.XAxis.MapValue(dp.Point.X), (float)this.YAxis.MapValue(dp.Point.Y));
 
 				path = new System.Drawing.Drawing2D.GraphicsPath();
 				path.AddEllipse(new RectangleF(pt.X - this.datapointRadius, pt.Y - this.datapointRadius, this.datapointRadius * 2, this.datapointRadius * 2));
