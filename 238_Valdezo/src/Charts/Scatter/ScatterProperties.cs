@@ -312,8 +312,7 @@ namespace Valdezo.Charts.Scatter
 					// The backing list lives on this owner and is shared, so without Clear the new
 					// styles would be appended after the old ones. Clear raises no Changed event;
 					// the AddRange below raises it once.
-					if(seriesCollection != null)
-						seriesCollection.Clear();
+					SeriesStyle.Clear();
 
 					ScatterSeriesStyle[] temp = new ScatterSeriesStyle[nSeries];
 				
