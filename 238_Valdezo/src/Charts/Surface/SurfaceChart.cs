@@ -122,7 +122,7 @@ namespace Valdezo.Charts.Surface
 			// max 20 that is y = -5, height 25. Otherwise it starts at 0.
 			if(min < 0)
 				rectF=   new RectangleF(0, (float) data.GetDataMin(), data.GetRowCount() - 1, 
-					(float) data.GetDataMax() - (float) ChartData.GetDataMin());
+					(float) data.GetDataMax() - (float) data.GetDataMin());
 			else
 				rectF =  new RectangleF(0, 0, data.GetRowCount()-1, (float) data.GetDataMax());
 
@@ -157,6 +157,11 @@ namespace Valdezo.Charts.Surface
 			if(disposing && components!=null)
 			{
 				components.Dispose();
+			}
+			if(disposing && colorPalette!=null)
+			{
+				colorPalette.Dispose();
+				colorPalette = null;
 			}
 			base.Dispose(disposing);
 		}
@@ -232,6 +237,8 @@ namespace Valdezo.Charts.Surface
 		{
 			// Rebuilt on every layout. GetValueColor samples this bitmap, so it must exist before
 			// any colour lookup.
+			if(colorPalette != null)
+				colorPalette.Dispose();
 			colorPalette = DrawingUtils.CreateColorPalette(BaseChartStyle.ColorPalette.Palettes);
 		}
 
@@ -302,7 +309,7 @@ namespace Valdezo.Charts.Surface
 			double min = CurrentZDataRange.X;
 			// Maps the value to a 0–100 position and then wraps it by the palette width. With Z
 			// range 0..50, a value of 25 gives index 50.
-			int ind = (int) Math.Floor((value-min)/(max-min)*100);
+			int ind = max > min ? Math.Max(0, (int) Math.Floor((value-min)/(max-min)*100)) : 0;
 			ind %= colorPalette.Width;
 			Color color = colorPalette.GetPixel(ind,0);
 			int red = (int) color.R;
