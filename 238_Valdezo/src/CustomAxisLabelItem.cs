@@ -92,9 +92,9 @@ namespace Valdezo
 		{
 			try
 			{
-			    // Parses with the current culture, so a value such as "1.5" can fail or mean
-			    // something else under a culture that uses a comma decimal separator.
-			    double a = double.Parse(mappingValue);
+			    // Parses with the invariant culture, so a value such as "1.5" reads the same
+			    // under a culture that uses a comma decimal separator.
+			    double a = double.Parse(mappingValue, System.Globalization.CultureInfo.InvariantCulture);
 				return a;
 			}
 			catch
