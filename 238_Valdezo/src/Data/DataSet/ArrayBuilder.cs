@@ -36,10 +36,9 @@ namespace Valdezo.Data.DataSet {
             }
             else {
                 arraydata = new ValdezoMultiArray(numSeries, count);
-                // A failed copy here only writes to the console. The other overloads throw
-                // instead, so a caller of this one can get back a partly filled bucket.
+                // A failed copy here throws, as it does in the other overloads.
                 if (!CopyTwoDimensionalArray(ref builderObject, arraydata.ArrayBucket, numSeries * count))
-                    Console.WriteLine("Can't Copy Array");
+                    throw new Exception("Unable to copy the array");
                 
             }
 
