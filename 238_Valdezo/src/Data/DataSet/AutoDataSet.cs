@@ -327,6 +327,7 @@ namespace Valdezo.Data.DataSet {
                 if (dimension > 2)
                     MDebug.Log("More than two dimensions are not supported");
                 MDebug.Log("Data Exception:" + ex.StackTrace);
+                return null;
             }
             
             return dataset;
