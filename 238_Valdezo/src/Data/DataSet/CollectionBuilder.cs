@@ -19,17 +19,23 @@ namespace Valdezo.Data.DataSet {
             int count = 1;
             int numSeries=1;
 
-            // This overload reads GetLength(1) without checking the rank, so a one-dimensional
-            // array throws here. An ArrayList leaves numSeries at 1, so its bucket is 1 x Count.
+            // A one-dimensional array is read as a single series. An ArrayList leaves numSeries
+            // at 1, so its bucket is 1 x Count.
             if (CheckType(builderObject) == 1) {
                 Array array = (Array)builderObject;
-                count = array.GetLength(1);
-                numSeries = array.GetLength(0);
+                if (array.Rank == 1) {
+                    count = array.GetLength(0);
+                } else {
+                    count = array.GetLength(1);
+                    numSeries = array.GetLength(0);
+                }
             } else if (CheckType(builderObject) == 2) {
                 ArrayList list = (ArrayList)builderObject;
                 count = list.Count;
-            } else 
+            } else {
                 Console.WriteLine("Error");
+                throw new ArgumentException("Unsupported data source type.", "builderObject");
+            }
 
             Console.WriteLine("Debug Length = {0},{1}", numSeries, (count).ToString());
             if (cType == "single") {
@@ -48,8 +54,8 @@ namespace Valdezo.Data.DataSet {
         }
 
         /// <summary>
-        /// Unlike the ref overload, this one accepts rank-1 arrays. For those, numSeries equals
-        /// count, so the multi path allocates a count x count bucket.
+        /// Like the ref overload, this one accepts rank-1 arrays. For those, numSeries is 1,
+        /// so the multi path allocates a 1 x count bucket.
         /// </summary>
         public void BuildValdezoDataSet(String cType, Object builderObject) {
             int count = 1;
@@ -59,7 +65,7 @@ namespace Valdezo.Data.DataSet {
                 Array array = (Array)builderObject;
                 if (array.Rank == 1) {
                     count = array.GetLength(0);
-                    numSeries = count;
+                    numSeries = 1;
                 } else {
                     count = array.GetLength(1);
                     numSeries = array.GetLength(0);
@@ -67,8 +73,10 @@ namespace Valdezo.Data.DataSet {
             } else if (CheckType(builderObject) == 2) {
                 ArrayList list = (ArrayList)builderObject;
                 count = list.Count;
-            } else 
+            } else {
                 Console.WriteLine("Error");
+                throw new ArgumentException("Unsupported data source type.", "builderObject");
+            }
             
             if (cType == "single") {
                 arraydata = new ValdezoSingleArray(count);
@@ -93,7 +101,10 @@ namespace Valdezo.Data.DataSet {
             
             if (CheckType(sourceArray) == 1) {
                     try {
-                        Array.Copy((Array)sourceArray, arry, len);
+                        if (((Array)sourceArray).Rank == arry.Rank)
+                            Array.Copy((Array)sourceArray, arry, len);
+                        else
+                            CopyFlat((Array)sourceArray, destinationArray, len);
                         return true;
                     } catch (Exception ex) {
                         Console.WriteLine("Debug " + ex.Message);
@@ -101,16 +112,25 @@ namespace Valdezo.Data.DataSet {
                     }
             } else if (CheckType(sourceArray) == 2) {
                     try {
-                        // ToArray produces a new object[] and assigns it to the local variable
-                        // only. The destination bucket is not written, yet the method still
-                        // returns true.
-                        arry = ((ArrayList)sourceArray).ToArray();
+                        // The list values are written into the destination bucket in row order.
+                        CopyFlat((ArrayList)sourceArray, destinationArray, len);
                         return true;
                     } catch{
                         return false;
                     }                
                 } else {
                     return false;
+            }
+        }
+
+        private static void CopyFlat(IEnumerable source, double[,] destination, int len) {
+            int cols = destination.GetLength(1);
+            int i = 0;
+            foreach (Object value in source) {
+                if (i >= len)
+                    break;
+                destination[i / cols, i % cols] = Convert.ToDouble(value);
+                i++;
             }
         }
 
