@@ -199,7 +199,9 @@ namespace Valdezo.Data.DataSet {
                     }
             } else if (CheckType(source) == 2) {
                     try {
-                        arry = ((ArrayList)source).ToArray();
+                        ArrayList list = (ArrayList)source;
+                        for (int i = 0; i < len; i++)
+                            des[i / des.GetLength(1), i % des.GetLength(1)] = Convert.ToDouble(list[i]);
                         return true;
                     } catch{
                         return false;
