@@ -180,6 +180,8 @@ namespace Valdezo.Data.DataSet
             // already excludes it.
             if(dataLayout.FirstColumnasLabel && !dataLayout.SelectedColumnData)
                 cIndex++;
+            else if(dataLayout.SelectedColumnLabel && dataLayout.DataSeriesInColumns && !dataLayout.SelectedColumnData && cIndex>=dataLayout.LabelColumnNumber-1)
+                cIndex++;
 			
             if(dataLayout.FirstRowasLabel)
                 if(!dataLayout.SelectedColumnData)
@@ -215,6 +217,8 @@ namespace Valdezo.Data.DataSet
         public String GetRowLabel(int rIndex)
         {
             if(dataLayout.FirstRowasLabel && !dataLayout.SelectedRowData)
+                rIndex++;
+            else if(dataLayout.SelectedRowLabel && dataLayout.DataSeriesInColumns && !dataLayout.SelectedRowData && rIndex>=dataLayout.LabelRowNumber-1)
                 rIndex++;
 			
             if(dataLayout.FirstColumnasLabel)
