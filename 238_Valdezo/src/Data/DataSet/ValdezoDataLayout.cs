@@ -529,9 +529,10 @@ namespace Valdezo.Data.DataSet
         //_____________________________________________________________________________________
         private void ValdezoDataLayout_Changed(EventArgs e)
         {
-            if(layoutChanged != null)
+            EventHandler handler = layoutChanged;
+            if(handler != null)
             {
-                layoutChanged(this , e);
+                handler(this , e);
             }
         }
     }
