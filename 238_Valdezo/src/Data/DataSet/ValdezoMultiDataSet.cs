@@ -113,7 +113,7 @@ namespace Valdezo.Data.DataSet
 		
         public double GetDataMinRow(int rIndex)
         {
-            double tmpMin = double.Parse(ds.Tables[0].Rows[rIndex][0].ToString());
+            double tmpMin = double.Parse(ds.Tables[0].Rows[rIndex][1].ToString());
             double tmpData = 0;
             for(int i =1 ;i <GetColumnCount();i++)
             {
@@ -126,7 +126,7 @@ namespace Valdezo.Data.DataSet
 		
         public double GetDataMaxRow(int rIndex)
         {
-            double tmpMax = double.Parse(ds.Tables[0].Rows[rIndex][0].ToString());
+            double tmpMax = double.Parse(ds.Tables[0].Rows[rIndex][1].ToString());
             double tmpData=0;
             for(int i =1 ;i <GetColumnCount();i++)
             {
@@ -139,22 +139,14 @@ namespace Valdezo.Data.DataSet
 				
         /// <summary>
         /// Column 0 is left out of the loop, treated as the label column; an unreadable cell counts
-        /// as double.MaxValue so it never becomes the minimum. Cell (0,0) is still used as the
-        /// starting value.
+        /// as double.MaxValue so it never becomes the minimum. The search starts from
+        /// double.MaxValue.
         /// </summary>
         public double GetDataMin()
         {
             try
             {
-                double dataminimum; 
-                try
-                {
-                    dataminimum = double.Parse(ds.Tables[0].Rows[0][0].ToString());
-                }
-                catch
-                {
-                    dataminimum = double.MaxValue;
-                }
+                double dataminimum = double.MaxValue;
 				
                 double tmpValue = 0;
                 for(int columnNumber=1;columnNumber<GetColumnCount();columnNumber++)    
@@ -189,21 +181,13 @@ namespace Valdezo.Data.DataSet
 		
         /// <summary>
         /// Mirror of GetDataMin: unreadable cells become double.MinValue so they never win, and
-        /// column 0 is only seen through the starting value.
+        /// column 0 is left out.
         /// </summary>
         public double GetDataMax()
         {
             try
             {
-				double dataminimum;
-                try
-                {
-                    dataminimum = double.Parse(ds.Tables[0].Rows[0][0].ToString());
-                }
-                catch
-                {
-                    dataminimum = double.MinValue;
-                }
+				double dataminimum = double.MinValue;
 
                 double data = 0;
 				
