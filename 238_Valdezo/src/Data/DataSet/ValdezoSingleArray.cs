@@ -41,9 +41,17 @@ namespace Valdezo.Data.DataSet
 		public double[,] ArrayBucket
 		{
 			get { return ar; }
-			// Setting a new array leaves Rlabel and RSize as the constructor sized them, so
-			// GetRowCount still reports the old count.
-			set { ar = value; }
+			// Setting a new array resizes Rlabel and RSize to its row count, so GetRowCount
+			// reports the new count.
+			set
+			{
+				ar = value;
+				if (value != null)
+				{
+					RSize = value.GetLength(1);
+					Array.Resize(ref Rlabel, RSize);
+				}
+			}
 		}
 		/// <summary>
 		/// Gets a column Style
