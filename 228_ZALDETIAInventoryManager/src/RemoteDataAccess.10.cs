@@ -617,10 +617,9 @@ namespace ZALDETIA.InventoryManager
 
                     oCmd = new SqlCommand("IsExcludedDate", oConn);
                     oCmd.CommandType = CommandType.StoredProcedure;
-                    // The date goes as mm/dd/yyyy text with the time dropped, so any time on that
-                    // day gives the same answer.
+                    // Only the date part is sent, so any time on that day gives the same answer.
                     CreateParams(ref oCmd
-                                    , "@Date", SqlDbType.DateTime, (pDate.ToString("MM/dd/yyyy"))
+                                    , "@Date", SqlDbType.DateTime, pDate.Date
                                     );
 
                     SetCommandTimeout(ref oCmd);
@@ -661,7 +660,7 @@ namespace ZALDETIA.InventoryManager
 
             // Style 101 turns ExcludedDay into mm/dd/yyyy, matching pDate's format, so rows match
             // on the day alone whatever time they store.
-            sSql = "select * from ExcludedDates where Convert(varchar, ExcludedDay, 101) = '" + pDate.ToString("MM/dd/yyyy") + "'";
+            sSql = "select * from ExcludedDates where Convert(varchar, ExcludedDay, 101) = '" + pDate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "'";
 
             oConn2 = new SqlConnection(m_sBraberenConnString);
             oConn2.Open();
