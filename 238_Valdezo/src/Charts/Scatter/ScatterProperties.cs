@@ -310,8 +310,8 @@ namespace Valdezo.Charts.Scatter
 				if(series)
 				{
 					// The backing list lives on this owner and is shared, so without Clear the new
-					// styles would be appended after the old ones. Clear raises no Changed event;
-					// the AddRange below raises it once.
+					// styles would be appended after the old ones. Clear and the AddRange below
+					// each raise Changed.
 					SeriesStyle.Clear();
 
 					ScatterSeriesStyle[] temp = new ScatterSeriesStyle[nSeries];

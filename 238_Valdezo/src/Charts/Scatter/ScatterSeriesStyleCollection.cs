@@ -335,8 +335,9 @@ namespace Valdezo.Charts.Scatter
         /// </summary>
         public void Clear()
         {
-            // Raises no Changed event, unlike the other mutators.
+            // Raises the Changed event, like the other mutators.
             InnerArray.Clear();
+            OnChanged();
         }
 
 
