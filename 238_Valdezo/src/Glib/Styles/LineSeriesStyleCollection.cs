@@ -39,7 +39,7 @@ namespace Valdezo.Glib.Styles
 			get 
 			{
 				if (index < 0 || index >= InnerArray.Count)
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString()); 
+					throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString())); 
 				
 				return (LineSeriesStyle)InnerArray[index]; 
 			}
@@ -49,7 +49,7 @@ namespace Valdezo.Glib.Styles
 				    throw new ArgumentNullException("value");
 
 				if (index < 0 || index >= InnerArray.Count)
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString()); 
+					throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString())); 
 				// The replaced style keeps no ValueChanged hookup from this collection, and the
 				// new one gets none, so its later edits do not raise Changed.
 				InnerArray[index] = value;  
@@ -143,8 +143,9 @@ namespace Valdezo.Glib.Styles
 
 		public void Clear() 
 		{
-			// Raises no Changed event, unlike every other mutation.
+			// Raises the Changed event, like every other mutation.
 			InnerArray.Clear();  
+			OnChanged(); 
 		}
 
 		public bool Contains (object item ) 
