@@ -146,6 +146,26 @@ public class ChartTests
         }
     }
 
+    [Theory]
+    [InlineData(ChartTypes.Multiple)]
+    [InlineData(ChartTypes.HorizontalMultiple)]
+    public void MultipleChart_DrawsTheBarOfASingleCategoryAcrossTheMiddleOfThePlot(ChartTypes type)
+    {
+        ValdezoChart chart = new ValdezoChart { Chart = type, Size = new Size(450, 350) };
+        chart.ChartControl.ToolTip.Active = true;
+        chart.Style.DataPointLabel.Visible = true;
+        chart.BindData(new AutoDataSet(new[] { "Q1" }, new[] { "North", "South" }, new double[,] { { 12 }, { 8 } }).GetValdezoDataSet(), new ValdezoDataLayout());
+        Draw(chart).Dispose();
+        RectangleF bar = Regions(chart)[new Point(0, 0)];
+        RectangleF plot = chart.ChartControl.Plot.ViewportBound;
+
+        if (type == ChartTypes.Multiple)
+            Assert.InRange(bar.X + bar.Width / 2 - (plot.X + plot.Width / 2), -2f, 2f);
+        else
+            Assert.InRange(bar.Y + bar.Height / 2 - (plot.Y + plot.Height / 2), -2f, 2f);
+        Assert.True(bar.Width > 0 && bar.Height > 0);
+    }
+
     /// <summary>
     /// The centres of the labels drawn beside the category axis: dark pixels in the band just
     /// past the tick marks, below the plot (vertical bars) or left of it (horizontal bars).
