@@ -50,7 +50,19 @@ namespace Valdezo.Data.DataSet
         public double[,] ArrayBucket
         {
             get{return ar;}
-            set{ar = value;}
+            set
+            {
+                ar = value;
+                // The sizes, labels and types follow the new array's columns and rows.
+                if(value != null)
+                {
+                    CSize = value.GetLength(0);
+                    RSize = value.GetLength(1);
+                    Array.Resize(ref Clabel, CSize);
+                    Array.Resize(ref CType, CSize);
+                    Array.Resize(ref Rlabel, RSize);
+                }
+            }
         }
 			
         public String GetColumnType(int cIndex)
