@@ -100,6 +100,38 @@ public class AxisAndDataTests
     }
 
     [Fact]
+    public void DataTable_WithNumericRowLabels_TakesItsMaximumsFromTheDataColumnsAlone()
+    {
+        DataSet set = new DataSet();
+        DataTable table = set.Tables.Add("Sales");
+        table.Columns.Add("Year", typeof(int));
+        table.Columns.Add("North", typeof(double));
+        table.Rows.Add(2023, 12.0);
+        table.Rows.Add(2024, 19.0);
+
+        ValdezoMultiDataSet data = (ValdezoMultiDataSet)new AutoDataSet(set).GetValdezoDataSet();
+
+        Assert.Equal(19, data.GetDataMax());
+        Assert.Equal(12, data.GetDataMaxRow(0));
+    }
+
+    [Fact]
+    public void Layout_WithAChosenLabelColumnAndRow_LabelsEachDataColumnAndRowFromTheCellsItsValuesComeFrom()
+    {
+        // Columns 0 to 2 by rows 0 to 2; column 1 and row 0 hold the labels.
+        ValdezoDataSet data = new AutoDataSet(new double[,] { { 0, 1, 2 }, { 10, 11, 12 }, { 20, 21, 22 } }).GetValdezoDataSet();
+        ValdezoDataLayout layout = new ValdezoDataLayout();
+        new ValdezoDataFilter(data, layout);
+        layout.LabelColumnNumber = 2;
+        layout.LabelRowNumber = 1;
+        ValdezoDataFilter filter = new ValdezoDataFilter(data, layout);
+
+        Assert.Equal(22, filter.GetValue(1, 1));
+        Assert.Equal("20", filter.GetColumnLabel(1));
+        Assert.Equal("12", filter.GetRowLabel(1));
+    }
+
+    [Fact]
     public void Layout_WithSeriesInRows_TransposesTheDataAndARangeSelectsColumns()
     {
         double[,] values = { { 1, 2, 3 }, { 4, 5, 6 }, { 7, 8, 9 } };
