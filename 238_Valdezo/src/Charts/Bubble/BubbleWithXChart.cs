@@ -206,9 +206,9 @@ namespace Valdezo.Charts.Bubble
 			for (int i = 0; i < dataValue.Length; i++)//calculate percent
 			{
 				// Each bubble's size is its share of the column total. For example, values 10, 30
-				// and 60 give 10, 30 and 60 percent. A zero total makes every share NaN or
-				// infinity.
-				percent[i] = (dataValue[i] * 100) / valueSum;
+				// and 60 give 10, 30 and 60 percent. A zero total gives no share, so every
+				// bubble is drawn at zero size.
+				percent[i] = valueSum != 0 ? (dataValue[i] * 100) / valueSum : 0;
 			}
 
 			for (int i = 0; i < dataValue.Length; i++)//calculate bubble size
@@ -244,7 +244,7 @@ namespace Valdezo.Charts.Bubble
 
 			for (int i = 0; i < dataValue.Length; i++)//calculate percent
 			{
-				percent[i] = (dataValue[i] * 100) / valueSum;
+				percent[i] = valueSum != 0 ? (dataValue[i] * 100) / valueSum : 0;
 			}
 
 
@@ -301,12 +301,14 @@ namespace Valdezo.Charts.Bubble
 							pen.Color = Properties.ChartMonoColor;
 							g.DrawEllipse(pen, ellipserect);
 							graphpath.Dispose();
+							pbrush.Dispose();
 
 						}
 						else///////////////no lighting
 						{
 							SolidBrush brush = new SolidBrush(Properties.ChartMonoColor);
 							g.FillEllipse(brush, ellipserect);
+							brush.Dispose();
 						}
 					}
 					else////////////////////true color char
@@ -327,6 +329,7 @@ namespace Valdezo.Charts.Bubble
 							g.FillEllipse(pbrush, ellipserect);
 							g.DrawEllipse(pen, ellipserect);
 							graphpath.Dispose();
+							pbrush.Dispose();
 
 						}
 						else///////////////no lighting
@@ -345,6 +348,8 @@ namespace Valdezo.Charts.Bubble
 					// The tooltip hit area is the same ellipse as the drawn bubble, so hovering
 					// over any part of the bubble selects point i in column 2.
 					UpdateToolTip(ptr, 2, i);
+					solidbrush.Dispose();
+					pen.Dispose();
 				}
 			}
 		}
@@ -394,11 +399,13 @@ namespace Valdezo.Charts.Bubble
 							pen.Color = Properties.ChartMonoColor;
 							g.DrawEllipse(pen, ellipserect);
 							graphpath.Dispose();
+							pbrush.Dispose();
 						}
 						else///////////////no lighting
 						{
 							SolidBrush brush = new SolidBrush(Properties.ChartMonoColor);
 							g.FillEllipse(brush, ellipserect);
+							brush.Dispose();
 						}
 					}
 					else////////////////////true color char
@@ -419,6 +426,7 @@ namespace Valdezo.Charts.Bubble
 							g.FillEllipse(pbrush, ellipserect);
 							g.DrawEllipse(pen, ellipserect);
 							graphpath.Dispose();
+							pbrush.Dispose();
 						}
 						else///////////////no lighting
 						{
@@ -434,6 +442,8 @@ namespace Valdezo.Charts.Bubble
 					GraphicsPath ptr = new GraphicsPath();
 					ptr.AddEllipse(ellipserect);
 					UpdateToolTip(ptr, 2, i);				
+					solidbrush.Dispose();
+					pen.Dispose();
 				}
 			}
 		}
