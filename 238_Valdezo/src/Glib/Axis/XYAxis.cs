@@ -315,9 +315,9 @@ namespace Valdezo.Glib.Axis
 						}else{
 							// In unit mode, ticks are stepped in pixels from the lower label and
 							// stop before the next one. That way a tick never overlaps the major
-							// label position.
+							// label position. A step under half a pixel rounds to 0 and draws none.
 							value=pt1.X+step;
-							while(value<pt2.X){
+							while(step>0 && value<pt2.X){
 								p1.X=p2.X=value;
 								g.DrawLine(p,p1,p2);
 								value+=step;							
@@ -409,7 +409,7 @@ namespace Valdezo.Glib.Axis
 							// Ticks are walked upward (toward smaller screen Y) until they reach
 							// the next label.
 							value=pt1.Y-step;
-							while(value>pt2.Y){
+							while(step>0 && value>pt2.Y){
 								p1.Y=p2.Y=value;
 								g.DrawLine(p,p1,p2);
 								value-=step;
@@ -492,9 +492,10 @@ namespace Valdezo.Glib.Axis
 						}	
 					}else{
 						// Stepping starts one step past the lower label and stops before the upper
-						// one, so no line is drawn on top of a major grid line.
+						// one, so no line is drawn on top of a major grid line. A step under half a
+						// pixel rounds to 0 and draws none.
 						value=pt1.X+step;
-						while(value<pt2.X){
+						while(step>0 && value<pt2.X){
 							p1.X=p2.X=value;
 							g.DrawLine(p,p1,p2);
 							value+=step;							
@@ -536,7 +537,7 @@ namespace Valdezo.Glib.Axis
 						// The walk moves upward on screen, from the lower label toward the upper
 						// label's smaller Y.
 						value=pt1.Y-step;
-						while(value>pt2.Y){
+						while(step>0 && value>pt2.Y){
 							p1.Y=p2.Y=value;
 							g.DrawLine(p,p1,p2);
 							value-=step;
