@@ -26,7 +26,7 @@ namespace Valdezo.Glib.Axis.Label
 			get
 			{
 				if ((index < 0) || (index >= items.Count))
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+					throw new ArgumentOutOfRangeException("index",index,String.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 				return (CustomAxisLabelItem)items[index];
 			}
 		}
@@ -238,9 +238,12 @@ namespace Valdezo.Glib.Axis.Label
 		void OnAddRange()
 		{
 			// Hooks ValueChanged on every stored item starting at index 0, not only on those just
-			// added.
+			// added; the handler is taken off first, so each item holds it once.
 			for(int i=0;i<Count;i++)
+			{
+				this[i].ValueChanged-= new EventHandler(OnItemChanged);
 				this[i].ValueChanged+= new EventHandler(OnItemChanged);
+			}
 		}
 		// Get the event when store a CustomAxisLabelItem.
 		void OnAdd()
