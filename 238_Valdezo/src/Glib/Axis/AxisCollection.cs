@@ -15,7 +15,7 @@ namespace Valdezo.Glib.Axis {
         public AdditionalAxis this[int index] {
             get {
                 if ((index < 0) || (index >= this.items.Count))
-                    throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+                    throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
                 return (AdditionalAxis)this.items[index]; 
             }
         }
