@@ -39,7 +39,7 @@ namespace Valdezo.Elements.Legend
 			get
 			{
 				if(index<0 || index >= this.InnerArray.Count)
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+					throw new ArgumentOutOfRangeException("index",index,string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 
 				return (LegendItem)this.InnerArray[index];
 			}
@@ -49,7 +49,7 @@ namespace Valdezo.Elements.Legend
 					throw new ArgumentNullException("value");
 				
 				if(index<0 || index >= this.InnerArray.Count)
-					throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+					throw new ArgumentOutOfRangeException("index",index,string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 			
 				this.InnerArray[index] = value;
 
