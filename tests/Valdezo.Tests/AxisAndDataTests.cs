@@ -30,6 +30,22 @@ public class AxisAndDataTests
     }
 
     [Fact]
+    public void AdditionalLogAxis_PlacesEachValueByItsExponentAcrossItsBound()
+    {
+        Valdezo.AdditionalAxis axis = new Valdezo.AdditionalAxis { AxisType = AxisTypes.Horizontal, ScaleType = AxisScaleTypes.Log };
+        axis.Max = 1000;
+        axis.Min = 10;
+        axis.SetDataBound(new RectangleF(20, 0, 300, 100));
+        using (Bitmap bmp = new Bitmap(10, 10))
+        using (Graphics g = Graphics.FromImage(bmp))
+            axis.PreRenderInfo(null, g, RectangleF.Empty);
+
+        Assert.Equal(20, axis.MapValue(10), 3);
+        Assert.Equal(170, axis.MapValue(100), 3);
+        Assert.Equal(320, axis.MapValue(1000), 3);
+    }
+
+    [Fact]
     public void UnitScale_RejectsAStepLongerThanTheRange()
     {
         Assert.Throws<ArgumentException>(() =>

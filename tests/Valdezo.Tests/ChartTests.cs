@@ -3,10 +3,12 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Threading.Tasks;
 using Valdezo.Data.DataSet;
 using Valdezo.Glib;
 using Valdezo.Glib.Axis;
 using Valdezo.Glib.Container;
+using Valdezo.Glib.Grid;
 using Valdezo.Utils.HitTest;
 using Xunit;
 
@@ -69,6 +71,35 @@ public class ChartTests
             Assert.Equal(Sales[1, category] * pixelsPerUnit, south.Height, 0);
             if (category > 0) Assert.True(north.Left > bars[new Point(category - 1, 1)].Right);
         }
+    }
+
+    [Fact]
+    public void VerticalBarChart_GivenItsDataThroughChartData_DrawsThatData()
+    {
+        ValdezoChart chart = new ValdezoChart { Chart = ChartTypes.VerticalBar, Size = new Size(450, 350) };
+        chart.ChartControl.ToolTip.Active = true;
+        chart.ChartControl.ChartData = new AutoDataSet(new[] { "Q1", "Q2", "Q3", "Q4" }, new[] { "North", "South" }, Sales).GetValdezoDataSet();
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+
+        Assert.Equal(8, bars.Count);
+        float pixelsPerUnit = bars[new Point(1, 0)].Height / 19f;
+        for (int category = 0; category < 4; category++)
+            for (int series = 0; series < 2; series++)
+                Assert.Equal(Sales[series, category] * pixelsPerUnit, bars[new Point(category, series)].Height, 0);
+    }
+
+    [Fact]
+    public void MinorGrid_WithAUnitStepUnderAPixel_LetsTheChartDraw()
+    {
+        ValdezoChart chart = Chart(ChartTypes.VerticalBar, c =>
+        {
+            c.ChartControl.YAxisStyle.MinorGrid.Visible = true;
+            c.ChartControl.YAxisStyle.MinorGrid.ScaleType = GridScaleType.Unit;
+            c.ChartControl.YAxisStyle.MinorGrid.StepScale = 0.01m;
+        });
+
+        Assert.True(Task.Run(() => Draw(chart).Dispose()).Wait(10000), "drawing did not finish");
     }
 
     [Theory]
