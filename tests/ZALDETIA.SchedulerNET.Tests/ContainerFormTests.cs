@@ -96,6 +96,54 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AnActiveContainerOpensWithoutSaveForAUserWithoutEditRights()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ContainerData data = new ContainerData();
+            clsUser user = new clsUser { UserName = "viewer", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity />" };
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, user, "");
+            data.Types.Add(new ContainerType { ContainerTypeID = 2, Name = "Box", Prefix = "BOX", Number = 42 });
+            data.Containers.Add(new Container { ContainerID = 12, ContainerCode = "BOX-042", ContainerTypeID = 2, LocationID = 4 });
+
+            using (FormContainer form = new FormContainer(null, data, new clsApplicationObject { User = user }, 12, config.SchedulerConfiguration))
+            {
+                form.Show();
+                Assert.False(Find<Button>(form, "btnSave").Enabled);
+            }
+        }
+
+        private class ChainData : ContainerData
+        {
+            public List<string> Chains = new List<string>();
+            public override void BubbleUpContainerTransaction(int ContainerID, string Title, List<ContainerWithQuantity> Before, List<ContainerWithQuantity> After)
+            {
+                Chains.Add(string.Join(",", Before.Select(c => c.ContainerCode)) + " > " + string.Join(",", After.Select(c => c.ContainerCode)));
+            }
+        }
+
+        [Fact]
+        public void AContainerTakenOutOfItsParentBubblesThatParentOnce()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ChainData data = new ChainData();
+            clsUser user = new clsUser { UserName = "stock", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity><TPContainerEdit Value=\"1\" /></ZALDETIASecurity>" };
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, user, "");
+            data.Types.Add(new ContainerType { ContainerTypeID = 2, Name = "Box", Prefix = "BOX", Number = 42 });
+            data.Containers.Add(new Container { ContainerID = 12, ContainerCode = "BOX-042", ContainerTypeID = 2, LocationID = 4, ParentContainerID = 5 });
+            data.Containers.Add(new Container { ContainerID = 5, ContainerCode = "CART", ContainerTypeID = 2, LocationID = 4 });
+
+            using (FormContainer form = new FormContainer(null, data, new clsApplicationObject { User = user }, 12, config.SchedulerConfiguration))
+            {
+                form.Show();
+                Find<AutoCompleteComboBox>(form, "cboParent").SelectedIndex = 0;
+                Find<Button>(form, "btnSave").PerformClick();
+
+                // Out: the old parent before and after the move; In: no new parent.
+                Assert.Equal(new[] { "CART > CART", " > " }, data.Chains);
+            }
+        }
+
+        [Fact]
         public void EditQuantityOpensOnAPartHeldBelowZero()
         {
             RecordingDataAccess config = RecordingDataAccess.Configured("");

@@ -154,6 +154,41 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Contains(data.CountSaves, c => c.Item1 == "DeleteInventoryCountPart" && Equals(c.Item2["@InventoryCountPartID"], 6));
         }
 
+        private class SharedUnitData : CountWindowData
+        {
+            // Unit 12 is a box of 12 for item 8 and a box of 6 for item 9.
+            public override DataTable GetUomInformationForItems(List<int> ItemMasterIDs)
+            {
+                DataTable units = Table("UnitID:Int32,ItemMasterID:Int32,UnitName:String,ConversionFactor:Decimal", 12, 8, "Box", 12m);
+                units.Rows.Add(12, 9, "Box", 6m);
+                return units;
+            }
+        }
+
+        [Fact]
+        public void EachPartsCountIsShownInItsOwnItemsUnit()
+        {
+            SharedUnitData data = new SharedUnitData();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            data.InventoryCounts = Table("InventoryCountID:Int32,Name:String,StartDate:DateTime,EndDate:DateTime,Closed:Boolean,ExceedsTolerance:Boolean,HasUncountedParts:Boolean",
+                1, "Running", DateTime.Today, DateTime.Today, false, false, false);
+            data.CountParts = Table("InventoryCountPartID:Int32,ItemMasterID:Int32,BranchID:Int32,PartCount:Decimal,UsesTags:Boolean,DisplayUnitOfMeasureID:Int32,OnHandQuantity:Double,"
+                + "ActualTolerance:Decimal,MinTolerance:Decimal,MaxTolerance:Decimal,CountMinTolerance:Decimal,CountMaxTolerance:Decimal", 6, 8, 2, 24m, false, 12, 24.0, DBNull.Value, 0m, 0m, 0m, 0m);
+            data.CountParts.Rows.Add(7, 9, 2, 24m, false, 12, 24.0, DBNull.Value, 0m, 0m, 0m, 0m);
+            data.CountParts.AcceptChanges();
+            data.CountTags = Table("ID:Int32,BranchID:Int32,SubLocationID:Int32,InventoryCountPartID:Int32,Code:String,TagCount:Decimal,DisplayUnitOfMeasureID:Int32,TagNumber:String,TagNotes:String");
+            data.CountTags.Rows.Clear();
+
+            using (FormInventoryCount form = new FormInventoryCount())
+            {
+                form.Initialize(data, null, data.InventoryCounts.Rows[0]);
+                form.Show();
+                // 24 pieces in stock are 2 boxes of item 8 and 4 boxes of item 9.
+                Assert.Equal(new[] { 2m, 4m }, Find<DataGridView>(form, "dgvParts").Rows.Cast<DataGridViewRow>()
+                    .Select(r => Convert.ToDecimal(((DataRowView)r.DataBoundItem)["PartCount"])));
+            }
+        }
+
         [Fact]
         public void ATaggedPartLeftWithoutTagsIsDeletedByTheCountsSave()
         {
