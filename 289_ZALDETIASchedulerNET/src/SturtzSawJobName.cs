@@ -315,9 +315,8 @@ namespace ZALDETIA.SchedulerNET
 			//strip out "-"
 			sContactXML = sContactXML.Replace("-", "");
 			
-			// The length is checked before the trim, so surrounding spaces can still count towards
-			// the 7-character limit.
-			if(sContactXML.Length > 7)
+			// The length is checked on the trimmed text, the same text that is cut.
+			if(sContactXML.Trim().Length > 7)
 				//jobname cannot exceed 7 so cutting substring
 				oEntry.orderNumber = sContactXML.Trim().Substring(0, 7) + Convert.ToString(Convert.ToInt16(dr["LIMNumber"])/100).PadLeft(3,'0');
 			else
