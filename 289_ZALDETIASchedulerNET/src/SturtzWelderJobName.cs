@@ -180,7 +180,7 @@ namespace ZALDETIA.SchedulerNET
                     // "AB-1234-5" with LIM 1200 gives "AB12345012".
                     string projectCode = m_oDA.GetContactXML(row["Contact"].ToString().Trim(), "jobname");
                     projectCode = projectCode.Replace("-", "");
-                    if (projectCode.Length > 7)
+                    if (projectCode.Trim().Length > 7)
                         projectCode = projectCode.Trim().Substring(0, 7) + Convert.ToString(Convert.ToInt16(row["LIMNumber"]) / 100).PadLeft(3, '0');
                     else
                         projectCode = projectCode.Trim() + Convert.ToString(Convert.ToInt16(row["LIMNumber"]) / 100).PadLeft(3, '0');
