@@ -144,6 +144,11 @@ public class WindowTemplateComboTests
         Assert.Equal("found", templates[new WindowTemplateCombo(12, ProductTypes.NotSpecified, WindowTypes.NotSet, ProductTypes.NotSpecified, ProductConfigurations.Standard, new List<SubUnitTypes>(split))]);
         Assert.False(templates.ContainsKey(new WindowTemplateCombo(combo, 13)));
         Assert.False(combo.Equals(new WindowTemplateCombo(12, ProductTypes.NotSpecified, WindowTypes.NotSet, ProductTypes.NotSpecified, ProductConfigurations.Standard)));
+
+        WindowTemplateCombo pair = new WindowTemplateCombo(combo, new List<SubUnitTypes> { SubUnitTypes.Glass, SubUnitTypes.Sash });
+        templates.Add(pair, "pair");
+        Assert.Equal("pair", templates[new WindowTemplateCombo(combo, new List<SubUnitTypes> { SubUnitTypes.Sash, SubUnitTypes.Glass })]);
+        Assert.False(pair.Equals(new WindowTemplateCombo(combo, new List<SubUnitTypes> { SubUnitTypes.Glass, SubUnitTypes.Glass })));
     }
 
     [Fact]

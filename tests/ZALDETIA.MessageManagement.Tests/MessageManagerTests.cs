@@ -85,6 +85,23 @@ namespace ZALDETIA.MessageManagement.Tests
         }
 
         [Fact]
+        public void EmptyOrFailedMessages_AreSkippedForTheLaterMessages()
+        {
+            string obj = null;
+            var rtn = MessageManager.AcquireObject(
+                Reply("<ZALDETIAMessage type=\"Quote\" />",
+                      "<ZALDETIAMessage type=\"Quote\"><messagedata status=\"fail\" info=\"Busy\" /></ZALDETIAMessage>",
+                      "<ZALDETIAMessage type=\"Quote\"><messagedata status=\"pass\"><Quote /></messagedata></ZALDETIAMessage>"),
+                "Quote", ref obj);
+            Assert.True(rtn.fReturn);
+            Assert.Equal("<Quote />", obj);
+
+            string second = "<ZALDETIAMessage><messagedata status=\"pass\" message=\"Saved.\"><Saved /></messagedata></ZALDETIAMessage>";
+            Assert.True(MessageManager.CheckMessageStatus(Reply("<ZALDETIAMessage />", second)).fReturn);
+            Assert.Equal("Saved.", MessageManager.CreateFriendlyString(Reply("<ZALDETIAMessage>text</ZALDETIAMessage>", second)));
+        }
+
+        [Fact]
         public void IsPending_TrueOnlyForAPendingStatusChild()
         {
             Assert.True(MessageManager.IsPending("<Quote><status value=\"done\" /><status value=\"pending\" /></Quote>"));

@@ -29,5 +29,25 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Directory.Delete(folder, true);
             }
         }
+
+        [Fact]
+        public void ACloneKeepsTheFENMEROConnectionOverride()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "scheduler-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            try
+            {
+                new Encryption().Encrypt("<scheduler><config FENMEROConnectionString=\"Data Source=file\" /></scheduler>",
+                    Path.Combine(folder, "scheduler.config.enc"));
+
+                SchedulerConfiguration clone = new SchedulerConfiguration(folder, "", "Data Source=override").Clone();
+
+                Assert.EndsWith("Data Source=override", clone.FENMEROConnectionString);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
     }
 }
