@@ -51,7 +51,7 @@ Public Class GP1301
       If Not Window.QuestionGroups("Unit") Is Nothing Then
         If Not Window.QuestionGroups("Unit").Questions("Panel Style") Is Nothing Then
           If Not Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer Is Nothing Then 'Colonial
-            If (Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription.Contains("COLONIAL")) Then
+            If (Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription IsNot Nothing AndAlso Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription.Contains("COLONIAL")) Then
               'Remove Custom and Specify if colonial.
               SourceGlass.Questions("Grille Division Type").Answers("Custom").Visible = False
               SourceGlass.Questions("Grille Division Type").Answers("Custom Specify").Visible = False
@@ -79,7 +79,7 @@ Public Class GP1301
       If Not Window.QuestionGroups("Unit") Is Nothing Then
         If Not Window.QuestionGroups("Unit").Questions("Panel Style") Is Nothing Then
           If Not Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer Is Nothing Then 'Colonial
-            If (Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription.Contains("COLONIAL")) Then
+            If (Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription IsNot Nothing AndAlso Window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription.Contains("COLONIAL")) Then
               'Remove Custom and Specify if colonial.
               SourceGlass.Questions("Grille Division Type").Answers("Custom").Visible = False
               SourceGlass.Questions("Grille Division Type").Answers("Custom Specify").Visible = False
@@ -383,7 +383,7 @@ Public Class GP1301
           If Not window.QuestionGroups("Unit") Is Nothing Then
             If Not window.QuestionGroups("Unit").Questions("Panel Style") Is Nothing Then
               If Not window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer Is Nothing Then 'Colonial
-                If (window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription.Contains("COLONIAL")) Then
+                If (window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription IsNot Nothing AndAlso window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription.Contains("COLONIAL")) Then
                   'K_Door is Custom and Specify if colonial.
                   Call GetDefaultLitePattern(window.QuestionGroups("Unit").Questions("Panel Style").CurrentAnswer.HelpDescription, SourceGlass, dTypical)
                 Else
@@ -507,7 +507,7 @@ Public Class GP1301
     'Default for colonial paned exterior doors.
     Dim strFSC_Colonial As String = ""
     ' Unlike the K-Door branch above, this also requires the Panel Style question to be visible
-    ' and its HelpDescription to be non-Nothing before the colonial text is used.
+    ' before the colonial text is used.
     If CallCustomConditionLibrary("IsExteriorDoor", window) AndAlso strMaterial_Sash = "Fiberglass" Then
       Dim questionGroup As QuestionGroup = window.QuestionGroups("Unit")
       If questionGroup IsNot Nothing Then
