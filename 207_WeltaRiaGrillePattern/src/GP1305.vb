@@ -144,9 +144,9 @@ Public Class GP1305
     End Function
 
     ''' <summary>
-    ''' If the current answer is hidden, switch to the first visible answer, matched by reference or
-    ''' by string value. If no answer is visible, the current answer stays as it was. The loop stops
-    ''' at the first answer that matches.
+    ''' If the current answer is hidden, switch to the first visible answer. The current answer is
+    ''' matched by reference when one is set, otherwise by string value. If no answer is visible,
+    ''' the current answer stays as it was. The loop stops at the first answer that matches.
     ''' </summary>
     Private Sub ValidateCurrentAnswer2(ByVal oQ As WeltaRia.Question)
         For Each oA As Answer In oQ.Answers
@@ -165,7 +165,7 @@ Public Class GP1305
                     End If
                 End If
             End If
-            If oQ.CurrentStringValue = oA.StringValue Then
+            If IsNothing(oQ.CurrentAnswer) AndAlso oQ.CurrentStringValue = oA.StringValue Then
                 If Not oA.Visible Then
                     For Each oNSA As Answer In oQ.Answers
                         If oNSA.Visible Then
