@@ -24,6 +24,10 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(12, item.AdjustSuggestedPurchaseQuantityForVendorRestrictions(5));
             item.MaximumOrderQuantity = 30;
             Assert.Equal(24, item.AdjustSuggestedPurchaseQuantityForVendorRestrictions(25));
+
+            // A copied item keeps its minimum, so the copy's suggestions are raised the same way.
+            InventoryItem copy = (InventoryItem)new InventoryItem { MinimumReorderQuantity = 10 }.CloneWithOutQuantities();
+            Assert.Equal(10, copy.AdjustSuggestedPurchaseQuantityForVendorRestrictions(5));
         }
     }
 }
