@@ -2300,6 +2300,8 @@ namespace ZALDETIA.SchedulerNET
 			}
 
 			XmlTextWriter xmltxtwriter = new XmlTextWriter(Path, null);
+			try
+			{
 			xmltxtwriter.Formatting = Formatting.Indented;
  
 			// create the document root node
@@ -2492,7 +2494,11 @@ namespace ZALDETIA.SchedulerNET
 			xmltxtwriter.WriteEndElement(); // this ends the WorkOrders Node
 			xmltxtwriter.WriteEndElement(); // this ends the root node of the document
 			xmltxtwriter.Flush();
-			xmltxtwriter.Close();
+			}
+			finally
+			{
+				xmltxtwriter.Close();
+			}
 	
 		}
 
