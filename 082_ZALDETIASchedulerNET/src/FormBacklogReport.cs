@@ -1609,11 +1609,12 @@ namespace ZALDETIA.SchedulerNET
             bool isCurrMonthRec     = true;
             bool isAlreadyAddedDay1 = false;
             bool isAlreadyCurrMonth = false;
+            XmlTextWriter oXmlWriter = null;
             try
             {
                 // A null encoding makes XmlTextWriter write UTF-8. The file at Path is replaced on
                 // every run and is read later through DataSourcePath.
-                XmlTextWriter oXmlWriter = new XmlTextWriter(Path, null);
+                oXmlWriter = new XmlTextWriter(Path, null);
                 oXmlWriter.Formatting = Formatting.Indented;
 
                 oXmlWriter.WriteStartElement("BacklogReport");
@@ -1807,6 +1808,11 @@ namespace ZALDETIA.SchedulerNET
             catch (Exception)
             {
                 throw;
+            }
+            finally
+            {
+                if (oXmlWriter != null)
+                    oXmlWriter.Close();
             }
         }
         #endregion
