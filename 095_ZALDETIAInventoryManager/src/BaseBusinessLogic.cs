@@ -1182,6 +1182,8 @@ namespace ZALDETIA.InventoryManager
 				// A null encoding makes the writer emit UTF-8. Any existing file at Path is
 				// overwritten.
 				XmlTextWriter writer = new XmlTextWriter(Path, null);
+				try
+				{
 				writer.Formatting = Formatting.Indented;
 				// Write the Root Element
 				writer.WriteStartElement("WOs", null);
@@ -1283,7 +1285,11 @@ namespace ZALDETIA.InventoryManager
 
 				// Close the XmlTextWriter
 				writer.Flush();
-				writer.Close();
+				}
+				finally
+				{
+					writer.Close();
+				}
 			}
 			return isGenerated;
 		}
@@ -1314,6 +1320,8 @@ namespace ZALDETIA.InventoryManager
 			if(isGenerated)
 			{
 				XmlTextWriter writer = new XmlTextWriter(Path, null);
+				try
+				{
 				writer.Formatting = Formatting.Indented;
 				// Write the Root Element
 				writer.WriteStartElement("WOs", null);
@@ -1411,7 +1419,11 @@ namespace ZALDETIA.InventoryManager
 
 				// Close the XmlTextWriter
 				writer.Flush();
-				writer.Close();
+				}
+				finally
+				{
+					writer.Close();
+				}
 			}
 			return isGenerated;
 		}
