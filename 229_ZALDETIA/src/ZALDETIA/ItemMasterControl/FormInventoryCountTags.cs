@@ -305,52 +305,11 @@ namespace ZALDETIA.ItemMasterControl
 							}
 							else
 							{
-								// Merging keeps the units of other rows' items; the row's unit is
-								// then set to the item's stock unit.
-								MergeUnitsOfMeasure(ItemID);
-								m_bsFilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
-								m_bsUnfilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
-								m_bsFilteredUnitsOfMeasure.Filter = String.Format("ItemMasterID = {0}", ItemID);
-								foreach (DataRowView View in m_bsFilteredUnitsOfMeasure.List)
-								{
-									if (Convert.ToBoolean(View["IsStockUoM"]))
-									{
-										int UnitID = Convert.ToInt32(View["UnitID"]);
-										((DataGridViewComboBoxCell)Row.Cells[cbcUom.Index]).Value = UnitID;
-										break;
-									}
-								}
+								SetStockUnitOfMeasure(Row, ItemID);
 							}
 						}
 
-						//check locations for entered value is belongs to available locations if yes make it the default
-						object branchItemId = (dgvLocationCell).Value;//Set default value
-						// A location the item is not stocked at is reset to 0, and an empty one
-						// becomes 0 as well.
-						if (branchItemId != null && branchItemId != System.DBNull.Value)
-						{
-							int branchId = Convert.ToInt32(dgvLocationCell.Value);
-							bool foundBranch = false;
-							if (branchId > 0)
-							{
-								foreach (ItemLocation data in ThisRowTag.AvailableLocations)
-								{
-									if (data.BranchID == branchId)
-									{
-										foundBranch = true;
-										break;
-									}
-								}
-								if (!foundBranch)
-								{
-									dgvLocationCell.Value = 0;
-								}
-							}
-						}
-						else
-						{
-							dgvLocationCell.Value = 0;
-						}
+						ResetLocationNotAvailable(dgvLocationCell, ThisRowTag);
 					}
 				}
 
@@ -1130,40 +1089,66 @@ namespace ZALDETIA.ItemMasterControl
 			}
 			ThisRowTag.ItemMasterID = ItemID;
 			ThisRowTag.AvailableLocations = (ItemID == 0) ? new ItemLocationList() : m_oBaseDataAccess.GetItemLocation(ItemID);
-			DataGridViewComboBoxCell LocationCell = (DataGridViewComboBoxCell)Row.Cells[colLocation.Index];
-			bool bFoundIt = false;
-			if (LocationCell.Value != null && LocationCell.Value != DBNull.Value)
-			{
-				int BranchID = Convert.ToInt32(LocationCell.Value);
-				foreach (ItemLocation Data in ThisRowTag.AvailableLocations)
-				{
-					if (Data.BranchID == BranchID)
-					{
-						bFoundIt = true;
-						break;
-					}
-				}
-			}
-			if (!bFoundIt)
-			{
-				LocationCell.Value = 0;
-			}
+			ResetLocationNotAvailable((DataGridViewComboBoxCell)Row.Cells[colLocation.Index], ThisRowTag);
 			if (ItemID > 0)
 			{
-				MergeUnitsOfMeasure(ItemID);
-				m_bsFilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
-				m_bsUnfilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
-				m_bsFilteredUnitsOfMeasure.Filter = String.Format("ItemMasterID = {0}", ItemID);
-				foreach (DataRowView View in m_bsFilteredUnitsOfMeasure.List)
+				SetStockUnitOfMeasure(Row, ItemID);
+			}
+			ValidateSubLocationFromLocation(iRowIndex);
+		}
+
+		/// <summary>
+		/// Merges the item's units into the units table, keeping the units of other rows' items,
+		/// then sets the row's unit to the item's stock unit.
+		/// </summary>
+		private void SetStockUnitOfMeasure(DataGridViewRow Row, int ItemID)
+		{
+			MergeUnitsOfMeasure(ItemID);
+			m_bsFilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
+			m_bsUnfilteredUnitsOfMeasure.DataSource = new DataView(m_dtUnitsOfMeasure);
+			m_bsFilteredUnitsOfMeasure.Filter = String.Format("ItemMasterID = {0}", ItemID);
+			foreach (DataRowView View in m_bsFilteredUnitsOfMeasure.List)
+			{
+				if (Convert.ToBoolean(View["IsStockUoM"]))
 				{
-					if (Convert.ToBoolean(View["IsStockUoM"]))
+					int UnitID = Convert.ToInt32(View["UnitID"]);
+					((DataGridViewComboBoxCell)Row.Cells[cbcUom.Index]).Value = UnitID;
+					break;
+				}
+			}
+		}
+
+		/// <summary>
+		/// A location the item is not stocked at is reset to 0, and an empty one becomes 0 as well.
+		/// </summary>
+		private void ResetLocationNotAvailable(DataGridViewComboBoxCell dgvLocationCell, RowTag ThisRowTag)
+		{
+			//check locations for entered value is belongs to available locations if yes make it the default
+			object branchItemId = (dgvLocationCell).Value;//Set default value
+			if (branchItemId != null && branchItemId != System.DBNull.Value)
+			{
+				int branchId = Convert.ToInt32(dgvLocationCell.Value);
+				bool foundBranch = false;
+				if (branchId > 0)
+				{
+					foreach (ItemLocation data in ThisRowTag.AvailableLocations)
 					{
-						Row.Cells[cbcUom.Index].Value = Convert.ToInt32(View["UnitID"]);
-						break;
+						if (data.BranchID == branchId)
+						{
+							foundBranch = true;
+							break;
+						}
+					}
+					if (!foundBranch)
+					{
+						dgvLocationCell.Value = 0;
 					}
 				}
 			}
-			ValidateSubLocationFromLocation(iRowIndex);
+			else
+			{
+				dgvLocationCell.Value = 0;
+			}
 		}
 
 		#region Virtual Methods
