@@ -164,9 +164,8 @@ namespace Valdezo.Data.DataSet
 		/// <returns>the column label as string type</returns>
 		public string GetColumnLabel(int cIndex)
 		{
-			// This reads the first row, whose cells are also read as data by the min and max
-			// scans.
-			return ds.Tables[0].Rows[0][cIndex].ToString();
+			// This reads the column's name from the table schema.
+			return ds.Tables[0].Columns[cIndex].ColumnName;
 		}
 		/// <summary>
 		/// Gets the row label
@@ -194,10 +193,10 @@ namespace Valdezo.Data.DataSet
 		{
 			try
 			{
-				// The seed is row 0, column 0. The loops then scan columns 1 up to GetColumnCount,
+				// The seed is row 0, column 1. The loops then scan columns 1 up to GetColumnCount,
 				// which is fixed at 2, so only column 1 of every row is compared against that
 				// seed.
-				double r = (double.Parse(ds.Tables[0].Rows[0][0].ToString()));
+				double r = (double.Parse(ds.Tables[0].Rows[0][1].ToString()));
 				double v = 0;
 				// The column loop is outside the row loop, so the table is walked column by
 				// column.
@@ -232,7 +231,7 @@ namespace Valdezo.Data.DataSet
 			{
 				// The seed and scan order are the same as in GetDataMin, with the comparison
 				// reversed.
-				double r =  (double.Parse(ds.Tables[0].Rows[0][0].ToString()));
+				double r =  (double.Parse(ds.Tables[0].Rows[0][1].ToString()));
 				double v = 0;
 				for (int column = 1; column < this.GetColumnCount(); column++)
 					for(int row = 0; row < this.GetRowCount(); row++)
@@ -260,7 +259,7 @@ namespace Valdezo.Data.DataSet
 		/// <returns>the data value as double type</returns>
 		public double GetValue(int cIndex, int rIndex)
 		{
-            cIndex = 0;
+            cIndex = 1;
 			try
 			{
 				double r = (double)  double.Parse(ds.Tables[0].Rows[rIndex][cIndex].ToString());
@@ -286,7 +285,6 @@ namespace Valdezo.Data.DataSet
 		/// <returns>the data value as string type</returns>
 		public string GetStringValue(int cIndex, int rIndex)
 		{
-			cIndex = 0;
 			return ds.Tables[0].Rows[rIndex][cIndex].ToString();
 		}
 		/// <summary>
@@ -297,7 +295,6 @@ namespace Valdezo.Data.DataSet
 		/// <returns>the value as object type</returns>
 		public object GetObjectValue(int cIndex, int rIndex)
 		{
-            cIndex = 0;
 			return ds.Tables[0].Rows[rIndex][cIndex];
 		}
 
