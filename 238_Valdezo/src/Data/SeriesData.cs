@@ -56,8 +56,8 @@ namespace Valdezo.Data
       public void RemoveAt( int index )
       {
          if( index < 0 || index >= items.Count )
-            throw new ArgumentOutOfRangeException( "Invalid Argumnet {0}: {1}", 
-               "index", index.ToString() );
+            throw new ArgumentOutOfRangeException( "index", index, 
+               String.Format( "Invalid Argumnet {0}: {1}", "index", index.ToString() ) );
 
          items.RemoveAt( index );
       }
@@ -82,8 +82,8 @@ namespace Valdezo.Data
       {
          // An index equal to Count is allowed and appends the value at the end.
          if( index < 0 || index > items.Count )
-            throw new ArgumentOutOfRangeException( "Invalid Argumnet {0}: {1}", 
-               "index", index.ToString() );
+            throw new ArgumentOutOfRangeException( "index", index, 
+               String.Format( "Invalid Argumnet {0}: {1}", "index", index.ToString() ) );
 
          items.Insert( index, value );
       }
@@ -181,8 +181,8 @@ namespace Valdezo.Data
          get
          {
             if( index < 0 || index >= items.Count )
-               throw new ArgumentOutOfRangeException( "Invalid Argumnet {0}: {1}", 
-                  "index", index.ToString() );
+               throw new ArgumentOutOfRangeException( "index", index, 
+                  String.Format( "Invalid Argumnet {0}: {1}", "index", index.ToString() ) );
 
             return (double) items[ index ];
          }
