@@ -175,7 +175,11 @@ namespace Valdezo
 			}
 			set
 			{
+				if(this.backgroundObject!=null)
+					this.backgroundObject.ValueChanged-=new EventHandler(this.Datapoint_BackgroundChanged);
 				this.backgroundObject = value;
+				if(this.backgroundObject!=null)
+					this.backgroundObject.ValueChanged+=new EventHandler(this.Datapoint_BackgroundChanged);
 			}
 		}
 		/// <summary>
@@ -205,14 +209,15 @@ namespace Valdezo
 			{
 				if(mappingSeries != value)
 				{
-					mappingSeries = value;
+					int [] newRange;
 					// Null or empty clears the range; any other text is parsed, and a parse
-					// failure throws before mappingSeries raises ValueChanged, with mappingSeries
-					// already holding the new text.
+					// failure throws before any field changes or ValueChanged is raised.
 					if (value == null || value.Equals(string.Empty))
-						mappingRange=null;
+						newRange=null;
 					else
-						mappingRange = CalculateRange(value);	
+						newRange = CalculateRange(value);	
+					mappingSeries = value;
+					mappingRange = newRange;
 					OnValueChanged();	
 				}
 			}
@@ -297,9 +302,8 @@ namespace Valdezo
 		private bool ShouldSerializeFont()
 		{
 			Font defFont = new Font("Tahoma",8);	
-			// Reads the field, not the property, so it relies on font having been created before
-			// the designer asks.
-			bool ret = !this.font.Equals(defFont);
+			// Reads the field, not the property; a font not yet created is the default.
+			bool ret = this.font != null && !this.font.Equals(defFont);
 			defFont.Dispose();
 			return ret;
 		}
