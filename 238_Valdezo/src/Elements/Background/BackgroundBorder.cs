@@ -255,11 +255,12 @@ namespace Valdezo.Elements.Background
 			{
 				// The alpha argument replaces the stored color's own alpha, so alpha 0 draws an
 				// invisible line.
-				Pen pen = this.GetBorderPen(Color.FromArgb((int)alpha,this.color));
-				g.DrawRectangle( pen , bound );
-				// Dispose is skipped when the draw throws. The exception is logged and not
+				using (Pen pen = this.GetBorderPen(Color.FromArgb((int)alpha,this.color)))
+				{
+					g.DrawRectangle( pen , bound );
+				}
+				// The pen is disposed even when the draw throws. The exception is logged and not
 				// propagated.
-				pen.Dispose();
 			}
 			catch
 			{
@@ -277,11 +278,12 @@ namespace Valdezo.Elements.Background
 			if (!visible ) { return;}
 			try
 			{
-				Pen pen = this.GetBorderPen(Color.FromArgb((int)alpha,this.color));
-				// DrawLines needs at least two points. Fewer points throw, and the exception is
-				// caught and logged.
-				g.DrawLines(pen,pts );
-				pen.Dispose();
+				using (Pen pen = this.GetBorderPen(Color.FromArgb((int)alpha,this.color)))
+				{
+					// DrawLines needs at least two points. Fewer points throw, and the exception is
+					// caught and logged.
+					g.DrawLines(pen,pts );
+				}
 			}
 			catch
 			{
@@ -299,10 +301,11 @@ namespace Valdezo.Elements.Background
 			if (!visible ) { return;}
 			try
 			{
-				Pen pen = this.GetBorderPen(Color.FromArgb((int)alpha,this.color));
-				// A null path throws, and the exception is caught and logged.
-				g.DrawPath(pen, gp );
-				pen.Dispose();
+				using (Pen pen = this.GetBorderPen(Color.FromArgb((int)alpha,this.color)))
+				{
+					// A null path throws, and the exception is caught and logged.
+					g.DrawPath(pen, gp );
+				}
 			}
 			catch
 			{
