@@ -86,8 +86,10 @@ namespace Valdezo.Elements.Background
                     || bound.Height < image.Height)
                 {
                     // The texture brush gets its own Bitmap copy of the loaded image.
-                    tb = new TextureBrush(new Bitmap(image),WrapMode.Tile);
+                    Bitmap tile = new Bitmap(image);
+                    tb = new TextureBrush(tile,WrapMode.Tile);
                     g.FillRectangle(tb,bound);
+                    tile.Dispose();
                     tb.Dispose();                
                 }
                 else
@@ -119,7 +121,8 @@ namespace Valdezo.Elements.Background
                 }
                 catch (Exception ex)
                 {
-                    System.Windows.Forms.MessageBox.Show(ex.Message.ToString());
+                    System.Diagnostics.Trace.WriteLine(ex.Message);
+                    base.ApplyBackground(g,alpha,bound);
                 }
             }
 
@@ -186,8 +189,10 @@ namespace Valdezo.Elements.Background
                     || Size.Ceiling(gp.GetBounds().Size).Width < image.Width 
                     || Size.Ceiling(gp.GetBounds().Size).Height < image.Height)
                 {
-                    tb = new TextureBrush(new Bitmap(image),WrapMode.Tile);
+                    Bitmap tile = new Bitmap(image);
+                    tb = new TextureBrush(tile,WrapMode.Tile);
                     g.FillPath(tb,gp);
+                    tile.Dispose();
                     tb.Dispose();
                 }
                 else
@@ -195,17 +200,21 @@ namespace Valdezo.Elements.Background
                     SolidBrush brush1 = new SolidBrush(Color.FromArgb(alpha,BackColor));
                     g.FillPath(brush1,gp);
                     brush1.Dispose();
-                    // The centre offset uses only the bounds size, not their position, so the
-                    // image is placed relative to the origin of g.
-                    g.DrawImage(image,(Size.Ceiling(gp.GetBounds().Size).Width/2f) - (image.Width/2f),(Size.Ceiling(gp.GetBounds().Size).Height/2f) - (image.Height/2f),image.Width,image.Height);
+                    // The centre offset adds the bounds position to half the bounds size, and
+                    // the image is drawn with the given alpha.
+                    g.DrawImage(image, new Rectangle((int)(gp.GetBounds().Left + Size.Ceiling(gp.GetBounds().Size).Width/2f - image.Width/2f),(int)(gp.GetBounds().Top + Size.Ceiling(gp.GetBounds().Size).Height/2f - image.Height/2f),image.Width,image.Height),
+                    0,0,image.Width,image.Height,GraphicsUnit.Pixel,GetImageAttributes(alpha));
                 }
             }
             else
             {
                 // Stretch resizes the image into a new Bitmap of the rounded-up bounds size and
                 // fills the path with it as a texture.
-                tb = new TextureBrush(new Bitmap(image,Size.Ceiling(gp.GetBounds().Size)));
+                Bitmap stretched = new Bitmap(image,Size.Ceiling(gp.GetBounds().Size));
+                tb = new TextureBrush(stretched);
+                tb.TranslateTransform(gp.GetBounds().X, gp.GetBounds().Y);
                 g.FillPath(tb,gp);
+                stretched.Dispose();
                 tb.Dispose(); 
             }
 
@@ -224,11 +233,17 @@ namespace Valdezo.Elements.Background
                 path=imageUrl;
             else
                 path=request.PhysicalApplicationPath + imageUrl;
-            // The stream is closed once the Bitmap has been built from it.
+            // The stream is closed once an independent copy of the Bitmap has been made from it.
             FileStream fs=new FileStream(path,FileMode.Open,FileAccess.Read);
-            Image image=new Bitmap(fs);
-            fs.Close();
-            return image;
+            try
+            {
+                using (Image image=new Bitmap(fs))
+                    return new Bitmap(image);
+            }
+            finally
+            {
+                fs.Close();
+            }
         }
 
         [
