@@ -255,12 +255,14 @@ namespace Valdezo.Elements.Background
 				}
 				return fillObj;
 			}
-			// An assigned object is not subscribed to, so its own changes raise no event here.
+			// An assigned object is subscribed in place of the old one, so its own changes raise an event here.
 			set
 			{
 				if(fillObj != value)
 				{
+					if (fillObj != null) fillObj.ValueChanged -= new EventHandler(this.Fill_Value_Changed);
 					fillObj = value;
+					if (fillObj != null) fillObj.ValueChanged += new EventHandler(this.Fill_Value_Changed);
                     Value_Changed(EventArgs.Empty);
 				}
 			}
@@ -287,7 +289,9 @@ namespace Valdezo.Elements.Background
 			{
 				if(fillObjectWeb != value)
 				{
+					if (fillObjectWeb != null) fillObjectWeb.ValueChanged -= new EventHandler(this.Fill_Value_Changed);
 					fillObjectWeb = value;
+					fillObjectWeb.ValueChanged += new EventHandler(this.Fill_Value_Changed);
                     // A replacement web fill object is also given the current fill style.
                     fillObjectWeb.FillStyle=fillStyle;
 					Value_Changed(EventArgs.Empty);
@@ -314,7 +318,9 @@ namespace Valdezo.Elements.Background
 			{
 				if(borderObj != value)
 				{
+					if (borderObj != null) borderObj.ValueChanged -= new EventHandler(this.Border_Value_Changed);
 					borderObj = value;                   
+					if (borderObj != null) borderObj.ValueChanged += new EventHandler(this.Border_Value_Changed);
 					Value_Changed(EventArgs.Empty);
 				}
 			}
@@ -366,11 +372,11 @@ namespace Valdezo.Elements.Background
 		}
 
 		/// <summary>
-		/// Reads fillObj directly, so this fails if FillObject has never been accessed.
+		/// Reads the stored fill style, which holds for both modes.
 		/// </summary>
 		private bool ShouldSerializeFillStyle()
 		{
-			return (this.fillObj.FillStyle != FillStyle.Color);
+			return (this.fillStyle != FillStyle.Color);
 		}
 
         /// <summary>
@@ -400,8 +406,8 @@ namespace Valdezo.Elements.Background
 
 		private void Fill_Value_Changed(object sender, EventArgs e)
 		{
-			// Any fill sender, including the web one, is stored into fillObj.
-			fillObj = (BackgroundFillObject)sender;
+			// A desktop fill sender is stored into fillObj; the web one is not.
+			if (sender != fillObjectWeb) fillObj = (BackgroundFillObject)sender;
 			this.Value_Changed(EventArgs.Empty);
 		}
 
