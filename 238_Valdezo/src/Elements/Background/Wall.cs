@@ -184,6 +184,8 @@ namespace Valdezo.Elements.Background
 				if(backObj.BorderObject.Visible)
 					backObj.BorderObject.ApplyBorder(g, backObj.Alpha, GetSideRectangle(front, back, WallSide.Top));
 			}
+
+			brush.Dispose();
 		}
 
 		#region 옛날..
