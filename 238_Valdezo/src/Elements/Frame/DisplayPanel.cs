@@ -102,9 +102,11 @@ namespace Valdezo.Elements.Frame
 			get{ return backgroundObject;}
 			set
 			{
-				// The handler stays on the old style and is not attached to the new one, so edits
-				// to the new style do not repaint the panel.
+				// The handler moves from the old style to the new one, so edits to the new style
+				// repaint the panel.
+				if(backgroundObject != null) backgroundObject.ValueChanged -= new EventHandler(BackgroundObject_ValueChanged);
 				backgroundObject = value;
+				if(backgroundObject != null) backgroundObject.ValueChanged += new EventHandler(BackgroundObject_ValueChanged);
 				OnBackgroundObjectChanged(EventArgs.Empty);
 			}
 		}
