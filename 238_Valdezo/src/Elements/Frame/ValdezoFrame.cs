@@ -4,6 +4,7 @@ using System.Drawing.Drawing2D;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Xml;
+using System.Globalization;
 
 using Valdezo.Glib.Drawing;
 using Valdezo.Utils.Serialization;
@@ -116,6 +117,11 @@ namespace Valdezo.Elements.Frame
 				{
 					components.Dispose();
 				}
+				if(frameImage != null)
+				{
+					frameImage.Dispose();
+					frameImage = null;
+				}
 			}
 			base.Dispose( disposing );
 		}
@@ -190,7 +196,7 @@ namespace Valdezo.Elements.Frame
 
 		#region ShadowAngle
 	
-		[DefaultValue(45), Category("Styles"), 
+		[DefaultValue(135), Category("Styles"), 
 		Editor(typeof(Valdezo.Glib.Design.UIEditors.RadiusScrollUIEditor), typeof(System.Drawing.Design.UITypeEditor)),
 		Description("The angle of the Frame Shadow.")]
 		public int ShadowAngle
@@ -208,7 +214,7 @@ namespace Valdezo.Elements.Frame
 		#endregion
 
 		#region ShadowColor
-		[DefaultValue(typeof(Color), "DarkGray"), Category("Styles"), 
+		[DefaultValue(typeof(Color), "Gray"), Category("Styles"), 
 		Description("A Color structure that represents the shadow color for this Frame.")]
 		public Color ShadowColor
 		{
@@ -306,13 +312,13 @@ namespace Valdezo.Elements.Frame
 		/// </summary>
 		private bool ShouldSerializeFrameColor() 
 		{
-			return !frameColor.Equals(Color.FromArgb(2,97,253));
+			return !frameColor.Equals(Color.Indigo);
 		}
 		#endregion
 
 		#region FrameBackColor
 
-		[DefaultValue(typeof(Color), "Yellow"), 
+		[DefaultValue(typeof(Color), "Gainsboro"), 
 		Category("Styles"), 
 		Description("A Color structure that represents the background color for this Frame.")]
 		public Color FrameBackColor
@@ -331,7 +337,7 @@ namespace Valdezo.Elements.Frame
 
 		#region BorderWidth
 
-		[Category("Styles"), DefaultValue(0), 
+		[Category("Styles"), DefaultValue(10), 
 		Description("The width of the Frame Border.")]
 		public int BorderWidth
 		{
@@ -351,7 +357,7 @@ namespace Valdezo.Elements.Frame
 		#endregion
 
 		#region ImageType
-		[DefaultValue(ImageFrameStyle.blur), 
+		[DefaultValue(ImageFrameStyle.stainedglass), 
 		Category("Styles"), 
 		Description("A ImageStyle enumeration that represents the image for this Frame.")]
 		public ImageFrameStyle ImageFrameStyle
@@ -401,11 +407,14 @@ namespace Valdezo.Elements.Frame
 			get{return roundCorner;}
 			set
 			{				
-				// Replacing the instance does not move the ValueChanged handler, which stays on
-				// the object made in InitializeRoundCorner.
+				// Replacing the instance moves the ValueChanged handler to the new object.
 				if (roundCorner != value)
 				{					
+					if (roundCorner != null)
+						roundCorner.ValueChanged -= new EventHandler(Frame_RoundCornerChanged);
 					roundCorner = value;
+					if (roundCorner != null)
+						roundCorner.ValueChanged += new EventHandler(Frame_RoundCornerChanged);
 					OnInternalPathChanged(EventArgs.Empty);
 				}
 			}
@@ -573,12 +582,12 @@ namespace Valdezo.Elements.Frame
 			try
 			{
 				string[] list  =  sfgConfig.Split(',');
-				bound_leftFactor = float.Parse(list[0]);
-				bound_rightFactor = float.Parse(list[1]);
-				bound_topFactor = float.Parse(list[2]);
-				bound_bottomFactor = float.Parse(list[3]);
-				cornerRadius = float.Parse(list[4]);
-				shadow = float.Parse(list[5]);
+				bound_leftFactor = float.Parse(list[0], CultureInfo.InvariantCulture);
+				bound_rightFactor = float.Parse(list[1], CultureInfo.InvariantCulture);
+				bound_topFactor = float.Parse(list[2], CultureInfo.InvariantCulture);
+				bound_bottomFactor = float.Parse(list[3], CultureInfo.InvariantCulture);
+				cornerRadius = float.Parse(list[4], CultureInfo.InvariantCulture);
+				shadow = float.Parse(list[5], CultureInfo.InvariantCulture);
 				roundTopLeft = bool.Parse(list[6]);
 				roundTopRight = bool.Parse(list[7]);
 				roundBottomLeft = bool.Parse(list[8]);
@@ -763,7 +772,8 @@ namespace Valdezo.Elements.Frame
 			{	// Image must be monochromatic																		
 				// The recolour attributes tint the whole bitmap with FrameColor, which only gives
 				// the intended look for a one-colour image.
-				g.DrawImage(Image,ClientRectangle,0,0,Image.Width, Image.Height, GraphicsUnit.Pixel,ImageUtils.RecolorBitmapNew(FrameColor)); 										
+				using (System.Drawing.Imaging.ImageAttributes ia = ImageUtils.RecolorBitmapNew(FrameColor))
+					g.DrawImage(Image,ClientRectangle,0,0,Image.Width, Image.Height, GraphicsUnit.Pixel,ia);
 			}			 
 		}
 
@@ -822,7 +832,8 @@ namespace Valdezo.Elements.Frame
 			}
 			else if (isImageFrame()) 
 			{	// Image must be monochromatic																		
-				g.DrawImage(Image,ClientRectangle,0,0,Image.Width, Image.Height, GraphicsUnit.Pixel,ImageUtils.RecolorBitmapNew(FrameColor)); 										
+				using (System.Drawing.Imaging.ImageAttributes ia = ImageUtils.RecolorBitmapNew(FrameColor))
+					g.DrawImage(Image,ClientRectangle,0,0,Image.Width, Image.Height, GraphicsUnit.Pixel,ia);
 			}		
 
 			if(isDrawShadow())
@@ -900,6 +911,7 @@ namespace Valdezo.Elements.Frame
 
 		protected override void OnResize(EventArgs e)
 		{
+			base.OnResize(e);
 			// InitializeComponent sets Size before InitializeDisplayPanel runs, so the first
 			// resize arrives while the panel is still null.
 			if (displayPanel == null)
@@ -942,9 +954,11 @@ namespace Valdezo.Elements.Frame
 			if(isImageFrame())
 			{	
 				// The image is only loaded when none is held, so switching away and back keeps the
-				// image already loaded.
+				// image already loaded; its resource settings are read again in that case.
 				if(Image==null)
 					Image = LoadImageFrameResource();
+				else
+					GetImageFrameProperties();
 			}
 			else
 				roundRadius = 45f;
@@ -992,7 +1006,10 @@ namespace Valdezo.Elements.Frame
 		{
 			// Always reloads, even when FrameType is not ImageFrame, so the image and factors are
 			// current when the type switches later.
+			System.Drawing.Image oldImage = frameImage;
 			Image = LoadImageFrameResource();
+			if (oldImage != null && oldImage != frameImage)
+				oldImage.Dispose();
 			if (ImageFrameStyleChanged != null)
 				ImageFrameStyleChanged(this, e);
 		}
