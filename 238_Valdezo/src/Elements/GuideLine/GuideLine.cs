@@ -402,6 +402,7 @@ namespace Valdezo.Elements.GuideLine
 						if (this.GuideLineType == GuideLineType.Vertical || this.GuideLineType == GuideLineType.Cross)															
 							if (visible || xfocus)
 								DrawVerticalLabel (g,bottom,backupMousePosition);
+						penx.Dispose () ;
 					}
 					if (this.GuideLineType == GuideLineType.Vertical || this.GuideLineType == GuideLineType.Cross)																		
 						if (visible || xfocus)
@@ -435,49 +436,55 @@ namespace Valdezo.Elements.GuideLine
 					// The box is anchored at the top right of Bound and is 10 px wider than the
 					// wider text. Its height holds two lines, but only Cross fills both.
 					System.Drawing.RectangleF rect = new RectangleF (bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, 2 * Dxsize.Height);
+					System.Drawing.SolidBrush compareBack = new System.Drawing.SolidBrush (Color.FromArgb (100,BackColor)) ;
+					Pen compareBorder = new Pen (BackColor) ;
+					System.Drawing.SolidBrush compareText = new System.Drawing.SolidBrush (ForeColor) ;
 					if (this.GuideLineType == GuideLineType.Cross)
 					{
-						g.FillRectangle (new System.Drawing.SolidBrush (Color.FromArgb (100,BackColor)),
+						g.FillRectangle (compareBack,
 									bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, Dxsize.Height * 2) ;
-						g.DrawRectangle (new Pen (BackColor),
+						g.DrawRectangle (compareBorder,
 									bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, Dxsize.Height * 2) ;
 						// Each line is centred in the box at box left + (box width - text width) /
 						// 2. A 110 px box with 80 px text starts the text 15 px in.
 						g.DrawString (xvalue,Font,
-								new System.Drawing.SolidBrush (ForeColor),
+								compareText,
 								new RectangleF (rect.X + ((rect.Width / 2.0f) - (Dxsize.Width/2.0f)),rect.Y,
 										Dxsize.Width,Dxsize.Height));
 						g.DrawString (yvalue, Font,
-								new System.Drawing.SolidBrush (ForeColor),
+								compareText,
 								new RectangleF (rect.X + ((rect.Width / 2.0f) - (Dysize.Width/2.0f)),rect.Y + Dxsize.Height,
 										Dysize.Width,Dysize.Height));
 					}
 					else if (this.GuideLineType == GuideLineType.Vertical)
 					{
-						g.FillRectangle (new System.Drawing.SolidBrush (Color.FromArgb (100,BackColor)),
+						g.FillRectangle (compareBack,
 							bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, Dxsize.Height) ;
-						g.DrawRectangle (new Pen (BackColor),
+						g.DrawRectangle (compareBorder,
 							bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, Dxsize.Height) ;
 						g.DrawString (xvalue,Font,
-							new System.Drawing.SolidBrush (ForeColor),
+							compareText,
 							new RectangleF (rect.X + ((rect.Width / 2.0f) - (Dxsize.Width/2.0f)),rect.Y,
 							Dxsize.Width,Dxsize.Height));
 					}
 					else if (this.GuideLineType == GuideLineType.Horizonal)
 					{
-						g.FillRectangle (new System.Drawing.SolidBrush (Color.FromArgb (100,BackColor)),
+						g.FillRectangle (compareBack,
 							bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, Dxsize.Height) ;
-						g.DrawRectangle (new Pen (BackColor),
+						g.DrawRectangle (compareBorder,
 							bound.Right - (maxWidth + 10.0f),bound.Y, maxWidth + 10.0f, Dxsize.Height) ;
 						g.DrawString (yvalue, Font,
-							new System.Drawing.SolidBrush (ForeColor),
+							compareText,
 							new RectangleF (rect.X + ((rect.Width / 2.0f) - (Dysize.Width/2.0f)),rect.Y,
 							Dysize.Width,Dysize.Height));
 					}
 
-					// Every compare draw leaves visible false, whatever it was before, and raises
-					// no VisibleChanged.
-					visible = false ;
+					compareBack.Dispose () ;
+					compareBorder.Dispose () ;
+					compareText.Dispose () ;
+					// Every compare draw restores visible to the value last set through Visible,
+					// and raises no VisibleChanged.
+					visible = tempVisible ;
 				}
 				else
 				{					
@@ -568,6 +575,7 @@ namespace Valdezo.Elements.GuideLine
 			}
 			back.Dispose ();
 			font.Dispose ();
+			Sformat.Dispose ();
 		}
 
 		
@@ -598,6 +606,7 @@ namespace Valdezo.Elements.GuideLine
 			}
 			back.Dispose ();
 			font.Dispose ();
+			Sformat.Dispose ();
 		}
 		
 
