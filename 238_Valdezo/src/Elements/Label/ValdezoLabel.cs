@@ -125,8 +125,10 @@ namespace Valdezo.Elements.Label
 			if(LabelStyle.Font != null)
 				g.DrawString(LabelStyle.Text, LabelStyle.Font, sb, labelBounds , sf);
 			else
-				g.DrawString(LabelStyle.Text, new Font("Tahoma",8), sb, labelBounds , sf);
+				using(Font f = new Font("Tahoma",8))
+					g.DrawString(LabelStyle.Text, f, sb, labelBounds , sf);
 			sb.Dispose();
+			sf.Dispose();
 		}
 		#endregion
 
@@ -177,7 +179,9 @@ namespace Valdezo.Elements.Label
 					if(LabelStyle.Font != null)
 						this.LabelStyle.Size = Size.Ceiling(g.MeasureString(LabelStyle.Text, LabelStyle.Font));
 					else
-						this.LabelStyle.Size = Size.Ceiling(g.MeasureString(LabelStyle.Text, new Font("Tahoma",8)));
+						using(Font f = new Font("Tahoma",8))
+							this.LabelStyle.Size = Size.Ceiling(g.MeasureString(LabelStyle.Text, f));
+					g.Dispose();
 				}
 				this.Anchor = (AnchorStyles)(AnchorStyles.Bottom | AnchorStyles.Left);
 			}
