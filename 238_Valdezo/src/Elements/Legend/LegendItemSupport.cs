@@ -51,7 +51,11 @@ namespace Valdezo.Elements.Legend
 				if(index<0 || index >= this.InnerArray.Count)
 					throw new ArgumentOutOfRangeException("index",index,string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 			
+				LegendItem old = this.InnerArray[index] as LegendItem;
+				if(old != null)
+					old.ValueChanged -= new EventHandler(this.Items_Changed);
 				this.InnerArray[index] = value;
+				value.ValueChanged += new EventHandler(this.Items_Changed);
 
 				this.OnChanged();
 			}
@@ -127,6 +131,7 @@ namespace Valdezo.Elements.Legend
 		public int Add(LegendItem item)
 		{
 			int i = this.InnerArray.Add(item);
+			this.OnChanged();
 				
 			this.OnAdd();
 
@@ -136,6 +141,11 @@ namespace Valdezo.Elements.Legend
 		public void AddRange(LegendItem[] items)
 		{
 			this.InnerArray.AddRange(items);
+			foreach(LegendItem added in items)
+			{
+				if(added != null)
+					added.ValueChanged += new EventHandler(this.Items_Changed);
+			}
 				
 			this.OnChanged();
 		}
@@ -148,9 +158,12 @@ namespace Valdezo.Elements.Legend
 		public void RemoveAt(int index)
 		{
 			if(index<0 || index >= this.InnerArray.Count)
-				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+				throw new ArgumentOutOfRangeException("index",index,string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 
 	
+			LegendItem removed = this.InnerArray[index] as LegendItem;
+			if(removed != null)
+				removed.ValueChanged -= new EventHandler(this.Items_Changed);
 			this.InnerArray.RemoveAt(index);
 				
 			this.OnChanged();
@@ -169,13 +182,15 @@ namespace Valdezo.Elements.Legend
 			if(item == null)
 				throw new ArgumentNullException( string.Format("Invalid Argument {0}: {1}","value","null"));
 
-			// The check allows only existing indexes, so Insert cannot append at Count, and it
-			// always throws on an empty collection.
-			if(index<0 || index >= this.InnerArray.Count)
-				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+			// The check allows existing indexes and Count, where Insert appends.
+			if(index<0 || index > this.InnerArray.Count)
+				throw new ArgumentOutOfRangeException("index",index,string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 	
 
 			this.InnerArray.Insert(index,item);
+			LegendItem inserted = item as LegendItem;
+			if(inserted != null)
+				inserted.ValueChanged += new EventHandler(this.Items_Changed);
 
 			this.OnChanged();
 		}
@@ -190,7 +205,14 @@ namespace Valdezo.Elements.Legend
 		//Clear method in which the clear method od ArrayList class is called through InnerArray
 		public void Clear()
 		{
+			foreach(object o in this.InnerArray)
+			{
+				LegendItem cleared = o as LegendItem;
+				if(cleared != null)
+					cleared.ValueChanged -= new EventHandler(this.Items_Changed);
+			}
 			this.InnerArray.Clear();
+			this.OnChanged();
 		}
 		//Contains method in which existence of item is checked
 		public bool Contains(object item)
@@ -212,6 +234,7 @@ namespace Valdezo.Elements.Legend
 		int IList.Add(object item)
 		{
 			int i = this.InnerArray.Add(item);
+			this.OnChanged();
 				
 			this.OnAdd();
 
