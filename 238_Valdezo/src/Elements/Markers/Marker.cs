@@ -80,6 +80,7 @@ namespace Valdezo.Elements.Markers
 			// The vertical and horizontal strokes span the full rect through its integer center.
 			g.DrawLine(p,new Point(rect.X+rect.Width/2,rect.Top),new Point(rect.X+rect.Width/2,rect.Bottom));
 			g.DrawLine(p,new Point(rect.Left,rect.Height/2+rect.Y),new Point(rect.Right,rect.Height/2+rect.Y));
+			p.Dispose();
 		}
 		public override void DrawMarker(Graphics g,Rectangle rect,Color color)
 		{
@@ -88,6 +89,7 @@ namespace Valdezo.Elements.Markers
 			g.DrawLine(p,Convert.ToInt32(rect.X - ((rect.Width/2) - (rect.Width/Math.Sqrt(2)))),Convert.ToInt32(rect.Bottom + ((rect.Width/2) - (rect.Width/Math.Sqrt(2)))),Convert.ToInt32(rect.Right + ((rect.Width/2) - (rect.Width/Math.Sqrt(2)))),Convert.ToInt32(rect.Top - ((rect.Width/2) - (rect.Width/Math.Sqrt(2)))));
             g.DrawLine(p,new Point(rect.X+rect.Width/2,rect.Top),new Point(rect.X+rect.Width/2,rect.Bottom));
 			g.DrawLine(p,new Point(rect.Left,rect.Height/2+rect.Y),new Point(rect.Right,rect.Height/2+rect.Y));
+			p.Dispose();
 		}
 		#endregion
 	}
@@ -103,14 +105,14 @@ namespace Valdezo.Elements.Markers
 		#region Drawing code
 		public override void DrawMarker(Graphics g,Rectangle rect)
 		{
-			SolidBrush p = new SolidBrush(Color.Blue);
 			// A default-marker fill uses blue. The colored overload uses the given color.
-			g.FillEllipse(p,rect);
+			using (SolidBrush p = new SolidBrush(Color.Blue))
+				g.FillEllipse(p,rect);
 		}
 		public override void DrawMarker(Graphics g,Rectangle rect,Color color)
 		{
-			SolidBrush p = new SolidBrush(color);
-			g.FillEllipse(p,rect);
+			using (SolidBrush p = new SolidBrush(color))
+				g.FillEllipse(p,rect);
 		}
 		#endregion
 	}
