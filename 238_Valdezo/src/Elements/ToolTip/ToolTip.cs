@@ -68,7 +68,7 @@ namespace Valdezo.Elements.ToolTip
 			get
 			{
 				if ((index < 0) || (index >= toolTipItem.Count))
-					throw new ArgumentOutOfRangeException(" Invalid Argumnet {0} : {1}", "index", index.ToString());
+					throw new ArgumentOutOfRangeException("index", index, " Invalid Argumnet index");
 				return (HitTestInfo) toolTipItem[index];
 			}
 			set
@@ -76,7 +76,7 @@ namespace Valdezo.Elements.ToolTip
 				if (value == null)
 					throw new ArgumentNullException("value");
 				if ((index < 0) || (index >= toolTipItem.Count))
-					throw new ArgumentOutOfRangeException(" Invalid Argumnet {0} : {1}", "index", index.ToString());
+					throw new ArgumentOutOfRangeException("index", index, " Invalid Argumnet index");
 				toolTipItem[index] = value;
 				OnChanged();
 			}
@@ -311,7 +311,7 @@ namespace Valdezo.Elements.ToolTip
 			System.Drawing.Drawing2D.GraphicsPath ballonPath;
 			// The balloon points right while its right edge stays inside the control or the clip
 			// bound; otherwise it flips to the left.
-			if ((txtRegion.Right < control.Bounds.Right) || ((graphicsBound != null) && (txtRegion.Right < graphicsBound.GetBounds(g).Right)))
+			if ((txtRegion.Right < control.ClientRectangle.Right) || ((graphicsBound != null) && (txtRegion.Right < graphicsBound.GetBounds(g).Right)))
 			{
 				ballonPath = DrawingUtils.GetBalloon(offsetpoint, txtRegion, 10, 10, true);
 			}
@@ -417,8 +417,7 @@ namespace Valdezo.Elements.ToolTip
 						currentHitObjects = hitInfo;
 					}
 				}
-				// Drawing goes to an off-screen bitmap that is then thrown away, so nothing drawn
-				// here reaches the control.
+				// Drawing goes to an off-screen bitmap that is then copied onto the control.
 				Bitmap snapShot = new Bitmap(control.Width, control.Height);
 				Graphics g = Graphics.FromImage(snapShot); 
 				System.Drawing.Drawing2D.GraphicsContainer container=null;
@@ -442,6 +441,8 @@ namespace Valdezo.Elements.ToolTip
 				 if (active)
 					DrawToolTips(g, font, hitInfo, hitpoint);
 
+				using (Graphics cg = control.CreateGraphics())
+					cg.DrawImage(snapShot, 0, 0);
 				g.Dispose();
 				snapShot.Dispose();
 
@@ -507,9 +508,8 @@ namespace Valdezo.Elements.ToolTip
 		private bool ShouldSerializeToolTipFont()
 		{
 			Font dFont = new Font("Tahoma", 8.0F);
-			// Fonts are compared by reference, so even a new Tahoma 8 is not equal here and is
-			// always serialized.
-			bool retValue = (dFont != font);
+			// Fonts are compared by value, so only a font differing from Tahoma 8 is serialized.
+			bool retValue = !dFont.Equals(font);
 			dFont.Dispose();
 			return retValue;
 		}
