@@ -76,6 +76,8 @@ namespace Valdezo.Glib.Axis
 			{
 				if( style != value ) 
 				{
+					if( style != null )
+						UnbindAxisStyle( style );
 					style = value;
 					BindAxisStyle();
 					OnStyleChanged( EventArgs.Empty );
@@ -1133,6 +1135,17 @@ namespace Valdezo.Glib.Axis
 			Style.AxisTypeChanged  += new EventHandler( AxisStyleAxisTypeChanged );
             Style.PositionChanged += new EventHandler(AxisPositionChanged);
             Style.VisibleChanged += new EventHandler(AxisVisibleChanged);
+		}
+
+		protected void UnbindAxisStyle( AxisStyle oldStyle )
+		{
+			oldStyle.StyleChanged -= new EventHandler( AxisStyleChanged );
+			oldStyle.ScaleChanged -= new EventHandler( AxisStyleScaleChanged );
+			oldStyle.FitBorderChanged -= new EventHandler( AxisStyleFitBorderChanged );
+			oldStyle.ScaleTypeChanged -= new AxisScaleEventHandler( AxisStyleScaleTypeChanged );
+			oldStyle.AxisTypeChanged -= new EventHandler( AxisStyleAxisTypeChanged );
+			oldStyle.PositionChanged -= new EventHandler( AxisPositionChanged );
+			oldStyle.VisibleChanged -= new EventHandler( AxisVisibleChanged );
 		}
 
         private void AxisVisibleChanged(object sender, EventArgs e)
