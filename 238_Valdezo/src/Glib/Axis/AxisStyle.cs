@@ -225,8 +225,9 @@ namespace Valdezo.Glib.Axis {
 				// later edits also raise StyleChanged.
 				if (this.customLabel!=value) 
 				{ 
+					if (this.customLabel != null) this.customLabel.ValueChanged -=new EventHandler(this.CustomAxisLabelChanged);
 					this.customLabel = value; 
-					this.customLabel.ValueChanged +=new EventHandler(this.CustomAxisLabelChanged);
+					if (this.customLabel != null) this.customLabel.ValueChanged +=new EventHandler(this.CustomAxisLabelChanged);
 					this.OnStyleChanged (EventArgs.Empty);
 				}
 			}
@@ -255,8 +256,9 @@ namespace Valdezo.Glib.Axis {
 			{
 				if (this.labelStyle != value) 
 				{ 
+					if (this.labelStyle != null) this.labelStyle.ValueChanged -=new EventHandler(this.AxisLabelStyleChanged);
 					this.labelStyle = value; 
-					this.labelStyle.ValueChanged +=new EventHandler(this.AxisLabelStyleChanged);
+					if (this.labelStyle != null) this.labelStyle.ValueChanged +=new EventHandler(this.AxisLabelStyleChanged);
 					this.OnStyleChanged (EventArgs.Empty);
 				}
 			}
@@ -285,8 +287,9 @@ namespace Valdezo.Glib.Axis {
 			{
 				if (this.labelFomat != value) 
 				{ 
+					if (this.labelFomat != null) this.labelFomat.ValueChanged -=new EventHandler(this.AxisLabelFormatChanged);
 					this.labelFomat = value; 
-					this.labelFomat.ValueChanged +=new EventHandler(this.AxisLabelFormatChanged);
+					if (this.labelFomat != null) this.labelFomat.ValueChanged +=new EventHandler(this.AxisLabelFormatChanged);
 					this.OnStyleChanged (EventArgs.Empty);
 				}
 			}
@@ -314,8 +317,9 @@ namespace Valdezo.Glib.Axis {
 			{
 				if (this.titleStyle != value) { 
 				
+					if (this.titleStyle != null) this.titleStyle.ValueChanged -=new EventHandler(this.TitleStyleChanged);
 					this.titleStyle = value; 
-					this.titleStyle.ValueChanged +=new EventHandler(this.TitleStyleChanged);
+					if (this.titleStyle != null) this.titleStyle.ValueChanged +=new EventHandler(this.TitleStyleChanged);
 					this.OnStyleChanged (EventArgs.Empty);
 				}
 			}
