@@ -64,9 +64,13 @@ namespace Valdezo.Glib.Axis.Label
 			get{return autoLabel;}
 			set
 			{
-				// A replaced AutoLabel is not given the handler, and the old one keeps it, so
-				// later edits to the new instance do not raise ValueChanged.
+				// The handler is moved from the replaced AutoLabel to the new one, so later
+				// edits to the new instance raise ValueChanged.
+				if (autoLabel != null)
+					autoLabel.ValueChanged -= new EventHandler(AxisLabelStyle_AutoLabelValueChanged);
 				autoLabel = value;
+				if (autoLabel != null)
+					autoLabel.ValueChanged += new EventHandler(AxisLabelStyle_AutoLabelValueChanged);
 				OnValueChanged();
 			}
 		}
@@ -175,8 +179,8 @@ namespace Valdezo.Glib.Axis.Label
 
 		private void AxisLabelStyle_AutoLabelValueChanged(object sender, EventArgs e)
 		{
-			// The field is set to whichever AutoLabel raised the event, which can be an old
-			// instance that was replaced earlier but still has the handler attached.
+			// The field is set to whichever AutoLabel raised the event, which is always the
+			// current instance because a replaced one has the handler detached.
 			autoLabel = (AutoLabel)sender;
 			OnValueChanged();
 		}
