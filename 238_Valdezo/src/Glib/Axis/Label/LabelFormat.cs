@@ -28,6 +28,7 @@ namespace Valdezo.Glib.Axis.Label
             format = FormatType.General;
             multiValue = 1;
             dec = "0";
+            subType = GetFormat();
         }
 
         private string cformat = string.Empty;
