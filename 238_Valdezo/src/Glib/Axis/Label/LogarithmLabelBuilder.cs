@@ -100,10 +100,9 @@ namespace Valdezo.Glib.Axis.Label
                 {
                     if (dataBound.Height != 0) scale = (innerBase - m) / dataBound.Height;
                 }
-                // xScale is only normalized after its value has been copied into scale, so this
-                // affects nothing below.
-                if (xScale == 0)
-                    xScale = 1;
+                // A zero scale falls back to 1 so tick positions stay finite.
+                if (scale == 0)
+                    scale = 1;
                 for (int i = m; i < innerBase; i++)
                 {
                     for (j = 0; j < base_; j++)
@@ -135,10 +134,10 @@ namespace Valdezo.Glib.Axis.Label
             if (logbase <= 0) throw new Exception(" Can't Calculate Scale (Logbase negative)");
             min = (float)Math.Log(min, logbase);
             max = (float)Math.Log(max, logbase);
-            // The range is widened to whole powers: max rounds up, min truncates toward zero; e.g.
-            // log values -1.5 and 2.3 give -1 and 3.
+            // The range is widened to whole powers: max rounds up, min rounds down; e.g.
+            // log values -1.5 and 2.3 give -2 and 3.
             max = (float)Math.Ceiling(max);
-            min = (int)min;
+            min = Math.Floor(min);
             return new PointF((float)min, (float)max);
         }
 
