@@ -77,7 +77,7 @@ namespace Valdezo.Glib.Axis.Label
 			}
 			else						//when start<0 && stop<0)
 			{
-				// Labels run from -increase down to stop and start is never read, so a range lying
+				// Labels run from -increase down to start, so a range lying
 				// fully below zero is labelled from the top end next to zero.
 				MDebug.Log(" (NumbericLabelBuilder) Negative one side");
 				if(style.AxisType==AxisType.X)
@@ -85,7 +85,7 @@ namespace Valdezo.Glib.Axis.Label
 				else
 					pos=new PointF(dataBound.Left,-(float)increase);
 
-				for(value=-increase;value>=stop;value-=increase)
+				for(value=-increase;value>=start;value-=increase)
 				{
 					axisLabel.Add(new NumberItem(pos, value));
 					if(style.AxisType==AxisType.X)
