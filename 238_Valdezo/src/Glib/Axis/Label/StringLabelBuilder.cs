@@ -63,7 +63,7 @@ namespace Valdezo.Glib.Axis.Label
 					{
 						if (fitBorder && value < stringItems.Length)
 							axisLabel.Add(new StringItem(pos, stringItems[value]));
-						else if (value >= 1)	//not fit border, start from 1
+						else if (!fitBorder && value >= 1)	//not fit border, start from 1
 							axisLabel.Add(new StringItem(pos, stringItems[value - 1]));
 					}
 					else
