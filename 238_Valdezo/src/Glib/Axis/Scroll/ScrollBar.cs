@@ -594,9 +594,9 @@ namespace Valdezo.Glib.Axis.Scroll
 		}
 		protected virtual void DecreaseLargeValue()
 		{
-			// Mirrors the increase rule: a full page step is taken only while value - 2 *
+			// Mirrors the increase rule: a full page step is taken only while value -
 			// LargeChange stays above minimum. Otherwise the value jumps to First.
-			if (scrollvalue  - largechangedValue * 2 > minimum)
+			if (scrollvalue  - largechangedValue > minimum)
 			{
 				Value -= largechangedValue;
 				ScrollEventArgs e = new ScrollEventArgs(ScrollEventType.LargeDecrement, scrollvalue);
