@@ -93,6 +93,8 @@ namespace Valdezo.Glib.Axis
             {
                 if (this.style != value)
                 {
+                    if (this.style != null)
+                        this.UnbindAxisStyle(this.style);
                     this.style = value;
                     this.BindAxisStyle();
                     this.OnStyleChanged(EventArgs.Empty);
@@ -216,7 +218,7 @@ namespace Valdezo.Glib.Axis
 
                 // In percent mode the step is a share of each gap between two major labels. A step
                 // of 100 or more would leave no tick strictly inside the gap, so nothing is drawn.
-                if (gridScaleType == GridScaleType.Percent && step >= 100f) return;
+                if (gridScaleType == GridScaleType.Percent && step >= 100f) { p.Dispose(); return; }
 					
 				// drawing tick marks
 				PointF p1=(PointF)Point.Empty;
@@ -451,7 +453,10 @@ namespace Valdezo.Glib.Axis
 
 			// if percentage scale, and if scale bigger than 100%, thenreturn
 			if(gridScaleType==GridScaleType.Percent && step>=100f)
+			{
+				p.Dispose();
 				return;
+			}
 			
 
 			// drawing grid line
@@ -1006,7 +1011,7 @@ namespace Valdezo.Glib.Axis
 								// bottom side
 								
 								if(wall.Bottom){
-									b.Color=Wall.GetSideColor(c2,WallSide.Right);
+									b.Color=Wall.GetSideColor(c2,WallSide.Bottom);
 
 
 									g.FillPolygon(b,
@@ -1061,7 +1066,7 @@ namespace Valdezo.Glib.Axis
 								// bottom side
 								
 								if(wall.Bottom){
-									b.Color=Wall.GetSideColor(c2,WallSide.Right);
+									b.Color=Wall.GetSideColor(c2,WallSide.Bottom);
 
 									g.FillPolygon(b,
 										new PointF[]{
