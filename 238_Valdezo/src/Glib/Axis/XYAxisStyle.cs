@@ -79,8 +79,10 @@ namespace Valdezo.Glib.Axis
 			{ 	
 				if( this.scrolling != value )
 				{					
-					// The handler is added on every assignment and never removed, so assigning the
-					// same instance again after another one subscribes it twice.
+					// The handler is removed from the previous bar and added to the new one, so
+					// each bar is subscribed at most once.
+					if( this.scrolling != null )
+						this.scrolling.StyleChanged-=new EventHandler(ScrollBarStyleChanged);
 					this.scrolling = value; 	
 					this.scrolling.StyleChanged+=new EventHandler(ScrollBarStyleChanged);						
 					OnStyleChanged (EventArgs.Empty);					
@@ -112,8 +114,13 @@ namespace Valdezo.Glib.Axis
 			{ 				
 				if( this.majorGrid!=value )
 				{
-					// The previous grid keeps its handlers, so changes on a replaced grid still
-					// raise StyleChanged here. A null value fails on the next line, after the
+					if( this.majorGrid != null )
+					{
+						this.majorGrid.StyleChanged -= new System.EventHandler(MajorGridStyleChanged);	
+						this.majorGrid.VisibleChanged -= new System.EventHandler(MajorGridStyleChanged);	
+					}
+					// The previous grid's handlers are removed before the new grid is wired.
+					// A null value fails on the next line, after the
 					// field has already been cleared.
 					this.majorGrid = value; 		
 					this.majorGrid.StyleChanged += new System.EventHandler(MajorGridStyleChanged);	
@@ -147,6 +154,12 @@ namespace Valdezo.Glib.Axis
 			{
 				if( this.minorGrid != value  )
 				{
+					if( this.minorGrid != null )
+					{
+						this.minorGrid.GridScaleChanged -= new EventHandler( MinorGridScaleChanged );
+						this.minorGrid.StyleChanged -= new EventHandler( MinorGridStyleChanged );
+						this.minorGrid.VisibleChanged -= new EventHandler( MinorGridStyleChanged );
+					}
 					// The minor grid is wired to three events on each assignment, matching the
 					// lazy getter, so a set instance reports the same changes as a created one.
 					this.minorGrid = value; 	
