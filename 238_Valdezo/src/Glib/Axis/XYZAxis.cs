@@ -54,6 +54,8 @@ namespace Valdezo.Glib.Axis
 				// Setting the same style again does nothing, so no rebinding happens and no change
 				// event is raised.
 				if( style != value ){
+					if( style != null )
+						UnbindAxisStyle( style );
 					style = value;
 					BindAxisStyle();
 					OnStyleChanged( EventArgs.Empty );
@@ -243,9 +245,10 @@ namespace Valdezo.Glib.Axis
 							// labels get no shift, and a single label gives no step to measure, so
 							// it gets none either.
 							if( yLabels.Count > 1 && axisY.LabelType != AxisLabelTypes.ValueLabel ) add = (float)(Math.Abs(yLabels[1].Location.Y - yLabels[0].Location.Y))/2.2f;
-							// The loop stops one short of the count, so the last Y label is never
-							// drawn; its tick and grid line above are still drawn.
-							for( i = 0 ; i < yLabels.Count-1 ; i ++){
+							// For category labels the loop stops one short of the count, so the
+							// last Y label is not drawn; its tick and grid line above are still
+							// drawn.
+							for( i = 0 ; i < ( axisY.LabelType != AxisLabelTypes.ValueLabel ? yLabels.Count-1 : yLabels.Count ) ; i ++){
 								ltv = yLabels[i].Location.Y;
 								p1 = plot.World2Screen( world3DBound.Right, ltv + add, world3DBound.Front - tickness * 2 );			
 								if( yLabels[i]. Enable )g.DrawString( yLabels[i].ToString( lFormat ), drawFont, labelBrush, p1 ,sFormat );
