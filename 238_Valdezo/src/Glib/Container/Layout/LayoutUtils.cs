@@ -165,7 +165,7 @@ namespace Valdezo.Glib.Container.Layout
             else if (spaceInfo.Side == Axis.AxisSide.Top)
             {
                 float y = bound.Y;
-                bound.Y += spaceInfo.Width;
+                bound.Y += spaceInfo.Width + spaceInfo.SrollBarWidth;
                 bound.Height -= spaceInfo.Width + spaceInfo.SrollBarWidth;
                 return new RectangleF(bound.X, y, bound.Width, spaceInfo.Width);
             }
@@ -212,9 +212,9 @@ namespace Valdezo.Glib.Container.Layout
                 return new RectangleF(bound.X, y, bound.Width, scrollBarWidth);
             }
             else if (axisSide == Axis.AxisSide.VerticalInside)
-                return new RectangleF(bound.X - scrollBarWidth, bound.Y, bound.Width, scrollBarWidth);
+                return new RectangleF(bound.X, bound.Y - scrollBarWidth, bound.Width, scrollBarWidth);
             else if (axisSide == Axis.AxisSide.HorizontalInside)
-                return new RectangleF(bound.X, bound.Y - scrollBarWidth, scrollBarWidth, bound.Height);
+                return new RectangleF(bound.X - scrollBarWidth, bound.Y, scrollBarWidth, bound.Height);
             else
                 return Rectangle.Empty;
         }
