@@ -64,7 +64,10 @@ namespace Valdezo.Glib.Design.Configuration
                     sUtil.Load(filename, mChart);
                 }
             }
-            else sUtil.Load(filename, mChart);
+            else {
+                mChart.IgnoreNode = null;
+                sUtil.Load(filename, mChart);
+            }
 
             CheckFilterSetting(NextTimeShow);
         }
