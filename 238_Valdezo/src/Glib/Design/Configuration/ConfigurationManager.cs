@@ -28,6 +28,7 @@ namespace Valdezo.Glib.Design.Configuration {
                     // A missing value yields null, and the path built from it is then just the
                     // relative config path.
                     winInstallDirectory = (string)RegObjMC.GetValue("Install_Directory");
+                    RegObjMC.Close();
                     if (winInstallDirectory == null)
                         Valdezo.Utils.Debug.MDebug.Log("Registry Entry could not find/generate an Install Directory", Utils.Debug.MDebug.Level.Red);
 
@@ -43,6 +44,7 @@ namespace Valdezo.Glib.Design.Configuration {
                     RegistryKey RegObjMC = RegObjLOC.OpenSubKey("SOFTWARE\\Valdezo Technologies\\ValdezoChart");
                     if (RegObjMC == null) RegObjMC = RegObjLOC.CreateSubKey("SOFTWARE\\Valdezo Technologies\\ValdezoChart");
                     webInstallDirectory = (string)RegObjMC.GetValue("Install_Directory");
+                    RegObjMC.Close();
                     if (webInstallDirectory == null)
                         Valdezo.Utils.Debug.MDebug.Log("Registry Entry could not find/generate an Install Directory", Utils.Debug.MDebug.Level.Red);
 
@@ -57,6 +59,7 @@ namespace Valdezo.Glib.Design.Configuration {
                     RegistryKey RegObjMC = RegObjLOC.OpenSubKey("SOFTWARE\\Valdezo Technologies\\ValdezoChart");
                     if (RegObjMC == null) RegObjMC = RegObjLOC.CreateSubKey("SOFTWARE\\Valdezo Technologies\\ValdezoChart");
                     webTempDirectory = (string)RegObjMC.GetValue("WebTemp_Directory");
+                    RegObjMC.Close();
                     if (webTempDirectory == null)
                         Valdezo.Utils.Debug.MDebug.Log("Registry Entry could not find/generate a Web Temp Directory", Utils.Debug.MDebug.Level.Red);
 
