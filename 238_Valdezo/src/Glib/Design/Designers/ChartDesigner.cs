@@ -33,7 +33,7 @@ namespace Valdezo.Glib.Design.Designers
 
             sb.Append(ConfigurationManager.WinInstallDirectory);
             // The registry value must end in a backslash for this path to join correctly.
-            sb.Append("Wizards\\");
+            if (sb.ToString().Trim().Length > 0) sb.Append("Wizards\\");
 
             wizardFolder = sb.ToString();
         }
@@ -99,6 +99,7 @@ namespace Valdezo.Glib.Design.Designers
                     } catch (Exception exp) {
                         // A load failure ends the handler before the wizard is created.
                         System.Diagnostics.Debug.Fail(exp.Message);
+                        MessageBox.Show(" Load wizard assembly " + path + " not successed." + exp.Message);
                         return;
                     }
                 }
@@ -110,6 +111,7 @@ namespace Valdezo.Glib.Design.Designers
                 MethodInfo methodInfo = type.GetMethod("SetValdezoChart", new Type[] { typeof(XmlDocument) });
                 SerializeUtils sUtils = new SerializeUtils();
                 methodInfo.Invoke(f, new object[] { sUtils.GetDocument(target) });
+                sUtils.Dispose();
 
                 if (f.ShowDialog() == DialogResult.OK) {
                     // Apply the changes..
@@ -132,6 +134,7 @@ namespace Valdezo.Glib.Design.Designers
                 // The assembly reference is dropped after every run, so the next invocation loads
                 // it again with LoadFrom.
                 testAssembly = null;
+                if (f != null) f.Dispose();
                 f = null;
                 GC.Collect();
             }
