@@ -93,10 +93,9 @@ namespace Valdezo.Glib.Design.TypeConverters
 
 
 			// Convert back to a call in the InitializeComponent method!
-			if (!WebMode && destType == typeof (System.ComponentModel.Design.Serialization.InstanceDescriptor))
+			if (destType == typeof (System.ComponentModel.Design.Serialization.InstanceDescriptor))
 			{
-				// Code is only generated outside web mode. The constructor takes the mode flag,
-				// which here is always false.
+				// The constructor takes the mode flag, so the current mode is passed through.
 				ConstructorInfo ci = typeof (BackgroundSeriesStyle).GetConstructor (
 				                                                                    new Type[] { typeof (bool) }
 				                                                                    );
