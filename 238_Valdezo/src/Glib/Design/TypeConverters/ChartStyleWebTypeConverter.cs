@@ -131,10 +131,9 @@ namespace Valdezo.Glib.Design.TypeConverters
         if (AddSpecialProperties)
         {
           int added =0;
-          // The node name is never null, so this branch always runs once the special flag is set.
-          // If only the multi names were counted, the last slot is filled by a lookup that may
-          // return null.
-          if (mychartchartstylenode != null)
+          // This branch runs only when the node was counted above, so the multi names fill the
+          // slots from the end when the node is absent.
+          if (!mychartchartstylenode.Equals(string.Empty) && myChartPropCollection.Find(mychartchartstylenode, true) != null)
           {
             // The node goes in the last slot. The multi names go in the slots before it, in
             // reverse order.
