@@ -16,8 +16,8 @@ namespace Valdezo.Glib.Design.TypeConverters
     public override System.ComponentModel.TypeConverter.StandardValuesCollection GetStandardValues(ITypeDescriptorContext context)
     {
       string [] items = new string[] {"Numeric|C5", "Numeric|D2", "Numeric|E5",
-                                   "DateTime|mm dd yyyy", "DateTime|mm-dd-yyyy",
-                                   "DateTime|dddd - d - MMMM", "DateTime|HH:MM:SS", 
+                                   "DateTime|MM dd yyyy", "DateTime|MM-dd-yyyy",
+                                   "DateTime|dddd - d - MMMM", "DateTime|HH:mm:ss", 
                                    "DateTime|fffffff"
                                    };
 
