@@ -105,9 +105,9 @@ namespace Valdezo.Glib.Design.TypeConverters
 
 		public override object ConvertFrom (ITypeDescriptorContext context, CultureInfo culture, object value)
 		{
-			// Any string converts to an empty string, not to a MarkerProperties instance.
+			// Any string converts to a default MarkerProperties instance.
 			if (value is string)
-				return string.Empty;
+				return new MarkerProperties ();
 			else
 
 				return base.ConvertFrom (context, culture, value);
@@ -136,14 +136,14 @@ namespace Valdezo.Glib.Design.TypeConverters
 			if (destinationType == typeof (System.ComponentModel.Design.Serialization.InstanceDescriptor))
 			{
 				// Generated code targets a (Size, int) constructor and passes the marker size plus
-				// a null second argument.
+				// the marker type as an int.
 				ConstructorInfo ci =
 					typeof (MarkerProperties).GetConstructor
 						(
 						                                                   new Type[] {typeof (System.Drawing.Size), typeof (int)}
 						                                                   );
 				return new System.ComponentModel.Design.Serialization.InstanceDescriptor
-				       (ci, new object[] {dp.MarkerSize, null});
+				       (ci, new object[] {dp.MarkerSize, (int) dp.MarkerType});
 			}
 
 			else if (destinationType == typeof (string))
