@@ -319,10 +319,12 @@ namespace Valdezo.Glib.Design.UIEditors
 					// The edited table is a new object, so the original one stays unchanged if
 					// editing throws.
 					boolCheckBoxs.Items = editorControl.Items;
+					editorControl.Dispose ();
 
-					// Needs an IComponentChangeService from the provider, or this call throws. The
+					// Skipped when the provider offers no IComponentChangeService. The
 					// notification marks the component as modified so the designer saves it.
-					changeService.OnComponentChanged (context.Instance, null, boolCheckBoxs, boolCheckBoxs);
+					if (changeService != null)
+						changeService.OnComponentChanged (context.Instance, null, boolCheckBoxs, boolCheckBoxs);
 
 					return boolCheckBoxs;
 				} // if
