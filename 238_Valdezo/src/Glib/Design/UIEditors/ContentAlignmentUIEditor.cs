@@ -386,6 +386,8 @@ namespace Valdezo.Glib.Design.UIEditors {
 					editorControl.SetFlat(editorControl.CurrentSelection, FlatStyle.Popup) ;
 					edSvc.DropDownControl(editorControl);
 					value = editorControl.CurrentSelection;
+					editorControl.ValueChanged -= new EventHandler(ValueChanged);
+					editorControl.Dispose();
 				}
 			}	
 			return value;
