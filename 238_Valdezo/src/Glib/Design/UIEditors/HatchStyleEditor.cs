@@ -33,12 +33,12 @@ namespace Valdezo.Glib.Design.UIEditors
 			if (e.Value is HatchStyle)
 			{
 				// First fill
-				e.Graphics.FillRectangle (new SolidBrush (Color.Blue), e.Bounds);
+				e.Graphics.FillRectangle (Brushes.Blue, e.Bounds);
 				//Then hatch
 				HatchStyle hs = ( HatchStyle ) e.Value;
 
 				// The hatch brush's opaque background covers the blue fill drawn just above. The
-				// blue SolidBrush is never disposed.
+				// blue brush is a shared system brush.
 				System.Drawing.Brush openCrossBrush = new System.Drawing.Drawing2D.HatchBrush (hs, SystemColors.WindowText, SystemColors.Window);
 				e.Graphics.FillRectangle (openCrossBrush, e.Bounds);
             
