@@ -118,6 +118,7 @@ namespace Valdezo.Glib.Design.UIEditors {
             pen.Dispose();
             pen2.Dispose();
             sld.Dispose();
+            sf.Dispose();
 		}
 
 		private void DrawScroll(Graphics g, PointF center, float radius) {
@@ -207,7 +208,9 @@ namespace Valdezo.Glib.Design.UIEditors {
 					edSvc.DropDownControl(editorControl);
                     // If the drop-down closes without a click on a dot, this is still the starting
                     // value.
-                    return editorControl.CurrentValue;
+                    int result = editorControl.CurrentValue;
+                    editorControl.Dispose();
+                    return result;
 				}
 			}	
 			return origin;
