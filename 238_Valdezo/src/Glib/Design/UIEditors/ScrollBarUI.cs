@@ -419,6 +419,7 @@ namespace Valdezo.Glib.Design.UIEditors
 					editorControl.Zoom = r3d.Zoom;
 					editorControl.RealZoom = r3d.z;
 					edSvc.DropDownControl(editorControl);
+					editorControl.Dispose();
 
 					r3d.Dirty = !r3d.Dirty;
 					changeService.OnComponentChanged(context.Instance, null, r3d, r3d);
@@ -474,6 +475,7 @@ namespace Valdezo.Glib.Design.UIEditors
 					editorControl.Title = "Load Xml";
 					if(editorControl.ShowDialog() == DialogResult.OK)
 					    value = editorControl.FileName;					
+					editorControl.Dispose();
 				}
 			}
 
