@@ -153,14 +153,17 @@ namespace Valdezo.Glib.Drawing.Drawing2D
         public void DrawBarButton(Graphics g)
         {
             // Any exception while drawing is swallowed, so a failed bar is simply left undrawn.
+            GraphicsState formState = null;
+            SolidBrush barBrush = null;
+            System.Drawing.Drawing2D.GraphicsPath gpath = null;
             try
             {
-                GraphicsState formState = g.Save();
+                formState = g.Save();
 
                 g.TranslateTransform(this.location.X, this.location.Y);
 
                 Rectangle barRect = new Rectangle(0, 0, this.width, this.height);
-                SolidBrush barBrush = new SolidBrush(this.backColor);
+                barBrush = new SolidBrush(this.backColor);
 
                 int roundCorner = 0;
                 int focusWidth = 5;
@@ -195,7 +198,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                 if (roundCorner <= 0)
                     roundCorner = 1;
 
-                System.Drawing.Drawing2D.GraphicsPath gpath = DrawUtil.GetGraphicsPath(barRect, roundCorner);
+                gpath = DrawUtil.GetGraphicsPath(barRect, roundCorner);
                 g.FillPath(barBrush, gpath);
 
                 using (System.Drawing.Drawing2D.PathGradientBrush pgb
@@ -208,13 +211,18 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                     g.FillPath(pgb, gpath);
                 }
 
-                barBrush.Dispose();
-                gpath.Dispose();
-
-                g.Restore(formState);
             }
             catch
             {
+            }
+            finally
+            {
+                if (barBrush != null)
+                    barBrush.Dispose();
+                if (gpath != null)
+                    gpath.Dispose();
+                if (formState != null)
+                    g.Restore(formState);
             }
         }
 
