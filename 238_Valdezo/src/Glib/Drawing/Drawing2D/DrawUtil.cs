@@ -33,14 +33,13 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                 gp.AddArc(new Rectangle(rect.X, rect.Y, roundCorner, roundCorner), 180, 90);
                 gp.AddLine(rect.X + roundCorner, rect.Y, rect.Right - roundCorner, rect.Y);
                 gp.AddArc(new Rectangle(rect.Right - roundCorner, rect.Y, roundCorner, roundCorner), 270, 90);
-                // The side lines use roundCorner as an absolute y (and x at 380 and 382) without
-                // adding rect.Y or rect.X. That only lines up when rect sits at the origin, as
-                // BarItem2D passes it.
-                gp.AddLine(rect.Right, roundCorner, rect.Right, rect.Bottom - roundCorner);
+                // The side lines are offset by rect.X and rect.Y, so the path lines up wherever
+                // rect sits.
+                gp.AddLine(rect.Right, rect.Y + roundCorner, rect.Right, rect.Bottom - roundCorner);
                 gp.AddArc(new Rectangle(rect.Right - roundCorner, rect.Bottom - roundCorner, roundCorner, roundCorner), 0, 90);
-                gp.AddLine(rect.Right - roundCorner, rect.Bottom, roundCorner, rect.Bottom);
+                gp.AddLine(rect.Right - roundCorner, rect.Bottom, rect.X + roundCorner, rect.Bottom);
                 gp.AddArc(new Rectangle(rect.X, rect.Bottom - roundCorner, roundCorner, roundCorner), 90, 90);
-                gp.AddLine(rect.X, rect.Bottom - roundCorner, rect.X, roundCorner);
+                gp.AddLine(rect.X, rect.Bottom - roundCorner, rect.X, rect.Y + roundCorner);
             }
             // The caller owns the returned path and must dispose it.
             return gp;
