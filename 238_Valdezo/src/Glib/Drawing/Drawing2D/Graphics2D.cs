@@ -293,9 +293,9 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			else
 			{
 				localPT[0] = pt;
-				// With clipping on, the pixel point is clamped against clipBound, which is in
-				// world units.
-				Clip2D(clipBound, ref localPT[0]);
+				// With clipping on, the pixel point is clamped against the viewport bound, which
+				// is in pixels.
+				Clip2D(viewportBound, ref localPT[0]);
 
 				offset = new PointF(viewportBound.Left, viewportBound.Top);
 				// The scale uses the clip bound, but the results below are still offset from
@@ -330,7 +330,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			Point p2 = new Point(0, 0);
 			PointF[] vertex = new PointF[5];
 
-			// This pen is not disposed here.
+			// This pen is disposed once both axes are drawn.
 			Pen pen = new Pen(Color.Black, 1);
 			pen.StartCap = LineCap.ArrowAnchor;
 			pen.EndCap = LineCap.ArrowAnchor;
@@ -344,6 +344,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			p1 = World2Screen(new PointF(0,WorldBound.Top));
 			p2 = World2Screen(new PointF(0,WorldBound.Bottom));
 			g.DrawLine(pen,p1,p2);
+			pen.Dispose();
 		
 		}	
 		
@@ -2126,8 +2127,8 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			gp.AddLine(gp.GetLastPoint(),DetectDepth(startPoint,depthDiff));
 			gp.CloseFigure();
 			fillStyle.ApplyBackgroundStyle(g,gp);
-			// Here the tint fills the vertexs polygon, not the back-face path.
-			g.FillPolygon(brush,vertexs);
+			// Here the tint fills the back-face path.
+			g.FillPath(brush,gp);
             fillStyle.BorderObject.ApplyBorder(g, fillStyle.Alpha, gp);
             
 			//Left
@@ -2397,9 +2398,9 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			int topNumber = topPoints.Length;
 			int bottomNumber = bottomPoints.Length;
 	
-			// zOrder 0 means no shift, so these are plain copies of the rows.
-			PointF[] invertedTopPoints = GenerateInvertedPoint(topPoints,depth,0);
-			PointF[] invertedBottomPoints = GenerateInvertedPoint(bottomPoints,depth,0);
+			// Back rows: copies of the rows shifted by the full depth.
+			PointF[] invertedTopPoints = GenerateInvertedPoint(topPoints,depth);
+			PointF[] invertedBottomPoints = GenerateInvertedPoint(bottomPoints,depth);
 
 			//Fill Bottom Polygon
 			gp.AddLines(bottomPoints);
@@ -2978,7 +2979,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			gp.AddLine(gp.GetLastPoint(),DetectDepth(startPoint,depthDiff));
 			gp.CloseFigure();
 			fillStyle.ApplyBackgroundStyle(g,gp);
-			g.FillPolygon(brush,vertexs);
+			g.FillPath(brush,gp);
 			fillStyle.BorderObject.ApplyBorder(g, fillStyle.Alpha, gp);
             
 			//Left
@@ -3168,6 +3169,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			g.FillPath(brush,gp);
 			//Back
 			brush.Color = Wall.GetSideColor(fillColor,WallSide.Back);
+			gp.Reset();
 			gp.AddLines(tensePlane2);
 			gp.AddLine(DetectDepth(bottomRight,depth),DetectDepth(bottomLeft,depth));
 			gp.CloseFigure();
@@ -3238,8 +3240,8 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 			int topNumber = topPoints.Length;
 			int bottomNumber = bottomPoints.Length;
 	
-			PointF[] invertedTopPoints = GenerateInvertedPoint(topPoints,depth,0);
-			PointF[] invertedBottomPoints = GenerateInvertedPoint(bottomPoints,depth,0);
+			PointF[] invertedTopPoints = GenerateInvertedPoint(topPoints,depth);
+			PointF[] invertedBottomPoints = GenerateInvertedPoint(bottomPoints,depth);
 
 			//Bottom Side
 
@@ -4064,8 +4066,8 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 	
 			PointF[] invertedTopPoints = GenerateInvertedPoint(topPoints,depth,fromZOrder);
 			PointF[] invertedBottomPoints = GenerateInvertedPoint(bottomPoints,depth,fromZOrder);
-			PointF[] backTopPoints = GenerateInvertedPoint(invertedTopPoints,depth);
-			PointF[] backBottomPoints = GenerateInvertedPoint(invertedBottomPoints,depth);
+			PointF[] backTopPoints = GenerateInvertedPoint(invertedTopPoints,depthDiff);
+			PointF[] backBottomPoints = GenerateInvertedPoint(invertedBottomPoints,depthDiff);
 
 			// One depth edge from each bottom point.
 			for(int i = 0; i < bottomNumber; i++)
@@ -4115,8 +4117,8 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 	
 			PointF[] invertedTopPoints = GenerateInvertedPoint(topPoints,depth,fromZOrder);
 			PointF[] invertedBottomPoints = GenerateInvertedPoint(bottomPoints,depth,fromZOrder);
-			PointF[] backTopPoints = GenerateInvertedPoint(invertedTopPoints,depth);
-			PointF[] backBottomPoints = GenerateInvertedPoint(invertedBottomPoints,depth);
+			PointF[] backTopPoints = GenerateInvertedPoint(invertedTopPoints,depthDiff);
+			PointF[] backBottomPoints = GenerateInvertedPoint(invertedBottomPoints,depthDiff);
 
 			for(int i = 0; i < bottomNumber; i++)
 				g.DrawLine(borderPen,invertedBottomPoints[i] , backBottomPoints[i]);
