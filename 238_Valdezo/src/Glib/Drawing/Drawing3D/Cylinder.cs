@@ -46,13 +46,12 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 			for(i=0;i<=360;i+=step)
 			{
 				// In this class the third argument is treated as the offset along the generator
-				// and is added to center.Z again, so the bottom ring lies at 2·center.Z whenever
-				// center.Z is not 0.
-				vertices[k++]=MakeUVCylinder(center,i,center.Z,radius,0);//generate points on the circle of bottom
+				// and is added to center.Z, so the bottom ring lies at center.Z.
+				vertices[k++]=MakeUVCylinder(center,i,0,radius,0);//generate points on the circle of bottom
 			}
 			for(i=0;i<=360;i+=step)
 			{
-				vertices[k++]=MakeUVCylinder(center,i,center.Z+height,radius,0);//generate points on the circle of top;
+				vertices[k++]=MakeUVCylinder(center,i,height,radius,0);//generate points on the circle of top;
 			}
 			// The duplicated 360° point is left out of the caps, so each cap has n-1 corners.
 			int[] m=new int[n-1];
