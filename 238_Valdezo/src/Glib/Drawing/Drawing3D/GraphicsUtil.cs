@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.Text;
+using System.Globalization;
 using System.Drawing.Drawing2D;
 
 namespace Valdezo.Glib.Drawing.Drawing3D
@@ -49,9 +50,9 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 			switch(coor)
 			{
 				case Coordinate.Cartesian:
-					// Sums square roots rather than squares, so r2 is not the Euclidean length;
-					// with az 4 and el 9, r is 5 and r2 is about 2.236.
-					r = Math.Sqrt(az) + Math.Sqrt(el);
+					// Sums the squares, so r2 is the Euclidean length;
+					// with az 3 and el 4, r is 25 and r2 is 5.
+					r = az * az + el * el;
 					r2 = Math.Sqrt(r);
 					// Zero azimuth and zero elevation make r2 zero, and these divisions then give
 					// NaN entries in the matrix.
@@ -67,7 +68,7 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 					// Reuses r2 as the new cosine numerator before r2 is overwritten, so these two
 					// lines must keep this order.
 					cosAlpha = r2;
-					r2 = Math.Sqrt(r+Math.Sqrt(ds));
+					r2 = Math.Sqrt(r + ds * ds);
 					cosAlpha /= r2;
 					sinAlpha = -ds/r2;
 					m1 = new Matrix3D(1, 0, 0, 0,
@@ -116,10 +117,10 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 				r = (double)u.X * u.X + (double)u.Y * u.Y;
 				ds = Math.Sqrt(r + (double)u.Z * u.Z);
 				// A near-zero X gives a fixed quarter-turn azimuth instead of dividing by zero;
-				// Atan also loses the quadrant, so (-1,-1) and (1,1) give the same angle.
-				if (Defuzz(u.X) ==0) azimuth = Math.PI/4;
-				else azimuth = Math.Atan(u.Y / u.X);
-				if (Defuzz(u.Z) ==0) elevation = Math.PI/4;
+				// Atan2 keeps the quadrant, so (-1,-1) and (1,1) give different angles.
+				if (Defuzz(u.X) ==0) azimuth = u.Y < 0 ? -Math.PI/2 : Math.PI/2;
+				else azimuth = Math.Atan2(u.Y, u.X);
+				if (Defuzz(u.Z) ==0) elevation = Math.PI/2;
 				else elevation = Math.Atan(Math.Sqrt(r) / u.Z);
 				return new Vector3D((float)ds, (float)azimuth, (float)elevation);
 			}
@@ -128,8 +129,8 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 				// Any value other than Cartesian or Spherical is handled as polar, and Z is
 				// dropped to 0.
 				ds = Math.Sqrt((double)u.X * u.X + (double)u.Y * u.Y);
-				if (Defuzz(u.X) == 0) azimuth = Math.PI/4;
-				else azimuth = Math.Atan(u.Y / u.X);
+				if (Defuzz(u.X) == 0) azimuth = u.Y < 0 ? -Math.PI/2 : Math.PI/2;
+				else azimuth = Math.Atan2(u.Y, u.X);
 				return new Vector3D((float)ds,(float) azimuth, 0);
 			}
 		}
@@ -190,9 +191,9 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 
 			for(int i = 0; i < points.Length; i++)
 			{
-				sb.Append(location.X + points[i].X);
+				sb.Append((location.X + points[i].X).ToString(CultureInfo.InvariantCulture));
 				sb.Append(",");
-				sb.Append(location.Y + points[i].Y);
+				sb.Append((location.Y + points[i].Y).ToString(CultureInfo.InvariantCulture));
 				if (i < points.Length - 1) sb.Append(",");
 			}
 			return sb.ToString();
