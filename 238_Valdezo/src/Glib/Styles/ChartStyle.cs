@@ -167,19 +167,17 @@ namespace Valdezo.Glib.Styles
 				this.Focus.X				= chartStyle.Focus.X;
 				this.Focus.Y				= chartStyle.Focus.Y;
 
-				// These go through the private fields instead of the lazy properties, so a
-				// property set that was never created on this instance is null; Clone then throws
-				// and the method returns false. The source side does use the lazy getters, so it
-				// is always created there.
-				this.areaChartProp.Clone(chartStyle.AreaProperties);
-				this.barChartProp.Clone(chartStyle.BarProperties);
-				this.bubbleChartProp.Clone(chartStyle.BubbleProperties);
-				this.candleChartProp.Clone(chartStyle.CandleStickProperties);
-				this.doughnutChartProp.Clone(chartStyle.DoughnutProperties);
-				this.hightLowOpenCloseChartProp.Clone(chartStyle.HightLowOpenCloseProperties);
-				this.lineChartProp.Clone(chartStyle.LineProperties);
-				this.pieChartProp.Clone(chartStyle.PieProperties);
-				this.scatterPlotChartProp.Clone(chartStyle.ScatterProperties);
+				// These go through the lazy properties on both sides, so a property set that was
+				// never created is created before it is copied.
+				this.AreaProperties.Clone(chartStyle.AreaProperties);
+				this.BarProperties.Clone(chartStyle.BarProperties);
+				this.BubbleProperties.Clone(chartStyle.BubbleProperties);
+				this.CandleStickProperties.Clone(chartStyle.CandleStickProperties);
+				this.DoughnutProperties.Clone(chartStyle.DoughnutProperties);
+				this.HightLowOpenCloseProperties.Clone(chartStyle.HightLowOpenCloseProperties);
+				this.LineProperties.Clone(chartStyle.LineProperties);
+				this.PieProperties.Clone(chartStyle.PieProperties);
+				this.ScatterProperties.Clone(chartStyle.ScatterProperties);
 				
 				return true;
 			}catch{
@@ -355,9 +353,13 @@ namespace Valdezo.Glib.Styles
 			get		{	return focus;}
 			set
 			{
-				// Assigning a new Focus raises StyleChanged, but the new object's ValueChanged is
-				// not hooked; only the instance seen by BindingStyle reports later edits.
+				// Assigning a new Focus raises StyleChanged and moves the ValueChanged hook to the
+				// new object.
+				if(focus != null)
+					focus.ValueChanged -= new EventHandler(this.ChartStyle_FocusValueChanged);
 				focus = value;
+				if(focus != null)
+					focus.ValueChanged += new EventHandler(this.ChartStyle_FocusValueChanged);
 				OnStyleChanged();
 			}
 		}
@@ -379,10 +381,17 @@ namespace Valdezo.Glib.Styles
 				}
 			
 			set{
-					// Replacing the wall raises no event and leaves the new object without the
-					// ValueChanged hook from BindingStyle.
+					// Replacing the wall raises StyleChanged and moves the ValueChanged hook to
+					// the new object.
 					if(wall != value)
+					{
+						if(wall != null)
+							wall.ValueChanged -= new EventHandler(this.Wall_ValueChanged);
 						wall = value;
+						if(wall != null)
+							wall.ValueChanged += new EventHandler(this.Wall_ValueChanged);
+						OnStyleChanged();
+					}
 				}
 		}
 		
@@ -680,10 +689,9 @@ namespace Valdezo.Glib.Styles
 				{
 					seriesCols = this.CreateItemsCollection();
 					seriesCols.Changed			+= new EventHandler(this.Series_StyleChanged);
-					// This subscribes the delegates that are attached to SeriesChanged at this
-					// moment; handlers added to SeriesChanged later are not reached through the
-					// collection.
-					seriesCols.SeriesChanged	+= SeriesChanged;
+					// Forwards collection changes to SeriesChanged, so handlers added later are
+					// reached as well.
+					seriesCols.SeriesChanged	+= this.Series_SeriesChanged;
 				}
 
 				return seriesCols;
@@ -719,7 +727,11 @@ namespace Valdezo.Glib.Styles
 			{
 				if(datapointStyle != value)
 				{
+					if(datapointStyle != null)
+						datapointStyle.ValueChanged -= new EventHandler(this.ChartStyle_DataPointChanged);
 					datapointStyle = value;
+					if(datapointStyle != null)
+						datapointStyle.ValueChanged += new EventHandler(this.ChartStyle_DataPointChanged);
 					
 					OnStyleChanged();
 				}
@@ -740,9 +752,8 @@ namespace Valdezo.Glib.Styles
 				if(emptyDataPointStyle == null)
 				{
 					emptyDataPointStyle			= new EmptyDataPointStyle();
-					// Hooks the style's current StyleChanged delegate at creation time; later
-					// subscribers to StyleChanged do not get changes from this object.
-					emptyDataPointStyle.StyleChanged += StyleChanged;
+					// Forwards changes of this object to StyleChanged.
+					emptyDataPointStyle.StyleChanged += this.EmptyDataPoint_StyleChanged;
 				}
 
 				return emptyDataPointStyle;
@@ -751,11 +762,14 @@ namespace Valdezo.Glib.Styles
 			{
 				if(emptyDataPointStyle != value)
 				{
+					if(emptyDataPointStyle != null)
+						emptyDataPointStyle.StyleChanged -= this.EmptyDataPoint_StyleChanged;
+
 					emptyDataPointStyle			= value;
 
-					// The handler is added again on every new value and is never removed from the
-					// old object, which keeps raising StyleChanged. A null value throws here.
-					emptyDataPointStyle.StyleChanged += StyleChanged;
+					// The handler is moved from the old object to the new one.
+					if(emptyDataPointStyle != null)
+						emptyDataPointStyle.StyleChanged += this.EmptyDataPoint_StyleChanged;
 				}
 			}
 		}
@@ -866,7 +880,11 @@ namespace Valdezo.Glib.Styles
 			{
 				if(markerProperties != value)
 				{
+					if(markerProperties != null)
+						markerProperties.PropertiesChanged -= new EventHandler(this.MarkerProp_Changed);
 					markerProperties = value;
+					if(markerProperties != null)
+						markerProperties.PropertiesChanged += new EventHandler(this.MarkerProp_Changed);
 
 					OnStyleChanged();
 				}
@@ -1158,6 +1176,16 @@ namespace Valdezo.Glib.Styles
 			OnStyleChanged();
 		}
 
+		private void Series_SeriesChanged(object sender, EventArgs e)
+		{
+			OnSeriesChanged(e);
+		}
+
+		private void EmptyDataPoint_StyleChanged(object sender, EventArgs e)
+		{
+			OnStyleChanged();
+		}
+
 		/// <summary>
 		/// Hooks the change events of marker, wall, focus and data label to StyleChanged. All four
 		/// fields must be non-null when it is called, or it throws. Calling it twice makes each
@@ -1368,9 +1396,8 @@ namespace Valdezo.Glib.Styles
 				Wall.Bottom			= Boolean.Parse(((XmlNode)xmlDoc["Wall-Bottom"]).InnerXml);
 				Wall.Top			= Boolean.Parse(((XmlNode)xmlDoc["Wall-Top"]).InnerXml);
 				Wall.Back			= Boolean.Parse(((XmlNode)xmlDoc["Wall-Back"]).InnerXml);
-				// WallWidth is parsed as an integer, so a stored fractional width such as "5.5"
-				// throws here and the load returns false.
-				WallWidth			= Int32.Parse(((XmlNode)xmlDoc["WallWidth"]).InnerXml);
+				// WallWidth is parsed as a float, matching the stored value.
+				WallWidth			= Single.Parse(((XmlNode)xmlDoc["WallWidth"]).InnerXml);
 				ZeroAxis			= Boolean.Parse(((XmlNode)xmlDoc["ZeroAxis"]).InnerXml);			
 
 				// Only the property block for the current chartType is loaded, so ChartType must
