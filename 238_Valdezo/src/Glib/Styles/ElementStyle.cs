@@ -55,6 +55,7 @@ namespace Valdezo.Glib.Styles
 			// The constructor starts on the default palette; the enum field keeps its zero value,
 			// which the setter compares against to decide whether a scheme change is needed.
 			colorPalette = new DefaultPalette();
+			colorPalette.ValueChanged += new EventHandler(Palette_Changed);
 			foreColor = System.Drawing.Color.FromKnownColor(System.Drawing.KnownColor.ControlText);
 			backColor = System.Drawing.Color.Transparent;
 		}
@@ -236,7 +237,7 @@ namespace Valdezo.Glib.Styles
 			get	
 			{
 				// The background is created lazily and hooked to
-				// ElementStyle_BackgroundValueChanged only here, so a style built without touching
+				// ElementStyle_BackgroundValueChanged here, so a style built without touching
 				// the background still has one the first time it is read.
 				if (backObj == null)
 				{
@@ -249,10 +250,14 @@ namespace Valdezo.Glib.Styles
 			{
 				if (this.backObj != value)
 				{
-					// A background assigned through this setter is not hooked to
-					// ElementStyle_BackgroundValueChanged here, unlike the one created in the
+					// A background assigned through this setter is hooked to
+					// ElementStyle_BackgroundValueChanged here, like the one created in the
 					// getter.
+					if (this.backObj != null)
+						this.backObj.ValueChanged -= new EventHandler(ElementStyle_BackgroundValueChanged);
 					this.backObj = value;
+					if (this.backObj != null)
+						this.backObj.ValueChanged += new EventHandler(ElementStyle_BackgroundValueChanged);
 					if(this.StyleChanged != null)
 						this.StyleChanged(this, System.EventArgs.Empty);
 				}
