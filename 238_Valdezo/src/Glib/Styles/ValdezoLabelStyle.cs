@@ -351,7 +351,7 @@ namespace Valdezo.Glib.Styles
 
                 this.ForeColor = System.Drawing.ColorTranslator.FromHtml(((XmlNode)xmlDoc["ForeColor"]).InnerXml);
 
-                this.Text = ((System.Xml.XmlNode)xmlDoc["Text"]).InnerXml;
+                this.Text = ((System.Xml.XmlNode)xmlDoc["Text"]).InnerText;
                 this.TextAlignment = (StringAlignment)StringAlignment.Parse(typeof(StringAlignment), ((XmlNode)xmlDoc["TextAlignment"]).InnerXml);
                 this.Visible = bool.Parse(((XmlNode)xmlDoc["Visible"]).InnerXml);
 
@@ -363,7 +363,7 @@ namespace Valdezo.Glib.Styles
                 this.Size = new Size(Width, Height);
 
                 //Font
-                if (((XmlNode)xmlDoc["Font-Name"]).InnerXml.Length > 0)
+                if (xmlDoc["Font-Name"] != null && ((XmlNode)xmlDoc["Font-Name"]).InnerXml.Length > 0)
                 {
                     // The font is replaced only when Font-Name has text. An empty name keeps the
                     // current font.
