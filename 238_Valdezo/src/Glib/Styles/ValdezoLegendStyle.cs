@@ -492,7 +492,7 @@ namespace Valdezo.Glib.Styles
                 this.Size = new Size(Width, Height);
 
                 //Font
-                if (((XmlNode)xmlDoc["Font-Name"]).InnerXml.Length > 0)
+                if (xmlDoc["Font-Name"] != null && ((XmlNode)xmlDoc["Font-Name"]).InnerXml.Length > 0)
                 {
                     // The font is replaced only when Font-Name has text. An empty name keeps the
                     // current font.
