@@ -201,7 +201,11 @@ namespace Valdezo
 			{ 
 				if (this.fillObject != value) 
 				{ 
+					if (this.fillObject != null) 
+						this.fillObject.ValueChanged -= new EventHandler( FillStyle_ValueChanged ); 
 					this.fillObject = value; 
+					if (this.fillObject != null) 
+						this.fillObject.ValueChanged += new EventHandler( FillStyle_ValueChanged ); 
 					base.OnPropertiesChanged( EventArgs.Empty ); 
 				} 
 			}
