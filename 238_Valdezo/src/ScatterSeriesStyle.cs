@@ -66,7 +66,7 @@ namespace Valdezo
 
 		[System.ComponentModel.Category("Line Properties")]
 		[System.ComponentModel.Description("the width of this Serie.")]
-		[System.ComponentModel.DefaultValue(1)]
+		[System.ComponentModel.DefaultValue(0)]
 		public int LineThickness	
 		{		
 			get{ return lineThickness; }			
