@@ -363,6 +363,7 @@ namespace WeltaRiaEditor
 				CheckDirty();
 				frmWrappingAnswers frm = new frmWrappingAnswers(iWrapID, ((Question)lstQuestions.SelectedItem).QuestionID, m_AO);
 				frm.ShowDialog(this);
+				frm.Dispose();
 				Initialize();
 			}
 
@@ -377,6 +378,7 @@ namespace WeltaRiaEditor
 			Question q = new Question();
 			frmWrappingAnswers frm = new frmWrappingAnswers(iWrapID, q.QuestionID, m_AO);
 			frm.ShowDialog(this);
+			frm.Dispose();
 			Initialize();
 	
 		}
@@ -433,6 +435,7 @@ namespace WeltaRiaEditor
 					}//if new
 				}//foreach
 			}
+			QOrig = new ArrayList(Questions);
 			MessageBox.Show("Wrapping Questions saved", "Saved");
 			bDirty = false;
 
