@@ -154,6 +154,14 @@ namespace WeltaRiaEditor.ClientDiscounts
             {
                 Date = (EffecitveDate)(lvEffectiveDates.SelectedItems[0].Tag);
             }
+            float Value;
+            // Uses the current culture and expects a plain percent number, so "12.5" becomes
+            // 0.125.
+            if (!float.TryParse(txtPercent.Text, out Value))
+            {
+                MessageBox.Show("Percent cannot be empty and must be a number.", "Error");
+                return;
+            }
             Date.StartDate = dtpStartDate.Value;
             if (dtpEndDate.Checked)
             {
@@ -164,18 +172,7 @@ namespace WeltaRiaEditor.ClientDiscounts
                 // An unchecked end picker stores DateTime.MaxValue, the open-ended marker.
                 Date.EndDate = DateTime.MaxValue;
             }
-            float Value;
-            // Uses the current culture and expects a plain percent number, so "12.5" becomes
-            // 0.125.
-            if (float.TryParse(txtPercent.Text, out Value))
-            {
-                Date.Percent = Value / 100.0f;
-            }
-            else
-            {
-                MessageBox.Show("Percent cannot be empty and must be a number.", "Error");
-                return;
-            }
+            Date.Percent = Value / 100.0f;
 
             if (addNew)
             {
