@@ -158,7 +158,7 @@ namespace WeltaRiaEditor.ClientDiscounts
 		{
 			// The same dialog handles both add and edit; here it gets a Discount whose ID is
 			// Guid.Empty. The list reloads only when the dialog returns OK.
-			EditDiscount Ed = new EditDiscount(new Discount() { DiscountID = Guid.Empty }, m_AO);
+			using (EditDiscount Ed = new EditDiscount(new Discount() { DiscountID = Guid.Empty }, m_AO))
             if (Ed.ShowDialog(this) == DialogResult.OK)
 			{
                 Initialize();	
@@ -172,7 +172,7 @@ namespace WeltaRiaEditor.ClientDiscounts
 		{
             if (lstDiscounts.SelectedItem != null)
             {
-                EditDiscount ED = new EditDiscount((Discount)lstDiscounts.SelectedItem, m_AO);
+                using (EditDiscount ED = new EditDiscount((Discount)lstDiscounts.SelectedItem, m_AO))
                 if (ED.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
                 {
                     Initialize();
@@ -184,7 +184,7 @@ namespace WeltaRiaEditor.ClientDiscounts
         {
             if (lstDiscounts.SelectedItem != null)
             {
-                FormDiscountBuckets Dialog = new FormDiscountBuckets((Discount)lstDiscounts.SelectedItem, m_AO);
+                using (FormDiscountBuckets Dialog = new FormDiscountBuckets((Discount)lstDiscounts.SelectedItem, m_AO))
                 Dialog.ShowDialog(this);
             }
         }
