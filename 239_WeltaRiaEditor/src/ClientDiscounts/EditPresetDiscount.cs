@@ -180,6 +180,8 @@ namespace WeltaRiaEditor.ClientDiscounts
 		private bool SavePresetDiscount () 
 		{
 			Cursor = Cursors.WaitCursor;
+			try
+			{
 
 			// Date validation runs before any database write, and the cursor is restored on
 			// failure.
@@ -255,6 +257,11 @@ namespace WeltaRiaEditor.ClientDiscounts
 			bDirty = false;
 			Cursor = Cursors.Default;
 			return true;
+			}
+			finally
+			{
+				Cursor = Cursors.Default;
+			}
 		}
 
 		private void butSave_Click(object sender, EventArgs e)
@@ -267,11 +274,14 @@ namespace WeltaRiaEditor.ClientDiscounts
 
 		private void butCancel_Click(object sender, EventArgs e)
 		{
-			// The dialog always closes with Cancel afterwards, whether or not the prompted save
+			// The dialog stays open if the prompted save failed, and closes with OK if it
 			// succeeded.
 			CheckDirty ();
+			if (bDirty && !bAddNew)
+				return;
 
- 			DialogResult = DialogResult.Cancel;
+			if (DialogResult != DialogResult.OK)
+ 				DialogResult = DialogResult.Cancel;
 		}
 
 		private void MakeDirty(object sender, EventArgs e) 
@@ -297,7 +307,8 @@ namespace WeltaRiaEditor.ClientDiscounts
 			{
 				if (MessageBox.Show ("Save current record?", "Save" ,MessageBoxButtons.YesNo) == DialogResult.Yes) 
 				{
-					SavePresetDiscount();
+					if (SavePresetDiscount())
+						DialogResult = DialogResult.OK;
 					return;
 				} 
 				bDirty = false;
