@@ -75,6 +75,10 @@ namespace WeltaRiaEditor
 
         public void BeginCompressModels()
         {
+            if (bwLoadModels.IsBusy)
+            {
+                return;
+            }
             if (!bwCompress.IsBusy)
             {
                 bwCompress.RunWorkerAsync();
@@ -446,7 +450,11 @@ namespace WeltaRiaEditor
             {
                 // Fills the bar whether the run finished or was cancelled.
                 SetCompressionProgress(0, 100, 100);
-                if (e.Cancelled)
+                if (e.Error != null)
+                {
+                    AddCompressionLogMessage("Process failed: " + e.Error.Message, false);
+                }
+                else if (e.Cancelled)
                 {
                     AddCompressionLogMessage("User canceled.", false);
                 }
