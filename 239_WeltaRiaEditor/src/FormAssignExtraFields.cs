@@ -132,6 +132,10 @@ namespace WeltaRiaEditor
                     row.DefaultCellStyle.BackColor = System.Drawing.Color.OrangeRed;
                     ok = false;
                 }
+                else
+                {
+                    row.DefaultCellStyle.BackColor = System.Drawing.Color.Empty;
+                }
             }
             return ok;
         }
