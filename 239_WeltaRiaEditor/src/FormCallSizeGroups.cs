@@ -572,7 +572,7 @@ namespace WeltaRiaEditor
         private void dgvCallSizes_CellMouseDown(Object sender, DataGridViewCellMouseEventArgs e)
         {
             // A right-click moves the current cell unless it lands on a holder cell.
-            if (e.Button == MouseButtons.Right && GetCallSizeCellDataType(dgvCallSizes[e.ColumnIndex, e.RowIndex]) != CellDataTypes.ReadOnly)
+            if (e.Button == MouseButtons.Right && e.ColumnIndex >= 0 && e.RowIndex >= 0 && GetCallSizeCellDataType(dgvCallSizes[e.ColumnIndex, e.RowIndex]) != CellDataTypes.ReadOnly)
             {
                 dgvCallSizes.CurrentCell = dgvCallSizes[e.ColumnIndex, e.RowIndex];
             }
