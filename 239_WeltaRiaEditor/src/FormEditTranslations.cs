@@ -22,6 +22,7 @@ namespace WeltaRiaEditor
         private const string DEFAULT_PREFIX = "Default";
 
         private bool m_bDeleteEmptyRows;
+        private bool m_bSaveFailed;
         private bool m_bLoading;
         private List<string> m_lKeyColumn;
         private string m_sOriginalCellValue;
@@ -75,7 +76,7 @@ namespace WeltaRiaEditor
             // m_eCurrentTable changes only in LoadData, so this test is false when the Cancel
             // branch below sets the old table back. That nested SelectedIndexChanged event
             // therefore does nothing.
-            if (!m_bLoading && m_eCurrentTable != (TranslationTables)cboTable.SelectedItem)
+            if (!m_bLoading && cboCulture.SelectedItem != null && m_eCurrentTable != (TranslationTables)cboTable.SelectedItem)
             {
                 if (DirtyDataExists())
                 {
@@ -87,7 +88,10 @@ namespace WeltaRiaEditor
                             // therefore written to the table, locale and database they were made
                             // in.
                             SaveData();
-                            LoadData();
+                            if (m_bSaveFailed)
+                                cboTable.SelectedItem = m_eCurrentTable;
+                            else
+                                LoadData();
                             break;
                         case DialogResult.No:
                             LoadData();
@@ -117,7 +121,10 @@ namespace WeltaRiaEditor
                     {
                         case DialogResult.Yes:
                             SaveData();
-                            LoadData();
+                            if (m_bSaveFailed)
+                                cboCulture.SelectedItem = m_eCultureInfo;
+                            else
+                                LoadData();
                             break;
                         case DialogResult.No:
                             LoadData();
@@ -142,6 +149,8 @@ namespace WeltaRiaEditor
                 {
                     case DialogResult.Yes:
                         SaveData();
+                        if (m_bSaveFailed)
+                            DialogResult = DialogResult.None;
                         break;
                     case DialogResult.No:
                         break;
@@ -166,6 +175,8 @@ namespace WeltaRiaEditor
             }
 
             SaveData();
+            if (m_bSaveFailed)
+                return;
             LoadData();
 
             switch (sortOrder)
@@ -712,6 +723,7 @@ namespace WeltaRiaEditor
                 // Reset on every save. SaveToDatabase sets it when a saved row has all
                 // translations empty.
                 m_bDeleteEmptyRows = false;
+                m_bSaveFailed = false;
                 using (SqlConnection conn = GetOpenConnection())
                 {
                     // Create a transaction on our entire save so that if we fail on any
@@ -747,6 +759,7 @@ namespace WeltaRiaEditor
             }
             catch (Exception ex)
             {
+                m_bSaveFailed = true;
                 ZALDETIABox.Show("There was an error saving to the database:" + Environment.NewLine + ex.Message, "Save error");
                 // m_oSaveTransaction is a field that keeps the transaction from an earlier save,
                 // so it may already be committed or finished. Rollback then throws
@@ -836,7 +849,8 @@ namespace WeltaRiaEditor
                 {
                     // An empty translation is written as an empty string, not NULL. The row is
                     // then flagged for DeleteEmptyRows.
-                    if (dgvRow.Cells[column].Value != null && dgvRow.Cells[column].Value.ToString().Length > 0)
+                    DataGridViewCell cell = dgvRow.Cells[m_eCurrentTable == TranslationTables.Attribute ? TRANSLATION_SUFFIX + column : column];
+                    if (cell.Value != null && cell.Value.ToString().Length > 0)
                     {
                         if (translatedTable == TranslationTables.Attribute.ToString() + TRANSLATION_SUFFIX)
                         {
@@ -859,7 +873,6 @@ namespace WeltaRiaEditor
                         {
                             dtrRow[column] = string.Empty;
                         }
-                        dtrRow[column] = string.Empty;
                     }
                 }
 
