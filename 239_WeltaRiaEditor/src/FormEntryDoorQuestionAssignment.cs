@@ -119,7 +119,7 @@ namespace WeltaRiaEditor
           iGCell cell = iGrid1.Cells[editCell.RowIndex, COLKEY_MAINGLASSQUESTION];
           if ((EntryDoorQuestionCategories)editCell.Value == EntryDoorQuestionCategories.AdvanceKickPlate)
           {
-            cell.ReadOnly = iGBool.True;
+            cell.ReadOnly = iGBool.NotSet;
             cell.Type = iGCellType.Check;
             cell.Style.BackColor = iGrid1.Rows[editCell.RowIndex].CellStyle.BackColor;
             cell.Style.ImageAlign = iGContentAlignment.MiddleCenter;
@@ -384,6 +384,7 @@ namespace WeltaRiaEditor
         Cursor.Current = Cursors.Default;
         ErrorHandler frmError = new ErrorHandler(ex);
         frmError.ShowDialog(this);
+        frmError.Dispose();
         return false;
       }
       m_bDirty = false;
