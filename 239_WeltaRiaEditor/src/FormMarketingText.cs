@@ -60,6 +60,7 @@ namespace WeltaRiaEditor
 		private List<int> m_lPrevSelectedRows;
 		private int m_iPreventNextRowExpand;
 		private ZALDETIAThreadBox4 m_oProgressBarPopup;
+		private Font m_oBoldFont;
 
 		private IContainer components;
 		private Panel pnlBottom;
@@ -104,6 +105,7 @@ namespace WeltaRiaEditor
 
 		private void ConfigureProgressBarPopup()
 		{
+			m_oProgressBarPopup?.Dispose();
 			m_oProgressBarPopup = new ZALDETIAThreadBox4(string.Empty, this.Text) { CancelButtonVisible = false };
 			m_oProgressBarPopup.SetProgressBarStyleToMarquee();
 		}
@@ -144,6 +146,8 @@ namespace WeltaRiaEditor
 		private void SaveDataWorkerCompletedCustomizedForCloseButton(object sender, RunWorkerCompletedEventArgs e)
 		{
 			ShowOrHideProgessBar(false);
+			m_oSaveDataWorker.RunWorkerCompleted -= SaveDataWorkerCompletedCustomizedForCloseButton;
+			m_oSaveDataWorker.RunWorkerCompleted += SaveDataWorkerCompleted;
 
 			if(e.Error != null) { throw new Exception(e.Error.ToString()); }
 			if(e.Cancelled)     { return; }
@@ -248,6 +252,7 @@ namespace WeltaRiaEditor
 
 		private void LoadDataCompleted(object sender, RunWorkerCompletedEventArgs e)
 		{
+			ShowOrHideProgessBar(false);
 			if (e.Error != null)
 			{
 				throw new Exception(e.Error.ToString());
@@ -641,11 +646,8 @@ namespace WeltaRiaEditor
 			newRow.Tag = new TagData {Id = windowset.ID, Type = InTreeTypes.WindowSetInTree};
 			newRow.Level = level;
 			CopyWindowSetToRow(newRow, windowset, marketingData);
-			// The name and id cells are locked only for windowsets with an existing record.
-			if(windowset.RecordExists)
-			{
-				SetColumnReadonlyAndEditProperty(newRow);
-			}
+			// The name and id cells are locked for every windowset.
+			SetColumnReadonlyAndEditProperty(newRow);
 		}
 
 		/// <summary>
@@ -1200,8 +1202,9 @@ namespace WeltaRiaEditor
 					igMarketingText.Cells[igRowIndex, COL_KEY_TREENAME].Font = normalFont;
 				}
 			}
-			// A new bold font is created on every selection change.
-			Font boldFont = new Font(igMarketingText.Font, FontStyle.Bold);
+			// The bold font is created once and reused on every selection change.
+			if(m_oBoldFont == null) { m_oBoldFont = new Font(igMarketingText.Font, FontStyle.Bold); }
+			Font boldFont = m_oBoldFont;
             
 			foreach (int igColIndex in lSelectedCols)
 			{
@@ -1263,6 +1266,10 @@ namespace WeltaRiaEditor
 				components.Dispose();
 			}
 			base.Dispose(disposing);
+			if (disposing && m_oBoldFont != null)
+			{
+				m_oBoldFont.Dispose();
+			}
 		}
 
 		private void InitializeComponent()
