@@ -468,11 +468,12 @@ namespace WeltaRiaEditor
 					Transformation = new ColumnNameTransformation((ColumnNameTransformation)RowToCopy.Tag);
 				}
 
-				FormNFRCConfigurationColumnMapping Form = new FormNFRCConfigurationColumnMapping(this.Icon, Transformation);
-
-				if (Form.ShowDialog(this) == DialogResult.OK)
+				using (FormNFRCConfigurationColumnMapping Form = new FormNFRCConfigurationColumnMapping(this.Icon, Transformation))
 				{
-					AddedIndex = this.AddColumnMappingRow(Form.TransformationData, InsertAt);
+					if (Form.ShowDialog(this) == DialogResult.OK)
+					{
+						AddedIndex = this.AddColumnMappingRow(Form.TransformationData, InsertAt);
+					}
 				}
 			}
 			else if (this.tcConfiguration.SelectedTab == this.tpExtraCodeRules)
@@ -486,12 +487,13 @@ namespace WeltaRiaEditor
 					Rule = new ManufacturerProductCodeRule((ManufacturerProductCodeRule)RowToCopy.Tag);
 				}
 
-				FormNFRCConfigurationExtraCodeRule Form = new FormNFRCConfigurationExtraCodeRule(this.Icon, Rule, this.AppObject, this.Configuration);
-
-				if (Form.ShowDialog(this) == DialogResult.OK)
+				using (FormNFRCConfigurationExtraCodeRule Form = new FormNFRCConfigurationExtraCodeRule(this.Icon, Rule, this.AppObject, this.Configuration))
 				{
-					AddedIndex = this.AddExtraCodeRule(Form.ExtraCodeRule, InsertAt);
-					this.HaveExtraCodeChanges = true;
+					if (Form.ShowDialog(this) == DialogResult.OK)
+					{
+						AddedIndex = this.AddExtraCodeRule(Form.ExtraCodeRule, InsertAt);
+						this.HaveExtraCodeChanges = true;
+					}
 				}
 			}
 
@@ -513,29 +515,31 @@ namespace WeltaRiaEditor
 
 			if (this.tcConfiguration.SelectedTab == this.tpColumnMapping)
 			{
-				FormNFRCConfigurationColumnMapping Form = new FormNFRCConfigurationColumnMapping(this.Icon, (ColumnNameTransformation)DGVRow.Tag);
-
-				DidEdit = (Form.ShowDialog(this) == DialogResult.OK);
-				if (DidEdit)
+				using (FormNFRCConfigurationColumnMapping Form = new FormNFRCConfigurationColumnMapping(this.Icon, (ColumnNameTransformation)DGVRow.Tag))
 				{
-					// The row is removed and reinserted at the same index so its cell text is
-					// rebuilt and its Tag replaced.
-					DGV.Rows.RemoveAt(Index);
-					this.AddColumnMappingRow(Form.TransformationData, Index);
+					DidEdit = (Form.ShowDialog(this) == DialogResult.OK);
+					if (DidEdit)
+					{
+						// The row is removed and reinserted at the same index so its cell text is
+						// rebuilt and its Tag replaced.
+						DGV.Rows.RemoveAt(Index);
+						this.AddColumnMappingRow(Form.TransformationData, Index);
+					}
 				}
 			}
 			else if (this.tcConfiguration.SelectedTab == this.tpExtraCodeRules)
 			{
 				//Update this object with any changes to set the grid to the right index for scrolling purposes
 				this.UpdateConfigurationObjectFromUI();
-				FormNFRCConfigurationExtraCodeRule Form = new FormNFRCConfigurationExtraCodeRule(this.Icon, (ManufacturerProductCodeRule)DGVRow.Tag, this.AppObject, this.Configuration);
-
-				DidEdit = (Form.ShowDialog(this) == DialogResult.OK);
-				if (DidEdit)
+				using (FormNFRCConfigurationExtraCodeRule Form = new FormNFRCConfigurationExtraCodeRule(this.Icon, (ManufacturerProductCodeRule)DGVRow.Tag, this.AppObject, this.Configuration))
 				{
-					DGV.Rows.RemoveAt(Index);
-					this.AddExtraCodeRule(Form.ExtraCodeRule, Index);
-					this.HaveExtraCodeChanges = true;
+					DidEdit = (Form.ShowDialog(this) == DialogResult.OK);
+					if (DidEdit)
+					{
+						DGV.Rows.RemoveAt(Index);
+						this.AddExtraCodeRule(Form.ExtraCodeRule, Index);
+						this.HaveExtraCodeChanges = true;
+					}
 				}
 			}
 
