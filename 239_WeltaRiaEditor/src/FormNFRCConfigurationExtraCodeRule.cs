@@ -614,6 +614,7 @@ namespace WeltaRiaEditor
                 // Update codes text
                 this.SetManufacturerIdentifiersAndProductCodesText();
 			}
+            productLineValues.Dispose();
         }
 
         // Remove product lines whose manufacturer prefix is not among the current manufacturer codes
