@@ -498,7 +498,8 @@ namespace WeltaRiaEditor
                 }
             }
 
-            SaveNomenclatureVersion(oNewVersion, lstNewRules);
+            if (!SaveNomenclatureVersion(oNewVersion, lstNewRules))
+                return;
             // This runs after the save so it records the ID the save assigned, not the value 0
             // that a new version starts with.
             this.m_oAO.ChangeControl.SaveNomenclatureVersionImport(oNewVersion.ID, oNewVersion.DisplayName);
