@@ -386,7 +386,10 @@ namespace WeltaRiaEditor
             else
             {
                 MessageBox.Show("There are no Nomenclature versions available for this environment.", "Setup Required", MessageBoxButtons.OK);
-                this.Close();
+                if (this.IsHandleCreated)
+                    this.Close();
+                else
+                    this.Load += (s, e) => this.Close();
                 return false;
             }
 
@@ -403,7 +406,7 @@ namespace WeltaRiaEditor
         /// Shows or hides rows for the "show only answers without rules" filter. A group or
         /// question row stays visible only if some answer row after it, before the next row of the
         /// same kind, is visible. That decision for each group or question row is made when the
-        /// next row of that kind is reached.
+        /// next row of that kind is reached, and for the last ones after the loop.
         /// </summary>
         private void SetRowVisiblePropery()
         {
@@ -481,6 +484,15 @@ namespace WeltaRiaEditor
                         break;
                 }
 
+            }
+
+            if (groupVisRow != -1)
+            {
+                grdQARuleMapping.Rows[groupVisRow].Visible = !groupRowVisible;
+            }
+            if (questionVisRow != -1)
+            {
+                grdQARuleMapping.Rows[questionVisRow].Visible = !questionRowVisible;
             }
 
             grdQARuleMapping.Refresh();
@@ -704,20 +716,20 @@ namespace WeltaRiaEditor
 
                 // Make sure to expand any child nodes for proper copy (children will be processed after the parent)
                 // Will need to know to collapse them back at the end if they were originally collapsed
-                if (row.GetType().ToString() != "FullAnswer" && row.Expanded == false)
+                if (row.Tag.GetType().Name != "FullAnswer" && row.Expanded == false)
                 {
                     row.Expanded = true;
                     expandedNodes.Add(row.Index);
                 }
             }
 
+            this.DoCopy();
+
             // Now collapse the parents that were originally collapsed
             foreach (int index in expandedNodes)
             {
                 grdQARuleMapping.Rows[index].Expanded = false;
             }
-
-            this.DoCopy();
         }
 
         #endregion
