@@ -229,6 +229,7 @@ namespace WeltaRiaEditor
             if (NewVersionID <= 0)
             {
                 m_sErrorMessage = "Error creating the new version";
+                MessageBox.Show(m_sErrorMessage, "Nomenclature Version Create");
                 return false;
             }
 
