@@ -348,11 +348,11 @@ namespace WeltaRiaEditor
         private void ProcessBrandSelection()
         {
             m_oCurrentBrand = null;
-            if (cboBrandFilter.SelectedIndex > 0)
+            if (cboBrandFilter.SelectedIndex >= 0)
             {
                 m_oCurrentBrand = (Brand)cboBrandFilter.SelectedItem;
             }
-            // Index 0 and the main-database brand both clear the brand information by passing
+            // No selection and the main-database brand both clear the brand information by passing
             // null. Only other brands are passed through.
             m_AO.SetBrandInformation(m_oCurrentBrand == null || m_oCurrentBrand.IsMainDB ? null : m_oCurrentBrand);
 
@@ -445,8 +445,7 @@ namespace WeltaRiaEditor
             }
             else
             {
-                // Index 0 is treated as "no brand" by ProcessBrandSelection, even though it holds
-                // the first regular brand.
+                // Index 0 holds the first regular brand.
                 cboBrandFilter.SelectedIndex = 0;
             }
 
