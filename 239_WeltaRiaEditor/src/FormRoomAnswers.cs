@@ -199,8 +199,8 @@ namespace WeltaRiaEditor
                         if (oReader.Read() && (iAnswerID != Convert.ToInt32(oReader["AnswerID"])))
                         {
                             //This is an add.  Need to Save the Product Groups
-                            this.ctlLinkedProductGroups.ObjectIDInt = iAnswerID;
                             iAnswerID = Convert.ToInt32(oReader["AnswerID"]);
+                            this.ctlLinkedProductGroups.ObjectIDInt = iAnswerID;
                         }
                     }
                 }
@@ -248,7 +248,10 @@ namespace WeltaRiaEditor
                 DialogResult diaResult = MessageBox.Show(this, Strings.DoYouWantToSave, this.Text, MessageBoxButtons.YesNo);
                 if (diaResult == DialogResult.Yes)
                 {
-                    this.SaveAnswer();
+                    if (this.SaveAnswer())
+                    {
+                        this.m_bDirty = false;
+                    }
                 }
                 else
                 {
@@ -310,6 +313,10 @@ namespace WeltaRiaEditor
         {
             // Offers to save pending edits before the fields are wiped for a new answer.
             this.CheckDirty();
+            if (this.m_bDirty)
+            {
+                return;
+            }
             this.lstAnswers.SelectedIndex = -1;
             this.RestoreDefaults();
         }
@@ -341,6 +348,10 @@ namespace WeltaRiaEditor
         {
             // Pending edits are offered for saving before the dialog closes.
             this.CheckDirty();
+            if (this.m_bDirty)
+            {
+                return;
+            }
             DialogResult = DialogResult.OK;
         }
 
@@ -353,6 +364,15 @@ namespace WeltaRiaEditor
             // Runs before the fields are overwritten, so edits to the previous answer can still be
             // saved.
             this.CheckDirty();
+            if (this.m_bDirty && !this.m_bInLoading && !this.m_bInSaving)
+            {
+                // The failed save keeps the edits, so the list goes back to the answer they
+                // belong to.
+                this.lstAnswers.SelectedIndexChanged -= new System.EventHandler(this.lstAnswers_SelectedIndexChanged);
+                this.lstAnswers.SelectedItem = this.m_oCurrentAnswer;
+                this.lstAnswers.SelectedIndexChanged += new System.EventHandler(this.lstAnswers_SelectedIndexChanged);
+                return;
+            }
 
             if (this.lstAnswers.SelectedItem != null)
             {
