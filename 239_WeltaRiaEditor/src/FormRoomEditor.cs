@@ -47,6 +47,7 @@ namespace WeltaRiaEditor
             FormRoomsToRoomQuestions frm = new FormRoomsToRoomQuestions(this.m_AO);
             // Modal, so this editor waits until the linking dialog closes.
             frm.ShowDialog();
+            frm.Dispose();
         }
 
         /// <summary>
