@@ -226,8 +226,8 @@ namespace WeltaRiaEditor
                         {
                             if (iQuestionIDSelected != Convert.ToInt32(rdr["QuestionID"]))
                             {
-                                ctlLinkedProductGroups.ObjectIDInt = iQuestionIDSelected;
                                 iQuestionIDSelected = Convert.ToInt32(rdr["QuestionID"]);
+                                ctlLinkedProductGroups.ObjectIDInt = iQuestionIDSelected;
                             }
                         }
                     }
@@ -290,6 +290,13 @@ namespace WeltaRiaEditor
         private void lstQuestions_SelectedIndexChanged(object sender, EventArgs e)
         {
             CheckDirty();
+            if (m_bDirty && !m_bInSaving && !m_bInLoading)
+            {
+                this.lstQuestions.SelectedIndexChanged -= new System.EventHandler(this.lstQuestions_SelectedIndexChanged);
+                this.lstQuestions.SelectedItem = this.m_oCurrentQuestion;
+                this.lstQuestions.SelectedIndexChanged += new System.EventHandler(this.lstQuestions_SelectedIndexChanged);
+                return;
+            }
             if (this.lstQuestions.SelectedItem != null)
             {
                 this.m_oCurrentQuestion = ((RoomQuestion)this.lstQuestions.SelectedItem);
@@ -370,12 +377,15 @@ namespace WeltaRiaEditor
             {
                 FormRoomQsToAs frm = new FormRoomQsToAs(((RoomQuestion)lstQuestions.SelectedItem).QuestionID, m_AO);
                 frm.ShowDialog(this);
+                frm.Dispose();
             }
         }
 
         private void btnAdd_Click(object sender, System.EventArgs e)
         {
             CheckDirty();
+            if (m_bDirty)
+                return;
             // Changing the index already triggers RestoreDefaults through the handler. The
             // explicit call covers the case where the index was already -1 and no event fires.
             this.lstQuestions.SelectedIndex = -1;
@@ -400,6 +410,8 @@ namespace WeltaRiaEditor
         private void btnClose_Click(object sender, System.EventArgs e)
         {
             CheckDirty();
+            if (m_bDirty)
+                return;
             this.DialogResult = DialogResult.OK;
         }
         #endregion Button Events
