@@ -58,12 +58,13 @@ namespace WeltaRiaEditor
 		}
 
 		/// <summary>
-		/// Refills only the assigned list with every question; the available list is left as it is,
-		/// so re-running it can show a question in both lists.
+		/// Refills the assigned list with every question and empties the available list,
+		/// so each question shows in one list only.
 		/// </summary>
 		private void Initialize()
 		{
 			lstAssignedQuestions.Items.Clear();
+			lstUnAssignedQuestions.Items.Clear();
 
 			SqlConnection cn= m_AO.GetOpenBrandPPConnection(); 
 			try
@@ -109,6 +110,7 @@ namespace WeltaRiaEditor
 		private void SaveRoomsToRoomQuestions() 
 		{
 			MessageBox.Show("Questions Saved","Saved");
+			m_bDirty = false;
 		}
 
 		private void CheckDirty()
@@ -135,6 +137,7 @@ namespace WeltaRiaEditor
 		{
 			FormRoomQuestions frm = new FormRoomQuestions(oQ, m_AO);
 			frm.ShowDialog(this);
+			frm.Dispose();
 
 			// Reloads so an added or renamed question shows up; this also drops the current
 			// selection.
@@ -189,6 +192,7 @@ namespace WeltaRiaEditor
 				o = lstUnAssignedQuestions.Items[i];
 				lstUnAssignedQuestions.Items.Remove(o);
 				lstAssignedQuestions.Items.Add(o);
+				m_bDirty = true;
 			}
 
 			lstAssignedQuestions.SelectedItems.Clear();
@@ -205,6 +209,7 @@ namespace WeltaRiaEditor
 				o = lstUnAssignedQuestions.SelectedItems[i];
 				lstUnAssignedQuestions.Items.Remove(o);
 				lstAssignedQuestions.Items.Add(o);
+				m_bDirty = true;
 			}
 		}
 
@@ -217,6 +222,7 @@ namespace WeltaRiaEditor
 				o = lstAssignedQuestions.SelectedItems[i];
 				lstAssignedQuestions.Items.Remove(o);
 				lstUnAssignedQuestions.Items.Add(o);
+				m_bDirty = true;
 			}
 		}
 
@@ -229,6 +235,7 @@ namespace WeltaRiaEditor
 				o = lstAssignedQuestions.Items[i];
 				lstAssignedQuestions.Items.Remove(o);
 				lstUnAssignedQuestions.Items.Add(o);
+				m_bDirty = true;
 			}
 
 			lstUnAssignedQuestions.SelectedItems.Clear();
