@@ -98,7 +98,7 @@ namespace WeltaRiaEditor
       // buttonAccept
       // 
       resources.ApplyResources(this.buttonAccept, "buttonAccept");
-      this.buttonAccept.DialogResult = System.Windows.Forms.DialogResult.OK;
+      this.buttonAccept.DialogResult = System.Windows.Forms.DialogResult.None;
       this.buttonAccept.Name = "buttonAccept";
       this.buttonAccept.UseVisualStyleBackColor = true;
       this.buttonAccept.Click += new System.EventHandler(this.buttonAccept_Click);
