@@ -46,6 +46,11 @@ namespace WeltaRiaEditor
 				this.m_bCancelled = true;
 				this.Close();
 			}
+			else if (e.Error != null)
+			{
+				this.DisplayMessageBox(e.Error.Message, false);
+				this.Close();
+			}
 			else
 			{
 				this.Result = e.Result;
@@ -68,7 +73,6 @@ namespace WeltaRiaEditor
 
 		private void cmdCancelOrClose_Click(object sender, EventArgs e)
 		{
-			this.m_bCancelled = true;
 			// Before the work finishes, the button only requests cancellation. The DoWork handler
 			// has to poll for it. Disabling the button stops repeated requests.
 			if (this.m_bFinished)
@@ -77,6 +81,7 @@ namespace WeltaRiaEditor
 			}
 			else
 			{
+				this.m_bCancelled = true;
 				cmdCancelOrClose.Enabled = false;
 				backgroundWorker.CancelAsync();
 			}
@@ -91,7 +96,8 @@ namespace WeltaRiaEditor
 			//If we cancel, exit the thread gracefully
 			if (this.WasCancelled)
 			{
-				// Stops the rest of the current Update call only. Later blocks still call Update.
+				// Stops the rest of the current Update call. DoProgressBarForDataTableUpdate then
+				// sends no further blocks.
 				e.Status = UpdateStatus.SkipAllRemainingRows;
 			}
 		}
@@ -169,6 +175,10 @@ namespace WeltaRiaEditor
 				//for each Row in DataTable
 				foreach (DataRow Row in DataTable.Rows)
 				{
+					if (this.WasCancelled)
+					{
+						break;
+					}
 					//If this row has a state we're going to deal with, add it to the array
 					if (Row.RowState == DataRowState.Modified ||
 						Row.RowState == DataRowState.Added ||
