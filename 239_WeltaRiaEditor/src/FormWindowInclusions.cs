@@ -392,6 +392,12 @@ namespace WeltaRiaEditor
 					}
             }
 
+            IncOrig.Clear();
+            foreach (Window o in Inc)
+            {
+                IncOrig.Add(o);
+            }
+
             this.bDirty = false;
             MessageBox.Show("Stacking Inclusions have been saved.", "Saved");
 		}
