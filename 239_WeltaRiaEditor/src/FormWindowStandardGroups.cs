@@ -270,6 +270,7 @@ namespace WeltaRiaEditor
 
 				frmWindowStandards oFWSTD = new frmWindowStandards(iWindowID, iSeries, iProductType, iShape, iBaseProductType, iProductConfigID, m_AO, oSG.GroupID, oList, this.Icon);
 				oFWSTD.ShowDialog(this);
+				oFWSTD.Dispose();
 			}
 		}
 
@@ -419,7 +420,9 @@ namespace WeltaRiaEditor
                 //open FormAddWindowStandardGroup to configure rules.
 				FormAddWindowStandardGroup oAWSG = new FormAddWindowStandardGroup(iWindowID, m_AO, oGuid, oNSG.StandardName, iWrapID);
 				oAWSG.ShowDialog(this);
+				oAWSG.Dispose();
 			}
+			oNSG.Dispose();
 			// Runs whether or not the new-group dialog was accepted.
 			Initialize();
 		}
@@ -511,6 +514,7 @@ namespace WeltaRiaEditor
                 StandardGroup oSG = (StandardGroup)lstGroups.SelectedItem;
                 FormAddWindowStandardGroup oAWSG = new FormAddWindowStandardGroup(iWindowID, m_AO, oSG.GroupID, oSG.Name, this.iWrapID);
 				oAWSG.ShowDialog(this);
+				oAWSG.Dispose();
 				// Reload so changes made in the group form show in the list.
 				Initialize();
 			}
