@@ -157,12 +157,14 @@ namespace WeltaRiaEditor
             {
                 MessageBox.Show("There is no active connection to the SQL server, if this problem persists, please contact your system administrator.", "Connection Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 Close();
+                return;
             }
 
             if (string.IsNullOrEmpty(_appObject.Config.BraberenConnectionString))
             {
                 MessageBox.Show("There is no active connection to the SQL server, if this problem persists, please contact your system administrator.", "Connection Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				Close();
+				return;
             }
 
             #region Variable definitions
@@ -541,6 +543,7 @@ namespace WeltaRiaEditor
             {
                 MessageBox.Show("There is no active connection to the SQL server, if this problem persists, please contact your system administrator.", "Connection Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 Close();
+                return false;
             }
 			try
 			{
@@ -550,8 +553,10 @@ namespace WeltaRiaEditor
 				string sSQLExec = "TRUNCATE TABLE TreeToClient";
                 using (SqlConnection oConnection = _appObject.GetOpenBrandPPConnection())
                 {
+                    SqlTransaction oTransaction = oConnection.BeginTransaction();
                     using (SqlCommand oTruncate = new SqlCommand(sSQLExec, oConnection))
                     {
+                        oTruncate.Transaction = oTransaction;
                         oTruncate.CommandType = CommandType.Text;
                         oTruncate.ExecuteNonQuery();
                     }
@@ -562,6 +567,7 @@ namespace WeltaRiaEditor
                     sSQLExec = "Select * from TreeToClient where 1=0";
                     using(SqlCommand oSelect = new SqlCommand(sSQLExec, oConnection))
                     {
+                        oSelect.Transaction = oTransaction;
                         oSelect.CommandType = CommandType.Text;
                         SqlDataAdapter oSelAdapt = new SqlDataAdapter(oSelect);
                         oSelAdapt.MissingSchemaAction = MissingSchemaAction.AddWithKey;
@@ -595,6 +601,7 @@ namespace WeltaRiaEditor
                             // Every row added above is in the Added state, so this sends one
                             // INSERT per entry.
                             oSelAdapt.Update(oTreeToClients, "TreeToClient");
+                            oTransaction.Commit();
 
                             return true;
                         }
