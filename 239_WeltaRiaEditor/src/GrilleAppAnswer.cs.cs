@@ -263,6 +263,7 @@ namespace WeltaRiaEditor
 			// 
 			resources.ApplyResources(this.textReportField, "textReportField");
 			this.textReportField.Name = "textReportField";
+			this.textReportField.TextChanged += new System.EventHandler(this.DataChanged);
 			// 
 			// label10
 			// 
@@ -324,22 +325,36 @@ namespace WeltaRiaEditor
 		private void ReloadAnswers()
 		{
 			int oldAnswerIdx;
+			Guid oldAnswerID = Guid.Empty;
 
-			// The selection is restored by position in the DisplayName-ordered list; with nothing
-			// selected, the first item is chosen.
+			// The selection is restored by answer ID; with nothing selected, the current answer
+			// is reselected if present, otherwise the first item is chosen.
 			if (this.lstAnswers.SelectedItem != null)
 			{
 				oldAnswerIdx = this.lstAnswers.SelectedIndex;
+				oldAnswerID = ((Answer) this.lstAnswers.SelectedItem).AnswerID;
 			}
 			else
 			{
 				oldAnswerIdx = 0;
+				if (this.currentAnswer != null)
+				{
+					oldAnswerID = this.currentAnswer.AnswerID;
+				}
 			}
 		
 			this.LoadAnswers();
 
 			if (this.lstAnswers.Items.Count > 0)
 			{
+				for (int i = 0; i < this.lstAnswers.Items.Count; i++)
+				{
+					if (((Answer) this.lstAnswers.Items[i]).AnswerID == oldAnswerID)
+					{
+						oldAnswerIdx = i;
+						break;
+					}
+				}
 				this.lstAnswers.SelectedIndex = oldAnswerIdx;
 			}
 		}
@@ -644,10 +659,17 @@ namespace WeltaRiaEditor
 			try
 			{
 				Validation.ValidateTxtName(txtName.Text);
-				// Besides clearing the error, this handler replaces currentAnswer with a new
-				// Answer and fresh ID when nothing is selected, and re-initialises the
-				// product-group control for that ID.
-				txtName_Validated(null, null);
+				// When no answer is current, this handler also creates one with a fresh ID and
+				// initialises the product-group control for that ID; otherwise only the error is
+				// cleared.
+				if (this.currentAnswer == null)
+				{
+					txtName_Validated(null, null);
+				}
+				else
+				{
+					this.errorProvider.SetError(this.txtName, "");
+				}
 			}
 				
 			catch (Exception eName)
@@ -714,7 +736,10 @@ namespace WeltaRiaEditor
 		{
 			// Runs first so pending edits can be saved before the fields are overwritten with the
 			// newly selected answer.
-			this.CheckDirty();
+			if (!this.CheckDirty())
+			{
+				return;
+			}
 			if (this.lstAnswers.SelectedItem != null)
 			{
 				bAddNew = false;
@@ -771,7 +796,10 @@ namespace WeltaRiaEditor
 
 		private void butAdd_Click(object sender, System.EventArgs e)
 		{
-			this.CheckDirty();
+			if (!this.CheckDirty())
+			{
+				return;
+			}
 			// Clearing the selection fires SelectedIndexChanged, which also resets the boxes
 			// through RestoreDefaults.
 			this.lstAnswers.SelectedIndex = -1;
@@ -812,7 +840,10 @@ namespace WeltaRiaEditor
 
 		private void butClose_Click(object sender, System.EventArgs e)
 		{
-			this.CheckDirty ();
+			if (!this.CheckDirty ())
+			{
+				return;
+			}
 			// Setting DialogResult closes the dialog when it is shown modally.
 			this.DialogResult = DialogResult.OK;
 		}
