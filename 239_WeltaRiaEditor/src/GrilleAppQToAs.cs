@@ -325,12 +325,14 @@ namespace WeltaRiaEditor
 			string strQ = "delete from GrilleAppQuestionToAnswer where GAI = @GAI"
 				+ " and QuestionID = @QuestionID";
 			using (SqlConnection conn = m_AO.GetOpenBrandPPConnection())
+			using (SqlTransaction tran = conn.BeginTransaction())
 			{
 				using (SqlCommand cmd = new SqlCommand(strQ, conn))
 				{
 					cmd.CommandType = CommandType.Text;
 					cmd.Parameters.AddWithValue("@GAI", iGAI);
 					cmd.Parameters.AddWithValue("@QuestionID", oQuestion.QuestionID.ToString());
+					cmd.Transaction = tran;
 					cmd.ExecuteNonQuery();
 				}
 				strQ = "insert into GrilleAppQuestionToAnswer (GAI,QuestionID,AnswerID) values("
@@ -343,9 +345,11 @@ namespace WeltaRiaEditor
 						cmd.Parameters.AddWithValue("@GAI", iGAI);
 						cmd.Parameters.AddWithValue("@QuestionID", oQuestion.QuestionID.ToString());
 						cmd.Parameters.AddWithValue("@AnswerID", A.AnswerID.ToString());
+						cmd.Transaction = tran;
 						cmd.ExecuteNonQuery();
 					}
 				}
+				tran.Commit();
 			}
 			// The flag is cleared only after the delete and every insert return. If one of them
 			// throws, the flag stays set.
