@@ -332,8 +332,9 @@ namespace WeltaRiaEditor
 			strSQL = "delete from GrillePatternToQuestion where GPI = " + (iGAI).ToString();
 
 			using (Conn = m_AO.GetOpenBrandPPConnection())
+			using (SqlTransaction Trans = Conn.BeginTransaction())
 			{
-				Command = new SqlCommand(strSQL, Conn);
+				Command = new SqlCommand(strSQL, Conn, Trans);
 				Command.CommandType = CommandType.Text;
 				Command.ExecuteNonQuery();
 
@@ -343,10 +344,11 @@ namespace WeltaRiaEditor
 
 				foreach (Question q in Questions)
 				{
-					Command = new SqlCommand(strSQL + q.QuestionID.ToString() + "')", Conn);
+					Command = new SqlCommand(strSQL + q.QuestionID.ToString() + "')", Conn, Trans);
 					Command.CommandType = CommandType.Text;
 					Command.ExecuteNonQuery();
 				}
+				Trans.Commit();
 			}
 
 			bDirty = false;
@@ -462,9 +464,11 @@ namespace WeltaRiaEditor
 
 		private void butAddQuestion_Click(object sender, System.EventArgs e)
 		{
+			CheckDirty();
 			GrillePatternQuestion frmGPQ = new GrillePatternQuestion(new Question() { QuestionID = Guid.Empty }, iGAI, m_AO);
 
 			frmGPQ.ShowDialog(this);
+			Initialize();
 		}
 
 		private void butSave_Click(object sender, System.EventArgs e)
