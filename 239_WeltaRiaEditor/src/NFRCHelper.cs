@@ -73,9 +73,10 @@ namespace WeltaRiaEditor
         if (!productLineRules.TryGetValue(productLine, out List<ManufacturerProductCodeRule> rulesForProductLine))
         {
           rulesForProductLine = ManufacturerProductCodeRule.GetRulesForProductLine(manufacturerProductCodeRules, productLineNumber, productLine);
+          rulesForProductLine = rulesForProductLine.Count == 0 ? null : rulesForProductLine;
           // A null entry records that this line has no rules, so later visits skip the lookup and
           // take the no-rules branch.
-          productLineRules[productLine] = rulesForProductLine.Count == 0 ? null : rulesForProductLine;
+          productLineRules[productLine] = rulesForProductLine;
         }
 
         // Rows from the previous product line are dropped before refilling so that only this
