@@ -272,25 +272,30 @@ namespace WeltaRiaEditor.Parts
         /// </summary>
         private void SaveData()
         {
-            // For each PK Brand mapping record, delete all associated records in the database
-            foreach (KeyValuePair<int, List<int>> oKVP in m_dctPKBrandsToBrands)
+            // All changes run in one transaction; disposing it uncommitted rolls everything back.
+            using (SqlTransaction oTrans = m_oPartConn.BeginTransaction())
             {
-                int iPKBrandID = oKVP.Key;
-                List<int> lstPartBrandIDs = oKVP.Value;
-
-                SqlCommand oCmd = new SqlCommand("DeletePKBrandsToBrands", m_oPartConn);
-                oCmd.CommandType = CommandType.StoredProcedure;
-                oCmd.Parameters.AddWithValue("@PKBrandID", iPKBrandID);
-                oCmd.ExecuteNonQuery();
-
-                foreach (int iPartBrandID in lstPartBrandIDs)
+                // For each PK Brand mapping record, delete all associated records in the database
+                foreach (KeyValuePair<int, List<int>> oKVP in m_dctPKBrandsToBrands)
                 {
-                    oCmd = new SqlCommand("InsertPKBrandsToBrands", m_oPartConn);
+                    int iPKBrandID = oKVP.Key;
+                    List<int> lstPartBrandIDs = oKVP.Value;
+
+                    SqlCommand oCmd = new SqlCommand("DeletePKBrandsToBrands", m_oPartConn, oTrans);
                     oCmd.CommandType = CommandType.StoredProcedure;
                     oCmd.Parameters.AddWithValue("@PKBrandID", iPKBrandID);
-                    oCmd.Parameters.AddWithValue("@PartBrandID", iPartBrandID);
                     oCmd.ExecuteNonQuery();
+
+                    foreach (int iPartBrandID in lstPartBrandIDs)
+                    {
+                        oCmd = new SqlCommand("InsertPKBrandsToBrands", m_oPartConn, oTrans);
+                        oCmd.CommandType = CommandType.StoredProcedure;
+                        oCmd.Parameters.AddWithValue("@PKBrandID", iPKBrandID);
+                        oCmd.Parameters.AddWithValue("@PartBrandID", iPartBrandID);
+                        oCmd.ExecuteNonQuery();
+                    }
                 }
+                oTrans.Commit();
             }
         }
         #endregion
@@ -450,7 +455,15 @@ namespace WeltaRiaEditor.Parts
             }
 
             // Save part brand that are mapped to PK brands to database
-            SaveData();
+            try
+            {
+                SaveData();
+            }
+            catch (SqlException ex)
+            {
+                MessageBox.Show(this, ex.Message, this.Text);
+                DialogResult = DialogResult.None;
+            }
         }
 
         private void PartBrandMappingForm_Load(object sender, EventArgs e)
