@@ -14,6 +14,7 @@ namespace WeltaRiaEditor
         private EditorAppObject _appObject;
         private PricingType pType;
         private List<AttributesGroup> _unfilteredAttributeGroups;
+        private Font _boldFont;
 
         public PricingByGroup(EditorAppObject appObject, PricingType type)
         {
@@ -23,6 +24,7 @@ namespace WeltaRiaEditor
             // This must be set before the first binding in Load, or properties without designer
             // columns would appear as extra columns.
             dataGridViewGroups.AutoGenerateColumns = false;
+            Disposed += (s, e) => _boldFont?.Dispose();
             Initialize();
         }
 
@@ -252,7 +254,11 @@ namespace WeltaRiaEditor
                 // placeholder row with a null DataBoundItem.
                 if (((AttributesGroup)dataGridViewGroups.Rows[i].DataBoundItem).HasLookup)
                 {
-                    dataGridViewGroups.Rows[i].DefaultCellStyle.Font = new Font(dataGridViewGroups.DefaultCellStyle.Font, FontStyle.Bold);
+                    if (_boldFont == null)
+                    {
+                        _boldFont = new Font(dataGridViewGroups.DefaultCellStyle.Font, FontStyle.Bold);
+                    }
+                    dataGridViewGroups.Rows[i].DefaultCellStyle.Font = _boldFont;
                 }
             }
         }
