@@ -361,7 +361,7 @@ namespace WeltaRiaEditor.ProductLists
                 }
             }
 
-            if (_lock != null)
+            if (continueClosing && _lock != null)
             {
                 _lock.ProcessUnLock(_appObject.DataAccess);
             }
