@@ -473,6 +473,7 @@ namespace WeltaRiaEditor
                     UpdateNormalQuickCode(f.Code, f.ProductTreeImage, f.WSID, f.NumberWide, f.StopAtLayout, f.Description, ID, pplusConn);
                 }
             }
+            f.Dispose();
             return bRetValue;
         }
 
@@ -542,6 +543,7 @@ namespace WeltaRiaEditor
                     }
                 }
             }
+            f.Dispose();
 
             return bRetValue;
         }
@@ -618,6 +620,7 @@ namespace WeltaRiaEditor
                 else
                     AddNormalQuickCode(f.Code, f.ProductTreeImage, f.WSID, f.NumberWide, f.StopAtLayout, f.Description, pplusConn);
             }
+            f.Dispose();
             return bRetValue;
         }
 
