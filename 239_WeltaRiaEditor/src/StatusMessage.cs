@@ -71,8 +71,8 @@ namespace WeltaRiaEditor
 
         public void Update(string Message, Exception ex)
         {
-            // Indent rises before each heading and its value, and each value indent is undone, but
-            // the first increase stays. Every call therefore leaves the indent one level deeper,
+            // Indent rises before each heading and its value, and each value indent is undone. The
+            // first increase is undone at the end, so every call leaves the indent as it found it,
             // and each inner exception nests one level further.
             if (!string.IsNullOrEmpty(Message)) { Update(Message, true, Color.OrangeRed); }
             IncreaseIndent();
@@ -94,6 +94,7 @@ namespace WeltaRiaEditor
                 // the heading lines repeat for each level.
                 Update(ex.InnerException);
             }
+            DecreaseIndent();
         }
 
         public void Update(string Message)
