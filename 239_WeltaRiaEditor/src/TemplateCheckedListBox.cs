@@ -176,6 +176,7 @@ namespace WeltaRiaEditor
         public void Show(Control control, Point location, Action<IEnumerable<string>> checkChangedAction)
         {
             m_oCheckChangedAction = checkChangedAction;
+            m_bExclusiveClick = false;
             m_oMenu.Show(control, location, ToolStripDropDownDirection.BelowRight);
         }
 
@@ -186,6 +187,8 @@ namespace WeltaRiaEditor
         private void CalculateAllCheckState()
         {
             ToolStripMenuItem oAllItem = Find("(All)");
+            if (oAllItem == null)
+                return;
             CheckState? foundState = null;
             foreach (var oItem in m_oMenu.Items.Cast<ToolStripMenuItem>().Where(i => i != oAllItem))
             {
@@ -198,8 +201,7 @@ namespace WeltaRiaEditor
                 }
             }
             // If every other item shares one state, All takes that state. With no other items it
-            // shows Indeterminate. SetItemCheckState is called with a null item when no All item
-            // exists.
+            // shows Indeterminate. Nothing is set when no All item exists.
             SetItemCheckState(oAllItem, foundState ?? CheckState.Indeterminate);
         }
 
