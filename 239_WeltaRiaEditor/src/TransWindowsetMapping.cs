@@ -96,6 +96,7 @@ namespace WeltaRiaEditor
 
             if (dctWsTransMapping.ContainsKey(wsid))
             {
+               cbBrand.Value = "(Not Set)";
                foreach (TormeVex.Brands.Brand brand in lstBrands)
                {
                   if (brand.BrandID == dctWsTransMapping[wsid].TargetBrandID)
