@@ -17,13 +17,12 @@ namespace WeltaRiaEditor {
 
         public static void ValidateTxtBackendName(string txtBackendName)
         {
-            // This overload throws BackendNameExceededCharLimit without formatting, while
-            // ValidateBackendName formats the same string with 50, so any placeholder in that
-            // resource text appears literally here.
+            // This overload formats BackendNameExceededCharLimit with 50, as ValidateBackendName
+            // does, so the limit appears in the message.
             if (txtBackendName.Length == 0)
                 throw new Exception(Strings.BackendNameRequired);
             else if (txtBackendName.Length > 50)
-                throw new Exception(Strings.BackendNameExceededCharLimit);
+                throw new Exception(string.Format(Strings.BackendNameExceededCharLimit, 50));
         }
 
         /// <summary>
