@@ -27,7 +27,7 @@ namespace WeltaRiaEditor
 		public WindowStandardName(string FormName, string CaptionName)
 		{
 			InitializeComponent();
-			name = "";
+			this.Name = "";
 			this.Text = FormName;
 			label1.Text = CaptionName;
 		}
