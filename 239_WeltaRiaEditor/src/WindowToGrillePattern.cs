@@ -305,8 +305,9 @@ namespace WeltaRiaEditor
         {
             string sSQL = "delete from GrillePatternToWindow where WindowID = @WindowID";
             using (SqlConnection conn = m_AO.GetOpenBrandPPConnection())
+            using (SqlTransaction tran = conn.BeginTransaction())
             {
-                using (SqlCommand cmd = new SqlCommand(sSQL, conn))
+                using (SqlCommand cmd = new SqlCommand(sSQL, conn, tran))
                 {
                     cmd.CommandType = CommandType.Text;
                     cmd.Parameters.AddWithValue("@WindowID", iWindowID);
@@ -316,7 +317,7 @@ namespace WeltaRiaEditor
                 sSQL = "insert into GrillePatternToWindow (WindowID, GPI) values(@WindowID, @GPI)";
                 foreach (GrilleApp i in this.GrilleApps)
                 {
-                    using (SqlCommand cmd1 = new SqlCommand(sSQL, conn))
+                    using (SqlCommand cmd1 = new SqlCommand(sSQL, conn, tran))
                     {
                         cmd1.CommandType = CommandType.Text;
                         cmd1.Parameters.AddWithValue("@WindowID", iWindowID);
@@ -324,6 +325,7 @@ namespace WeltaRiaEditor
                         cmd1.ExecuteNonQuery();
                     }
                 }
+                tran.Commit();
             }
 
             // This is reached only after every command has run, so an exception leaves the form
@@ -420,8 +422,10 @@ namespace WeltaRiaEditor
 
         private void butEditGA_Click(object sender, EventArgs e)
         {
-            GrillePatterns cGrillePatterns = new GrillePatterns(m_AO);
-            cGrillePatterns.ShowDialog(this);
+            using (GrillePatterns cGrillePatterns = new GrillePatterns(m_AO))
+            {
+                cGrillePatterns.ShowDialog(this);
+            }
             // Patterns may have been renamed, added or deleted in the dialog, so both lists are
             // reloaded from the database. This drops unsaved moves made in this form.
             this.Initialize();
