@@ -825,8 +825,10 @@ namespace WeltaRiaEditor
             ma = new MullAnswer();
             ma.AnswerID = -1;
 
-            frmMullAnswers frmMullA = new frmMullAnswers(iWindowSetID, iMullID, iWindowQuestion.QuestionID, ma, m_AO);
-            frmMullA.ShowDialog(this);
+            using (frmMullAnswers frmMullA = new frmMullAnswers(iWindowSetID, iMullID, iWindowQuestion.QuestionID, ma, m_AO))
+            {
+                frmMullA.ShowDialog(this);
+            }
             this.Initialize();
         }
 
@@ -849,8 +851,10 @@ namespace WeltaRiaEditor
                 ma.AnswerID = -1;
             }
 
-            frmMullAnswers frmMullA = new frmMullAnswers(iWindowSetID, iMullID, iWindowQuestion.QuestionID, ma, m_AO);
-            frmMullA.ShowDialog(this);
+            using (frmMullAnswers frmMullA = new frmMullAnswers(iWindowSetID, iMullID, iWindowQuestion.QuestionID, ma, m_AO))
+            {
+                frmMullA.ShowDialog(this);
+            }
             this.Initialize();
         }
 
