@@ -564,7 +564,8 @@ namespace WeltaRiaEditor
 
         private void butClose_Click(object sender, System.EventArgs e)
         {
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             DialogResult = System.Windows.Forms.DialogResult.OK;
         }
 
@@ -574,7 +575,8 @@ namespace WeltaRiaEditor
         /// </summary>
         private void butAdd_Click(object sender, System.EventArgs e)
         {
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             lstAnswers.SelectedIndex = -1;
             // Set after the selection change, because the handler clears this flag when an item is
             // selected.
@@ -609,7 +611,8 @@ namespace WeltaRiaEditor
         {
             // This runs before currentAnswer and the fields change. A save accepted here still
             // writes the answer that was shown before.
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             if (lstAnswers.SelectedItem != null)
             {
                 bAddNew = false;
@@ -738,10 +741,10 @@ namespace WeltaRiaEditor
         private void txtName_Validated(object sender, System.EventArgs e)
         {
             errorProvider.SetError(txtName, "");
-            // With nothing selected, each successful name check starts a new Answer with a new
+            // With nothing selected, the first successful name check starts a new Answer with a new
             // GUID. The product group control is rebound to that key, so SaveAnswer finds a
             // non-empty ID and keeps it.
-            if (lstAnswers.SelectedItem == null)
+            if (lstAnswers.SelectedItem == null && (currentAnswer == null || currentAnswer.AnswerID == Guid.Empty))
             {
                 currentAnswer = new Answer();
                 currentAnswer.AnswerID = System.Guid.NewGuid();
