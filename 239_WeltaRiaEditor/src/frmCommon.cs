@@ -195,9 +195,16 @@ namespace WeltaRiaEditor
                     new SqlCommandBuilder(da); // required to get the auto-gened insert/update/delete commands from cmd
                     DataSet ds = new DataSet();
                     da.Fill(ds, "Common");
-                    // Only the first row is written. An empty table, or text that is not an
-                    // integer, throws here before Update runs, and bDirty stays set.
-                    ds.Tables[0].Rows[0]["LeadTime"] = Convert.ToInt32(txtLeadTime.Text);
+                    // Only the first row is written. An empty table throws here before Update
+                    // runs, and bDirty stays set. Text that is not an integer is reported and
+                    // nothing is written.
+                    int leadTime;
+                    if (!int.TryParse(txtLeadTime.Text, out leadTime))
+                    {
+                        MessageBox.Show("Lead time must be a whole number", "Save");
+                        return;
+                    }
+                    ds.Tables[0].Rows[0]["LeadTime"] = leadTime;
 
                     da.Update(ds, "Common");
 
