@@ -157,18 +157,23 @@ namespace WeltaRiaEditor {
             this.ctlLinkedProductGroups.DirtyControl += new ctlProductGroups.DirtyControlHandler(this.ctlLinkedProductGroups_DirtyControl);
             resources.ApplyResources(this.textImage, "textImage");
             this.textImage.Name = "textImage";
+            this.textImage.TextChanged += new EventHandler(this.MakeDirty);
             resources.ApplyResources(this.label12, "label12");
             this.label12.Name = "label12";
             resources.ApplyResources(this.textDescription, "textDescription");
             this.textDescription.Name = "textDescription";
+            this.textDescription.TextChanged += new EventHandler(this.MakeDirty);
             resources.ApplyResources(this.label13, "label13");
             this.label13.Name = "label13";
             resources.ApplyResources(this.txtInfoLinkURL, "txtInfoLinkURL");
             this.txtInfoLinkURL.Name = "txtInfoLinkURL";
+            this.txtInfoLinkURL.TextChanged += new EventHandler(this.MakeDirty);
             resources.ApplyResources(this.txtInfoLinkIconURL, "txtInfoLinkIconURL");
             this.txtInfoLinkIconURL.Name = "txtInfoLinkIconURL";
+            this.txtInfoLinkIconURL.TextChanged += new EventHandler(this.MakeDirty);
             resources.ApplyResources(this.txtInfoLinkToolTip, "txtInfoLinkToolTip");
             this.txtInfoLinkToolTip.Name = "txtInfoLinkToolTip";
+            this.txtInfoLinkToolTip.TextChanged += new EventHandler(this.MakeDirty);
             resources.ApplyResources(this.label5, "label5");
             this.label5.Name = "label5";
             resources.ApplyResources(this.label6, "label6");
@@ -386,13 +391,20 @@ namespace WeltaRiaEditor {
 
         // reload the answers
         private void ReloadDimensionAnswers() {
-            // The list is ordered by DisplayName, so after a rename or insert this index can land
-            // on a different answer. Setting it raises SelectedIndexChanged, which refills the
-            // fields. With nothing selected the index is -1 and the selection is cleared.
+            // The list is ordered by DisplayName, so the selected answer is found again by its ID
+            // after a rename or insert. Setting the index raises SelectedIndexChanged, which
+            // refills the fields. With nothing selected the index is -1 and the selection is cleared.
             int index = this.lstAnswers.SelectedIndex;
+            Guid selectedID = this.lstAnswers.SelectedItem != null ? ((DimensionAnswer)this.lstAnswers.SelectedItem).AnswerID : Guid.Empty;
 
             // reload the set list
             LoadDimensionAnswers();
+            if(selectedID != Guid.Empty) {
+                for(int i = 0; i < this.lstAnswers.Items.Count; i++) {
+                    if(((DimensionAnswer)this.lstAnswers.Items[i]).AnswerID == selectedID)
+                        index = i;
+                }
+            }
 
             // select the just edited item
             this.lstAnswers.SelectedIndex = index;
@@ -525,10 +537,9 @@ namespace WeltaRiaEditor {
             // Every check runs even after a failure, so each invalid box shows its own error.
             try {
                 Validation.ValidateTxtName(this.txtName.Text);
-                // Besides clearing the error, this runs the new-answer branch of
-                // txtName_Validated. With nothing selected, currentAnswer is replaced with a fresh
-                // ID and the product group control is cleared and rebound.
-                this.txtName_Validated(null, null);
+                // Only the error is cleared here; a new answer keeps the ID and product group
+                // links it was given when the name box was validated.
+                this.errorProvider.SetError(this.txtName, string.Empty);
             } catch(Exception ex) {
                 this.errorProvider.SetError(this.txtName, ex.Message);
                 bIsValid = false;
@@ -583,7 +594,8 @@ namespace WeltaRiaEditor {
         /// boxes are cleared.
         /// </summary>
         private void butAdd_Click(object sender, EventArgs e) {
-            CheckDirty();
+            if(CheckDirty() == false)
+                return;
 
             // Indicate this is a new answer
             this.bAddNew = true;
@@ -614,7 +626,8 @@ namespace WeltaRiaEditor {
 
         private void butClose_Click(object sender, EventArgs e) {
             // Setting DialogResult closes a modal form. It is OK whether or not the user saved.
-            CheckDirty();
+            if(CheckDirty() == false)
+                return;
 
             // set the return code to ok
             this.DialogResult = DialogResult.OK;
@@ -623,7 +636,8 @@ namespace WeltaRiaEditor {
         private void lstAnswers_SelectedIndexChanged(object sender, EventArgs e) {
             // This runs before currentAnswer and the boxes change, so the prompt concerns the
             // edits made before this selection.
-            CheckDirty();
+            if(CheckDirty() == false)
+                return;
 
             // move to the current selected item
             if(this.lstAnswers.SelectedItem != null) {
