@@ -304,8 +304,8 @@ namespace WeltaRiaEditor
 		private void butEdit_Click(object sender, System.EventArgs e)
 		{
 			this.CheckDirty();
-			frmDimensionAnswers frmQ = new frmDimensionAnswers(this.iWindowSetID, this.iDimension.DimensionID, m_AO);
-			frmQ.ShowDialog(this);
+			using (frmDimensionAnswers frmQ = new frmDimensionAnswers(this.iWindowSetID, this.iDimension.DimensionID, m_AO))
+				frmQ.ShowDialog(this);
 			this.Initialize();
 		}
 
