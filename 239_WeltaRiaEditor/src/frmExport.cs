@@ -362,7 +362,9 @@ namespace WeltaRiaEditor
 
 		private void backgroundWorker1_DoWork(object sender, DoWorkEventArgs e)
 		{
-			this.ExportTables((BackgroundWorker)sender, (ExportWorkArgs)e.Argument);
+			BackgroundWorker worker = (BackgroundWorker)sender;
+			this.ExportTables(worker, (ExportWorkArgs)e.Argument);
+			e.Cancel = worker.CancellationPending;
 		}
 
 		private void backgroundWorker1_ProgressChanged(object sender, ProgressChangedEventArgs e)
