@@ -404,8 +404,9 @@ namespace WeltaRiaEditor
                         }
                         catch (SqlException sqlEx)
                         {
-                            // A failed delete is only reported, and the inserts below still run.
+                            // A failed delete is reported and the save stops, leaving the edits unsaved.
                             var x = MessageBox.Show(sqlEx.Message);
+                            return;
                         }
                     }
                 }
@@ -443,7 +444,8 @@ namespace WeltaRiaEditor
 
 		private void butCancel_Click(object sender, System.EventArgs e)
 		{
-			this.DialogResult = DialogResult.OK;
+			CheckDirty();
+			this.DialogResult = DialogResult.Cancel;
 		}
 
 		#region UI Refresh Methods
