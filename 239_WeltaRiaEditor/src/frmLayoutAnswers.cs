@@ -596,10 +596,9 @@ namespace WeltaRiaEditor
             try
             {
                 Validation.ValidateTxtName(txtName.Text);
-                // Called with null sender and args, so the handler must not use them. For a new
-                // answer it issues a fresh AnswerID and re-initialises the product group control
-                // under it.
-                txtName_Validated(null, null);
+                // Cleared here, not through the Validated handler, so a new answer keeps its
+                // AnswerID and product group links.
+                errorProvider.SetError(this.txtName, string.Empty);
             }
             catch (Exception ex)
             {
@@ -648,7 +647,8 @@ namespace WeltaRiaEditor
         /// </summary>
         private void butClose_Click(object sender, System.EventArgs e)
         {
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             DialogResult = DialogResult.OK;
         }
 
@@ -657,7 +657,8 @@ namespace WeltaRiaEditor
         /// </summary>
         private void butClear_Click(object sender, System.EventArgs e)
         {
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             // Raises lstAnswers_SelectedIndexChanged, which runs RestoreDefaults. bAddNew is set
             // after that so the panel is treated as a new answer.
             lstAnswers.SelectedIndex = -1;
@@ -701,7 +702,8 @@ namespace WeltaRiaEditor
 
         private void lstAnswers_SelectedIndexChanged(object sender, System.EventArgs e)
         {
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             if (lstAnswers.SelectedItem != null)
             {
                 bAddNew = false;
@@ -772,9 +774,9 @@ namespace WeltaRiaEditor
         private void txtName_Validated(object sender, System.EventArgs e)
         {
             errorProvider.SetError(this.txtName,"");
-            // Each time the name passes validation with nothing selected, the draft answer gets a
-            // new AnswerID. Product group links chosen before that are cleared.
-            if (lstAnswers.SelectedItem == null)
+            // The first time the name passes validation with nothing selected, the draft answer
+            // gets its AnswerID and the product group control is bound to it.
+            if (lstAnswers.SelectedItem == null && (currentAnswer == null || currentAnswer.AnswerID == Guid.Empty))
             {
                 this.currentAnswer = new Answer();
                 this.currentAnswer.AnswerID = Guid.NewGuid();
