@@ -345,8 +345,10 @@ namespace WeltaRiaEditor
 				ans.AnswerID				= Guid.Empty;
 			}
 
-			frmLayoutAnswers f				= new frmLayoutAnswers(iWindowSetID, iWindowQuestion.QuestionID, ans, m_AO);
-			f.ShowDialog(this);
+			using (frmLayoutAnswers f		= new frmLayoutAnswers(iWindowSetID, iWindowQuestion.QuestionID, ans, m_AO))
+				f.ShowDialog(this);
+			// The editor adds, renames and deletes answers, so both lists are read again.
+			Initialize();
 		}
 
 
@@ -463,6 +465,7 @@ namespace WeltaRiaEditor
                     }
                 }
             }
+			bDirty							= false;
 			MessageBox.Show("Answers Saved", "Saved");
 		}
 
