@@ -340,6 +340,18 @@ namespace WeltaRiaEditor
         {
           components.Dispose();
         }
+        if (m_frmRatio != null)
+        {
+          m_frmRatio.Dispose();
+        }
+        if (m_frmBaseLooks != null)
+        {
+          m_frmBaseLooks.Dispose();
+        }
+        if (m_frmLooks != null)
+        {
+          m_frmLooks.Dispose();
+        }
       }
       base.Dispose(disposing);
     }
