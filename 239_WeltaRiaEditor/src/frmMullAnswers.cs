@@ -655,6 +655,9 @@ namespace WeltaRiaEditor {
 
 		private void butClose_Click(object sender, System.EventArgs e) {
 			CheckDirty(false);
+			if (bDirty) {
+				return;
+			}
 			this.DialogResult = DialogResult.OK;
 		}
 
@@ -663,6 +666,9 @@ namespace WeltaRiaEditor {
 		/// </summary>
 		private void butClear_Click(object sender, System.EventArgs e) {
 			CheckDirty(false);
+			if (bDirty) {
+				return;
+			}
 			lstAnswers.SelectedIndex = -1;
 			bAddNew = true;
 			RestoreDefaults();
@@ -688,13 +694,16 @@ namespace WeltaRiaEditor {
 			using (SqlConnection ppConn = m_AO.GetOpenBrandPPConnection()) {
 				if (SaveAnswer(ppConn)) {
 					ReloadAnswers(ppConn);
+					bDirty = false;
 				}
 			}
-			bDirty = false;
 		}
 
 		private void lstAnswers_SelectedIndexChanged(object sender, System.EventArgs e) {
 			CheckDirty(false);
+			if (bDirty && !InLoading) {
+				return;
+			}
 			if (lstAnswers.SelectedItem != null) {
 				bAddNew = false;
 				butSave.Enabled = true;
@@ -766,7 +775,7 @@ namespace WeltaRiaEditor {
 		private void txtName_Validated(object sender, System.EventArgs e) {
 			this.errorProvider.SetError(txtName, "");
 			// a new answer needs its own product group links
-			if (lstAnswers.SelectedItem == null) {
+			if (lstAnswers.SelectedItem == null && currentAnswer.AnswerID != -1) {
 				currentAnswer = new MullAnswer();
 				// Placeholder ID until SaveAnswer receives the real one from the database.
 				currentAnswer.AnswerID = -1;
