@@ -358,7 +358,7 @@ namespace WeltaRiaEditor
                 // The first tab can be neither deleted nor renamed.
                 deleteTabToolStripMenuItem.Enabled = (tcGroups.SelectedTab != tcGroups.TabPages[0]);
                 changeNameToolStripMenuItem.Enabled = deleteTabToolStripMenuItem.Enabled;
-                contextStripTabs.Show(e.X + this.Left, e.Y + this.Top);
+                contextStripTabs.Show(tcGroups, e.Location);
             }
         }
 
