@@ -517,14 +517,10 @@ namespace WeltaRiaEditor
 			// start visiting all nodes from there-by-hand.
 			TreeNode foundNode = this.treeView1.Nodes[0];
 
-			// adjust the x and y values to compensate for the
-			// the NodeBounds and NodeHalfHeight methods that
-			// these positions rely upon are specified in Tree view client space.
-			y -= 15;								// magic margin. isn't mentioned anywhere in doc.
-			x -= 10;								// "" others are reported to have made these changes.
-
+			// The node bounds are in tree view client space, so the screen point is converted
+			// to that space itself, with no margin.
             System.Drawing.Point p = new System.Drawing.Point(x, y);
-			p = this.PointToClient(p);
+			p = this.treeView1.PointToClient(p);
 
 			// now visit all nodes to check if it's the one.
 			for ( ; foundNode != null ; foundNode = foundNode.NextVisibleNode) 
@@ -573,10 +569,10 @@ namespace WeltaRiaEditor
         /// </summary>
         private void AddTag()
         {
-            // The add is refused only when the count already exceeds the maximum, so with a
-            // maximum of 10 the warning first shows at 11 tags. The count is taken from the
+            // The add is refused once the count reaches the maximum, so with a maximum of 10
+            // the warning first shows at 10 tags. The count is taken from the
             // reference set, not from the node shown.
-            if (m_alTreeTags.Count > m_nMaxTreeTags)
+            if (m_alTreeTags.Count >= m_nMaxTreeTags)
             {
                 MessageBox.Show("Maximum number of Tree Tags are " + m_nMaxTreeTags.ToString() + "!", "Warning");
 
@@ -677,6 +673,10 @@ namespace WeltaRiaEditor
             }
 
             TormeVex.ConfiguratorAndEditor.TreeTag oTag = (TormeVex.ConfiguratorAndEditor.TreeTag)listView1.SelectedItems[0].Tag;
+            if (oTag == null || m_oSelectedNode == null)
+            {
+                return;
+            }
             frmTreeTag oTreeTag = new frmTreeTag();
             oTreeTag.Initialize(true, oTag);
 
@@ -771,7 +771,7 @@ namespace WeltaRiaEditor
         /// </summary>
         private void DeleteTag() 
         {
-            if (listView1.SelectedItems.Count == 0)
+            if (listView1.SelectedItems.Count == 0 || listView1.SelectedItems[0].Tag == null)
             {
                 return;
             }
@@ -893,9 +893,9 @@ namespace WeltaRiaEditor
         /// </summary>
         private void treeView1_DragEnter(object sender, System.Windows.Forms.DragEventArgs e)
         {
-        	// Any Text payload is accepted, matching the node text sent by ItemDrag. A text drag
-        	// from elsewhere is accepted too, and the drop still acts on currentNode.
-        	if (e.Data.GetDataPresent(DataFormats.Text))
+        	// Only a TreeNode payload is accepted, matching the node sent by ItemDrag. A text drag
+        	// from elsewhere is refused.
+        	if (e.Data.GetDataPresent(typeof(TreeNode)))
             {
                 e.Effect = DragDropEffects.Move;
             }
@@ -910,7 +910,7 @@ namespace WeltaRiaEditor
         /// </summary>
         private void treeView1_DragOver(object sender, System.Windows.Forms.DragEventArgs e)
         {
-            if (e.Data.GetDataPresent(DataFormats.Text))
+            if (e.Data.GetDataPresent(typeof(TreeNode)))
             {
                 e.Effect = DragDropEffects.Move;
 
@@ -920,7 +920,10 @@ namespace WeltaRiaEditor
                 // dragged node, so the next hit on a node counts as a change.
                 if (oNode == null)
                 {
-                    treeView1.SelectedNode.Collapse();
+                    if (treeView1.SelectedNode != null)
+                    {
+                        treeView1.SelectedNode.Collapse();
+                    }
                     dropNode = currentNode;
                     return;
                 }
@@ -950,6 +953,10 @@ namespace WeltaRiaEditor
         private void treeView1_DragDrop(object sender, System.Windows.Forms.DragEventArgs e)
         {
             TreeNode n = this.FindTreeNode(e.X, e.Y);
+            if (n == null)
+            {
+                return;
+            }
             tNode dropped = (tNode)n.Tag;
             tNode current = (tNode)this.currentNode.Tag;
             TreeNode targetParent = currentNode.Parent;
@@ -992,6 +999,14 @@ namespace WeltaRiaEditor
                 }
                 else 
                 {
+                    for (TreeNode oAncestor = n.Parent; oAncestor != null; oAncestor = oAncestor.Parent)
+                    {
+                        if (oAncestor == currentNode)
+                        {
+                            return;
+                        }
+                    }
+
                     string s3 = "update tree set Parent = @Parent where ID = @ID";
 
                     using (SqlCommand cmd = new SqlCommand(s3, pplusConn))
@@ -1019,9 +1034,9 @@ namespace WeltaRiaEditor
             this.currentNode = (TreeNode)e.Item;
             this.dropNode = currentNode;
             // DoDragDrop runs a modal loop and returns only after the drop or cancel, so DragOver
-            // and DragDrop see the currentNode set here. Only the node text travels as data; the
-            // node itself is taken from currentNode.
-            this.DoDragDrop(currentNode.Text, DragDropEffects.Move);
+            // and DragDrop see the currentNode set here. The node travels as data so only drags
+            // started here are accepted; the node itself is taken from currentNode.
+            this.DoDragDrop(currentNode, DragDropEffects.Move);
         }
 
         /// <summary>
