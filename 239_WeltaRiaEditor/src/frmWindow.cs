@@ -552,6 +552,12 @@ namespace WeltaRiaEditor
                 da.Update(ds, "Window");
             }
 
+            if (this.bAddNew)
+            {
+                this.iWindowID = Convert.ToInt32(row["WindowID"]);
+                this.bAddNew = false;
+            }
+
             this.bDirty = false;
         }
 
@@ -577,6 +583,7 @@ namespace WeltaRiaEditor
                         m_AO);
 
             frm.ShowDialog(this);
+            frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
@@ -594,6 +601,7 @@ namespace WeltaRiaEditor
                         m_AO);
 
             frm.ShowDialog(this);
+            frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
@@ -671,6 +679,7 @@ namespace WeltaRiaEditor
 
             WindowToDimensions frm = new WindowToDimensions(iWindowID, this.m_AO);
             frm.ShowDialog(this);
+            frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
@@ -699,6 +708,7 @@ namespace WeltaRiaEditor
 								this.Icon);
                                         
                 frm.ShowDialog(this);
+                frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
@@ -752,6 +762,7 @@ namespace WeltaRiaEditor
 
             WindowToGrilleApp frm = new WindowToGrilleApp(iWindowID, m_AO);
             frm.ShowDialog(this);
+            frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
@@ -764,6 +775,7 @@ namespace WeltaRiaEditor
 
             WindowToGrillePattern frm = new WindowToGrillePattern(iWindowID, m_AO);
             frm.ShowDialog(this);
+            frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
@@ -778,6 +790,7 @@ namespace WeltaRiaEditor
 
             FormWindowInclusions frm = new FormWindowInclusions(iWindowID, m_AO);
             frm.ShowDialog(this);
+            frm.Dispose();
 
             oLock.ProcessUnLock(m_AO.DataAccess);
         }
