@@ -234,6 +234,7 @@ namespace WeltaRiaEditor
             // 
             resources.ApplyResources(this.textImage, "textImage");
             this.textImage.Name = "textImage";
+            this.textImage.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // label12
             // 
@@ -244,6 +245,7 @@ namespace WeltaRiaEditor
             // 
             resources.ApplyResources(this.textDescription, "textDescription");
             this.textDescription.Name = "textDescription";
+            this.textDescription.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // label13
             // 
@@ -254,16 +256,19 @@ namespace WeltaRiaEditor
             // 
             resources.ApplyResources(this.txtInfoLinkURL, "txtInfoLinkURL");
             this.txtInfoLinkURL.Name = "txtInfoLinkURL";
+            this.txtInfoLinkURL.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // txtInfoLinkIconURL
             // 
             resources.ApplyResources(this.txtInfoLinkIconURL, "txtInfoLinkIconURL");
             this.txtInfoLinkIconURL.Name = "txtInfoLinkIconURL";
+            this.txtInfoLinkIconURL.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // txtInfoLinkToolTip
             // 
             resources.ApplyResources(this.txtInfoLinkToolTip, "txtInfoLinkToolTip");
             this.txtInfoLinkToolTip.Name = "txtInfoLinkToolTip";
+            this.txtInfoLinkToolTip.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // label5
             // 
@@ -704,9 +709,9 @@ namespace WeltaRiaEditor
 			try
 			{
 				Validation.ValidateTxtName(txtName.Text);
-				// This is called directly to clear the error marker. With no list selection it
-				// also replaces currentAnswer with a fresh AnswerID and re-initializes the product
-				// group control for that ID.
+				// This is called directly to clear the error marker. With no list selection and no
+				// AnswerID yet, it also gives currentAnswer a fresh AnswerID and initializes the
+				// product group control for that ID.
 				txtName_Validated(null,null);
 			}
 			catch (Exception ex)
@@ -746,7 +751,10 @@ namespace WeltaRiaEditor
 
 		private void butAdd_Click(object sender, System.EventArgs e)
 		{
-			CheckDirty();
+			if (!CheckDirty())
+			{
+				return;
+			}
 			// This is set after CheckDirty, because a save there resets bAddNew to false.
 			bAddNew = true;
 			RestoreDefaults();
@@ -778,7 +786,10 @@ namespace WeltaRiaEditor
 
 		private void butClose_Click(object sender, System.EventArgs e)
 		{
-			CheckDirty();
+			if (!CheckDirty())
+			{
+				return;
+			}
 			// Unsaved edits go through CheckDirty before the dialog closes.
 			this.DialogResult = DialogResult.OK;
 		}
@@ -788,7 +799,10 @@ namespace WeltaRiaEditor
 		{
 			// Pending edits to the previous answer are offered for saving before its fields are
 			// overwritten.
-			CheckDirty();
+			if (!CheckDirty())
+			{
+				return;
+			}
 
 			if (lstAnswers.SelectedItem != null)
 			{
@@ -904,9 +918,9 @@ namespace WeltaRiaEditor
 		{
 			errorProvider.SetError(txtName, "");
 
-			// No selection means a new answer is being typed, so it gets its own ID and the
+			// No selection means a new answer is being typed, so it gets its own ID once and the
 			// product group control is reset to edit links for that ID.
-			if (lstAnswers.SelectedItem == null)
+			if (lstAnswers.SelectedItem == null && currentAnswer.AnswerID == Guid.Empty)
 			{
 				currentAnswer = new DimensionAnswer();
                 currentAnswer.AnswerID = Guid.NewGuid();
