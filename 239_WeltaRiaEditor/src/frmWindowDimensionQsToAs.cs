@@ -314,8 +314,9 @@ namespace WeltaRiaEditor
 		private void butEdit_Click(object sender, System.EventArgs e)
 		{
 			CheckDirty();
-			frmWindowDimensionAnswers dlg = new frmWindowDimensionAnswers(iWindowID, iDimension.DimensionID, m_AO);
-			dlg.ShowDialog(this);
+			using (frmWindowDimensionAnswers dlg = new frmWindowDimensionAnswers(iWindowID, iDimension.DimensionID, m_AO))
+				dlg.ShowDialog(this);
+			Initialize();
 		}
 
 		/// <summary>
