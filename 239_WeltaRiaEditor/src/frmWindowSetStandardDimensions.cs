@@ -11,6 +11,7 @@ namespace WeltaRiaEditor
 	{
 
 		private int iWindowSetID;
+		private SqlTransaction pplusTrans;
 		private WeltaRiaEditor.EditorAppObject _appObject;
 		private Guid gGroupID;		
 		private System.Windows.Forms.Button butCancel;
@@ -163,15 +164,27 @@ namespace WeltaRiaEditor
 		{
 			using (SqlConnection pplusConn = _appObject.GetOpenBrandPPConnection())
 			{
-				DeleteDimensionStandardQuestions(gGroupID, pplusConn);
-				// Save checked dimensions
-				foreach (CheckBoxTag cBag in checkedListBox1.Items)
+				using (SqlTransaction pplusTx = pplusConn.BeginTransaction())
 				{
-					if (cBag.csChecked == CheckState.Checked && cBag.cbType == CheckBoxEnum.Dimension) 
+					pplusTrans = pplusTx;
+					try
 					{
-						// add dimension.
-						AddDimension(cBag.gID, gGroupID, pplusConn);
-					}					
+						DeleteDimensionStandardQuestions(gGroupID, pplusConn);
+						// Save checked dimensions
+						foreach (CheckBoxTag cBag in checkedListBox1.Items)
+						{
+							if (cBag.csChecked == CheckState.Checked && cBag.cbType == CheckBoxEnum.Dimension) 
+							{
+								// add dimension.
+								AddDimension(cBag.gID, gGroupID, pplusConn);
+							}					
+						}
+						pplusTx.Commit();
+					}
+					finally
+					{
+						pplusTrans = null;
+					}
 				}
 			}
 			return true;
@@ -189,6 +202,7 @@ namespace WeltaRiaEditor
 			{
 				pplusCmd.CommandType = System.Data.CommandType.Text;
 				pplusCmd.Parameters.AddWithValue("@GroupID", noGuid);
+				pplusCmd.Transaction = pplusTrans;
 				pplusAdap = new SqlDataAdapter(pplusCmd);			
 				SqlCommandBuilder cb = new SqlCommandBuilder(pplusAdap);
 				pplusDS = new DataSet();
@@ -209,6 +223,7 @@ namespace WeltaRiaEditor
 			using (SqlCommand pplusCmd = new SqlCommand(sqlString, pplusConn))
 			{
 				pplusCmd.Parameters.AddWithValue("@GroupID", gGroupID);
+				pplusCmd.Transaction = pplusTrans;
 				pplusCmd.ExecuteNonQuery();
 			}
 		}
