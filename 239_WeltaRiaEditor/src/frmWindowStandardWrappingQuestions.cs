@@ -20,6 +20,7 @@ namespace WeltaRiaEditor
 		private System.Windows.Forms.CheckedListBox checkedListBox1;
 		
 		private System.Guid gGroupID;
+		private SqlTransaction _saveTransaction;
 		private System.Windows.Forms.Button butSelection;
 		private System.ComponentModel.Container components = null;
 
@@ -185,16 +186,26 @@ namespace WeltaRiaEditor
 		{
 			using (SqlConnection pplusConn = _appObject.GetOpenBrandPPConnection())
 			{
-				//delete all current wrapping questions for the group
-				DeleteWindowStandardWrappingQuestions(this.gGroupID, pplusConn);
-
-				foreach (frmWindowStandardWrappingQuestions.CheckBoxTag cbItem in checkedListBox1.Items)
+				_saveTransaction = pplusConn.BeginTransaction();
+				try
 				{
-					if (cbItem.csChecked == CheckState.Checked)
+					//delete all current wrapping questions for the group
+					DeleteWindowStandardWrappingQuestions(this.gGroupID, pplusConn);
+
+					foreach (frmWindowStandardWrappingQuestions.CheckBoxTag cbItem in checkedListBox1.Items)
 					{
-						if (cbItem.cbType == CheckBoxEnum.Question)
-							AddQuestion(cbItem.gID, gGroupID, pplusConn);
+						if (cbItem.csChecked == CheckState.Checked)
+						{
+							if (cbItem.cbType == CheckBoxEnum.Question)
+								AddQuestion(cbItem.gID, gGroupID, pplusConn);
+						}
 					}
+					_saveTransaction.Commit();
+				}
+				finally
+				{
+					_saveTransaction.Dispose();
+					_saveTransaction = null;
 				}
 			}
 			return true;
@@ -213,6 +224,7 @@ namespace WeltaRiaEditor
 			using (SqlCommand m_cmdTemp = new SqlCommand(m_strSQLCMD + System.Guid.Empty.ToString() + "'", pplusConn))
 			{
 				m_cmdTemp.CommandType = System.Data.CommandType.Text;
+				m_cmdTemp.Transaction = _saveTransaction;
 				SqlDataAdapter m_DA = new SqlDataAdapter(m_cmdTemp);
 				SqlCommandBuilder m_CB = new SqlCommandBuilder(m_DA);
 				DataSet m_DS = new DataSet();
@@ -240,6 +252,7 @@ namespace WeltaRiaEditor
 
             using (SqlCommand dbCommand = new SqlCommand(sDeleteStatement, pplusConn))
             {
+                dbCommand.Transaction = _saveTransaction;
                 dbCommand.Parameters.AddWithValue("@GroupID", this.gGroupID);
                 dbCommand.ExecuteNonQuery();
             }
