@@ -391,7 +391,7 @@ namespace WeltaRiaEditor
 				// Go to selected Standard
 				foreach(ListViewItem lvi in listView1.Items)
 				{
-					if(lvi.Tag.Equals(stand))
+					if(((Standards)lvi.Tag).ID == stand.ID)
 					{
 						lvi.Selected = true;
 					}
@@ -764,7 +764,7 @@ namespace WeltaRiaEditor
 				// Go to selected Standard
 				foreach(ListViewItem lvi in listView1.Items)
 				{
-					if(lvi.Tag.Equals(stand))
+					if(((Standards)lvi.Tag).ID == stand.ID)
 					{
 						lvi.Selected = true;
 					}
