@@ -395,9 +395,14 @@ namespace WeltaRiaEditor
 			string SQLCMD = "delete from WindowsToWindowSets";
 			// The delete runs even when no links remain to insert, which is how removing every
 			// link gets saved.
+			try
+			{
 			using (SqlConnection pplusConn = _appObject.GetOpenBrandPPConnection())
 			{
-				using (SqlCommand sqlCmd = new SqlCommand(SQLCMD, pplusConn))
+				SqlTransaction trans = pplusConn.BeginTransaction();
+				try
+				{
+				using (SqlCommand sqlCmd = new SqlCommand(SQLCMD, pplusConn, trans))
 				{
 					sqlCmd.CommandType = System.Data.CommandType.Text;
 					sqlCmd.ExecuteNonQuery();
@@ -405,7 +410,7 @@ namespace WeltaRiaEditor
 
 				// No rows come back, only the schema the command builder needs for its INSERT.
 				SQLCMD = "Select * from WindowsToWindowSets where 1=0";
-				using (SqlCommand sqlCmd = new SqlCommand(SQLCMD, pplusConn))
+				using (SqlCommand sqlCmd = new SqlCommand(SQLCMD, pplusConn, trans))
 				{
 					sqlCmd.CommandType = System.Data.CommandType.Text;
 					SqlDataAdapter da = new SqlDataAdapter(sqlCmd);
@@ -447,6 +452,18 @@ namespace WeltaRiaEditor
 						da.Update(ds, "WindowsToWindowSets");
 					}
 				}
+				trans.Commit();
+				}
+				catch
+				{
+					try { trans.Rollback(); } catch {}
+					return false;
+				}
+			}
+			}
+			catch
+			{
+				return false;
 			}
 			return true;
 		}
