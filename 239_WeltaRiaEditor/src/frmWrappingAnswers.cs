@@ -658,7 +658,10 @@ namespace WeltaRiaEditor
 		private void butAdd_Click(object sender, System.EventArgs e)
 		{
 			// Offers to save pending edits before the fields are cleared for a new answer.
-			CheckDirty();
+			if (!CheckDirty())
+			{
+				return;
+			}
 			// Clearing the selection fires lstAnswers_SelectedIndexChanged, which already restores
 			// defaults.
 			lstAnswers.SelectedIndex = -1;
@@ -686,7 +689,10 @@ namespace WeltaRiaEditor
 
 		private void butClose_Click(object sender, System.EventArgs e)
 		{
-			CheckDirty();
+			if (!CheckDirty())
+			{
+				return;
+			}
 			DialogResult = DialogResult.OK;
 		}
 
@@ -697,7 +703,10 @@ namespace WeltaRiaEditor
 		/// </summary>
 		private void lstAnswers_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
-			CheckDirty();
+			if (!CheckDirty())
+			{
+				return;
+			}
 			if (lstAnswers.SelectedItem != null)
 			{
 				bAddNew = false;
@@ -793,9 +802,9 @@ namespace WeltaRiaEditor
 			errorProvider.SetError(txtName, "");
 
 			// This runs each time the name passes validation while nothing is selected, including
-			// from ValidateBeforeSave. Each run draws a fresh AnswerID and resets the product
-			// group control to it.
-			if (this.lstAnswers.SelectedItem == null)
+			// from ValidateBeforeSave. The first run for a new answer draws its AnswerID and binds
+			// the product group control to it.
+			if (this.lstAnswers.SelectedItem == null && (this.currentAnswer == null || this.currentAnswer.AnswerID == Guid.Empty))
 			{
 				this.currentAnswer = new Answer();
 				this.currentAnswer.AnswerID = Guid.NewGuid();
