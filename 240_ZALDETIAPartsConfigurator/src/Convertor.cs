@@ -380,16 +380,21 @@ namespace ZALDETIA.PartsConfigurator
                     if (DXFFile.Exists == true)
                     {
                         StreamReader sr = File.OpenText(DXFFile.FullName);
-
-                        ArrayList PrimeList = new RenderDXF().RenderDXFDrawing(sr);
-                        if (PrimeList != null && PrimeList.Count > 0)
+                        try
                         {
-                            oLI.SpecialUnitDrawing = new PrimeConverter().ConvertPrimeToStream(PrimeList);
-                            oLI.SpecialUnitDrawingSet = true;
-                            oLIM.SpecialUnitDrawing = oLI.SpecialUnitDrawing;
+                            ArrayList PrimeList = new RenderDXF().RenderDXFDrawing(sr);
+                            if (PrimeList != null && PrimeList.Count > 0)
+                            {
+                                oLI.SpecialUnitDrawing = new PrimeConverter().ConvertPrimeToStream(PrimeList);
+                                oLI.SpecialUnitDrawingSet = true;
+                                oLIM.SpecialUnitDrawing = oLI.SpecialUnitDrawing;
+                            }
                         }
-                        sr.Close();
-                        sr = null;
+                        finally
+                        {
+                            sr.Close();
+                            sr = null;
+                        }
                     }
                     else
                     {
@@ -415,13 +420,13 @@ namespace ZALDETIA.PartsConfigurator
             // two decimals.
             oLIM.Price = (double)price;
             
-            if (!copyLI && oOldLIM == null)
+            if (oOldLIM == null)
             {
                 oLIM.AssociatedProductGroups = part.AssociatedProductGroups;
             }
             else
             {
-                // Reached when copying a line or when an old master exists, so the replacement
+                // Reached when an old master exists, whether copying or replacing, so the replacement
                 // keeps the product groups already on the quote instead of the catalogue's.
                 oLIM.AssociatedProductGroups = oOldLIM.AssociatedProductGroups;
             }
@@ -663,7 +668,7 @@ namespace ZALDETIA.PartsConfigurator
         {
             byte[] result = null;
             // Open file for reading
-            FileStream fileStream = new FileStream(FileAndPath, FileMode.Open);
+            FileStream fileStream = new FileStream(FileAndPath, FileMode.Open, FileAccess.Read);
             BinaryReader binaryReader = new BinaryReader(fileStream);
 
             result = new byte[fileStream.Length];
