@@ -757,13 +757,12 @@ namespace ZALDETIA.PartsConfigurator.Data
                                     newPart.AllowsFractionalQuantity = (bool)reader["FractionalQuantityAvailable"];
                                 }
 
-                                // Tree nodes use AdditionalDatabaseID, falling back to 0 when it
-                                // is null. In that case parts from brand files look up their
-                                // positions in files tagged 0.
+                                // Tree nodes use the AdditionalDatabaseID of the file the part
+                                // was read from.
                                 if (loadTree == true)
                                 {
-                                    List<ListTreeParent> lstTreeParent = GetPartTreePosition(PartID: newPart.PartID, AdditionalID: AdditionalDatabaseID.GetValueOrDefault(0));
-                                    List<PartTreeNode> allTreeNodes = GetAllTreeNodes(AdditionalDatabaseID.GetValueOrDefault(0));
+                                    List<ListTreeParent> lstTreeParent = GetPartTreePosition(PartID: newPart.PartID, AdditionalID: dbInfo.AdditionalDatabaseID);
+                                    List<PartTreeNode> allTreeNodes = GetAllTreeNodes(dbInfo.AdditionalDatabaseID);
                                     DataAccessCommon.BuildPartParentTreeNodes(newPart, lstTreeParent, allTreeNodes);
 
                                 }
