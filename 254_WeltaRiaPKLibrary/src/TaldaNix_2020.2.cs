@@ -829,7 +829,7 @@ namespace WeltaRia.PKLibrary
 							strMullType = "Magnum";
 						}
 					}
-					else if (blnVinyl & blnStdMull & !blnFieldMull & !bln4500 | blnForgent & (blnFlushMull | blnFixed1078))
+					else if (blnVinyl & (blnStdMull | blnFlushMull) & !blnFieldMull & !bln4500 | blnForgent & (blnFlushMull | blnFixed1078))
 					{
 						if (blnVinylType)
 						{
@@ -1643,8 +1643,8 @@ namespace WeltaRia.PKLibrary
 				blnDoorMullCharge = false;
 			}
 			// The attribute price is looked up for any mull type except the single-space no-charge
-			// value. A "Door" type always passes through the first half of this test.
-			if (strMullType != " " | (strMullType == "Door" & !blnDoorMullCharge))
+			// value. A "Door" type is skipped when no door mull charge applies.
+			if (strMullType != " " & !(strMullType == "Door" & !blnDoorMullCharge))
 			{
 				fltAttrPrice = oCommon.LookupPricingAttr(strMullType, "305", "-", "-", (int)Math.Round(fltPriceLevel));
 			}
@@ -1829,9 +1829,12 @@ namespace WeltaRia.PKLibrary
 						// Worked example: nominal 63.5, UI charge 0.5 and add amount 10 give
 						// 41.75. Markup 0.2 gives 50.1, a factor of 0.8 gives 62.625, and increase
 						// and depth multipliers of 1 leave 62.625.
-						fltSteelPrice = (fltNominalLength * fltUICharge + fltAddAmount) * (fltMarkup + 1f) / fltFactor * fltIncrease * fltDepthMultiplier;
-						// Rounded up to the next 0.1, so 62.625 becomes 62.7.
-						fltSteelPrice = (float)SharedLibrary.MathHelpers.Round((double)fltSteelPrice, 0.1, TormeVex.GeneralMath.RoundDirection.Up);
+						if (fltFactor != 0f)
+						{
+							fltSteelPrice = (fltNominalLength * fltUICharge + fltAddAmount) * (fltMarkup + 1f) / fltFactor * fltIncrease * fltDepthMultiplier;
+							// Rounded up to the next 0.1, so 62.625 becomes 62.7.
+							fltSteelPrice = (float)SharedLibrary.MathHelpers.Round((double)fltSteelPrice, 0.1, TormeVex.GeneralMath.RoundDirection.Up);
+						}
 					}
 				}
 			}
