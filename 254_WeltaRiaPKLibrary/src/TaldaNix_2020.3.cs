@@ -280,12 +280,15 @@ namespace WeltaRia.PKLibrary
                         lf_SBasePrice = lf_Forgent_SquarePrice * oWindow.LookupPricingAttr("SqftList", "1684", "-", Conversions.ToString("1Wide"), (int)Math.Round((double)nMinYear));
                         lf_Oversized = oWindow.LookupPricingAttr("Oversized", "1684", "-", "-", (int)Math.Round((double)nMinYear));
 
+                        if (Operators.CompareString(glassType, "No Glass", false) == 0)
+                            lf_SBasePrice = 0;
+
                         lf_BasePrice = (lf_PBasePrice + lf_SBasePrice) * lf_Oversized;
                     }
 
                     // This block recomputes the price, so it replaces the transom result when both
-                    // apply. Only this path, not the transom path above it, zeroes the glass part
-                    // for No Glass.
+                    // apply. Like the transom path above it, this path zeroes the glass part for
+                    // No Glass.
                     if (lf_NumWide == 1 && (oWindow.Width > 47.5 | oWindow.Height > 95.5))
                     {
                         lf_PBasePrice = lf_SizePerimeter * oWindow.LookupPricingAttr("UIList", "1684", "-", Conversions.ToString("1Wide"), (int)Math.Round((double)nMinYear));
