@@ -26,6 +26,7 @@ namespace WeltaRia.PKLibrary
 
             float price = 0f;
             float impactPrice = 0f;
+            bool impactApplies = false;
 
             // Walk up to the outermost window. Model, hinging and color answers are read from the
             // top unit, but performance is read from oGlassSU itself.
@@ -821,12 +822,13 @@ namespace WeltaRia.PKLibrary
                     {
                         impactPrice = ocommon.LookupPricingAttr("ImpactAdd30", ImpactPriceTable, shapeColumn, "-", priceLevel);
                     }
+                    impactApplies = impactZone == "FORGENT-IP10" | impactZone == "FORGENT-IP15" | impactZone == "FORGENT-IP20" | impactZone == "FORGENT-IP25" | impactZone == "FORGENT-IP30";
                 }
             }
 
-            // When no impact charge applies, the marker is set here. On "sPrice" calls this also
-            // happens, but impactPrice is not returned.
-            if (impactPrice == 0f)
+            // When an impact charge applies but its lookup gives no price, the marker is set here.
+            // On "sPrice" calls impactPrice is not returned.
+            if (impactPrice == 0f && impactApplies)
             {
                 impactPrice = MissingPrice;
             }
