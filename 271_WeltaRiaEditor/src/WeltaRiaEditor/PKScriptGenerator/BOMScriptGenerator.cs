@@ -1643,7 +1643,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             BOMRuleAction action = ruleDef.ActionInformation as BOMRuleAction;
             bool rangeTableComparison = !string.IsNullOrEmpty(m_sStdPKVersion)
                 && ApplicationVersioning.VersionGreaterThanOrEqualTo(ApplicationVersioning.CreateVersionFromText(m_sStdPKVersion), ApplicationVersioning.CreateVersionFromText("3.5.1015.0"));
-            if (rangeTableComparison)
+            if (rangeTableComparison && action != null)
             {
                  sb.AppendLine(m_sIndent + "oRule.SetMainProperties(" + ruleDef.RuleID.ToString() + ", "
                                 + action.TargetAssemblyID.ToString() + ", " + action.TargetAssmInstrID.ToString() + ", "
@@ -1654,11 +1654,14 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                  sb.AppendLine(m_sIndent + "oRule.Clear(False)");
                  sb.AppendLine(m_sIndent + "oRule.RuleID = " + ruleDef.RuleID.ToString());
-                 sb.AppendLine(m_sIndent + "oRule.AssemblyID = " + action.TargetAssemblyID.ToString());
-                 sb.AppendLine(m_sIndent + "oRule.AssemblyInstructionID = " + action.TargetAssmInstrID.ToString());
-                 sb.AppendLine(m_sIndent + "oRule.PartID = " + action.TargetPartID.ToString());
-                 sb.AppendLine(m_sIndent + "oRule.PartInstructionID = " + action.TargetPartInstrID.ToString());
-                 sb.AppendLine(m_sIndent + "oRule.RoutingCodeID = " + action.TargetRoutingCodeID.ToString());
+                 if (action != null)
+                 {
+                     sb.AppendLine(m_sIndent + "oRule.AssemblyID = " + action.TargetAssemblyID.ToString());
+                     sb.AppendLine(m_sIndent + "oRule.AssemblyInstructionID = " + action.TargetAssmInstrID.ToString());
+                     sb.AppendLine(m_sIndent + "oRule.PartID = " + action.TargetPartID.ToString());
+                     sb.AppendLine(m_sIndent + "oRule.PartInstructionID = " + action.TargetPartInstrID.ToString());
+                     sb.AppendLine(m_sIndent + "oRule.RoutingCodeID = " + action.TargetRoutingCodeID.ToString());
+                 }
             }
         }
 
