@@ -84,6 +84,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 sc.Add(m_WindowSetVariables.ToScript());
             if (m_WindowGroupVariables.Used)
                 sc.Add(m_WindowGroupVariables.ToScript());
+            if (m_MullVariables.Used)
+                sc.Add(m_MullVariables.ToScript());
 
             DecreaseIndent();
             sbBottom.AppendLine(m_sIndent + "End Sub");
@@ -204,6 +206,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 sc.Add(m_WindowSetVariables.ToScript());
             if (m_WindowGroupVariables.Used)
                 sc.Add(m_WindowGroupVariables.ToScript());
+            if (m_MullVariables.Used)
+                sc.Add(m_MullVariables.ToScript());
 
             // rc holds the base result unless a matching rule assigned it.
             sbBottom.AppendLine(m_sIndent + "Return rc");
