@@ -303,8 +303,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 }
                 return false;
             }
-            // The setter ignores the value it is given.
-            set { base.Used = true; }
+            // The setter stores the value it is given in the base flag.
+            set { base.Used = value; }
         }
     }
 
