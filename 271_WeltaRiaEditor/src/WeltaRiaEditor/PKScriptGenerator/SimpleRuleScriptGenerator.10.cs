@@ -533,8 +533,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 MullValueVariables = new List<QuestionValueVariable>();
                 Variables.Add(new ScriptVariable(VAR_MULLOPTION, "String", "Nothing", this.ObjectName, "mull.SelectedMullOptionBackendName"));
                 Variables.Add(new ScriptVariable(VAR_MULLVALUE, "Single", "0", this.ObjectName, "mull.Value"));
-                Variables.Add(new ScriptVariable(VAR_MULLHEIGHT, "Single", "0", this.ObjectName, "mull.Width"));
-                Variables.Add(new ScriptVariable(VAR_MULLWIDTH, "Single", "0", this.ObjectName, "mull.Height"));
+                Variables.Add(new ScriptVariable(VAR_MULLHEIGHT, "Single", "0", this.ObjectName, "mull.Height"));
+                Variables.Add(new ScriptVariable(VAR_MULLWIDTH, "Single", "0", this.ObjectName, "mull.Width"));
                 Variables.Add(new ScriptVariable(VAR_MULLORIENTATION, "MullOrientations", "MullOrientations.Horizontal", this.ObjectName, "mull.MullOrientation"));
                 Variables.Add(new ScriptVariable(VAR_MULLTYPE, "MullTypes", "MullTypes.AlignedWith", this.ObjectName, "mull.MullType"));
                 Variables.Add(new ScriptVariable(VAR_MULLLENGTH, "Single", "0", this.ObjectName, "IIf(mull.MullOrientation = MullOrientations.Horizontal, mull.Width,mull.Height)"));
