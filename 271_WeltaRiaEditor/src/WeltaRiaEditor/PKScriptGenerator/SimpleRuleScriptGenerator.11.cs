@@ -236,7 +236,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     if (svGai.Used)
                     {
                         // generate script to get the window to get the grid pattern for either the main window or the unit, depending on what object the grilles are defined on
-                        script.AppendLine(this.m_sIndent + "Dim oTempGrillePattern as AGrillePattern = oWindow.GetGrillePatternFromThisOrParent()");
+                        script.AppendLine(this.m_sIndent + "Dim oTempGrillePattern as AGrillePattern = oWindow.GrillePattern");
 
 
                         // check the temp object for nothing to avoid an exception if it doesn't exists
@@ -247,8 +247,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     if (svGaiString.Used)
                     {
                         // Here the display name is read from the window's own grille pattern,
-                        // while the GPI is read through the parent lookup. The two values can
-                        // therefore come from different objects.
+                        // the same object the GPI is read from.
                         script.AppendLine(this.m_sIndent + "If oWindow.GrillePattern IsNot Nothing Then");
                         script.AppendLine(this.m_sIndent + "    " + svGaiString.VariableName + " = oWindow.GrillePattern.DisplayName");
                         script.AppendLine(this.m_sIndent + "End If");
@@ -734,10 +733,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         script.Append(strWindow + " IsNot Nothing AndAlso " + GenerateSingleConditionComparisonScript(conditionType, strWindow + ".DisplayName", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
                     case VAR_GPI:
-                        // Here only the recursion flag is checked, not
-                        // SubUnitConditionUsesUnitGrilles. This branch differs from the grille app
-                        // and pattern string branches.
-                        if (filterCausesRecursion)
+                        // The same check is used as in the grille app and pattern string branches.
+                        if (this.SubUnitConditionUsesUnitGrilles && filterCausesRecursion)
                             strWindow = "oW.GetGrillePatternFromThisOrParent()";
                         else
                             strWindow = "oW.Grillepattern";
