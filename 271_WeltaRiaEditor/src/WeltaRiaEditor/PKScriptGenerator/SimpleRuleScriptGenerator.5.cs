@@ -642,7 +642,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                     // to the invariant culture. For example, "1.5" under a culture
                                     // whose decimal sign is a comma fails the first attempt and is
                                     // then read as 1.5 by the second.
-                                    if (float.TryParse(rule.Source.AnswerValue, out fAnswerValue) == false)
+                                    if (float.TryParse(rule.Source.AnswerValue, NumberStyles.Float, CultureInfo.CurrentCulture, out fAnswerValue) == false)
                                     {
                                         try
                                         {
@@ -740,7 +740,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                     if (rule.Source.AnswerValue == null || rule.Source.AnswerValue.Length == 0)
                                         throw new ApplicationException("The source answer is missing for a rule where the source dimension is " + rule.Source.DimensionName + ".  Rule ID = " + rule.ID.ToString());
                                     float fDimAnswerValue = 0F;
-                                    if (float.TryParse(rule.Source.AnswerValue, out fDimAnswerValue) == false)
+                                    if (float.TryParse(rule.Source.AnswerValue, NumberStyles.Float, CultureInfo.CurrentCulture, out fDimAnswerValue) == false)
                                     {
                                         try
                                         {
