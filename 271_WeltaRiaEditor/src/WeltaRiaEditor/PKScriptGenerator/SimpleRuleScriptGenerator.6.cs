@@ -390,7 +390,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             }
             if (ApplyToRule)
             {
-                SetRuleProperties(sbTop, true);
+                SetRuleProperties(sbTop, false);
             }
             DecreaseIndent();
             sbTop.AppendLine(m_sIndent + "End If");
@@ -422,7 +422,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             }
             if (ApplyToRule)
             {
-                SetRuleProperties(sbTop, true);
+                SetRuleProperties(sbTop, false);
             }
             DecreaseIndent();
             sbTop.AppendLine(m_sIndent + "End If");
@@ -541,11 +541,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 case ConditionTypes.Search:
                 case ConditionTypes.Like:
-                    sReturnVal = GetLikeNotLikeCondition(true, variablePortion, answerPortion, false);
+                    sReturnVal = GetLikeNotLikeCondition(true, variablePortion, answerPortion, false).Replace("{", "{{").Replace("}", "}}");
                     break;
                 case ConditionTypes.DontSearch:
                 case ConditionTypes.NotLike:
-                    sReturnVal = GetLikeNotLikeCondition(false, variablePortion, answerPortion, false);
+                    sReturnVal = GetLikeNotLikeCondition(false, variablePortion, answerPortion, false).Replace("{", "{{").Replace("}", "}}");
                     break;
                 case ConditionTypes.ExcludeZero:
                     // ExcludeZero wraps the comparison in a "= 0" test. For example, variable x
