@@ -54,8 +54,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
             if (rl.UseType == RuleLookupUseTypes.LimitationDimensionLookup)
             {
-                // For limitation lookups sTmp is not reset beforehand. When either dimension is
-                // zero, sTmp keeps whatever value it had before.
+                // For limitation lookups sTmp is reset beforehand. When either dimension is
+                // zero, sTmp stays empty.
+                sb.AppendLine(m_sIndent + "sTmp = " + StringInQuotes(""));
                 sb.AppendLine(m_sIndent + "If fTmpWidth > 0 AndAlso fTmpHeight > 0 Then");
                 sb.Append(m_sIndent + "    sTmp = DataAccess.LookupLimitationDimAttr(" + StringInQuotes(rl.Name));
                 sb.Append(", " + StringInQuotes(rl.GroupID.ToString()) +  ", fTmpWidth");
