@@ -743,9 +743,11 @@ namespace Valdezo.Elements.Background
 						else
 						{
 							// Each tiled fill wraps a new copy of the image in the texture brush.
-							// Only the brush is disposed here.
-							TextureBrush brush = new TextureBrush(new Bitmap(backgroundImage), WrapMode.Tile);
+							// The brush and the copy are disposed here.
+							Bitmap tile = new Bitmap(backgroundImage);
+							TextureBrush brush = new TextureBrush(tile, WrapMode.Tile);
 							g.FillRectangle(brush, bound);
+							tile.Dispose();
 							brush.Dispose();
 						}
 						break;
@@ -1010,10 +1012,12 @@ namespace Valdezo.Elements.Background
 						if (backgroundImageStyle == BackgroundImageStyles.Stretch)
 						{
 							// Stretch rescales a copy of the image to the path's bounding size.
-							// The texture still starts at the device origin, not at the path's
-							// top-left corner.
-							TextureBrush stretchBrush = new TextureBrush(new Bitmap(backgroundImage, Size.Ceiling(gp.GetBounds(new Matrix()).Size)));
+							// The texture starts at the path's top-left corner.
+							Bitmap stretched = new Bitmap(backgroundImage, Size.Ceiling(gp.GetBounds(new Matrix()).Size));
+							TextureBrush stretchBrush = new TextureBrush(stretched);
+							stretchBrush.TranslateTransform(gp.GetBounds().X, gp.GetBounds().Y);
 							g.FillPath(stretchBrush, gp);
+							stretched.Dispose();
 							stretchBrush.Dispose();
 						}
 						else if (backgroundImageStyle == BackgroundImageStyles.Tile && Size.Ceiling(gp.GetBounds(new Matrix()).Size).Width >= backgroundImage.Width && Size.Ceiling(gp.GetBounds(new Matrix()).Size).Height >= backgroundImage.Height)
@@ -1022,14 +1026,16 @@ namespace Valdezo.Elements.Background
 							SolidBrush solidBrush = new SolidBrush(color);
 							g.FillPath(solidBrush, gp);
 							solidBrush.Dispose();
-							// The centred image is placed from half the bounds size alone, without
-							// the bounds offset, and is drawn without the alpha attributes.
-							g.DrawImage(backgroundImage, Size.Ceiling(gp.GetBounds(new Matrix()).Size).Width / 2f - backgroundImage.Width / 2f, Size.Ceiling(gp.GetBounds(new Matrix()).Size).Height / 2f - backgroundImage.Height / 2f, (float)backgroundImage.Width, (float)backgroundImage.Height);
+							// The centred image is placed from the bounds position plus half the bounds
+							// size, and is drawn with the alpha attributes.
+							g.DrawImage(backgroundImage, new Rectangle((int)(gp.GetBounds().Left + Size.Ceiling(gp.GetBounds(new Matrix()).Size).Width / 2f - backgroundImage.Width / 2f), (int)(gp.GetBounds().Top + Size.Ceiling(gp.GetBounds(new Matrix()).Size).Height / 2f - backgroundImage.Height / 2f), backgroundImage.Width, backgroundImage.Height), 0, 0, backgroundImage.Width, backgroundImage.Height, GraphicsUnit.Pixel, GetImageAttributes(alpha));
 						}
 						else
 						{
-							TextureBrush brush = new TextureBrush(new Bitmap(backgroundImage), WrapMode.Tile);
+							Bitmap tile = new Bitmap(backgroundImage);
+							TextureBrush brush = new TextureBrush(tile, WrapMode.Tile);
 							g.FillPath(brush, gp);
+							tile.Dispose();
 							brush.Dispose();
 						}
 						break;
