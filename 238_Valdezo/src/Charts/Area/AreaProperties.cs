@@ -491,7 +491,7 @@ namespace Valdezo.Charts.Area{
 		
 		public void RemoveAt(int index){
 			if(index < 0 || index >= InnerArray.Count)
-				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+				throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 			((BackgroundSeriesStyle)InnerArray[index]).ValueChanged -= changedEvent;
 			InnerArray.RemoveAt(index);
 			OnChanged();
@@ -507,7 +507,7 @@ namespace Valdezo.Charts.Area{
 			// An index equal to Count appends. The inserted item gets the ValueChanged wiring and
 			// WebMode that Add gives.
 			if(index < 0 || index > InnerArray.Count)
-				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+				throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 			InnerArray.Insert(index,item);
 			((BackgroundSeriesStyle)item).ValueChanged += changedEvent;
 			((ISupportWebMode)item).WebMode = owner.WebMode;
