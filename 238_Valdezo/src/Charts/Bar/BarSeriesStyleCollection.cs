@@ -102,7 +102,7 @@ namespace Valdezo.Charts.Bar
 		public void RemoveAt(int index)
 		{
 			if (index < 0 || index >= InnerArray.Count)
-				throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}", "index", index.ToString());
+				throw new ArgumentOutOfRangeException ("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 			
 			this[index].ValueChanged-=this.OnItemValueChanged;
 			InnerArray.RemoveAt(index);
@@ -123,7 +123,7 @@ namespace Valdezo.Charts.Bar
 
 			// Inserting at Count appends, so Insert can also add to an empty list.
 			if (index < 0 || index > InnerArray.Count)
-				throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}", "index", index.ToString());
+				throw new ArgumentOutOfRangeException ("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 
 			Valdezo.Utils.Debug.MDebug.Log(" Addd ");
 			InnerArray.Insert(index, item);
