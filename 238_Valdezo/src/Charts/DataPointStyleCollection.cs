@@ -49,11 +49,9 @@ namespace Valdezo.Charts
 		{
 			get
 			{
-				// The two-string constructor takes these as parameter name and message, so the
-				// message text is "index".
 				if(index<0||index>=InnerArray.Count)
 					throw new ArgumentOutOfRangeException
-						("Invalid Argumnet {0}: {1}","index",index.ToString());							
+						("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));							
 				return (DataPointStyle)InnerArray[index];
 			}
 			set
@@ -62,7 +60,7 @@ namespace Valdezo.Charts
 					throw new ArgumentNullException("value");
 				if(index<0||index>=this.InnerArray.Count)
 					throw new ArgumentOutOfRangeException
-					("Invalid Argumnet {0}: {1}","index",index.ToString());	
+					("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));	
 				this.InnerArray[index] = value;					
 				this.OnChanged();
 			}
@@ -209,7 +207,7 @@ namespace Valdezo.Charts
 		{
 			if(index<0||index>=InnerArray.Count)
 				throw new ArgumentOutOfRangeException
-					("Invalid Argumnet {0}: {1}","index",index.ToString());
+					("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 			DataPointStyle removed = InnerArray[index] as DataPointStyle;
 			InnerArray.RemoveAt(index);
 			if(removed!=null)
@@ -242,7 +240,7 @@ namespace Valdezo.Charts
 			// that.
 			if(index<0||index>=InnerArray.Count)
 				throw new ArgumentOutOfRangeException
-					("Invalid Argumnet {0}: {1}","index",index.ToString());
+					("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 			MDebug.Log(" Addd ");
 			InnerArray.Insert(index,item);
 			OnChanged();
