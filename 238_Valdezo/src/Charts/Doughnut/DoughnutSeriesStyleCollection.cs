@@ -34,8 +34,6 @@ namespace Valdezo.Charts.Doughnut
         {
             get
             {
-                // The exception is built with the message as the parameter name, so callers see
-                // the template text rather than a formatted message.
                 if(index < 0 || index >= InnerArray.Count)
                     throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
                 return (BackgroundSeriesStyle)InnerArray[index];
@@ -122,7 +120,7 @@ namespace Valdezo.Charts.Doughnut
         public void RemoveAt(int index)
         {
             if(index < 0 || index >= InnerArray.Count)
-                throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+                throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
             InnerArray.RemoveAt(index);
             OnChanged();
         }
@@ -142,9 +140,9 @@ namespace Valdezo.Charts.Doughnut
         {
             if(item == null)
                 throw new ArgumentNullException(string.Format("Invalid Argument {0}: {1}", "value", "null"));
-            // Index must already exist, so Insert cannot append at Count; use Add for that.
-            if(index < 0 || index >= InnerArray.Count)
-                throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+            // Index equal to Count appends.
+            if(index < 0 || index > InnerArray.Count)
+                throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
             Valdezo.Utils.Debug.MDebug.Log(" Addd ");
             InnerArray.Insert(index, item);
             OnChanged();
