@@ -137,7 +137,7 @@ namespace Valdezo.Charts.Multiple
   public void RemoveAt(int index)
   {
    if (index<0 || index >= InnerArray.Count)
-    throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+    throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
    this[index].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
    InnerArray.RemoveAt(index);
    OnChanged();
@@ -156,7 +156,7 @@ namespace Valdezo.Charts.Multiple
     throw new System.ArgumentNullException(string.Format("Invalid Argument {0}: {1}","value","null"));
    // An index equal to Count is rejected, so Insert cannot append. Use Add for that.
    if (index<0 || index >= InnerArray.Count)
-    throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+    throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
    InnerArray.Insert(index,item);
    this[index].PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
    ((Valdezo.Glib.Design.ISupportWebMode)this[index].FillStyle).WebMode=webMode;
@@ -198,7 +198,7 @@ namespace Valdezo.Charts.Multiple
   void IList.RemoveAt(int index)
   {
    if (index<0 || index >= InnerArray.Count)
-    throw new System.ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+    throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
    this[index].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
    InnerArray.RemoveAt(index);
    OnChanged();
