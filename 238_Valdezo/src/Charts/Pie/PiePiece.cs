@@ -491,7 +491,7 @@ namespace Valdezo.Charts.Pie
 			{
 				// Indexes outside 0 to Count - 1 throw instead of returning null.
 				if( index < 0 || index >= items.Count )
-					throw new System.ArgumentOutOfRangeException( "Invalid Argumnet {0}: {1}" , "index" , index.ToString()) ;
+					throw new System.ArgumentOutOfRangeException( "index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString())) ;
 
 				return (PiePiece) items[index] ;
 			}
