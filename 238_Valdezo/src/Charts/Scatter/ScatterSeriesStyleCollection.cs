@@ -50,9 +50,9 @@ namespace Valdezo.Charts.Scatter
             {
             	if (index < 0 || index >= InnerArray.Count)
 					throw new ArgumentOutOfRangeException(
-						"Invalid Argumnet {0}: {1}",
+						"index", index, string.Format("Invalid Argumnet {0}: {1}",
 						"index",
-						index.ToString());
+						index.ToString()));
 					
                 return (ScatterSeriesStyle) InnerArray[index]; 
             }
@@ -66,9 +66,9 @@ namespace Valdezo.Charts.Scatter
 
             	if (index < 0 || index >= InnerArray.Count)
 					throw new ArgumentOutOfRangeException(
-						"Invalid Argumnet {0}: {1}",
+						"index", index, string.Format("Invalid Argumnet {0}: {1}",
 						"index",
-						index.ToString());
+						index.ToString()));
 					
                 InnerArray[index] = value;
                 OnChanged(); 
@@ -258,9 +258,9 @@ namespace Valdezo.Charts.Scatter
         {
         	if (index < 0 || index >= InnerArray.Count)
 				throw new ArgumentOutOfRangeException(
-					"Invalid Argumnet {0}: {1}",
+					"index", index, string.Format("Invalid Argumnet {0}: {1}",
 					"index",
-					index.ToString());
+					index.ToString()));
 			
             InnerArray.RemoveAt(index);
             OnChanged();
@@ -297,13 +297,12 @@ namespace Valdezo.Charts.Scatter
 						"value",
 						"null"));
 
-        	// The index must be below Count, so inserting at the end or into an empty collection
-        	// is rejected; use Add instead.
-        	if (index < 0 || index >= InnerArray.Count)
+        	// Index equal to Count appends, also into an empty collection.
+        	if (index < 0 || index > InnerArray.Count)
 				throw new ArgumentOutOfRangeException(
-					"Invalid Argumnet {0}: {1}",
+					"index", index, string.Format("Invalid Argumnet {0}: {1}",
 					"index",
-					index.ToString());
+					index.ToString()));
 		
 		Valdezo.Utils.Debug.MDebug.Log(" Addd ");	
             InnerArray.Insert(index, item);
