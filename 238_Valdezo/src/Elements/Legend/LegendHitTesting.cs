@@ -24,7 +24,7 @@ namespace Valdezo.Elements.Legend
 			get
 			{
 				if(index<0 || index >= this.al.Count)
-					throw new ArgumentOutOfRangeException(" Invalid Argumnet {0} : {1}","index",index.ToString());
+					throw new ArgumentOutOfRangeException("index", index, string.Format(" Invalid Argumnet {0} : {1}", "index", index.ToString()));
 
 				return (LegendHitTestInfo)this.al[index];
 			}
@@ -35,7 +35,7 @@ namespace Valdezo.Elements.Legend
 					throw new ArgumentNullException("value");
 				
 				if(index<0 || index >= this.al.Count)
-					throw new ArgumentOutOfRangeException(" Invalid Argumnet {0} : {1}","index",index.ToString());
+					throw new ArgumentOutOfRangeException("index", index, string.Format(" Invalid Argumnet {0} : {1}", "index", index.ToString()));
 			
 				this.al[index] = value;
 
