@@ -185,6 +185,29 @@ public class AxisAndDataTests
     }
 
     [Fact]
+    public void SingleDataTable_ReadsItsValuesFromTheColumnAfterItsRowLabels()
+    {
+        DataSet set = new DataSet();
+        DataTable table = set.Tables.Add("Sales");
+        table.Columns.Add("Quarter", typeof(string));
+        table.Columns.Add("North", typeof(double));
+        table.Rows.Add("Q1", 12.0);
+        table.Rows.Add("Q2", 19.0);
+        object source = set;
+        AbstractDataBuilder builder = AbstractDataBuilder.GetInstance("DataSet");
+        builder.BuildValdezoDataSet("single", ref source);
+        ValdezoDataSet data = builder.GetValdezoDataSet();
+
+        Assert.Equal("North", data.GetColumnLabel(1));
+        Assert.Equal(19, data.GetValue(1, 1));
+        Assert.Equal(12, data.GetDataMin());
+        Assert.Equal(19, data.GetDataMax());
+        ValdezoDataFilter filter = new ValdezoDataFilter(data, new ValdezoDataLayout { FirstColumnasLabel = true });
+        Assert.Equal("Q2", filter.GetRowLabel(1));
+        Assert.Equal(19, filter.GetValue(0, 1));
+    }
+
+    [Fact]
     public void LabelFormats_ScaleNumbersAndGiveThemTheirDecimalsAndDatesTheirCustomPattern()
     {
         LabelFormat number = new LabelFormat { Decimals = "2", Format = FormatType.Number, MultiNumber = 100 };
