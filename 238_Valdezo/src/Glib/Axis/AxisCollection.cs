@@ -42,7 +42,8 @@ namespace Valdezo.Glib.Axis {
         public IEnumerator GetEnumerator() { return this.items.GetEnumerator();}
         public void RemoveAt(int index) {
             if ((index < 0) || (index >= this.items.Count))
-                throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
+                throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
+            this.UnbindAxisStyle(index);
             this.items.RemoveAt(index);
         }
         public void Remove(object item) { 
@@ -53,16 +54,22 @@ namespace Valdezo.Glib.Axis {
         public void Insert(int index, object item) {
             if (item == null) 
                 throw new ArgumentNullException (string.Format("Invalid Argument {0}: {1}","value","null"));
-            if((index < 0) || (index >= this.items.Count))
-                throw new ArgumentOutOfRangeException ("Invalid Argumnet {0}: {1}","index",index.ToString());
+            if((index < 0) || (index > this.items.Count))
+                throw new ArgumentOutOfRangeException ("index", index, string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
             this.items.Insert(index, item);
+            if (item is AdditionalAxis)
+                this.BindAxisStyle(index);
         }
         public int IndexOf(object item) { 
             if(item==null)
                  throw new ArgumentNullException (string.Format("Invalid Argument {0}: {1}","value","null"));
             return this.items.IndexOf(item,0);
         }
-        public void Clear() { this.items.Clear(); }
+        public void Clear() {
+            for (int i = 0; i < this.items.Count; i++)
+                this.UnbindAxisStyle(i);
+            this.items.Clear();
+        }
         /// <summary>
         /// A null item throws ArgumentNullException from IndexOf instead of returning false.
         /// </summary>
@@ -121,7 +128,7 @@ namespace Valdezo.Glib.Axis {
             return result;
         }
         void IList.Clear() { this.Clear(); }
-        bool IList.Contains(object item) {return Contains(item as AdditionalAxis); }
+        bool IList.Contains(object item) {return (item is AdditionalAxis) && Contains(item); }
         int IList.IndexOf(object item) {
             if (item == null) 
                 throw new ArgumentNullException ("item");
@@ -156,6 +163,15 @@ namespace Valdezo.Glib.Axis {
             this[index].StyleChanged += new EventHandler(AxisStyleChanged);
             this[index].AxisTypeChanged += new EventHandler(AxisStyleAxisTypeChanged);            
             this[index].PositionChanged +=new EventHandler(AxisPositionChanged);
+        }
+        private void UnbindAxisStyle(int index)
+        {
+            AdditionalAxis axis = this.items[index] as AdditionalAxis;
+            if (axis == null)
+                return;
+            axis.StyleChanged -= new EventHandler(AxisStyleChanged);
+            axis.AxisTypeChanged -= new EventHandler(AxisStyleAxisTypeChanged);
+            axis.PositionChanged -= new EventHandler(AxisPositionChanged);
         }
         #endregion
         #region Events
