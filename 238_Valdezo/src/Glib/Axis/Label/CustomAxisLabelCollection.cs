@@ -83,7 +83,7 @@ namespace Valdezo.Glib.Axis.Label
 		public void RemoveAt(int index) 
 		{
 			if ((index < 0) || (index >= items.Count))
-				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+				throw new ArgumentOutOfRangeException("index",index,String.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 			items.RemoveAt(index);
 		}
 		
@@ -102,10 +102,10 @@ namespace Valdezo.Glib.Axis.Label
 		{
 			if (item == null)
 				throw new ArgumentNullException(String.Format("Invalid Argument {0}: {1}","value","null"));
-			// The index must point at an existing item, so inserting at Count, or into an empty
-			// collection, throws. Inserted items are not hooked and raise nothing.
-			if ((index < 0) || (index >= items.Count))
-				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}","index",index.ToString());
+			// The index may point at an existing item or at Count, which appends. Inserted items
+			// are not hooked and raise nothing.
+			if ((index < 0) || (index > items.Count))
+				throw new ArgumentOutOfRangeException("index",index,String.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
 			items.Insert(index, item);
 		}
 		
@@ -174,9 +174,8 @@ namespace Valdezo.Glib.Axis.Label
 		
 		bool System.Collections.IList.Contains(object item)
 		{
-			// A value that is not a label becomes null here, so IndexOf throws
-			// ArgumentNullException instead of returning false.
-			return this.Contains(item as CustomAxisLabelItem);
+			// A value that is not a label answers false.
+			return (item is CustomAxisLabelItem) && this.Contains(item);
 		}
 		
 		int System.Collections.IList.IndexOf(object item)
@@ -227,9 +226,9 @@ namespace Valdezo.Glib.Axis.Label
 				throw new ArgumentNullException("item");
 			if (!(item is CustomAxisLabelItem))
 				throw new ArgumentException("item must be a Custom Axis Label");
-			// The typed Add already hooks the item. This path also raises InnerStyleChanged at
+			// OnAdd below hooks the item once. This path also raises InnerStyleChanged at
 			// once, whereas the other Add overloads raise it only when an item later changes.
-			int addedItem = this.Add((CustomAxisLabelItem)item);
+			int addedItem = this.items.Add(item);
 			OnAdd();
 			OnStyleChanged(EventArgs.Empty);
 			return addedItem;
