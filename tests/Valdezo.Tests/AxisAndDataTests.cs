@@ -232,4 +232,15 @@ public class AxisAndDataTests
         Assert.Equal(20, data.GetValue(0, 1), 5);
         Assert.Equal(50, data.GetValue(0, 2));
     }
+
+    [Fact]
+    public void AdditionalAxes_InsertAtTheEndOfAnEmptyCollection_AppendsTheAxis()
+    {
+        AxisCollection axes = new Valdezo.Glib.ValdezoChart { Chart = Valdezo.Glib.Container.ChartTypes.VerticalBar }.ChartControl.AdditionalAxis;
+        Valdezo.AdditionalAxis axis = new Valdezo.AdditionalAxis();
+
+        axes.Insert(0, axis);
+
+        Assert.Same(axis, axes[0]);
+    }
 }

@@ -30,4 +30,16 @@ public class LegendTests
             }
         Assert.Equal(new[] { 0, 1, 2, 3, 4, 5, 6 }, drawn);
     }
+
+    [Fact]
+    public void CustomItems_AnAddedItem_RaisesStyleChangedSoTheLegendRedraws()
+    {
+        ValdezoLegend legend = new ValdezoLegend();
+        int changes = 0;
+        legend.LegendStyle.StyleChanged += (s, e) => changes++;
+
+        legend.LegendStyle.CustomItems.Add(new LegendItem(LegendSymbol.Square, Color.Red, "North"));
+
+        Assert.Equal(1, changes);
+    }
 }
