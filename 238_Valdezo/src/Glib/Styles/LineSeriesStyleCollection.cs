@@ -50,9 +50,13 @@ namespace Valdezo.Glib.Styles
 
 				if (index < 0 || index >= InnerArray.Count)
 					throw new ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString())); 
-				// The replaced style keeps no ValueChanged hookup from this collection, and the
-				// new one gets none, so its later edits do not raise Changed.
+				// The replaced style is unhooked from ValueChanged and the new one is hooked, so
+				// its later edits raise Changed.
+				LineSeriesStyle replaced = InnerArray[index] as LineSeriesStyle;
+				if (replaced != null)
+					replaced.ValueChanged -= new EventHandler(ItemStyleChanged);
 				InnerArray[index] = value;  
+				value.ValueChanged += new EventHandler(ItemStyleChanged);
 				OnChanged(); 
 			}
 		}
@@ -85,6 +89,8 @@ namespace Valdezo.Glib.Styles
 		public int Add(LineSeriesStyle item) 
 		{
 			int pos = InnerArray.Add(item); 
+			if (item != null)
+				item.ValueChanged += new EventHandler(ItemStyleChanged);
 			OnChanged(); 
 			return pos; 
 		}
@@ -92,6 +98,9 @@ namespace Valdezo.Glib.Styles
 		public int Add( object item)
 		{
 			int pos = InnerArray.Add(item); 
+			LineSeriesStyle style = item as LineSeriesStyle;
+			if (style != null)
+				style.ValueChanged += new EventHandler(ItemStyleChanged);
 			OnChanged(); 
 			return pos; 
 		}
@@ -107,6 +116,9 @@ namespace Valdezo.Glib.Styles
 			if (index < 0 || index >= InnerArray.Count)
 				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString());
 
+			LineSeriesStyle removed = InnerArray[index] as LineSeriesStyle;
+			if (removed != null)
+				removed.ValueChanged -= new EventHandler(ItemStyleChanged);
 			InnerArray.RemoveAt(index); 
 			OnChanged(); 
 		}
@@ -123,11 +135,14 @@ namespace Valdezo.Glib.Styles
 			if (item == null)
 				throw new ArgumentNullException(string.Format("Invalid Argument {0}: {1}", "value", "null" ));
 
-			// Index equal to Count is rejected, so this cannot append; use Add for that.
-			if (index < 0 || index >= InnerArray.Count)
+			// Index equal to Count appends.
+			if (index < 0 || index > InnerArray.Count)
 				throw new ArgumentOutOfRangeException("Invalid Argumnet {0}: {1}", "index", index.ToString()); 
 			MDebug.Log( " Addd "); 
 			InnerArray.Insert( index, item ); 
+			LineSeriesStyle style = item as LineSeriesStyle;
+			if (style != null)
+				style.ValueChanged += new EventHandler(ItemStyleChanged);
 			OnChanged();  
 		}
 
@@ -143,7 +158,13 @@ namespace Valdezo.Glib.Styles
 
 		public void Clear() 
 		{
-			// Raises the Changed event, like every other mutation.
+			// Raises the Changed event, like every other mutation, and unhooks the removed styles.
+			foreach (object item in InnerArray)
+			{
+				LineSeriesStyle style = item as LineSeriesStyle;
+				if (style != null)
+					style.ValueChanged -= new EventHandler(ItemStyleChanged);
+			}
 			InnerArray.Clear();  
 			OnChanged(); 
 		}
@@ -210,8 +231,8 @@ namespace Valdezo.Glib.Styles
 		{
 			int pos = InnerArray.Add(item); 
 			OnChanged(); 
-			// Only this path subscribes to item edits; Changed fires before the subscription, and
-			// a non-style item throws after it was already added.
+			// Changed fires before the subscription, and a non-style item throws after it was
+			// already added.
 			this[pos].ValueChanged += new EventHandler(ItemStyleChanged);
 			return pos; 
 		}
