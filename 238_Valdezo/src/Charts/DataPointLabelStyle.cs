@@ -344,7 +344,7 @@ namespace Valdezo.Charts
 				this.Format.Value = bool.Parse(xmlDoc["Format-Value"].InnerXml);	
 				// An empty Font-Name keeps the current font, and Font-Size and Font-Style are then
 				// not read.
-				if(xmlDoc["Font-Name"].InnerXml.Length>0)
+				if(xmlDoc["Font-Name"] != null && xmlDoc["Font-Name"].InnerXml.Length>0)
 				{
 					string fontName=xmlDoc["Font-Name"].InnerXml;
 					float fontSize = float.Parse(xmlDoc["Font-Size"].InnerXml);	
