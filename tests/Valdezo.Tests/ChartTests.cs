@@ -4,12 +4,14 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Threading.Tasks;
+using System.Xml;
 using Valdezo.Data.DataSet;
 using Valdezo.Glib;
 using Valdezo.Glib.Axis;
 using Valdezo.Glib.Container;
 using Valdezo.Glib.Grid;
 using Valdezo.Utils.HitTest;
+using Valdezo.Utils.Serialization;
 using Xunit;
 
 /// <summary>
@@ -341,6 +343,21 @@ public class ChartTests
                 start += sweep;
             }
         }
+    }
+
+    [Fact]
+    public void SavedStyle_WithAFractionalWallWidth_LoadsWholeIntoAnotherChart()
+    {
+        ValdezoChart saved = new ValdezoChart();
+        saved.Style.WallWidth = 5.5f;
+        saved.Style.ZeroAxis = false;
+        XmlDocument doc = new SerializeUtils().GetDocument(saved);
+
+        ValdezoChart loaded = new ValdezoChart();
+        new SerializeUtils().SetDocument(doc, loaded);
+
+        Assert.Equal(5.5f, loaded.Style.WallWidth);
+        Assert.False(loaded.Style.ZeroAxis);
     }
 
     static bool IsColor(Color pixel, Color expected)
