@@ -83,5 +83,19 @@ namespace WeltaRiaEditor.Screens.Tests
             Assert.Single(dataAccess.Calls, c => c.MethodName == "SaveBaseLooks");
             Assert.True(form.IsDisposed || !form.Visible);
         }
+
+        [Fact]
+        public void DisposingTheFormDisposesThePagesNoLongerShown()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetRatioCount"] = 1;
+            var form = new frmLooksSetup(EditorMemory.Editor(dataAccess));
+            form.Show();
+            var ratioPage = Find<Panel>(form, "pnlContent").Controls[0];
+            Find<RadioButton>(form, "radioBaseLook").Checked = true;
+            Assert.IsType<UCBaseLooks>(Find<Panel>(form, "pnlContent").Controls[0]);
+            form.Dispose();
+            Assert.True(ratioPage.IsDisposed);
+        }
     }
 }
