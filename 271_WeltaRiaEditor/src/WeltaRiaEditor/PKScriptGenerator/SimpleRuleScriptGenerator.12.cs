@@ -144,7 +144,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         // Tries the current culture first and falls back to the invariant culture.
                         // If both fail, the value stays 0, so an unparsable answer compares
                         // against zero.
-                        if (!Single.TryParse(sourceRuleQuestion.AnswerValue, out vComparisonValue))
+                        if (!Single.TryParse(sourceRuleQuestion.AnswerValue, NumberStyles.Float, CultureInfo.CurrentCulture, out vComparisonValue))
                         {
                             Single.TryParse(sourceRuleQuestion.AnswerValue, NumberStyles.Any, CultureInfo.InvariantCulture, out vComparisonValue);
                         }
@@ -202,7 +202,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     case QuestionConditionTypes.Value:
                         // To avoid globalization issues
                         var vComparisonValue = 0.0f;
-                        if (!Single.TryParse(sourceRuleQuestion.AnswerValue, out vComparisonValue))
+                        if (!Single.TryParse(sourceRuleQuestion.AnswerValue, NumberStyles.Float, CultureInfo.CurrentCulture, out vComparisonValue))
                         {
                             Single.TryParse(sourceRuleQuestion.AnswerValue, NumberStyles.Any, CultureInfo.InvariantCulture, out vComparisonValue);
                         }
