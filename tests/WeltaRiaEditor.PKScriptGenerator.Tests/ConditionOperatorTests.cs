@@ -51,6 +51,26 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.False(ColonialShown(filter, UnitOfWidth(12f)));
         }
 
+        [Fact]
+        public void ANumericAnswerWithADecimalPointKeepsItsValueUnderACommaDecimalCulture()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.Source.QuestionName = "Width";
+            rule.ConditionInformation.Source.QuestionConditionType = QuestionConditionTypes.FreeNumeric;
+            rule.ConditionInformation.Source.AnswerValue = "10.5";
+            rule.ConditionInformation.ConditionTypes.SourceQuestionCondition = ConditionTypes.GreaterThan;
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            try
+            {
+                Assert.Contains(" > 10.5F", Call<string>("WindowFilterScript", rule));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
         private class Wrapping : WeltaRia.AVSAWrapping { }
 
         [Fact]

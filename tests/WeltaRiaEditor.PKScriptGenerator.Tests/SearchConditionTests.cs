@@ -49,6 +49,16 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void ASeriesLikeRuleWhosePatternHoldsBracesIsWrittenWithThePatternAsItStands()
+        {
+            var rule = HideColonialWhereSeries(ConditionTypes.Like);
+            rule.ConditionInformation.RuleConditionSearchString = "{A}*";
+            rule.ConditionInformation.ConditionTarget = ConditionTargetType.AllUnits;
+
+            Assert.Contains("oW.SeriesName.StartsWith(\"{A}\"", Call<string>("WindowFilterScript", rule));
+        }
+
+        [Fact]
         public void ASeriesNotLikeRuleOverAllUnitsTestsEachUnitsSeriesAgainstItsPattern()
         {
             var rule = HideColonialWhereSeries(ConditionTypes.NotLike);
