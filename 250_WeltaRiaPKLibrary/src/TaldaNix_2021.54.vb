@@ -11,8 +11,8 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
     ''' <summary>
     ''' Returns one of two prices for a Forgent/Glastra unit. "sPrice" gives the base price, either
     ''' from size tiers and a quadratic formula for rectangles or from material, colour and labour
-    ''' costs for shapes. "spdImpact" gives the impact-zone surcharge. A zero result becomes 999998,
-    ''' except for the explicit 0 returns for loose parts.
+    ''' costs for shapes. "spdImpact" gives the impact-zone surcharge. A zero base price, or a zero
+    ''' charge for a zone that carries one, becomes 999998; loose parts return 0.
     ''' </summary>
     Private Function ForgentBasePriceByFormula(ByVal ocommon As VSACommon, ByVal oGlassSU As Window, ByVal strReturn As String) As Single
         Dim IsCasement, IsAwning, IsCasementAwningPicture, IsForgentCasementAwningDirectSet, IsDoubleHung, IsForgentDoubleHungDirectSet, IsExteriorDoor, IsForgent, IsRectangle, IsGeometric, IsAllStat, IsCompleteUnit, IsLooseFrame, IsLooseSash, IsLooseGlass, IsLooseScreen, IsForgentSlidingWindow, IsForgentTripleSlidingWindow, IsDoubleHungStudio, IsOversized As Boolean
@@ -1065,13 +1065,11 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
                         ImpactPrice = ocommon.LookupPricingAttr("ImpactAdd30", "1697", "Shape", "-", PriceBookID)
                     End If
                 End If
+                ' A zone code that carries a charge but whose lookup gives no price ends as 999998.
+                If ImpactPrice = 0 AndAlso (AutoTransImpactCode = "FORGENT-IP10" Or AutoTransImpactCode = "FORGENT-IP15" Or AutoTransImpactCode = "FORGENT-IP20" Or AutoTransImpactCode = "FORGENT-IP25" Or AutoTransImpactCode = "FORGENT-IP30") Then
+                    ImpactPrice = 999998
+                End If
             End If
-        End If
-
-        ' Any impact path that set no charge, such as a non-qualifying Performance answer, a door
-        ' or an unknown zone code, ends as 999998 here, not 0.
-        If ImpactPrice = 0 Then
-            ImpactPrice = 999998
         End If
 
         ' This flat GFGRFLR amount is added for all-"Glastra" Forgent casement, awning or picture
