@@ -204,6 +204,7 @@ namespace WeltaRiaEditor
             // 
             resources.ApplyResources(this.textImage, "textImage");
             this.textImage.Name = "textImage";
+            this.textImage.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // label12
             // 
@@ -214,6 +215,7 @@ namespace WeltaRiaEditor
             // 
             resources.ApplyResources(this.textDescription, "textDescription");
             this.textDescription.Name = "textDescription";
+            this.textDescription.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // label13
             // 
@@ -224,16 +226,19 @@ namespace WeltaRiaEditor
             // 
             resources.ApplyResources(this.txtInfoLinkURL, "txtInfoLinkURL");
             this.txtInfoLinkURL.Name = "txtInfoLinkURL";
+            this.txtInfoLinkURL.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // txtInfoLinkIconURL
             // 
             resources.ApplyResources(this.txtInfoLinkIconURL, "txtInfoLinkIconURL");
             this.txtInfoLinkIconURL.Name = "txtInfoLinkIconURL";
+            this.txtInfoLinkIconURL.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // txtInfoLinkToolTip
             // 
             resources.ApplyResources(this.txtInfoLinkToolTip, "txtInfoLinkToolTip");
             this.txtInfoLinkToolTip.Name = "txtInfoLinkToolTip";
+            this.txtInfoLinkToolTip.TextChanged += new System.EventHandler(this.MakeDirty);
             // 
             // label5
             // 
@@ -679,7 +684,8 @@ namespace WeltaRiaEditor
         private void butClear_Click(object sender, System.EventArgs e)
         {
             // Pending edits are offered for saving before the fields are reset.
-            CheckDirty();
+            if (!CheckDirty())
+                return;
             bAddNew = true;
             RestoreDefaults();
         }
@@ -721,9 +727,9 @@ namespace WeltaRiaEditor
         /// <param name="e"></param>
         private void butClose_Click(object sender, System.EventArgs e)
         {
-            this.CheckDirty();
-            // Setting DialogResult closes the modal dialog after the save prompt, even if the save
-            // was refused for invalid data.
+            if (!this.CheckDirty())
+                return;
+            // Setting DialogResult closes the modal dialog after the save prompt.
             this.DialogResult = DialogResult.OK;
         }
         /// <summary>
@@ -736,7 +742,8 @@ namespace WeltaRiaEditor
             // CheckDirty runs after the selection has already moved, but before currentAnswer and
             // the fields change, so a save here writes the previously shown values under the
             // previous answer's ID.
-            CheckDirty();
+            if (!CheckDirty())
+                return;
 
             if (lstAnswers.SelectedItem != null)
             {
