@@ -67,6 +67,7 @@ namespace WeltaRiaEditor.Screens.Tests
             Assert.Equal(TemplatesLogicCore.Strings.TheNameIsRequired, Assert.Throws<Exception>(() => Validation.ValidateTxtName("")).Message);
             Assert.Contains("50", Assert.Throws<Exception>(() => Validation.ValidateTxtName(new string('a', 51))).Message);
             Validation.ValidateTxtName(new string('a', 50));
+            Assert.Contains("50", Assert.Throws<Exception>(() => Validation.ValidateTxtBackendName(new string('a', 51))).Message);
             Validation.ValidateTxtSVal(new string('a', 200));
             Assert.Throws<Exception>(() => Validation.ValidateTxtSVal(new string('a', 201)));
             Assert.Throws<Exception>(() => Validation.ValidateTxtOrder(""));
@@ -193,6 +194,9 @@ namespace WeltaRiaEditor.Screens.Tests
             status.Clear();
             status.Update("next");
             Assert.Equal("next", list.Items[0].Text);
+            status.Update(new InvalidOperationException("boom"));
+            status.Update("after");
+            Assert.Equal("after", list.Items[list.Items.Count - 1].Text);
         }
 
         private class ExtraFieldsDataAccess : System.Runtime.Remoting.Proxies.RealProxy
