@@ -74,6 +74,23 @@ public class AxisAndDataTests
             Assert.Equal(i * 10.0, (double)labels[i].Value);
             Assert.Equal(20 + i * 100, labels[i].Location.X, 3);
         }
+
+        // A range wholly below zero is labelled from the step below zero down to its start.
+        AxisLabels negative = new NumbericLabelBuilder(new ScaleInfo(AxisScaleTypes.Auto, -50, -10, 10), style,
+            new RectangleF(0, 0, 500, 100)).GetInstance();
+        Assert.Equal(5, negative.Count);
+        Assert.Equal(-50.0, (double)negative[4].Value);
+    }
+
+    [Fact]
+    public void StringLabels_FittedToTheBorder_NameEachTickOnceFromTheFirst()
+    {
+        XYAxisStyle style = new XYAxisStyle { AxisType = AxisTypes.Horizontal };
+        AxisLabels labels = new StringLabelBuilder(new ScaleInfo(AxisScaleTypes.Auto, 0, 3, 1), style,
+            new[] { "a", "b", "c" }, new RectangleF(0, 0, 300, 100), true).GetInstance();
+
+        Assert.Equal(3, labels.Count);
+        Assert.Equal(new object[] { "a", "b", "c" }, new[] { labels[0].Value, labels[1].Value, labels[2].Value });
     }
 
     [Fact]
@@ -213,6 +230,8 @@ public class AxisAndDataTests
         LabelFormat number = new LabelFormat { Decimals = "2", Format = FormatType.Number, MultiNumber = 100 };
         Assert.Equal(250.0.ToString("N2"), number.DoubleConvert(2.5));
         Assert.Equal(1234.5.ToString("N2"), number.Convert("12.345"));
+        // The default general format still applies the multiplier.
+        Assert.Equal("250", new LabelFormat { MultiNumber = 100 }.DoubleConvert(2.5));
 
         // Decimal drops the fraction and pads to the decimals as digits.
         LabelFormat whole = new LabelFormat { Decimals = "3", Format = FormatType.Decimal };
