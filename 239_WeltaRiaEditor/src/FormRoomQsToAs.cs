@@ -238,6 +238,7 @@ namespace WeltaRiaEditor
 
 			frm = new FormRoomAnswers(oA.AnswerID, m_iQuestionID, m_AO);
 			frm.ShowDialog(this);
+			frm.Dispose();
 			// The lists are reloaded after the answer editor closes, so any unsaved moves are
 			// lost. That is why the callers run CheckDirty first.
 			Initialize();
