@@ -62,6 +62,22 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
+        public void ProgressDialogShowsTheWorksFailureAndClosesWithoutAResult()
+        {
+            var dialog = new FormThreadedProgressDialog((s, e) => { throw new InvalidOperationException("The table is locked."); }, null);
+            var said = MessageBoxCloser.Answer(() =>
+            {
+                dialog.Show();
+                for (var until = DateTime.Now.AddSeconds(10); dialog.Visible && DateTime.Now < until; )
+                    Application.DoEvents();
+            }, f => DialogResult.OK);
+            Assert.Equal(new[] { "The table is locked." }, said);
+            Assert.False(dialog.Visible);
+            Assert.False(dialog.WasCancelled);
+            Assert.Null(dialog.Result);
+        }
+
+        [Fact]
         public void ValidationRefusesBlankLongAndNonNumericFields()
         {
             Assert.Equal(TemplatesLogicCore.Strings.TheNameIsRequired, Assert.Throws<Exception>(() => Validation.ValidateTxtName("")).Message);
