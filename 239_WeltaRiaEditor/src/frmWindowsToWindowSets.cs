@@ -398,10 +398,8 @@ namespace WeltaRiaEditor
 			try
 			{
 			using (SqlConnection pplusConn = _appObject.GetOpenBrandPPConnection())
+			using (SqlTransaction trans = pplusConn.BeginTransaction())
 			{
-				SqlTransaction trans = pplusConn.BeginTransaction();
-				try
-				{
 				using (SqlCommand sqlCmd = new SqlCommand(SQLCMD, pplusConn, trans))
 				{
 					sqlCmd.CommandType = System.Data.CommandType.Text;
@@ -453,12 +451,6 @@ namespace WeltaRiaEditor
 					}
 				}
 				trans.Commit();
-				}
-				catch
-				{
-					try { trans.Rollback(); } catch {}
-					return false;
-				}
 			}
 			}
 			catch
