@@ -11,7 +11,6 @@ namespace WeltaRiaEditor
 	{
 
 		private int iWindowSetID;
-		private SqlTransaction pplusTrans;
 		private WeltaRiaEditor.EditorAppObject _appObject;
 		private Guid gGroupID;		
 		private System.Windows.Forms.Button butCancel;
@@ -166,31 +165,23 @@ namespace WeltaRiaEditor
 			{
 				using (SqlTransaction pplusTx = pplusConn.BeginTransaction())
 				{
-					pplusTrans = pplusTx;
-					try
+					DeleteDimensionStandardQuestions(gGroupID, pplusConn, pplusTx);
+					// Save checked dimensions
+					foreach (CheckBoxTag cBag in checkedListBox1.Items)
 					{
-						DeleteDimensionStandardQuestions(gGroupID, pplusConn);
-						// Save checked dimensions
-						foreach (CheckBoxTag cBag in checkedListBox1.Items)
+						if (cBag.csChecked == CheckState.Checked && cBag.cbType == CheckBoxEnum.Dimension) 
 						{
-							if (cBag.csChecked == CheckState.Checked && cBag.cbType == CheckBoxEnum.Dimension) 
-							{
-								// add dimension.
-								AddDimension(cBag.gID, gGroupID, pplusConn);
-							}					
-						}
-						pplusTx.Commit();
+							// add dimension.
+							AddDimension(cBag.gID, gGroupID, pplusConn, pplusTx);
+						}					
 					}
-					finally
-					{
-						pplusTrans = null;
-					}
+					pplusTx.Commit();
 				}
 			}
 			return true;
 		}
 
-		private void AddDimension(Guid DimensionID, Guid GroupID, SqlConnection pplusConn)
+		private void AddDimension(Guid DimensionID, Guid GroupID, SqlConnection pplusConn, SqlTransaction pplusTx)
 		{
 			SqlDataAdapter pplusAdap;
 			DataSet pplusDS;
@@ -202,7 +193,7 @@ namespace WeltaRiaEditor
 			{
 				pplusCmd.CommandType = System.Data.CommandType.Text;
 				pplusCmd.Parameters.AddWithValue("@GroupID", noGuid);
-				pplusCmd.Transaction = pplusTrans;
+				pplusCmd.Transaction = pplusTx;
 				pplusAdap = new SqlDataAdapter(pplusCmd);			
 				SqlCommandBuilder cb = new SqlCommandBuilder(pplusAdap);
 				pplusDS = new DataSet();
@@ -217,13 +208,13 @@ namespace WeltaRiaEditor
 			}
 		}
 
-        private void DeleteDimensionStandardQuestions(Guid GroupID, SqlConnection pplusConn)
+        private void DeleteDimensionStandardQuestions(Guid GroupID, SqlConnection pplusConn, SqlTransaction pplusTx)
 		{       
 			String sqlString = "delete from WindowSetStandardGroupToDimension where groupid = @GroupID";
 			using (SqlCommand pplusCmd = new SqlCommand(sqlString, pplusConn))
 			{
 				pplusCmd.Parameters.AddWithValue("@GroupID", gGroupID);
-				pplusCmd.Transaction = pplusTrans;
+				pplusCmd.Transaction = pplusTx;
 				pplusCmd.ExecuteNonQuery();
 			}
 		}

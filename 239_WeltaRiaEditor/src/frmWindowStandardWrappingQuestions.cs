@@ -20,7 +20,6 @@ namespace WeltaRiaEditor
 		private System.Windows.Forms.CheckedListBox checkedListBox1;
 		
 		private System.Guid gGroupID;
-		private SqlTransaction _saveTransaction;
 		private System.Windows.Forms.Button butSelection;
 		private System.ComponentModel.Container components = null;
 
@@ -186,26 +185,20 @@ namespace WeltaRiaEditor
 		{
 			using (SqlConnection pplusConn = _appObject.GetOpenBrandPPConnection())
 			{
-				_saveTransaction = pplusConn.BeginTransaction();
-				try
+				using (SqlTransaction pplusTx = pplusConn.BeginTransaction())
 				{
 					//delete all current wrapping questions for the group
-					DeleteWindowStandardWrappingQuestions(this.gGroupID, pplusConn);
+					DeleteWindowStandardWrappingQuestions(this.gGroupID, pplusConn, pplusTx);
 
 					foreach (frmWindowStandardWrappingQuestions.CheckBoxTag cbItem in checkedListBox1.Items)
 					{
 						if (cbItem.csChecked == CheckState.Checked)
 						{
 							if (cbItem.cbType == CheckBoxEnum.Question)
-								AddQuestion(cbItem.gID, gGroupID, pplusConn);
+								AddQuestion(cbItem.gID, gGroupID, pplusConn, pplusTx);
 						}
 					}
-					_saveTransaction.Commit();
-				}
-				finally
-				{
-					_saveTransaction.Dispose();
-					_saveTransaction = null;
+					pplusTx.Commit();
 				}
 			}
 			return true;
@@ -216,7 +209,7 @@ namespace WeltaRiaEditor
 		/// </summary>
 		/// <param name="QuestionID"></param>
 		/// <param name="GroupID"></param>
-		private void AddQuestion(System.Guid QuestionID, System.Guid GroupID, SqlConnection pplusConn)
+		private void AddQuestion(System.Guid QuestionID, System.Guid GroupID, SqlConnection pplusConn, SqlTransaction pplusTx)
 		{
 			// This select only gives the command builder the schema for its INSERT. Any rows it
 			// returns stay unchanged, so Update writes only the new row.
@@ -224,7 +217,7 @@ namespace WeltaRiaEditor
 			using (SqlCommand m_cmdTemp = new SqlCommand(m_strSQLCMD + System.Guid.Empty.ToString() + "'", pplusConn))
 			{
 				m_cmdTemp.CommandType = System.Data.CommandType.Text;
-				m_cmdTemp.Transaction = _saveTransaction;
+				m_cmdTemp.Transaction = pplusTx;
 				SqlDataAdapter m_DA = new SqlDataAdapter(m_cmdTemp);
 				SqlCommandBuilder m_CB = new SqlCommandBuilder(m_DA);
 				DataSet m_DS = new DataSet();
@@ -245,14 +238,14 @@ namespace WeltaRiaEditor
         /// Deletes the wrapping questions from the window standard group
         /// </summary>
         /// <param name="GroupID"></param>
-        private void DeleteWindowStandardWrappingQuestions(System.Guid GroupID, SqlConnection pplusConn)
+        private void DeleteWindowStandardWrappingQuestions(System.Guid GroupID, SqlConnection pplusConn, SqlTransaction pplusTx)
         {
             // Clears every link row for gGroupID so the save can insert the ticked set again.
             string sDeleteStatement = "delete from WindowStandardGroupToWrapQuestion where groupid = @GroupID";
 
             using (SqlCommand dbCommand = new SqlCommand(sDeleteStatement, pplusConn))
             {
-                dbCommand.Transaction = _saveTransaction;
+                dbCommand.Transaction = pplusTx;
                 dbCommand.Parameters.AddWithValue("@GroupID", this.gGroupID);
                 dbCommand.ExecuteNonQuery();
             }
