@@ -22,7 +22,6 @@ namespace WeltaRiaEditor
         private const string DEFAULT_PREFIX = "Default";
 
         private bool m_bDeleteEmptyRows;
-        private bool m_bSaveFailed;
         private bool m_bLoading;
         private List<string> m_lKeyColumn;
         private string m_sOriginalCellValue;
@@ -87,8 +86,7 @@ namespace WeltaRiaEditor
                             // m_eCultureInfo still hold the previous selection. The edits are
                             // therefore written to the table, locale and database they were made
                             // in.
-                            SaveData();
-                            if (m_bSaveFailed)
+                            if (!SaveData())
                                 cboTable.SelectedItem = m_eCurrentTable;
                             else
                                 LoadData();
@@ -120,8 +118,7 @@ namespace WeltaRiaEditor
                     switch (ZALDETIABox.Show("Do you want to save your current changes?", "Dirty data", MessageBoxButtons.YesNoCancel))
                     {
                         case DialogResult.Yes:
-                            SaveData();
-                            if (m_bSaveFailed)
+                            if (!SaveData())
                                 cboCulture.SelectedItem = m_eCultureInfo;
                             else
                                 LoadData();
@@ -148,8 +145,7 @@ namespace WeltaRiaEditor
                 switch (ZALDETIABox.Show("Do you want to save your current changes before exiting?", "Dirty data", MessageBoxButtons.YesNoCancel))
                 {
                     case DialogResult.Yes:
-                        SaveData();
-                        if (m_bSaveFailed)
+                        if (!SaveData())
                             DialogResult = DialogResult.None;
                         break;
                     case DialogResult.No:
@@ -174,8 +170,7 @@ namespace WeltaRiaEditor
                 sortedColumn = dgvTranslation.SortedColumn.Name;
             }
 
-            SaveData();
-            if (m_bSaveFailed)
+            if (!SaveData())
                 return;
             LoadData();
 
@@ -716,14 +711,13 @@ namespace WeltaRiaEditor
             return displayName;
         }
 
-        private void SaveData()
+        private bool SaveData()
         {
             try
             {
                 // Reset on every save. SaveToDatabase sets it when a saved row has all
                 // translations empty.
                 m_bDeleteEmptyRows = false;
-                m_bSaveFailed = false;
                 using (SqlConnection conn = GetOpenConnection())
                 {
                     // Create a transaction on our entire save so that if we fail on any
@@ -756,10 +750,10 @@ namespace WeltaRiaEditor
                         catch { }
                     }
                 }
+                return true;
             }
             catch (Exception ex)
             {
-                m_bSaveFailed = true;
                 ZALDETIABox.Show("There was an error saving to the database:" + Environment.NewLine + ex.Message, "Save error");
                 // m_oSaveTransaction is a field that keeps the transaction from an earlier save,
                 // so it may already be committed or finished. Rollback then throws
@@ -772,6 +766,7 @@ namespace WeltaRiaEditor
                     }
                     catch (InvalidOperationException) { }
                 }
+                return false;
             }
         }
 
