@@ -392,11 +392,7 @@ namespace WeltaRiaEditor
 					}
             }
 
-            IncOrig.Clear();
-            foreach (Window o in Inc)
-            {
-                IncOrig.Add(o);
-            }
+            IncOrig = new WindowList(Inc);
 
             this.bDirty = false;
             MessageBox.Show("Stacking Inclusions have been saved.", "Saved");
