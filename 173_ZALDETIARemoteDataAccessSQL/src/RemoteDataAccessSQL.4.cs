@@ -400,12 +400,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             cmdWhere.Parameters.AddWithValue("@ClientID", parentClientID);
                             where += "AND Clients.ClientID <> @ClientID ";
                         }
-
-                        if (!isManufacturer && !cmdWhere.Parameters.Contains("@UserID"))
-                        {
-                            cmdWhere.Parameters.AddWithValue("@UserID", UserID);
-                            where += "AND UsersToClients.UserID = @UserID ";
-                        }
                     }
 
                     where += "ORDER BY Clients.IntegrationID";
