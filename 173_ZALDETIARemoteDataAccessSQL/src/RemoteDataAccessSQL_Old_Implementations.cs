@@ -114,8 +114,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             row["IsDefault"] = Convert.ToBoolean(PB.Value);
                             DS.Tables[0].Rows.Add(row);
                         }
-                        DA.InsertCommand = cmdBuilder.GetInsertCommand();
-                        DA.InsertCommand.Transaction = oTransaction;
                         DA.Update(DS, "ClientsToPriceBooks");
                     }
                 }
