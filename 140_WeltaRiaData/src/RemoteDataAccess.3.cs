@@ -40,7 +40,6 @@ namespace WeltaRia.Data
                 // DataSet, so Tables[0] always refers to the current query's result.
                 using (var conn = this.GetSQLConnection())
                 {
-                    try
                     {
                         SqlCommand oCommand;
                         SqlDataAdapter adapter;
@@ -153,8 +152,6 @@ namespace WeltaRia.Data
                             }
                         }
                     }
-                    catch
-                    { throw; }
                 }
                 return oSG;
             }
@@ -893,7 +890,6 @@ namespace WeltaRia.Data
             lock (this.m_sLocker)
             {
                 ArrayList glist = new System.Collections.ArrayList();
-                try
                 {
                     using (SqlConnection conn = this.GetSQLConnection())
                     {
@@ -930,10 +926,6 @@ namespace WeltaRia.Data
                             }
                         }
                     }
-                }
-                catch
-                {
-                    throw;
                 }
                 return glist;
             }
