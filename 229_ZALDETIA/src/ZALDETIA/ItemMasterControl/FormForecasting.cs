@@ -78,14 +78,17 @@ namespace ZALDETIA.ItemMasterControl
                     _preferences.ScanPreferencesEnum = ScanPreferencesEnum.FORECASTING;
                 }
 
+                // A maximized or minimized form saves its normal bounds.
+                System.Drawing.Rectangle oBounds = this.WindowState == FormWindowState.Normal ? this.Bounds : this.RestoreBounds;
+
                 ScanPreferences oFormHeightPref = new ScanPreferences();
                 oFormHeightPref.Name = PREF_FORM_HEIGHT;
-                oFormHeightPref.Value = (this.WindowState == FormWindowState.Normal ? this.Height : this.RestoreBounds.Height).ToString();
+                oFormHeightPref.Value = oBounds.Height.ToString();
                 _preferences.Add(oFormHeightPref);
 
                 ScanPreferences oFormWidthPref = new ScanPreferences();
                 oFormWidthPref.Name = PREF_FORM_WIDTH;
-                oFormWidthPref.Value = (this.WindowState == FormWindowState.Normal ? this.Width : this.RestoreBounds.Width).ToString();
+                oFormWidthPref.Value = oBounds.Width.ToString();
                 _preferences.Add(oFormWidthPref);
 
                 ScanPreferences oFormMaximizedPref = new ScanPreferences();
@@ -96,12 +99,12 @@ namespace ZALDETIA.ItemMasterControl
 
                 ScanPreferences oFormLeftPref = new ScanPreferences();
                 oFormLeftPref.Name = PREF_FORM_LEFT;
-                oFormLeftPref.Value = (this.WindowState == FormWindowState.Normal ? this.Left : this.RestoreBounds.Left).ToString();
+                oFormLeftPref.Value = oBounds.Left.ToString();
                 _preferences.Add(oFormLeftPref);
 
                 ScanPreferences oFormTopPref = new ScanPreferences();
                 oFormTopPref.Name  = PREF_FORM_TOP;
-                oFormTopPref.Value = (this.WindowState == FormWindowState.Normal ? this.Top : this.RestoreBounds.Top).ToString();
+                oFormTopPref.Value = oBounds.Top.ToString();
                 _preferences.Add(oFormTopPref);
 
                 if (m_oDA != null)
