@@ -360,6 +360,7 @@ namespace ZALDETIA.InventoryManager
 
 			TransactionMasterControl itsMasterControl = new TransactionMasterControl();
 			itsMasterControl.Initialize(false);
+			itsMasterControl.TabPageClose += new EventHandler(CloseJournalTab);
 			itsMasterControl.Dock = DockStyle.Fill;
 			TabPage tspi = new TabPage();
 			tspi.Name = "oTSPI";
@@ -412,8 +413,6 @@ namespace ZALDETIA.InventoryManager
 			{
 				ZALDETIA.BaseControls.TagObject obj = new ZALDETIA.BaseControls.TagObject(itm.ItemID, item.Location);
 				control.AddTabStripPanelJournal(itm.Code, -1, obj, transctrlJournal);
-				control.TabPageClose -= new EventHandler(CloseJournalTab);
-				control.TabPageClose += new EventHandler(CloseJournalTab);
 			}
 		}
 
@@ -434,8 +433,6 @@ namespace ZALDETIA.InventoryManager
 				// journals for one item exist side by side.
 				ZALDETIA.BaseControls.TagObject obj = new ZALDETIA.BaseControls.TagObject(itm.ItemID, "Item Master");
 				control.AddTabStripPanelJournal(itm.Code, -1, obj, transctrlJournal);
-				control.TabPageClose -= new EventHandler(CloseJournalTab);
-				control.TabPageClose += new EventHandler(CloseJournalTab);
 			}
 		}
 
@@ -454,8 +451,6 @@ namespace ZALDETIA.InventoryManager
 			{
 				ZALDETIA.BaseControls.TagObject obj = new ZALDETIA.BaseControls.TagObject(itm.ItemID, "All Locations");
 				control.AddTabStripPanelJournal(itm.Code, -1, obj, transctrlJournal);
-				control.TabPageClose -= new EventHandler(CloseJournalTab);
-				control.TabPageClose += new EventHandler(CloseJournalTab);
 			}
 		}
 
