@@ -860,7 +860,6 @@ namespace ZALDETIA.InventoryManager
 
             this.Cursor = Cursors.Default;
 			frmReport.ShowDialog(this);
-			frmReport.ViewReport -= new ChooseReport.OnViewReportHandler(ViewReport);
 			frmReport.Dispose();
 		}
 
