@@ -541,12 +541,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 case ConditionTypes.Search:
                 case ConditionTypes.Like:
-                    sReturnVal = GetLikeNotLikeCondition(true, variablePortion, answerPortion, false).Replace("{", "{{").Replace("}", "}}");
-                    break;
+                    return GetLikeNotLikeCondition(true, variablePortion, answerPortion, false);
                 case ConditionTypes.DontSearch:
                 case ConditionTypes.NotLike:
-                    sReturnVal = GetLikeNotLikeCondition(false, variablePortion, answerPortion, false).Replace("{", "{{").Replace("}", "}}");
-                    break;
+                    return GetLikeNotLikeCondition(false, variablePortion, answerPortion, false);
                 case ConditionTypes.ExcludeZero:
                     // ExcludeZero wraps the comparison in a "= 0" test. For example, variable x
                     // and answer 4 give "x <op> 4 = 0", where <op> comes from the condition type's
