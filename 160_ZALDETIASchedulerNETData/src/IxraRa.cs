@@ -195,7 +195,6 @@ namespace ZALDETIA.SchedulerNET.Data
 					info.UserID = Convert.ToString(reader["UserID"]);
 				}
 			}
-			catch { throw; }
 			finally
 			{
 				if(reader != null)
@@ -313,7 +312,6 @@ namespace ZALDETIA.SchedulerNET.Data
 					info.UserID = Convert.ToString(reader["UserID"]);
 				}
 			}
-			catch{ throw; }
 			finally
 			{
 				if(reader != null)
