@@ -1027,10 +1027,7 @@ namespace ZALDETIA.EvlaRa
             LogInfo("Client socket receive timeout: " + m_oClientSocket.ReceiveTimeout.ToString());
             LogInfo("Client socket send timeout: " + m_oClientSocket.SendTimeout.ToString());
 
-            // The socket is IPv4-only, so the first IPv4 address the resolver returns is used,
-            // falling back to the first address when there is none.
-            IPAddress[] oAddresses = Dns.GetHostAddresses(m_sRemoteHost);
-            IPEndPoint oIPEndPoint = new IPEndPoint(Array.Find(oAddresses, a => a.AddressFamily == AddressFamily.InterNetwork) ?? oAddresses[0], m_iRemotePort);
+            IPEndPoint oIPEndPoint = new IPEndPoint(GetRemoteHostAddress(), m_iRemotePort);
 
             try
             {
@@ -2113,6 +2110,16 @@ namespace ZALDETIA.EvlaRa
         }
 
         /// <summary>
+        /// The sockets are IPv4-only, so the first IPv4 address the resolver returns for the remote
+        /// host is used, falling back to the first address when there is none.
+        /// </summary>
+        private IPAddress GetRemoteHostAddress()
+        {
+            IPAddress[] oAddresses = Dns.GetHostAddresses(m_sRemoteHost);
+            return Array.Find(oAddresses, a => a.AddressFamily == AddressFamily.InterNetwork) ?? oAddresses[0];
+        }
+
+        /// <summary>
         /// Acquires a socket for a passive mode client connection and 
         /// returns that socket to the calling entity.
         /// </summary>
@@ -2242,8 +2249,7 @@ namespace ZALDETIA.EvlaRa
                 // in the PASV reply. A server behind NAT often advertises a private address that
                 // cannot be reached from here. The address from the reply is used only when the
                 // DNS lookup throws.
-                IPAddress[] oAddresses = Dns.GetHostAddresses(m_sRemoteHost);
-                oIPEndPoint = new IPEndPoint(Array.Find(oAddresses, a => a.AddressFamily == AddressFamily.InterNetwork) ?? oAddresses[0], port);
+                oIPEndPoint = new IPEndPoint(GetRemoteHostAddress(), port);
             }
             catch (Exception)
             {
