@@ -233,12 +233,16 @@ namespace ZALDETIA.SchedulerNET.Tests
             data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Description changed from Hinge to Brass hinge", 0, 0));
             data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Main: Reorder point changed from 5 to 10", 0, 0));
             data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Standard cost updated", 0, 0));
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Item 42: Ship to bin changed from A1", 0, 0));
 
-            using (TransactionControl.TransactionControl control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, true))
+            TransactionControl.TransactionControl control = null;
+            string error = MessageBoxCloser.Run(() => control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, true));
+            using (control)
             {
+                Assert.Null(error);
                 VirtualListView list = Find<VirtualListView>(control, "listTransactions");
                 Dictionary<string, string[]> rows = new Dictionary<string, string[]>();
-                for (int i = 0; i < 3; i++)
+                for (int i = 0; i < 4; i++)
                 {
                     ListViewItem row = list.Items[i];
                     rows[row.SubItems[2].Text] = new[] { row.SubItems[3].Text, row.SubItems[5].Text, row.SubItems[6].Text };
@@ -248,6 +252,7 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "Description", "Hinge", "Brass hinge" }, rows["Description changed from Hinge to Brass hinge"]);
                 Assert.Equal(new[] { "Reorder point", "5", "10" }, rows["Main: Reorder point changed from 5 to 10"]);
                 Assert.Equal(new[] { "Standard cost", "", "" }, rows["Standard cost updated"]);
+                Assert.Equal("Ship to bin", rows["Item 42: Ship to bin changed from A1"][0]);
             }
         }
 

@@ -44,20 +44,5 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "9", "10" }, new[] { cell(0, 5), cell(1, 5) });
             }
         }
-
-        [Fact]
-        public void AnItemMasterChangeWhoseFieldNameHoldsToLoadsWithItsFieldName()
-        {
-            RecordingDataAccess data = RecordingDataAccess.Configured("");
-            data.Journal.Add(new InventoryTransaction { TransactionID = 1, ItemID = 42, DocumentType = InventoryTransactionDocType.ItemMaster, ChangedDate = DateTime.Today, Reason = "Item 42: Ship to bin changed from A1" });
-            TransactionControl.TransactionControl control = null;
-            string error = MessageBoxCloser.Run(() => control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, true));
-            using (control)
-            {
-                VirtualListView list = (VirtualListView)control.Controls.Find("listTransactions", true)[0];
-                Assert.Null(error);
-                Assert.Equal("Ship to bin", list.Items[0].SubItems[3].Text);
-            }
-        }
     }
 }
