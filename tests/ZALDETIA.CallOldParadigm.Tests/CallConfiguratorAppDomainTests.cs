@@ -15,88 +15,46 @@ namespace ZALDETIA.CallOldParadigm.Tests
         [Fact]
         public void ANewLineIsMadeByTheConfiguratorInItsOwnAppDomain()
         {
-            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-            Directory.CreateDirectory(folder);
-            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
-            try
+            WithANewLine((callConfigurator, parameters, folder) =>
             {
-                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
-                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
-                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Assert.Contains("<wid Value=\"12\" />", parameters.LineItemMaster.UnitConfiguration);
                 Assert.Equal("Double Hung, White", parameters.LineItemMaster.LineItems[0].Description);
                 // Its price and PK version come back across the domain with it.
                 Assert.Equal(100f, parameters.LineItemMaster.LineItems[0].DealerPrice);
                 Assert.Equal(101, parameters.LineItemMaster.PKVersionNumber);
-            }
-            finally
-            {
-                System.Data.SQLite.SQLiteConnection.ClearAllPools();
-                Directory.Delete(folder, true);
-                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
-            }
+            });
         }
 
         /// <summary>A line loaded from its unit configuration crosses the domain as its serialization and is made again from that configuration at quantity 1, not run through the stock unit copy.</summary>
         [Fact]
         public void ALineLoadedFromItsUnitConfigurationInItsOwnAppDomainStartsAtQuantityOne()
         {
-            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-            Directory.CreateDirectory(folder);
-            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
-            try
+            WithANewLine((callConfigurator, parameters, folder) =>
             {
-                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
-                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
-                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
                 line.Quantity = 5;
                 Assert.True(callConfigurator.LoadNewLineItemMasterFromUnitConfig(ref line, Guid.Empty));
                 Assert.Equal(1f, line.Quantity);
                 Assert.Contains("<wid Value=\"12\" />", line.UnitConfiguration);
-            }
-            finally
-            {
-                System.Data.SQLite.SQLiteConnection.ClearAllPools();
-                Directory.Delete(folder, true);
-                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
-            }
+            });
         }
 
         [Fact]
         public void TheBOMTheConfiguratorWritesInItsOwnAppDomainComesBackOnTheLinesSerialization()
         {
-            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-            Directory.CreateDirectory(folder);
-            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
-            try
+            WithANewLine((callConfigurator, parameters, folder) =>
             {
-                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
-                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
-                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
                 // The line crosses as its serialization, the configurator fills each item's BOMXML on it and the caller reads it back.
                 Assert.Equal("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItemBOMs></MultiLevelBillOfMaterials>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
-            }
-            finally
-            {
-                System.Data.SQLite.SQLiteConnection.ClearAllPools();
-                Directory.Delete(folder, true);
-                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
-            }
+            });
         }
 
         [Fact]
         public void ACopyOfALineWhosePKIsGoneFailsWithTheConfiguratorsMessageFromItsOwnAppDomain()
         {
-            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-            Directory.CreateDirectory(folder);
-            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
-            try
+            WithANewLine((callConfigurator, parameters, folder) =>
             {
-                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
-                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
-                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 // The PK's brand versions are gone: the configurator's start refuses in its domain, and 016 ends the copy with its message.
                 using (DbConnection connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + folder + "BrabeRen.db3"))
                 using (DbCommand command = connection.CreateCommand())
@@ -109,6 +67,21 @@ namespace ZALDETIA.CallOldParadigm.Tests
 
                 Assert.False(callConfigurator.UpdateLIMForCopy(copy));
                 Assert.Equal("There are no PK versions.", copy.ErrorMessage);
+            });
+        }
+
+        /// <summary>Runs test on the line the configurator made in its own domain for window set 7, in a brand folder removed afterwards.</summary>
+        private static void WithANewLine(Action<CallConfigurator, CallConfiguratorNewParams, string> test)
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                test(callConfigurator, parameters, folder);
             }
             finally
             {
