@@ -50,12 +50,7 @@ namespace Valdezo.Charts.Multiple
      throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}","index",index.ToString()));
     this[index].PropertiesChanged-=new EventHandler(SeriesPropertiesChanged);
     InnerArray[index]=value;
-    value.PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
-    ((Valdezo.Glib.Design.ISupportWebMode)value.FillStyle).WebMode=webMode;
-    if (value.Name==null)
-     value.Name="Series#" + index;
-    OnChanged();
-    OnSeriesChanged(EventArgs.Empty);
+    OnAdd(index);
    }
   }
   object IList.this[int index]
@@ -116,7 +111,7 @@ namespace Valdezo.Charts.Multiple
   public int Add(MultipleProperties item)
   {
    int index=InnerArray.Add(item);
-   OnAdd();
+   OnAdd(index);
    return index;
   }
 
@@ -125,7 +120,7 @@ namespace Valdezo.Charts.Multiple
    // OnAdd reads the item back as MultipleProperties. An item of any other type is appended first
    // and then fails the cast.
    int index=InnerArray.Add(item);
-   OnAdd();
+   OnAdd(index);
    return index;
   }
 
@@ -214,22 +209,22 @@ namespace Valdezo.Charts.Multiple
   int IList.Add(object item)
   {
    int index=InnerArray.Add(item);
-   OnAdd();
+   OnAdd(index);
    return index;
   }
   private void OnRemove()
   {
   }
   /// <summary>
-  /// OnAdd always works on the last element, so it must run right after the item is appended.
+  /// OnAdd works on the element at index, so it must run right after the item is stored there.
   /// </summary>
-  private void OnAdd()
+  private void OnAdd(int index)
   {
-   this[Count-1].PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
-   ((Valdezo.Glib.Design.ISupportWebMode)this[Count-1].FillStyle).WebMode=webMode;
+   this[index].PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
+   ((Valdezo.Glib.Design.ISupportWebMode)this[index].FillStyle).WebMode=webMode;
    // A series with no name gets its position, e.g. the third series becomes "Series#2".
-   if (this[Count-1].Name==null)
-    this[Count-1].Name="Series#" + (Count-1);
+   if (this[index].Name==null)
+    this[index].Name="Series#" + index;
    OnChanged();
    OnSeriesChanged(EventArgs.Empty);
   }
