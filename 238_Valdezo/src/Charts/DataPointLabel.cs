@@ -495,16 +495,7 @@ namespace Valdezo.Charts
 
 			// The 3D point is projected to the screen first, so the offsets are applied in
 			// screen space.
-			StringFormat format=new StringFormat();
-			PointF point=this.ConvertPoint(pt.X,pt.Y,pt.Z,plot3D);
-		
-			txt=CustomFormat.ToString(txt);
-			point=DataPointAlignment(point,point,Voffset,Hoffset,align ,format,txt,font,g);
-
-			SolidBrush brush=new SolidBrush(color);
-			g.DrawString(txt,font,brush,point,format);
-			brush.Dispose();
-			format.Dispose();
+			DrawDataPoint(g,txt,font,color,align,Voffset,Hoffset,this.ConvertPoint(pt.X,pt.Y,pt.Z,plot3D));
 		}
 		/// <summary>
 		/// Draw data points
@@ -754,27 +745,9 @@ namespace Valdezo.Charts
 
 		private void DrawDataPointWithBackgroud(System.Drawing.Graphics g,Valdezo.Glib.Drawing.Drawing3D.Graphics3D plot3D,DataPointStyle style,string txt,Point3DF point)
 		{	
-			StringFormat format=new StringFormat();
-
-			txt=CustomFormat.ToString(txt);
-			SizeF txtMeasureSize=g.MeasureString(txt,style.Font);
-
 			// The 3D point is projected to the screen, and the background and the text are both
-			// placed from that screen point.
-			PointF pointF=this.ConvertPoint(point.X,point.Y,point.Z ,plot3D);
-			
-			// As in the 2D overload, the bound is taken from the unaligned point because
-			// GetDataPointAlignmentBound applies the offsets itself.
-			RectangleF rect=this.GetDataPointAlignmentBound(pointF,txtMeasureSize,VerticalOffSet,HorizontalOffSet  ,style.Alignment);
-			pointF=DataPointAlignment(pointF,pointF,VerticalOffSet,HorizontalOffSet ,style.Alignment ,format ,txt,style.Font,g);
-			
-			style.BackgroundObject.ApplyBackgroundStyle(g,(RectangleF)Rectangle.Round(rect));
-			style.BackgroundObject.BorderObject.ApplyBorder(g,style.BackgroundObject.Alpha ,Rectangle.Round(rect));
-
-			SolidBrush brush=new SolidBrush(style.ForeColor);
-			g.DrawString(txt,style.Font,brush,pointF,format);
-			brush.Dispose();
-			format.Dispose();
+			// placed from that screen point by the 2D overload.
+			DrawDataPointWithBackgroud(g,style,txt,this.ConvertPoint(point.X,point.Y,point.Z ,plot3D));
 		}
 
 
