@@ -539,17 +539,10 @@ namespace Valdezo
 						labelType = ScaleManager.DetectedVerticalOverlap(
 							plot,g, lbs, this.LabelFormat,this.LabelStyle);
 				}
-				else
-				{
-					// logMin and logMax are set here for a log scale whose label type is not
-					// ValueLabel. The log ValueLabel case sets them below for MapValue; on a log
-					// scale GenerateLabel already gives them as exponents.
-					this.logMin = outMin;
-					this.logMax = outMax;
-				}
 
-				if(this.ScaleType == AxisScaleTypes.Log
-					&& this.LabelType == AxisLabelTypes.ValueLabel)
+				// On any log scale MapValue reads logMin and logMax; GenerateLabel already gives
+				// them as exponents.
+				if(this.ScaleType == AxisScaleTypes.Log)
 				{
 					this.logMin = outMin;
 					this.logMax = outMax;
