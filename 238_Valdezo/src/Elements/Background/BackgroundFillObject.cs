@@ -1013,9 +1013,9 @@ namespace Valdezo.Elements.Background
 						{
 							// Stretch rescales a copy of the image to the path's bounding size.
 							// The texture starts at the path's top-left corner.
-							Bitmap stretched = new Bitmap(backgroundImage, Size.Ceiling(gp.GetBounds(new Matrix()).Size));
+							Bitmap stretched = new Bitmap(backgroundImage, Size.Ceiling(bounds.Size));
 							TextureBrush stretchBrush = new TextureBrush(stretched);
-							stretchBrush.TranslateTransform(gp.GetBounds().X, gp.GetBounds().Y);
+							stretchBrush.TranslateTransform(bounds.X, bounds.Y);
 							g.FillPath(stretchBrush, gp);
 							stretched.Dispose();
 							stretchBrush.Dispose();
@@ -1028,7 +1028,7 @@ namespace Valdezo.Elements.Background
 							solidBrush.Dispose();
 							// The centred image is placed from the bounds position plus half the bounds
 							// size, and is drawn with the alpha attributes.
-							g.DrawImage(backgroundImage, new Rectangle((int)(gp.GetBounds().Left + Size.Ceiling(gp.GetBounds(new Matrix()).Size).Width / 2f - backgroundImage.Width / 2f), (int)(gp.GetBounds().Top + Size.Ceiling(gp.GetBounds(new Matrix()).Size).Height / 2f - backgroundImage.Height / 2f), backgroundImage.Width, backgroundImage.Height), 0, 0, backgroundImage.Width, backgroundImage.Height, GraphicsUnit.Pixel, GetImageAttributes(alpha));
+							g.DrawImage(backgroundImage, new Rectangle((int)(bounds.Left + Size.Ceiling(bounds.Size).Width / 2f - backgroundImage.Width / 2f), (int)(bounds.Top + Size.Ceiling(bounds.Size).Height / 2f - backgroundImage.Height / 2f), backgroundImage.Width, backgroundImage.Height), 0, 0, backgroundImage.Width, backgroundImage.Height, GraphicsUnit.Pixel, GetImageAttributes(alpha));
 						}
 						else
 						{

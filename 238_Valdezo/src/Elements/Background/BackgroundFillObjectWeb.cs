@@ -181,6 +181,7 @@ namespace Valdezo.Elements.Background
                 base.ApplyBackground(g,alpha,gp);
                 return;
             }
+            RectangleF pathBounds = gp.GetBounds();
             if (BackgroundImageStyle != BackgroundImageStyles.Stretch)
             {
                 // Bounds are rounded up with Size.Ceiling, so a 49.2-wide path counts as 50 when
@@ -202,7 +203,7 @@ namespace Valdezo.Elements.Background
                     brush1.Dispose();
                     // The centre offset adds the bounds position to half the bounds size, and
                     // the image is drawn with the given alpha.
-                    g.DrawImage(image, new Rectangle((int)(gp.GetBounds().Left + Size.Ceiling(gp.GetBounds().Size).Width/2f - image.Width/2f),(int)(gp.GetBounds().Top + Size.Ceiling(gp.GetBounds().Size).Height/2f - image.Height/2f),image.Width,image.Height),
+                    g.DrawImage(image, new Rectangle((int)(pathBounds.Left + Size.Ceiling(pathBounds.Size).Width/2f - image.Width/2f),(int)(pathBounds.Top + Size.Ceiling(pathBounds.Size).Height/2f - image.Height/2f),image.Width,image.Height),
                     0,0,image.Width,image.Height,GraphicsUnit.Pixel,GetImageAttributes(alpha));
                 }
             }
@@ -210,9 +211,9 @@ namespace Valdezo.Elements.Background
             {
                 // Stretch resizes the image into a new Bitmap of the rounded-up bounds size and
                 // fills the path with it as a texture.
-                Bitmap stretched = new Bitmap(image,Size.Ceiling(gp.GetBounds().Size));
+                Bitmap stretched = new Bitmap(image,Size.Ceiling(pathBounds.Size));
                 tb = new TextureBrush(stretched);
-                tb.TranslateTransform(gp.GetBounds().X, gp.GetBounds().Y);
+                tb.TranslateTransform(pathBounds.X, pathBounds.Y);
                 g.FillPath(tb,gp);
                 stretched.Dispose();
                 tb.Dispose(); 
