@@ -161,12 +161,12 @@ namespace Valdezo.Charts.Bubble
 				dataSum += datavalue[i];
 			}
 			for (int i = 0;i < datavalue.Length;i++)
-				percent[i] = (datavalue[i] * 100)/dataSum;
+				percent[i] = dataSum != 0 ? (datavalue[i] * 100)/dataSum : 0;
 
 			for (int i = 0;i < datavalue.Length;i++)
 			{
-				bubblesize[i].Width = dataSum != 0 ? (int)(percent[i] * bubblemaxsize.Width / 100.0f) : 0;
-				bubblesize[i].Height = dataSum != 0 ? (int)(percent[i] * bubblemaxsize.Height / 100.0f) : 0;
+				bubblesize[i].Width = (int)(percent[i] * bubblemaxsize.Width / 100.0f);
+				bubblesize[i].Height = (int)(percent[i] * bubblemaxsize.Height / 100.0f);
 			}
 
 			return bubblesize[index];
@@ -187,9 +187,9 @@ namespace Valdezo.Charts.Bubble
 				dataSum += datavalue[i];
 			}
 			for (int i = 0;i < datavalue.Length;i++)
-				percent[i] = (datavalue[i] * 100)/dataSum;
+				percent[i] = dataSum != 0 ? (datavalue[i] * 100)/dataSum : 0;
 
-			return dataSum != 0 ? percent[index] : 0;
+			return percent[index];
 		}
 
 		protected override void Render(Graphics g, Plot plot)
