@@ -63,7 +63,7 @@ namespace Valdezo.Charts.Bar
 		public int Add(BackgroundSeriesStyle item)
 		{
 			int i = InnerArray.Add(item);
-			OnAdd();
+			OnAdd(i);
 			OnChanged();
 			return i;
 		}
@@ -75,7 +75,7 @@ namespace Valdezo.Charts.Bar
 		public int Add(object item)
 		{
 			int i = InnerArray.Add(item);
-			OnAdd();
+			OnAdd(i);
 			OnChanged();
 			return i;
 		}
@@ -127,9 +127,7 @@ namespace Valdezo.Charts.Bar
 
 			Valdezo.Utils.Debug.MDebug.Log(" Addd ");
 			InnerArray.Insert(index, item);
-			this[index].ValueChanged-=this.OnItemValueChanged;
-			this[index].ValueChanged+=this.OnItemValueChanged;
-			((Valdezo.Glib.Design.ISupportWebMode)this[index]).WebMode = owner.WebMode;
+			OnAdd(index);
 			OnChanged();
 		}
 
@@ -165,7 +163,7 @@ namespace Valdezo.Charts.Bar
 		int IList.Add(object item)
 		{
 			int i=InnerArray.Add(item);
-			OnAdd();
+			OnAdd(i);
 			OnChanged();
 			return i;
 		}
@@ -191,12 +189,12 @@ namespace Valdezo.Charts.Bar
 			set{this[index] = (BackgroundSeriesStyle)value;}
 		}
 
-		private void OnAdd()
+		private void OnAdd(int index)
 		{
-			// Wires the new item to Changed and gives it the owner's web mode.
-			this[this.Count-1].ValueChanged-=this.OnItemValueChanged;
-			this[this.Count-1].ValueChanged+=this.OnItemValueChanged;
-			((Valdezo.Glib.Design.ISupportWebMode)this[this.Count-1]).WebMode = owner.WebMode;
+			// Wires the item at index to Changed once and gives it the owner's web mode.
+			this[index].ValueChanged-=this.OnItemValueChanged;
+			this[index].ValueChanged+=this.OnItemValueChanged;
+			((Valdezo.Glib.Design.ISupportWebMode)this[index]).WebMode = owner.WebMode;
 		}
 
 		/// <summary>
@@ -205,11 +203,7 @@ namespace Valdezo.Charts.Bar
 		private void OnAddRange()
 		{
 			for (int i=0; i<this.Count; i++)
-			{
-				this[i].ValueChanged-=this.OnItemValueChanged;
-				this[i].ValueChanged+=this.OnItemValueChanged;
-				((Valdezo.Glib.Design.ISupportWebMode)this[i]).WebMode = owner.WebMode;
-			}
+				OnAdd(i);
 		}
 
 		private void OnChanged()
