@@ -16,26 +16,9 @@ namespace Valdezo.Data.DataSet {
         }
 
         override public void BuildValdezoDataSet(String cType,ref Object builderObject) {
-            int count = 1;
-            int numSeries=1;
-
-            // A one-dimensional array is read as a single series. An ArrayList leaves numSeries
-            // at 1, so its bucket is 1 x Count.
-            if (CheckType(builderObject) == 1) {
-                Array array = (Array)builderObject;
-                if (array.Rank == 1) {
-                    count = array.GetLength(0);
-                } else {
-                    count = array.GetLength(1);
-                    numSeries = array.GetLength(0);
-                }
-            } else if (CheckType(builderObject) == 2) {
-                ArrayList list = (ArrayList)builderObject;
-                count = list.Count;
-            } else {
-                Console.WriteLine("Error");
-                throw new ArgumentException("Unsupported data source type.", "builderObject");
-            }
+            int count;
+            int numSeries;
+            ReadSize(builderObject, out count, out numSeries);
 
             Console.WriteLine("Debug Length = {0},{1}", numSeries, (count).ToString());
             if (cType == "single") {
@@ -58,25 +41,9 @@ namespace Valdezo.Data.DataSet {
         /// so the multi path allocates a 1 x count bucket.
         /// </summary>
         public void BuildValdezoDataSet(String cType, Object builderObject) {
-            int count = 1;
-            int numSeries = 1;
-
-            if (CheckType(builderObject)== 1) {
-                Array array = (Array)builderObject;
-                if (array.Rank == 1) {
-                    count = array.GetLength(0);
-                    numSeries = 1;
-                } else {
-                    count = array.GetLength(1);
-                    numSeries = array.GetLength(0);
-                }
-            } else if (CheckType(builderObject) == 2) {
-                ArrayList list = (ArrayList)builderObject;
-                count = list.Count;
-            } else {
-                Console.WriteLine("Error");
-                throw new ArgumentException("Unsupported data source type.", "builderObject");
-            }
+            int count;
+            int numSeries;
+            ReadSize(builderObject, out count, out numSeries);
             
             if (cType == "single") {
                 arraydata = new ValdezoSingleArray(count);
@@ -90,6 +57,31 @@ namespace Valdezo.Data.DataSet {
             }
 
        }
+
+        /// <summary>
+        /// A one-dimensional array is read as a single series. An ArrayList leaves numSeries at 1,
+        /// so its bucket is 1 x Count.
+        /// </summary>
+        private void ReadSize(Object builderObject, out int count, out int numSeries) {
+            count = 1;
+            numSeries = 1;
+
+            if (CheckType(builderObject) == 1) {
+                Array array = (Array)builderObject;
+                if (array.Rank == 1) {
+                    count = array.GetLength(0);
+                } else {
+                    count = array.GetLength(1);
+                    numSeries = array.GetLength(0);
+                }
+            } else if (CheckType(builderObject) == 2) {
+                ArrayList list = (ArrayList)builderObject;
+                count = list.Count;
+            } else {
+                Console.WriteLine("Error");
+                throw new ArgumentException("Unsupported data source type.", "builderObject");
+            }
+        }
 
         override public ValdezoDataSet GetValdezoDataSet() {
             return arraydata;
