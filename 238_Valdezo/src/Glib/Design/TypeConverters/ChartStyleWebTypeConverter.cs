@@ -98,6 +98,7 @@ namespace Valdezo.Glib.Design.TypeConverters
       }
 
       int myPropCount = myPropCollection.Count;
+      int added =0;
       // The node adds a slot only when it is named and actually present among the chart-browsable
       // properties.
       if (mychartchartstylenode.Equals(string.Empty) || myChartPropCollection.Find(mychartchartstylenode, true) == null)
@@ -108,6 +109,7 @@ namespace Valdezo.Glib.Design.TypeConverters
         // Add 1 for the Chart Properties
         myPropCount++;
         AddSpecialProperties = true;
+        added = 1;
       }
 
       if (multiPropNames != null)
@@ -130,15 +132,13 @@ namespace Valdezo.Glib.Design.TypeConverters
 
         if (AddSpecialProperties)
         {
-          int added =0;
           // This branch runs only when the node was counted above, so the multi names fill the
           // slots from the end when the node is absent.
-          if (!mychartchartstylenode.Equals(string.Empty) && myChartPropCollection.Find(mychartchartstylenode, true) != null)
+          if (added == 1)
           {
             // The node goes in the last slot. The multi names go in the slots before it, in
             // reverse order.
             newProps[myPropCount-1] = myChartPropCollection[mychartchartstylenode];
-            added = 1;
           }
           if (multiPropNames != null && multiPropNames.Length > 0)
           {
