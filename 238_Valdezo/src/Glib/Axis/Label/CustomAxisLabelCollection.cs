@@ -226,10 +226,9 @@ namespace Valdezo.Glib.Axis.Label
 				throw new ArgumentNullException("item");
 			if (!(item is CustomAxisLabelItem))
 				throw new ArgumentException("item must be a Custom Axis Label");
-			// OnAdd below hooks the item once. This path also raises InnerStyleChanged at
+			// The typed Add already hooks the item. This path also raises InnerStyleChanged at
 			// once, whereas the other Add overloads raise it only when an item later changes.
-			int addedItem = this.items.Add(item);
-			OnAdd();
+			int addedItem = this.Add((CustomAxisLabelItem)item);
 			OnStyleChanged(EventArgs.Empty);
 			return addedItem;
 		}
