@@ -88,11 +88,7 @@ namespace Valdezo.Glib.Styles
 
 		public int Add(LineSeriesStyle item) 
 		{
-			int pos = InnerArray.Add(item); 
-			if (item != null)
-				item.ValueChanged += new EventHandler(ItemStyleChanged);
-			OnChanged(); 
-			return pos; 
+			return Add((object)item);
 		}
 
 		public int Add( object item)
