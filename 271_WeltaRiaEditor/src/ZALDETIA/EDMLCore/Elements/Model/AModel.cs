@@ -885,10 +885,13 @@ namespace ZALDETIA.EDMLCore.Elements.Model
                                 AnchorPoints.Clear();
                                 foreach (XmlElement oAnchorNode in oElement.ChildNodes)
                                 {
-                                    // Unlike the other lists, a null result is added here; the
+                                    // As with the other lists, a null result is skipped; the
                                     // cast throws if the connection point read is not an anchor.
                                     AnchorConnectionPoint oNewAnchor = (AnchorConnectionPoint)AConnectionPoint.GetFromEDML(oAnchorNode);
-                                    AnchorPoints.Add(oNewAnchor);
+                                    if (oNewAnchor != null)
+                                    {
+                                        AnchorPoints.Add(oNewAnchor);
+                                    }
                                 }
                                 break;
                             }
