@@ -406,7 +406,7 @@ namespace ZALDETIA.EDMLCore.Elements.Model
                         recalcAngle = true;
                         foreach (ModelToModelDetail oConnection in ModelConnections)
                         {
-                            if (oConnection.ModelB.ChildID == oDetail.ChildID)
+                            if (oConnection.ModelB != null && oConnection.ModelB.ChildID == oDetail.ChildID)
                             {
                                 recalcAngle = false;
                                 break;
@@ -587,7 +587,7 @@ namespace ZALDETIA.EDMLCore.Elements.Model
 
                         foreach (ModelToModelDetail oConnection in ModelConnections)
                         {
-                            if (oConnection.ModelB.ChildID == oDetail.ChildID)
+                            if (oConnection.ModelB != null && oConnection.ModelB.ChildID == oDetail.ChildID)
                             {
                                 bRotateAble = false;
                                 break;
@@ -926,10 +926,10 @@ namespace ZALDETIA.EDMLCore.Elements.Model
             /* family attributes */
             if (ModelConnections.Count > 0)
             {
-                // Left and right come from ModelA of the first and last connections in list order.
-                // Reordering ModelConnections changes which children are reported.
+                // Left comes from ModelA of the first connection and right from ModelB of the last
+                // connection, in list order. Reordering ModelConnections changes which children are reported.
                 ComplexModelChildModelDetail oFirstModel = ModelConnections[0].ModelA;
-                ComplexModelChildModelDetail oLastModel = ModelConnections[ModelConnections.Count - 1].ModelA;
+                ComplexModelChildModelDetail oLastModel = ModelConnections[ModelConnections.Count - 1].ModelB;
                 if (oFirstModel != null && oLastModel != null)
                 {
                     ComplexModelChildModelDetail oLeft = null;
