@@ -745,8 +745,9 @@ namespace WeltaRia.PKTestHarness
             {
                 if (results.Item1.MyBuild.HasData())
                 {
-                    // Loads onto whatever rows are already present. It does not call InitTable or
-                    // ClearTables first.
+                    // Clears the current rows first, so the quote's IDs cannot collide with rows
+                    // already shown.
+                    this.ClearTables();
                     LoadTable(results.Item1.MyBuild.MyBuildData);
                 }
                 else
