@@ -97,18 +97,15 @@ namespace WeltaRia.PKTestHarness
 
                         if (oLineItem.TwoStepMarkupAmt == 0 && oLineItem.TwoStepMarkupPct == 0)
                         {
-                            dTempDiscount += oLineItem.MarkupPct * oLineItem.ListPrice;
+                            dTempDiscount += oLineItem.MarkupPct * oLineItem.ListPrice * oLineItem.Quantity;
                         }
                         else
                         {
-                            dTempDiscount += oLineItem.MarkupPct * oLineItem.TwoStepPrice;
+                            dTempDiscount += oLineItem.MarkupPct * oLineItem.TwoStepPrice * oLineItem.Quantity;
                         }
-                        // The multiply below scales the whole running discount for this master,
-                        // including what earlier lines added. With two lines of quantity 2, the
-                        // first line's discount is multiplied twice. Changing the order of these
-                        // two statements changes the totals.
-                        dTempDiscount += oLineItem.MarkupAmt;
-                        dTempDiscount *= oLineItem.Quantity;
+                        // Each line's discount is scaled by its own quantity only, so what
+                        // earlier lines of this master added is not multiplied again.
+                        dTempDiscount += oLineItem.MarkupAmt * oLineItem.Quantity;
                     }
                     // Tax1 and Tax2 are fractions applied to the extended customer price. Tax1
                     // 0.05 on 2 units at 100 adds 10.
@@ -306,14 +303,18 @@ namespace WeltaRia.PKTestHarness
                 oStruct.ClassToLoad = oLIM.ConfiguratorClass;
 
 				IConfigurator oConfigurator = CreateConfigurator(oStruct, oLIM.BrandID, false, oLIM, false);
-	
-				string sLIM       = oLIM.GetSerialization();
+				try
+				{
+					string sLIM       = oLIM.GetSerialization();
 
-				MessageBox.Show(this, oConfigurator.GetLeadTime(sLIM), this.Text);
+					MessageBox.Show(this, oConfigurator.GetLeadTime(sLIM), this.Text);
+				}
+				finally
+				{
+					ReleaseConfigurator(ref oConfigurator);
 
-                ReleaseConfigurator(ref oConfigurator);
-
-                AfterReleaseConfigurator();
+					AfterReleaseConfigurator();
+				}
 			}
 		}
 
@@ -744,11 +745,17 @@ namespace WeltaRia.PKTestHarness
 
 			// The configurator edits the serialized parameters in place. The result is only read
 			// back if it reports success.
-			bool success = oConfigurator.EditLineItemMaster(ref sInputSerialization);
+			bool success = false;
+			try
+			{
+				success = oConfigurator.EditLineItemMaster(ref sInputSerialization);
+			}
+			finally
+			{
+				ReleaseConfigurator(ref oConfigurator);
 
-			ReleaseConfigurator(ref oConfigurator);
-
-            AfterReleaseConfigurator();
+				AfterReleaseConfigurator();
+			}
 
 			if (!success)
 			{
@@ -757,7 +764,6 @@ namespace WeltaRia.PKTestHarness
 
 			oInputParameter.LoadSerialization(sInputSerialization);
 			oNewLineItemMaster				= oInputParameter.LineItemMaster;
-			oNewLineItemMaster.Number		= oQuote.NextLineItemMasterNumber;
 
 			// success is already true here. This guards against deserialization giving a null
 			// master.
@@ -765,6 +771,7 @@ namespace WeltaRia.PKTestHarness
 			{
 				// Margin preferences are applied before the margin update and before the line is
 				// added to the quote and the grid.
+				oNewLineItemMaster.Number		= oQuote.NextLineItemMasterNumber;
 				SetMarginPreferences(oQuote, oNewLineItemMaster);
 				UpdateMargin(this.oQuote, oNewLineItemMaster);
 
@@ -817,19 +824,23 @@ namespace WeltaRia.PKTestHarness
                 oStruct.ClassToLoad = oLIM.ConfiguratorClass;
 
                 IConfigurator oConfigurator = CreateConfigurator(oStruct, oLIM.BrandID, false, oLIM, false);
-	
-				string sLIM       = oLIM.GetSerialization();
-
-				oConfigurator.LoadLineItemMaster(sLIM);
-				
-				using ( FormViewXML oForm = new FormViewXML(oConfigurator.EmailMessages, false, this.Icon))
+				try
 				{
-					oForm.ShowDialog(this);
+					string sLIM       = oLIM.GetSerialization();
+
+					oConfigurator.LoadLineItemMaster(sLIM);
+
+					using ( FormViewXML oForm = new FormViewXML(oConfigurator.EmailMessages, false, this.Icon))
+					{
+						oForm.ShowDialog(this);
+					}
 				}
+				finally
+				{
+					ReleaseConfigurator(ref oConfigurator);
 
-				ReleaseConfigurator(ref oConfigurator);
-
-                AfterReleaseConfigurator();
+					AfterReleaseConfigurator();
+				}
 			}
 
 		}
@@ -892,10 +903,12 @@ namespace WeltaRia.PKTestHarness
 
 			if (oLI != null)
 			{
-				SpecialOrderUnitTypes form = new SpecialOrderUnitTypes(this.Icon, oLI.ExtraData);
-				if (form.ShowDialog(this) == DialogResult.OK)
+				using (SpecialOrderUnitTypes form = new SpecialOrderUnitTypes(this.Icon, oLI.ExtraData))
 				{
-					oLI.ExtraData = form.ExtraData;
+					if (form.ShowDialog(this) == DialogResult.OK)
+					{
+						oLI.ExtraData = form.ExtraData;
+					}
 				}
 			}
 		}
