@@ -110,7 +110,7 @@ namespace WeltaRia.PKTestHarness
       // is found in the loaded list.
       if (byBrandId != null)
         connectionString = byBrandId.SqlConnectionString;
-      SqlConnection selectConnection = new SqlConnection(connectionString);
+      using SqlConnection selectConnection = new SqlConnection(connectionString);
       selectConnection.Open();
       SqlCommand selectCommand = new SqlCommand("SELECT ID FROM FullyConfiguredQuickCodes WHERE QuickCode = @QuickCode", selectConnection);
       selectCommand.CommandType = CommandType.Text;
@@ -136,7 +136,7 @@ namespace WeltaRia.PKTestHarness
         byBrandId = this.m_lBrands.Find(iBrandID);
       if (byBrandId != null)
         connectionString = byBrandId.SqlConnectionString;
-      SqlConnection updateConnection = new SqlConnection(connectionString);
+      using SqlConnection updateConnection = new SqlConnection(connectionString);
       updateConnection.Open();
       SqlCommand selectCommand = new SqlCommand("SELECT * FROM FullyConfiguredQuickCodes WHERE ID = @ID", updateConnection);
       selectCommand.CommandType = CommandType.Text;
