@@ -516,6 +516,7 @@ namespace WeltaRia.PKTestHarness
                             Image oImage = _renderer.DrawOnMe(true, true, dScale, dUOM);
 
                             oImage.Save(oSaveFileDialog.FileName, System.Drawing.Imaging.ImageFormat.Bmp);
+                            oImage.Dispose();
                         }
                     }
                     else
@@ -727,9 +728,9 @@ namespace WeltaRia.PKTestHarness
                     DisplayQuote(true);
                 }
 
-                oGlobalChangesSeries.Dispose();
                 this.Cursor = Cursors.Default;
             }
+            oGlobalChangesSeries.Dispose();
 
             // Every configurator is disposed whether the dialog was accepted or cancelled.
             foreach (IConfigurator temp in configuratorsByBrand.Values)
@@ -1018,11 +1019,18 @@ namespace WeltaRia.PKTestHarness
                         oLim.GetSerialization();
 
                         //creat the LIM using the test harness settings and update the test harness serialization
-                        var bSuccess = oConfigurator.NewLineItemMasterFromXML(ref sSerializedLim);
-                        // The configurator is released before the result is read back. Only the
-                        // returned string is used after this point.
-                        this.ReleaseConfigurator(ref oConfigurator);
-                        this.AfterReleaseConfigurator();
+                        bool bSuccess;
+                        try
+                        {
+                            bSuccess = oConfigurator.NewLineItemMasterFromXML(ref sSerializedLim);
+                        }
+                        finally
+                        {
+                            // The configurator is released before the result is read back. Only the
+                            // returned string is used after this point.
+                            this.ReleaseConfigurator(ref oConfigurator);
+                            this.AfterReleaseConfigurator();
+                        }
                         // Reloading the returned serialization brings back the built line and any
                         // error message from the configurator.
                         limParams.LoadSerialization(sSerializedLim);
