@@ -582,12 +582,13 @@ namespace WeltaRia.PKTestHarness
             PreparePKVersionStruct(testVersion);
 
             // Here a null data cache is passed and the run is started directly. The form is
-            // neither shown nor disposed.
-            var frmQAMatrix = new FormQAMatrix(null, m_oLoggedInUser, testVersion, brandID, m_oToolsConfig, m_bAllBrandsAllowed);
+            // not shown, and it is disposed after the run.
+            using (var frmQAMatrix = new FormQAMatrix(null, m_oLoggedInUser, testVersion, brandID, m_oToolsConfig, m_bAllBrandsAllowed))
+            {
+                frmQAMatrix.Initialize();
 
-            frmQAMatrix.Initialize();
-
-            frmQAMatrix.Run(true, true, filePath, true);
+                frmQAMatrix.Run(true, true, filePath, true);
+            }
         }
 
  
@@ -751,18 +752,23 @@ namespace WeltaRia.PKTestHarness
                     // output while the original oLIM object in the tree stays unchanged.
                     var dummyLim = oLIM.GetSerialization();
 
-                    // Actually generate the BOM
-                    configurator.GenerateBOM(ref dummyLim);
+                    try
+                    {
+                        // Actually generate the BOM
+                        configurator.GenerateBOM(ref dummyLim);
 
-                    // Load the LIM symbol for the rest of the routine
-                    oLIM = new clsLineItemMaster();
-                    oLIM.LoadSerialization(dummyLim);
-
-                    // The configurator is released before the timer stops, so the reported time
-                    // includes disposal. The BOM XML is built after the timer stops. If
-                    // GenerateBOM throws, the release here is skipped.
-                    ReleaseConfigurator(ref configurator); // dispose
-                    AfterReleaseConfigurator();
+                        // Load the LIM symbol for the rest of the routine
+                        oLIM = new clsLineItemMaster();
+                        oLIM.LoadSerialization(dummyLim);
+                    }
+                    finally
+                    {
+                        // The configurator is released before the timer stops, so the reported time
+                        // includes disposal. The BOM XML is built after the timer stops. The
+                        // release also runs if GenerateBOM throws.
+                        ReleaseConfigurator(ref configurator); // dispose
+                        AfterReleaseConfigurator();
+                    }
 
                     perf.Stop();
 
