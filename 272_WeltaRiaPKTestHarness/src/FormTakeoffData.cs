@@ -4,6 +4,7 @@ using System.Text;
 using System.Data;
 using System.Windows.Forms;
 using System.Collections.Generic;
+using System.Globalization;
 using WeltaRia.UpdatePKBusinessLogic;
 using System.Collections.Generic;
 
@@ -271,11 +272,11 @@ namespace WeltaRia.PKTestHarness
                     if (!string.IsNullOrEmpty(txtWidth.Text))
                     {
                         // Blank text leaves the entry out instead of sending zero.
-                        TakeOffData.Add(new UnitTakeoffData("Width", decimal.Parse(txtWidth.Text)));
+                        TakeOffData.Add(new UnitTakeoffData("Width", decimal.Parse(txtWidth.Text, NumberStyles.Float | NumberStyles.AllowThousands)));
                     }
                     if (!string.IsNullOrEmpty(txtHeight.Text))
                     {
-                        TakeOffData.Add(new UnitTakeoffData("Height", decimal.Parse(txtHeight.Text)));
+                        TakeOffData.Add(new UnitTakeoffData("Height", decimal.Parse(txtHeight.Text, NumberStyles.Float | NumberStyles.AllowThousands)));
                     }
                 }
             }
@@ -301,17 +302,17 @@ namespace WeltaRia.PKTestHarness
 
             bool eventualReturnValue = true;
 
-            float result;
+            decimal result;
 
            // if the widthandheight are required, then the user would enter them in the textboxes
-            if(udNumWide.Value > 0 && !float.TryParse(txtWidth.Text, out result))
+            if(udNumWide.Value > 0 && !decimal.TryParse(txtWidth.Text, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out result))
             {
                 badValues.AppendLine("Width must be a valid number. Current Value: \"" + txtWidth.Text + "\"");
                 eventualReturnValue = false;
             }
 
             // if the widthandheight are required, then the user would enter them in the textboxes
-            if (udNumWide.Value > 0 && !float.TryParse(txtHeight.Text, out result))
+            if (udNumWide.Value > 0 && !decimal.TryParse(txtHeight.Text, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out result))
             {
                 badValues.AppendLine("Height must be a valid number. Current Value \"" + txtHeight.Text + "\"");
                 eventualReturnValue = false;
