@@ -192,7 +192,7 @@ namespace WeltaRia.PKTestHarness
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.Controls.Add(this.tabControl1);
             this.Name = "FormViewXML";
-            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.FormViewXmlDocument_FormClosing);
+            this.FormClosed += new System.Windows.Forms.FormClosedEventHandler(this.FormViewXmlDocument_FormClosed);
             this.tabControl1.ResumeLayout(false);
             this.tabPageXML.ResumeLayout(false);
             this.tabPageRawData.ResumeLayout(false);
@@ -202,10 +202,10 @@ namespace WeltaRia.PKTestHarness
 		}
 		#endregion
 
-		private void FormViewXmlDocument_FormClosing(object sender, System.Windows.Forms.FormClosingEventArgs e)
+		private void FormViewXmlDocument_FormClosed(object sender, System.Windows.Forms.FormClosedEventArgs e)
 		{
 	
-            // Disposing from FormClosing means the controls are gone once the form closes, so read
+            // Disposing from FormClosed means the controls are gone once the form closes, so read
             // Data before closing.
             Dispose(true);
 		}
