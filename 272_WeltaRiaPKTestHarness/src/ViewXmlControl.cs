@@ -40,10 +40,15 @@ namespace WeltaRia.PKTestHarness
                 XMLDoc.LoadXml(XML);
 
                 // A GUID name keeps several controls or calls from overwriting each other's files.
-                m_sTempFile = Path.GetTempPath() + Guid.NewGuid() + ".xml";
+                if (m_sTempFile == null)
+                    m_sTempFile = Path.GetTempPath() + Guid.NewGuid() + ".xml";
                 // If Write throws, the writer is not closed and the file handle stays open until
                 // finalization.
-                var sw = new StreamWriter(m_sTempFile, false);
+                var decl = XMLDoc.FirstChild as XmlDeclaration;
+                var sw = new StreamWriter(m_sTempFile, false,
+                    decl != null && decl.Encoding.StartsWith("utf-16", StringComparison.OrdinalIgnoreCase)
+                        ? System.Text.Encoding.Unicode
+                        : new System.Text.UTF8Encoding(false));
                 sw.Write(XML);
                 sw.Close();
 
