@@ -321,9 +321,8 @@ namespace WeltaRia.TouchQuote
                 oConfigurations = oCallConfigurator.GetAssessmentGridConfiguration(m_oNomenclatureBrandInfo.Select(x => x.BrandID).ToList());
             }
 
-            // The Select count always equals the configuration count, so in practice this is just
-            // the same emptiness check.
-            if (oConfigurations == null || oConfigurations.Count == 0 || oConfigurations.Select(x => x.Products).ToList().Count == 0)
+            // The message is also shown when no configuration has any products.
+            if (oConfigurations == null || oConfigurations.Count == 0 || oConfigurations.All(x => x.Products == null || !x.Products.Any()))
             {
                 await ShowMessageBoxAsync(WeltaRia.PKTestHarness.Resources.Strings.NoAvailableProductsForAssessments, System.Windows.Forms.MessageBoxButtons.OK);
                 // Outside Standalone the window cannot do anything without products, so it closes
@@ -1069,23 +1068,24 @@ namespace WeltaRia.TouchQuote
             {
                 var child = VisualTreeHelper.GetChild(ParentElement, n);
 
-                if (!NewValue.HasValue)
+                bool? ChildValue = NewValue;
+                if (!ChildValue.HasValue)
                 {
                     if (m_oCurrentlyDisplayingModalUserControls.Count > 0)
                     {
                         // Tab stops stay on only inside the topmost modal; everything else in
                         // grdMain is switched off. The value is fixed at the first level where it
                         // is decided and then passed down to every descendant.
-                        NewValue = m_oCurrentlyDisplayingModalUserControls[m_oCurrentlyDisplayingModalUserControls.Count - 1] == ParentElement;
+                        ChildValue = m_oCurrentlyDisplayingModalUserControls[m_oCurrentlyDisplayingModalUserControls.Count - 1] == child;
                     }
                     else
                     {
                         // With no modal sited, every element becomes a tab stop again.
-                        NewValue = true;
+                        ChildValue = true;
                     }
                 }
-                KeyboardNavigation.SetIsTabStop(child, NewValue.Value);
-                SetIsTabStopRecursive(child, NewValue);
+                KeyboardNavigation.SetIsTabStop(child, ChildValue.Value);
+                SetIsTabStopRecursive(child, ChildValue);
             }
         }
 
@@ -1606,9 +1606,9 @@ namespace WeltaRia.TouchQuote
 
             if (dictToUse == null)
             {
-                // The upper 16 bits of RenderCapability.Tier are the rendering tier; tier 2
-                // selects the low-graphics style sheet path here.
-                bool IsInLowGraphicsMode = (RenderCapability.Tier >> 16) == 2;
+                // The upper 16 bits of RenderCapability.Tier are the rendering tier; tier 0
+                // (software rendering) selects the low-graphics style sheet path here.
+                bool IsInLowGraphicsMode = (RenderCapability.Tier >> 16) == 0;
                 string strCurrentDirBasedOnApp = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
                 string CurrentDir;
                 if (string.IsNullOrEmpty(debugPath))
@@ -1800,9 +1800,19 @@ namespace WeltaRia.TouchQuote
                 bool bKeepOpen = m_eCurrentFormView == CurrentFormView.AssessmentLineGrid;
                 if (bKeepOpen)
                 {
-                    // This await returns after the handler has already returned, so e.Cancel below
-                    // may be set too late to stop the close.
-                    bKeepOpen = !await HandleClosingLineGridAsync(false);
+                    // When the prompt is shown, the close is cancelled now and redone once the
+                    // user confirms.
+                    Task<bool> oClosingTask = HandleClosingLineGridAsync(false);
+                    if (!oClosingTask.IsCompleted)
+                    {
+                        e.Cancel = true;
+                        if (await oClosingTask)
+                        {
+                            RunPostUploadFinishLogic(false, true);
+                        }
+                        return;
+                    }
+                    bKeepOpen = !await oClosingTask;
                 }
                 if (bKeepOpen)
                 {
