@@ -170,6 +170,10 @@ namespace WeltaRiaEditor
 				targetQuestion.DeepCopy(SourceObject.TargetQuestion);
 				this.TargetQuestion = targetQuestion;
 			}
+			else
+			{
+				this.TargetQuestion = null;
+			}
 
 			this.TargetPropertyName = SourceObject.TargetPropertyName;
 			this.TargetPropertyValue = SourceObject.TargetPropertyValue;
@@ -183,13 +187,21 @@ namespace WeltaRiaEditor
 				this.CustomAction.Description = SourceObject.CustomAction.Description;
 				this.CustomAction.PriceBookID = SourceObject.CustomAction.PriceBookID;
 			}
+			else
+			{
+				this.CustomAction = null;
+			}
 
             this.StepSetID = SourceObject.StepSetID;
-            // If the source has no StepSet, this object keeps whatever StepSet it already had,
-            // while StepSetID is always overwritten.
+            // If the source has no StepSet, this object's StepSet is cleared as well,
+            // and StepSetID is always overwritten.
             if (SourceObject.StepSet != null)
             {
                 this.StepSet = new StepSet(SourceObject.StepSet.ID, SourceObject.StepSet.Name);
+            }
+            else
+            {
+                this.StepSet = null;
             }
         }
 	}
