@@ -187,7 +187,9 @@ namespace WeltaRiaEditor
                     var lhsValue = (lhs == null) ? (null) : (sortProp.GetValue(lhs));
                     var rhsValue = (rhs == null) ? (null) : (sortProp.GetValue(rhs));
                     int diff;
-                    if (lhsValue == null)
+                    if (lhsValue == null && rhsValue == null)
+                        diff = 0;
+                    else if (lhsValue == null)
                         diff = -1;
                     else if (rhsValue == null)
                         diff = 1;
