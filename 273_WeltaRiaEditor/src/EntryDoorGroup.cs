@@ -113,7 +113,7 @@ namespace WeltaRiaEditor
 
                         int result;
                         // A null value on the left is treated as smaller even if the right is null
-                        // too; this matches the ApplySortCore comparer.
+                        // too.
                         if (xValue == null)
                             result = -1;
                         else if (yValue == null)
@@ -162,7 +162,9 @@ namespace WeltaRiaEditor
                     int result;
                     // Null values sort first in ascending order and last after the result is
                     // negated for descending.
-                    if (xValue == null)
+                    if (xValue == null && yValue == null)
+                        result = 0;
+                    else if (xValue == null)
                         result = -1;
                     else if (yValue == null)
                         result = 1;
@@ -176,6 +178,7 @@ namespace WeltaRiaEditor
                 else
                     return 0;
             });
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         /// <summary>
