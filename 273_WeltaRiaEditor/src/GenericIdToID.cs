@@ -154,7 +154,7 @@ namespace WeltaRiaEditor
         
         public GenericIDToIDList Clone()
         {
-            GenericIDToIDList clone = new GenericIDToIDList();
+            GenericIDToIDList clone = new GenericIDToIDList(Description);
             foreach (GenericIDToID id in this)
             {
                 clone.Add(id.Clone());
