@@ -186,12 +186,12 @@ namespace WeltaRiaEditor
                 BaseProductType = this.BaseProductType.Clone(),
                 ID = this.ID,
                 Limitation = this.Limitation.Clone(),
-                NeedsToBeUpdated = this.NeedsToBeUpdated,
                 ProductConfiguration = this.ProductConfiguration.Clone(),
                 ProductType = this.ProductType.Clone(),
                 Series = this.Series.Clone(),
                 Shape = this.Shape.Clone(),
-                Value = this.Value
+                Value = this.Value,
+                NeedsToBeUpdated = this.NeedsToBeUpdated
             };
         }
     }
