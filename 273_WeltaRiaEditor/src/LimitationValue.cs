@@ -181,11 +181,20 @@ namespace WeltaRiaEditor
         /// </summary>
         public LimitationValue Clone()
         {
+            return this.Clone(this.Limitation.Clone());
+        }
+
+        /// <summary>
+        /// Clones the templates; the copy belongs to the given limitation, which is how
+        /// Limitation.Clone copies its values.
+        /// </summary>
+        internal LimitationValue Clone(Limitation oLimitation)
+        {
             return new LimitationValue
             {
                 BaseProductType = this.BaseProductType.Clone(),
                 ID = this.ID,
-                Limitation = this.Limitation.Clone(),
+                Limitation = oLimitation,
                 ProductConfiguration = this.ProductConfiguration.Clone(),
                 ProductType = this.ProductType.Clone(),
                 Series = this.Series.Clone(),

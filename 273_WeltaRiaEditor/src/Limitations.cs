@@ -118,8 +118,16 @@ namespace WeltaRiaEditor
             lmt.Standard = this.Standard;
             lmt.UserType = this.UserType;
             lmt.ValueIsNumeric = this.ValueIsNumeric;
-            if (lmt.Values != null)
-                lmt.Values = this.Values.Clone();
+            if (this.Values != null)
+            {
+                // Each copied value belongs to the new limitation. Cloning the value's own
+                // Limitation instead would come back here through the values it holds.
+                lmt.Values = new LimitationValueList();
+                foreach (LimitationValue val in this.Values)
+                {
+                    lmt.Values.Add(val.Clone(lmt));
+                }
+            }
             lmt.Visible = this.Visible;
             return lmt;
         }
