@@ -404,9 +404,9 @@ namespace WeltaRiaEditor
             if (ForLocalDatabase)
             {
                 // Decimals become INTEGER locally. Values are presumably scaled by
-                // DECIMAL_TO_BIGINT_MULTIPLIER, so 0.25 is stored as 25000000. Int columns are not
-                // handled on this path and throw.
-                if (OriginalDataType == SqlDbType.Decimal)
+                // DECIMAL_TO_BIGINT_MULTIPLIER, so 0.25 is stored as 25000000. Int columns also
+                // become INTEGER.
+                if (OriginalDataType == SqlDbType.Decimal || OriginalDataType == SqlDbType.Int)
                     valueDataType = "INTEGER";
                 else if (OriginalDataType == SqlDbType.VarChar || OriginalDataType == SqlDbType.Char || this.OriginalDataType == SqlDbType.Xml)
                     valueDataType = "TEXT";
