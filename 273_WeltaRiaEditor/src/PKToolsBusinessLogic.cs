@@ -159,7 +159,7 @@ namespace WeltaRiaEditor
 		public string ImageDescription = string.Empty;
 
 		public override string ToString() {
-			return DisplayName;
+			return DisplayName ?? BackendName ?? string.Empty;
 		}
 	}
 
