@@ -176,6 +176,8 @@ namespace WeltaRiaEditor
 
                 return 0;
             });
+
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         /// <summary>
