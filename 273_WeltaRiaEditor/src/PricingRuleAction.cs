@@ -67,7 +67,10 @@ namespace WeltaRiaEditor
         /// <param name="SourceObject">The source object.</param>
         public override void Copy(ActionInformation SourceObject)
         {
+            // base.Copy runs DeepCopy, which takes the source's ID, so this action's ID is put back.
+            int iPricingRuleActionID = this.PricingRuleActionID;
             base.Copy(SourceObject);
+            this.PricingRuleActionID = iPricingRuleActionID;
 
             var pSource = SourceObject as PricingRuleAction;
             this.PriceBookID = pSource.PriceBookID;
@@ -134,6 +137,7 @@ namespace WeltaRiaEditor
             this.PromotionDiscountName = pSource.PromotionDiscountName;
             this.PromotionDefaultValue = pSource.PromotionDefaultValue;
             this.MultipleDiscountOption = pSource.MultipleDiscountOption;
+            this.PricingRuleActionID = pSource.PricingRuleActionID;
         }
     }
 }
