@@ -67,10 +67,9 @@ namespace WeltaRiaEditor
                 if (oParametric != value)
                 {
                     this.oParametric = value;
-                    // The notification uses the name "Parametric", not the property name
-                    // "DrawingParametric", so listeners bound to the property name will not see
-                    // it.
-                    OnPropertyChanged("Parametric");
+                    // The notification uses the property name "DrawingParametric", so listeners
+                    // bound to the property name will see it.
+                    OnPropertyChanged("DrawingParametric");
                 }
             }
         }
