@@ -154,9 +154,9 @@ namespace WeltaRiaEditor
         {
             Source = SourceObject.Source;
 
-            // A null source list leaves this rule's list as it was instead of clearing it, so
-            // copying into an object that already has subrules keeps the old lists when the source
-            // has none.
+            // A null source OR list leaves this rule's OR list as it was instead of clearing it, so
+            // copying into an object that already has OR subrules keeps them when the source
+            // has none; a null ANDed list is copied as null.
             if (SourceObject.m_lAndedRules != null)
             {
                 m_lAndedRules = new SimpleRuleList();
@@ -164,6 +164,10 @@ namespace WeltaRiaEditor
                 {
                     m_lAndedRules.Add(R);
                 }
+            }
+            else
+            {
+                m_lAndedRules = null;
             }
 
             if (SourceObject.m_lOrRules != null)
@@ -232,11 +236,15 @@ namespace WeltaRiaEditor
 
             ConditionTarget = SourceObject.ConditionTarget;
             // The filter rule is always copied into a new object, even in this shallow copy. If
-            // the source has no filter rule, any existing filter rule on this object is kept.
+            // the source has no filter rule, this object's filter rule is cleared.
             if (SourceObject.ConditionTargetFilterRule != null)
             {
                 this.ConditionTargetFilterRule = new SimpleRule();
                 this.ConditionTargetFilterRule.Copy(SourceObject.ConditionTargetFilterRule);
+            }
+            else
+            {
+                this.ConditionTargetFilterRule = null;
             }
             ConfiguratorContext = SourceObject.ConfiguratorContext;
             ParentCulture = SourceObject.ParentCulture;
@@ -253,9 +261,9 @@ namespace WeltaRiaEditor
         /// </summary>
         public virtual void DeepCopy(SimpleRule SourceObject)
         {
-            // A null Source, like null subrule lists or a null filter rule, leaves this object's
-            // current value in place, so DeepCopy gives an exact copy only when called on a
-            // freshly built rule.
+            // A null Source, like null subrule lists, leaves this object's current value in place,
+            // so DeepCopy gives an exact copy only when called on a freshly built rule. A null
+            // filter rule is copied as null.
             if (SourceObject.Source != null)
             {
                 Source = new SimpleRuleQuestion();
@@ -363,6 +371,10 @@ namespace WeltaRiaEditor
             {
                 this.ConditionTargetFilterRule = new SimpleRule();
                 this.ConditionTargetFilterRule.DeepCopy(SourceObject.ConditionTargetFilterRule);
+            }
+            else
+            {
+                this.ConditionTargetFilterRule = null;
             }
 
             ConfiguratorContext = SourceObject.ConfiguratorContext;
@@ -593,10 +605,9 @@ namespace WeltaRiaEditor
                 {
                     foreach (SimpleRule R in m_lAndedRules)
                     {
-                        // Unlike the OR branch, ANDed subrules are checked only for their own
-                        // function ID, not recursively, so a custom function nested below an ANDed
-                        // subrule is not found.
-                        if (R.CustomConditionFunctionID != SimpleRule.CUSTOM_FUNCTION_NOTSPECIFIED)
+                        // As in the OR branch, ANDed subrules are checked recursively, so a custom
+                        // function nested below an ANDed subrule is found.
+                        if (R.UsesCustomCondition)
                         {
                             return true;
                         }
@@ -692,6 +703,10 @@ namespace WeltaRiaEditor
             {
                 foreach (SimpleRule SR in m_lAndedRules)
                 {
+                    if (SR.ContainsQuestionCondition())
+                    {
+                        return true;
+                    }
                     if (SR.Source != null)
                     {
                         switch (SR.Source.Type)
@@ -716,8 +731,8 @@ namespace WeltaRiaEditor
             // and Source above are null-checked.
             foreach (SimpleRule R in this.OrRules)
             {
-                // The OR branch recurses, so question conditions at any depth below OR subrules
-                // are found, while ANDed subrules are checked only one level deep.
+                // Both branches recurse, so question conditions at any depth below OR or ANDed
+                // subrules are found.
                 if (R.ContainsQuestionCondition())
                 {
                     return true;
