@@ -119,10 +119,9 @@ namespace WeltaRiaEditor
         }
        
         /// <summary>
-        /// This auto-property has its own storage, separate from iID. Copy and DeepCopy transfer
-        /// iID, not this value.
+        /// This property reads and writes iID, so Copy and DeepCopy transfer it as well.
         /// </summary>
-        public int ID { get; set; }
+        public int ID { get { return iID; } set { iID = value; } }
 
         public ConditionTypes SeriesCondition { get; set; }
         public ConditionTypes ProductTypeCondition { get; set; }
@@ -261,7 +260,7 @@ namespace WeltaRiaEditor
 
         /// <summary>
         /// Overwrites every condition field and iID from SourceObject, which must not be null. The
-        /// public ID property is not transferred.
+        /// public ID property reads iID, so it is transferred too.
         /// </summary>
         internal void Copy(SimpleRuleConditionDesignations SourceObject)
         {
