@@ -116,7 +116,7 @@ namespace WeltaRiaEditor
                         ((oEnd != null) ?
                         Comparer<object>.Default.Compare(oStart, oEnd) :
                         1)
-                        : -1;
+                        : ((oEnd != null) ? -1 : 0);
 
                     if (this.sortDirection == ListSortDirection.Descending)
                     {
@@ -129,6 +129,8 @@ namespace WeltaRiaEditor
                 // With no sort property every pair compares equal, so no ordering is imposed.
                 return 0;
             });
+
+            this.ResetBindings();
         }
 
         protected override void RemoveSortCore()
