@@ -146,6 +146,8 @@ namespace WeltaRiaEditor
                 // With no sort property every pair compares equal.
                 return 0;
             });
+
+            this.OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         protected override void RemoveSortCore()
@@ -437,6 +439,8 @@ namespace WeltaRiaEditor
 
                 return 0;
             });
+
+            this.OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         protected override void RemoveSortCore()
