@@ -233,14 +233,18 @@ namespace WeltaRiaEditor.Data
             {
                 return false;
             }
-            SqlConnection SQLConn = new SqlConnection(this.m_sPPlusConnectionString);
-            SQLConn.Open();
-            SqlCommand SQLCmd = new SqlCommand(sSQL, SQLConn);
-            // True only if at least one row was affected, so an update that matches nothing
-            // reports false.
-            bool bSuccess = (SQLCmd.ExecuteNonQuery() > 0);
-            SQLConn.Close();
-            return bSuccess;
+            using (SqlConnection SQLConn = new SqlConnection(this.m_sPPlusConnectionString))
+            {
+                SQLConn.Open();
+                using (SqlCommand SQLCmd = new SqlCommand(sSQL, SQLConn))
+                {
+                    // True only if at least one row was affected, so an update that matches nothing
+                    // reports false.
+                    bool bSuccess = (SQLCmd.ExecuteNonQuery() > 0);
+                    SQLConn.Close();
+                    return bSuccess;
+                }
+            }
         }
 
         /// <summary>
