@@ -73,12 +73,14 @@ namespace WeltaRiaEditor.Data
             if (!ValidPPConnectionString())
                 return;
 
-            // If the list is empty, the batch text is empty and is still executed.
+            // If the list is empty, the batch text is empty and nothing is executed.
             StringBuilder query = new StringBuilder();
             foreach (EntryDoorWindowCallSizeGroupData item in List)
             {
                 SaveEntryDoorWindowCallSizeGroupData(query, item);
             }
+            if (query.Length == 0)
+                return;
 
             using (SqlConnection oConn = new SqlConnection(m_sPPlusConnectionString))
             {
@@ -235,9 +237,9 @@ namespace WeltaRiaEditor.Data
 
         /// <summary>
         /// This only changes Float and Integer questions. A default answer that parses with
-        /// invariant culture is written back through float.ToString(), which uses the current
-        /// culture. For example, "1.50" becomes "1.5", or "1,5" under a culture that uses a comma
-        /// as the decimal separator. Answers that do not parse are left as they are.
+        /// invariant culture is written back through float.ToString() with invariant culture.
+        /// For example, "1.50" becomes "1.5" whatever the current culture. Answers that do not
+        /// parse are left as they are.
         /// </summary>
         private void ConvertDefaultAnswers(FullQuestion question)
         {
@@ -248,7 +250,7 @@ namespace WeltaRiaEditor.Data
                 {
                     if (float.TryParse(qa.DefaultAnswer, System.Globalization.NumberStyles.Float, CultureInfo.InvariantCulture, out oTmp))
                     {
-                        qa.DefaultAnswer = oTmp.ToString();
+                        qa.DefaultAnswer = oTmp.ToString(CultureInfo.InvariantCulture);
                     }
                 }
             }
