@@ -408,6 +408,7 @@ namespace WeltaRiaEditor.Data
                                 // insert it swaps the placeholder ID in the child tables for the
                                 // identity value that OUTPUT Inserted.* returns. Without it, the
                                 // child rows would be saved with negative SlabDefinitionIDs.
+                                oEDSDAdapter.RowUpdating += (s, ev) => { if (ev.StatementType == StatementType.Insert) ev.Row.Table.ExtendedProperties["PlaceholderID"] = ev.Row["ID"]; };
                                 oEDSDAdapter.RowUpdated += new SqlRowUpdatedEventHandler(oEDSDAdapter_RowUpdated);
 
                                 // Order matters. The definitions must be updated first so that
@@ -427,10 +428,9 @@ namespace WeltaRiaEditor.Data
         {
             if (e.StatementType == StatementType.Insert)
             {
-                // At this point the Original version still holds the negative placeholder and the
-                // Current version holds the database identity, because the AcceptChanges call
-                // below has not run yet.
-                object oldID = e.Row["ID", DataRowVersion.Original];
+                // The negative placeholder was recorded on the table just before the insert, and
+                // the Current version now holds the database identity returned by the insert.
+                object oldID = e.Row.Table.ExtendedProperties["PlaceholderID"];
                 object newID = e.Row["ID", DataRowVersion.Current];
 
                 // Tables are found by name in the DataSet. Fill names each table after the source
