@@ -189,34 +189,38 @@ namespace WeltaRiaEditor.Data
             // With an invalid connection string the save returns without doing anything and
             // without reporting it.
             if (!ValidPPConnectionString()) { return; }
-            using (SqlConnection sqlConnection = new SqlConnection(m_sPPlusConnectionString))
+            using (System.Transactions.TransactionScope oScope = new System.Transactions.TransactionScope())
             {
-                sqlConnection.Open();
-
-                // The group row is written first because a new group only gets its ID back from
-                // the stored procedure through @ID, and every child row below is keyed by that ID.
-                SaveEntryDoorSlabGlassOffsetGroup(sqlConnection, Group);
-                // Cases, offsets and daylight opening offsets are each replaced wholesale: all
-                // existing rows for the group are deleted and the current in-memory lists are
-                // inserted again, so the database ends up matching Group exactly, including
-                // removals.
-                DeleteEntryDoorSlabGlassOffsetGroupCases(sqlConnection, Group);
-                foreach (EntryDoorSlabGlassOffsetCase oCase in Group.Cases)
+                using (SqlConnection sqlConnection = new SqlConnection(m_sPPlusConnectionString))
                 {
-                    SaveEntryDoorSlabGlassOffsetGroupCase(sqlConnection, Group.ID, oCase);
-                }
+                    sqlConnection.Open();
 
-                DeleteEntryDoorSlabGlassOffsets(sqlConnection, Group);
-                foreach (EntryDoorSlabGlassOffset oOffset in Group.Offsets)
-                {
-                    SaveEntryDoorSlabGlassOffsetGroupCase(sqlConnection, Group.ID, oOffset);
-                }
+                    // The group row is written first because a new group only gets its ID back from
+                    // the stored procedure through @ID, and every child row below is keyed by that ID.
+                    SaveEntryDoorSlabGlassOffsetGroup(sqlConnection, Group);
+                    // Cases, offsets and daylight opening offsets are each replaced wholesale: all
+                    // existing rows for the group are deleted and the current in-memory lists are
+                    // inserted again, so the database ends up matching Group exactly, including
+                    // removals.
+                    DeleteEntryDoorSlabGlassOffsetGroupCases(sqlConnection, Group);
+                    foreach (EntryDoorSlabGlassOffsetCase oCase in Group.Cases)
+                    {
+                        SaveEntryDoorSlabGlassOffsetGroupCase(sqlConnection, Group.ID, oCase);
+                    }
 
-                DeleteEntryDoorDaylightOpeningOffsets(sqlConnection, Group.ID);
-                foreach (EntryDoorDaylightOpeningOffset daylightOpeningOffset in Group.DaylightOpeningOffsets)
-                {
-                    SaveEntryDoorDaylightOpeningOffset(sqlConnection, Group.ID, daylightOpeningOffset);
+                    DeleteEntryDoorSlabGlassOffsets(sqlConnection, Group);
+                    foreach (EntryDoorSlabGlassOffset oOffset in Group.Offsets)
+                    {
+                        SaveEntryDoorSlabGlassOffsetGroupCase(sqlConnection, Group.ID, oOffset);
+                    }
+
+                    DeleteEntryDoorDaylightOpeningOffsets(sqlConnection, Group.ID);
+                    foreach (EntryDoorDaylightOpeningOffset daylightOpeningOffset in Group.DaylightOpeningOffsets)
+                    {
+                        SaveEntryDoorDaylightOpeningOffset(sqlConnection, Group.ID, daylightOpeningOffset);
+                    }
                 }
+                oScope.Complete();
             }
         }
 
@@ -480,7 +484,7 @@ namespace WeltaRiaEditor.Data
                     // Only the first value is used. A NULL column counts as groups not in use.
                     myCommand.CommandText = "SELECT UseEntryDoorGroups FROM BrandSettings";
                     Object oTemp = myCommand.ExecuteScalar();
-                    if (oTemp != DBNull.Value)
+                    if (oTemp != null && oTemp != DBNull.Value)
                     {
                         retVal = (Boolean)oTemp;
                     }
@@ -634,30 +638,33 @@ namespace WeltaRiaEditor.Data
         {
             Boolean bSuccess = false;
 
-            SqlConnection myConnection = new SqlConnection(m_sPPlusConnectionString);
-            myConnection.Open();
-
-            if (myConnection.State == ConnectionState.Open)
+            using (SqlConnection myConnection = new SqlConnection(m_sPPlusConnectionString))
             {
-                SqlCommand mySqlCommand = myConnection.CreateCommand();
-                mySqlCommand.CommandText = "SELECT Name, Value FROM ConfiguratorSettings WHERE Name = N'MeasurementType'";
-                // SingleRow is used because only one MeasurementType setting is expected.
-                SqlDataReader myReader = mySqlCommand.ExecuteReader(CommandBehavior.SingleRow);
+                myConnection.Open();
 
-                while (myReader.Read())
+                if (myConnection.State == ConnectionState.Open)
                 {
-                   int iIndex = myReader.GetOrdinal("Value");
-                   if (iIndex > -1)
-                   {
-                      // The value is stored as the enum's integer written as text. For example,
-                      // "1" becomes (ManufacturerMeasurementTypes)1. Any text that is not an
-                      // integer makes int.Parse throw.
-                      TargetMeasurementType = (ManufacturerMeasurementTypes)(int.Parse(myReader.GetString(iIndex)));
-                      bSuccess = true;
-                   }
-                }
+                    SqlCommand mySqlCommand = myConnection.CreateCommand();
+                    mySqlCommand.CommandText = "SELECT Name, Value FROM ConfiguratorSettings WHERE Name = N'MeasurementType'";
+                    // SingleRow is used because only one MeasurementType setting is expected.
+                    using (SqlDataReader myReader = mySqlCommand.ExecuteReader(CommandBehavior.SingleRow))
+                    {
+                        while (myReader.Read())
+                        {
+                           int iIndex = myReader.GetOrdinal("Value");
+                           if (iIndex > -1)
+                           {
+                              // The value is stored as the enum's integer written as text. For example,
+                              // "1" becomes (ManufacturerMeasurementTypes)1. Any text that is not an
+                              // integer makes int.Parse throw.
+                              TargetMeasurementType = (ManufacturerMeasurementTypes)(int.Parse(myReader.GetString(iIndex)));
+                              bSuccess = true;
+                           }
+                        }
+                    }
 
-                myConnection.Close();
+                    myConnection.Close();
+                }
             }
 
            return bSuccess;
@@ -666,33 +673,35 @@ namespace WeltaRiaEditor.Data
         public Boolean SaveMeasurementType(ManufacturerMeasurementTypes SourceMeasurementType)
         {
             Boolean bSuccess = false;
-            SqlConnection myConnection = new SqlConnection(m_sPPlusConnectionString);
-            myConnection.Open();
-
-            if (myConnection.State == ConnectionState.Open)
+            using (SqlConnection myConnection = new SqlConnection(m_sPPlusConnectionString))
             {
-                SqlCommand mySqlCommand = myConnection.CreateCommand();
-                // This is an update-then-insert upsert: when no row is updated, the
-                // MeasurementType key does not exist yet and is inserted instead.
-                mySqlCommand.CommandText = "UPDATE ConfiguratorSettings SET Value = '" + ((int)SourceMeasurementType).ToString() +
-                   "' WHERE Name = 'MeasurementType'";
+                myConnection.Open();
 
-                int updated = mySqlCommand.ExecuteNonQuery();
-                if (updated > 0)
+                if (myConnection.State == ConnectionState.Open)
                 {
-                    bSuccess = true;
-                }
-                else
-                {
-                    mySqlCommand.CommandText = "INSERT INTO ConfiguratorSettings (Name, Value) VALUES (N'MeasurementType', N'" + ((int)SourceMeasurementType).ToString() + "')";
-                    int inserted = mySqlCommand.ExecuteNonQuery();
-                    if (inserted > 0)
+                    SqlCommand mySqlCommand = myConnection.CreateCommand();
+                    // This is an update-then-insert upsert: when no row is updated, the
+                    // MeasurementType key does not exist yet and is inserted instead.
+                    mySqlCommand.CommandText = "UPDATE ConfiguratorSettings SET Value = '" + ((int)SourceMeasurementType).ToString() +
+                       "' WHERE Name = 'MeasurementType'";
+
+                    int updated = mySqlCommand.ExecuteNonQuery();
+                    if (updated > 0)
                     {
                         bSuccess = true;
                     }
+                    else
+                    {
+                        mySqlCommand.CommandText = "INSERT INTO ConfiguratorSettings (Name, Value) VALUES (N'MeasurementType', N'" + ((int)SourceMeasurementType).ToString() + "')";
+                        int inserted = mySqlCommand.ExecuteNonQuery();
+                        if (inserted > 0)
+                        {
+                            bSuccess = true;
+                        }
 
+                    }
+                    myConnection.Close();
                 }
-                myConnection.Close();
             }
             return bSuccess;
         }
@@ -703,21 +712,23 @@ namespace WeltaRiaEditor.Data
         public Boolean ClearMeasurementType()
         {
             Boolean bSuccess = false;
-            SqlConnection myConnection = new SqlConnection(m_sPPlusConnectionString);
-            myConnection.Open();
-
-            if (myConnection.State == ConnectionState.Open)
+            using (SqlConnection myConnection = new SqlConnection(m_sPPlusConnectionString))
             {
-                SqlCommand mySqlCommand = myConnection.CreateCommand();
-                // This returns false when there was no MeasurementType row to delete.
-                mySqlCommand.CommandText = "DELETE FROM ConfiguratorSettings WHERE Name = N'MeasurementType'";
+                myConnection.Open();
 
-                int updated = mySqlCommand.ExecuteNonQuery();
-                if (updated > 0)
+                if (myConnection.State == ConnectionState.Open)
                 {
-                    bSuccess = true;
+                    SqlCommand mySqlCommand = myConnection.CreateCommand();
+                    // This returns false when there was no MeasurementType row to delete.
+                    mySqlCommand.CommandText = "DELETE FROM ConfiguratorSettings WHERE Name = N'MeasurementType'";
+
+                    int updated = mySqlCommand.ExecuteNonQuery();
+                    if (updated > 0)
+                    {
+                        bSuccess = true;
+                    }
+                    myConnection.Close();
                 }
-                myConnection.Close();
             }
             return bSuccess;
         }
