@@ -700,8 +700,9 @@ FROM (SELECT DISTINCT Q.UserID FROM Quotes Q WITH(NOLOCK)
                                 table.ID = (int)reader[ "ID" ];
                             }
 
-                            // RecordsAffected is read while the reader is still open. For an
+                            // RecordsAffected is read after the reader is closed. For an
                             // INSERT with OUTPUT, this reflects the one inserted row.
+                            reader.Close();
                             success = reader.RecordsAffected > 0;
                         }
                     }
@@ -790,12 +791,13 @@ FROM (SELECT DISTINCT Q.UserID FROM Quotes Q WITH(NOLOCK)
                     {
                         // Only the INSERT returns a row, through OUTPUT. An update keeps the ID it
                         // already has.
-                        success = sqlReader.RecordsAffected > 0;
-
                         if (sqlReader.Read())
                         {
                             lookupTable.ID = Convert.ToInt32(sqlReader[ "blt_ID" ]);
                         }
+
+                        sqlReader.Close();
+                        success = sqlReader.RecordsAffected > 0;
                     }
                 }
             }
