@@ -506,11 +506,11 @@ namespace WeltaRiaEditor.Data
               // string.
               cmd.Parameters.Add("@fldDesc", SqlDbType.NVarChar).Value = DBNull.Value;
               // Pricing stores a numeric price. AttrValue is parsed with the invariant culture, so
-              // "12.50" is read as 12.5 on any locale. Text that is not a number makes float.Parse
+              // "12.50" is read as 12.5 on any locale. Text that is not a number makes double.Parse
               // throw partway through the list, and the rows already inserted stay because no
-              // transaction is used. The float-to-double cast can add rounding noise, for example
-              // 12.1 becomes 12.100000381...
-              cmd.Parameters.AddWithValue("@AttrValue", (double)float.Parse(dimRecord.AttrValue, CultureInfo.InvariantCulture));
+              // transaction is used. The value is parsed directly as a double, so 12.1 is not
+              // widened from single precision.
+              cmd.Parameters.AddWithValue("@AttrValue", double.Parse(dimRecord.AttrValue, CultureInfo.InvariantCulture));
             }
             else
             {
@@ -589,7 +589,7 @@ namespace WeltaRiaEditor.Data
               // For pricing tables the third attribute is stored as the price code, and the value
               // is parsed as an invariant-culture number.
               cmd.Parameters.AddWithValue("@pricecode", attrRecord.Attr3);
-              cmd.Parameters.AddWithValue("@price", (double)float.Parse(attrRecord.AttrValue, CultureInfo.InvariantCulture));
+              cmd.Parameters.AddWithValue("@price", double.Parse(attrRecord.AttrValue, CultureInfo.InvariantCulture));
             }
             else
             {
