@@ -235,8 +235,8 @@ namespace WeltaRiaEditor.Data
                 // no longer referenced anywhere are removed.
                 cmd.CommandText = @"
 delete from PresetQuestions where ID not in (select PresetQuestionID from Presets);
-delete from PresetAnswers where ID not in (select PresetAnswerID from Presets UNION select PresetAnswerID from DoorModelPresetRanges);
-delete from PresetSubUnitPaths where ID not in (select SubUnitPathID from Presets)";
+delete from PresetAnswers where ID not in (select PresetAnswerID from Presets where PresetAnswerID is not null UNION select PresetAnswerID from DoorModelPresetRanges where PresetAnswerID is not null);
+delete from PresetSubUnitPaths where ID not in (select SubUnitPathID from Presets where SubUnitPathID is not null)";
                 cmd.ExecuteNonQuery();
             }
         }
