@@ -783,6 +783,7 @@ namespace WeltaRiaEditor.Data
                 // answer's old order.
                 DimensionAnswers da = GetDimensionAnswersByRatioID(selectRatios);
                 DimensionAnswers du = GetDimensionAnswersByRatioID(upOrDownRatioID);
+                if (da == null || du == null) return;
                 StringBuilder stb = new StringBuilder();
                 if (du != null)
                 {
