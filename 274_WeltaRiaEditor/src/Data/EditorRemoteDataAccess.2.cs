@@ -107,7 +107,7 @@ namespace WeltaRiaEditor.Data
                     foreach (WindowCallSizeCase callSizeCase in group.Cases)
                     {
                         cmd.Parameters["@ShortDescription"].Value = callSizeCase.ShortDescription == null ? string.Empty : callSizeCase.ShortDescription;
-                        cmd.CommandText += "DELETE FROM WindowDimensionAnswersToTargetDimensionValue WHERE " +
+                        cmd.CommandText = "DELETE FROM WindowDimensionAnswersToTargetDimensionValue WHERE " +
                             "AnswerID = @AnswerID " + "AND ShortDescription = @ShortDescription " + "AND TargetDimensionKind = @MeasurementType";
                         cmd.ExecuteNonQuery();
                     }
