@@ -301,17 +301,17 @@ namespace WeltaRiaEditor.Data
                     }
                     // Target comparison kinds are added only when they are not NoValue. They are
                     // independent of which target IDs were added above.
-                    if (ConditionToSave.ConditionTypes.TargetBaseUnitCondition != ConditionTypes.NoValue)
+                    if (ConditionToSave.ConditionTypes != null && ConditionToSave.ConditionTypes.TargetBaseUnitCondition != ConditionTypes.NoValue)
                     {
                         columns.Add("TargetShortDescCondition");
                         values.Add(((int)ConditionToSave.ConditionTypes.TargetBaseUnitCondition).ToString());
                     }
-                    if (ConditionToSave.ConditionTypes.TargetPartCondition != ConditionTypes.NoValue)
+                    if (ConditionToSave.ConditionTypes != null && ConditionToSave.ConditionTypes.TargetPartCondition != ConditionTypes.NoValue)
                     {
                         columns.Add("TargetPartCondition");
                         values.Add(((int)ConditionToSave.ConditionTypes.TargetPartCondition).ToString());
                     }
-                    if (ConditionToSave.ConditionTypes.TargetAssemblyCondition != ConditionTypes.NoValue)
+                    if (ConditionToSave.ConditionTypes != null && ConditionToSave.ConditionTypes.TargetAssemblyCondition != ConditionTypes.NoValue)
                     {
                         columns.Add("TargetAssemblyCondition");
                         values.Add(((int)ConditionToSave.ConditionTypes.TargetAssemblyCondition).ToString());
@@ -415,9 +415,9 @@ namespace WeltaRiaEditor.Data
 
             if (IsInsert)
             {
-                // The trailing SELECT IDENT_CURRENT('Rules') makes ExecuteScalar return the
+                // The trailing SELECT SCOPE_IDENTITY() makes ExecuteScalar return the
                 // identity value, which becomes the new RuleID.
-                using (SqlCommand cmd = new SqlCommand("INSERT INTO Rules (RuleListID,IsGroup,ParentID,RuleOrder,GroupName,GroupDescription,Description, PriceModType, Disabled, ValidateFullPartNumber, SplitPoint) VALUES(@rlid,@ig,@pid,@ro,@gn,@gd,@desc, @PriceModType, @Disabled, @vFullPartNumber,@SplitPoint) SELECT IDENT_CURRENT('Rules') ", conn))
+                using (SqlCommand cmd = new SqlCommand("INSERT INTO Rules (RuleListID,IsGroup,ParentID,RuleOrder,GroupName,GroupDescription,Description, PriceModType, Disabled, ValidateFullPartNumber, SplitPoint) VALUES(@rlid,@ig,@pid,@ro,@gn,@gd,@desc, @PriceModType, @Disabled, @vFullPartNumber,@SplitPoint) SELECT SCOPE_IDENTITY() ", conn))
                 {
 
                     cmd.Parameters.AddWithValue("rlid", RuleToSave.RuleListID);
@@ -556,8 +556,8 @@ namespace WeltaRiaEditor.Data
             //Generate SQL INSERT or UPDATE statement
             if (IsInsert)
             {
-                // As with Rules, IDENT_CURRENT supplies the new RuleActionID to ExecuteScalar.
-                InsertOrUpdate = "INSERT INTO RuleActions (RuleListID,RuleId,Action,TargetQuestionID,TargetProductTypeID,TargetShapeID,CustomActionFunctionID,RuleLookupTableID,TargetSeriesID,TargetBaseProductTypeID,TargetProductConfigurationID,TargetPropertyName,TargetPropertyValue,StepSetID) VALUES(@rlid,@rid,@act,@tqid,@tptid,@tsid,@cafid,@rtlid,@tseriesid,@tbaseproductid,@tproductcofigid,@tpn,@tpv,@stepsetid) SELECT IDENT_CURRENT('RuleActions') ";
+                // As with Rules, SCOPE_IDENTITY supplies the new RuleActionID to ExecuteScalar.
+                InsertOrUpdate = "INSERT INTO RuleActions (RuleListID,RuleId,Action,TargetQuestionID,TargetProductTypeID,TargetShapeID,CustomActionFunctionID,RuleLookupTableID,TargetSeriesID,TargetBaseProductTypeID,TargetProductConfigurationID,TargetPropertyName,TargetPropertyValue,StepSetID) VALUES(@rlid,@rid,@act,@tqid,@tptid,@tsid,@cafid,@rtlid,@tseriesid,@tbaseproductid,@tproductcofigid,@tpn,@tpv,@stepsetid) SELECT SCOPE_IDENTITY() ";
 
             }
             else
