@@ -4,6 +4,7 @@ using System.Linq;
 using System.Data.SqlClient;
 using System.Data;
 using System.Text;
+using System.Globalization;
 using System.Xml.XPath;
 using System.Xml.Serialization;
 using WeltaRia;
@@ -158,12 +159,11 @@ namespace WeltaRiaEditor.Data
 
                     switch (ruleQuestionType)
                     {
-                        // For knowledge-tree questions AnswerBackendName is chosen again as the ID
-                        // column. When the answer branch above also picked AnswerBackendName, the
-                        // INSERT names that column twice.
+                        // For knowledge-tree questions AnswerBackendName is chosen as the ID
+                        // column unless the answer branch above already picked AnswerBackendName.
                         case SimpleRuleQuestionTypes.KnowledgeTreeQuestions:
                             {
-                                id_fieldname = "AnswerBackendName";
+                                id_fieldname = dataFieldName == "AnswerBackendName" ? string.Empty : "AnswerBackendName";
                                 id_value = SourceRuleQuestion.AnswerName;
                                 break;
                             }
@@ -536,7 +536,7 @@ namespace WeltaRiaEditor.Data
                 {
                     // The "R" round-trip format keeps the full double precision in the SQL
                     // literal, for example 0.1 stays 0.1 instead of a shortened form.
-                    fieldValues.Add((drawingAction as SetParameterValueDrawingRuleAction).FloatValue.ToString("R"));
+                    fieldValues.Add((drawingAction as SetParameterValueDrawingRuleAction).FloatValue.ToString("R", CultureInfo.InvariantCulture));
                 }
                 else
                 {
@@ -914,7 +914,7 @@ namespace WeltaRiaEditor.Data
                     strCmdText += "(" + String.Join(", ", fieldNames.ToArray()) + ")";
                     strCmdText += " VALUES ";
                     strCmdText += "(" + String.Join(", ", fieldValues.ToArray()) + ")";
-                    strCmdText += " SELECT IDENT_CURRENT('RuleActions_Limitations')  ";
+                    strCmdText += " SELECT SCOPE_IDENTITY()  ";
 
 
                     conSQLCmd.CommandText = strCmdText;
@@ -922,8 +922,8 @@ namespace WeltaRiaEditor.Data
 
                     object result = conSQLCmd.ExecuteScalar();
                     // The ID is written back so a later save of the same action updates the row
-                    // instead of inserting it again. It comes from IDENT_CURRENT, which can
-                    // reflect inserts from other sessions.
+                    // instead of inserting it again. It comes from SCOPE_IDENTITY, the identity
+                    // created by this insert.
                     bomAction.LimitationRuleActionID = Convert.ToInt32 (result);
                    
 
@@ -993,7 +993,7 @@ namespace WeltaRiaEditor.Data
                     strCmdText += "(" + String.Join(", ", fieldNames.ToArray()) + ")";
                     strCmdText += " VALUES ";
                     strCmdText += "(" + String.Join(", ", fieldValues.ToArray()) + ")";
-                    strCmdText += " SELECT IDENT_CURRENT('RuleActions_EntryDoor')  ";
+                    strCmdText += " SELECT SCOPE_IDENTITY()  ";
 
                     conSQLCmd.CommandText = strCmdText;
 
