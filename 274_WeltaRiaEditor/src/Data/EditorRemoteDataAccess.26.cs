@@ -31,6 +31,11 @@ namespace WeltaRiaEditor.Data
       /// </summary>
       private static RuleLookupList GetRuleLookupTablesByType(SqlConnection pplusConn, RuleLookupUseTypes useType, int lookupTableId, int priceBookId)
       {
+         return GetRuleLookupTablesByType(pplusConn, useType, lookupTableId, priceBookId, true);
+      }
+
+      private static RuleLookupList GetRuleLookupTablesByType(SqlConnection pplusConn, RuleLookupUseTypes useType, int lookupTableId, int priceBookId, bool loadSubLookups)
+      {
          Dictionary<int, RuleLookup> tableIdToTable = GetRuleLookupTables(pplusConn, useType, lookupTableId, priceBookId);
 
          RuleLookupList tables = new RuleLookupList();
@@ -95,15 +100,13 @@ namespace WeltaRiaEditor.Data
                         column.RangeLookup = rangeLookup;
                      }
                   }
-                  else
+                  else if (loadSubLookups)
                   {
                      // When a single table is requested, each range column loads its sub-lookup
-                     // with a recursive call for that table ID and price book 0. The nested call
-                     // repeats this step for its own columns, so a chain of range lookups loads
-                     // one level per link, and a column that points back to an ancestor table
-                     // recurses without end.
+                     // with a nested call for that table ID and price book 0. The nested call
+                     // does not load range lookups of its own columns, so only one level is loaded.
                      column.RangeLookup = GetRuleLookupTablesByType(pplusConn, useType,
-                         column.RangeLookupID, 0).FirstOrDefault();
+                         column.RangeLookupID, 0, false).FirstOrDefault();
                   }
                }
 
