@@ -384,14 +384,14 @@ namespace WeltaRiaEditor.Data
                     // copied onto the loaded row first. Without the copy they would be lost.
                     if (cond.ConditionTypes.ID > 0 && dictSRCD.ContainsKey(cond.ConditionTypes.ID))
                     {
-                        SimpleRuleConditionDesignations srcd = dictSRCD[cond.ConditionTypes.ID];
+                        SimpleRuleConditionDesignations srcd = new SimpleRuleConditionDesignations();
+                        srcd.Copy(dictSRCD[cond.ConditionTypes.ID]);
                         srcd.TargetBaseUnitCondition = cond.ConditionTypes.TargetBaseUnitCondition;
                         srcd.TargetPartCondition = cond.ConditionTypes.TargetPartCondition;
                         srcd.TargetAssemblyCondition = cond.ConditionTypes.TargetAssemblyCondition;
-                        // Conditions that point to the same ConditionTypesID end up sharing one
-                        // SimpleRuleConditionDesignations instance. The three BOM target fields
-                        // are overwritten by each condition in turn, so after the loop they hold
-                        // the values of the last condition processed.
+                        // Each condition gets its own copy of the loaded designation row, so
+                        // conditions that point to the same ConditionTypesID keep their own
+                        // three BOM target fields.
                         cond.ConditionTypes = srcd;
                     }
                 }
