@@ -468,7 +468,15 @@ namespace WeltaRiaEditor.Data
 					SqlCommand Cmd = new SqlCommand(Level.SPDeleteGroup, Conn, Trans);
 					Cmd.CommandType = CommandType.StoredProcedure;
 
-					Cmd.Parameters.Add("@GroupID", SqlDbType.UniqueIdentifier).Value = Group.GroupID;
+					switch (Level.TableGroupIDEntityType)
+					{
+						case SqlDbType.Int:
+							Cmd.Parameters.Add("@GroupID", Level.TableGroupIDEntityType).Value = Group.IntGroupID;
+							break;
+						case SqlDbType.UniqueIdentifier:
+							Cmd.Parameters.Add("@GroupID", Level.TableGroupIDEntityType).Value = Group.GroupID;
+							break;
+					}
 
 					Cmd.ExecuteNonQuery();
 				}
