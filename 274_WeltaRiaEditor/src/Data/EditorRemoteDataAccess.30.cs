@@ -143,7 +143,7 @@ namespace WeltaRiaEditor.Data
                 using (SqlCommand cmd = new SqlCommand())
                 {
                     cmd.Connection = conn;
-                    string tsql = @"INSERT INTO Rules([RuleListID],[IsGroup],[ParentID],[GroupName],[GroupDescription], [RuleOrder]) VALUES (@rlid,@ig,@pid,@gname,@gdesc, @RuleOrder) SELECT IDENT_CURRENT('Rules') ";
+                    string tsql = @"INSERT INTO Rules([RuleListID],[IsGroup],[ParentID],[GroupName],[GroupDescription], [RuleOrder]) VALUES (@rlid,@ig,@pid,@gname,@gdesc, @RuleOrder) SELECT SCOPE_IDENTITY() ";
                     cmd.CommandText = tsql;
                     cmd.Parameters.AddWithValue("rlid", ruleListID);
                     cmd.Parameters.AddWithValue("ig", true);
@@ -151,7 +151,7 @@ namespace WeltaRiaEditor.Data
                     cmd.Parameters.AddWithValue("gname", "NewGroup");
                     cmd.Parameters.AddWithValue("gdesc", System.DBNull.Value);
                     cmd.Parameters.AddWithValue("@RuleOrder", ruleOrder);
-                    // The identity comes back as a numeric value from IDENT_CURRENT, hence the
+                    // The identity comes back as a numeric value from SCOPE_IDENTITY, hence the
                     // Convert to int.
                     int ruleGrpId = Convert.ToInt32(cmd.ExecuteScalar());
 
@@ -320,7 +320,7 @@ namespace WeltaRiaEditor.Data
                         }
                     }
 
-                    if (BOMHelperFunctions.IsBOMSimpleRuleType(rld.RuleType))
+                    if (rld != null && BOMHelperFunctions.IsBOMSimpleRuleType(rld.RuleType))
                     {
                         // Defaults cover a missing BOM target. The LEFT JOIN still returns the
                         // RuleList row, so the name reads as empty and BomTargetID keeps -1.
@@ -721,10 +721,9 @@ namespace WeltaRiaEditor.Data
             offsetGroup.Name = reader.GetString(reader.GetOrdinal("Name"));
             if (!reader.IsDBNull(reader.GetOrdinal("HelpImage")))
             {
-                using (MemoryStream msImage = new MemoryStream((byte[])reader["HelpImage"]))
-                {
-                    offsetGroup.Image = System.Drawing.Image.FromStream(msImage);
-                }
+                // The stream stays open for the lifetime of the image, as GDI+ requires.
+                MemoryStream msImage = new MemoryStream((byte[])reader["HelpImage"]);
+                offsetGroup.Image = System.Drawing.Image.FromStream(msImage);
             }
         }
 
