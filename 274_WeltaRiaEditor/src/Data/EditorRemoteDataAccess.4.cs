@@ -774,7 +774,7 @@ namespace WeltaRiaEditor.Data
             using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
             {
                 conn.Open();
-                using (SqlCommand cmd = new SqlCommand("CleanupNomenclatureQandA", conn))
+                using (SqlCommand cmd = new SqlCommand("CleanupNomenclatureMappingRules", conn))
                 {
                     cmd.Connection = conn;
                     cmd.CommandType = CommandType.StoredProcedure;
