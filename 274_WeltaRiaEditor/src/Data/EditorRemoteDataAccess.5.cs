@@ -330,37 +330,39 @@ namespace WeltaRiaEditor.Data
         /// <summary>
         /// Replaces all tree-node mappings of a version: every mapping is deleted first, then the
         /// new list is inserted. An empty list leaves the version with no mappings. The two steps
-        /// are not in one transaction.
+        /// run in one transaction.
         /// </summary>
         public void SaveNewNomenclatureTreeNodeMappings(List<Tuple<int, Guid>> answerMappings, int versionID)
         {
             using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
             {
                 conn.Open();
+                SqlTransaction transaction = conn.BeginTransaction();
 
-                using (SqlCommand command = new SqlCommand("DELETE FROM NomenclatureTreeNodesToAnswers WHERE VersionID = @VersionID", conn))
+                using (SqlCommand command = new SqlCommand("DELETE FROM NomenclatureTreeNodesToAnswers WHERE VersionID = @VersionID", conn, transaction))
                 {
                     command.Parameters.AddWithValue("@VersionID", versionID);
                     command.ExecuteNonQuery();
                 }
 
-                if (answerMappings.Count > 0)
+                for (int offset = 0; offset < answerMappings.Count; offset += 1000)
                 {
                     StringBuilder command = new StringBuilder("INSERT INTO NomenclatureTreeNodesToAnswers (TreeNodeID, VersionID, AnswerID) VALUES ");
-                    foreach (Tuple<int, Guid> mapping in answerMappings)
+                    foreach (Tuple<int, Guid> mapping in answerMappings.Skip(offset).Take(1000))
                     {
-                        // Each tuple becomes "(node,version,'guid')," in one multi-row INSERT. For
+                        // Each tuple becomes "(node,version,'guid')," in a multi-row INSERT. For
                         // example, (5, g) with version 3 gives "(5,3,'g'),".
                         command.Append(String.Format("({0},{1},'{2}'),", mapping.Item1, versionID, mapping.Item2));
                     }
                     // Drops the trailing comma left by the last value tuple.
                     command.Remove(command.Length - 1, 1);
 
-                    using (SqlCommand commandToExec = new SqlCommand(command.ToString(), conn))
+                    using (SqlCommand commandToExec = new SqlCommand(command.ToString(), conn, transaction))
                     {
                         commandToExec.ExecuteNonQuery();
                     }
                 }
+                transaction.Commit();
             }
         }
 
