@@ -126,6 +126,7 @@ namespace WeltaRiaEditor.Data
                         // Parsing through ToString throws if the procedure leaves the output null,
                         // so the procedure must always set it for a new rule.
                         currentRuleId = int.Parse(insertRuleCmd.Parameters["@NewRuleID"].Value.ToString());
+                        rule.ID = currentRuleId;
                     }
 
                     // All mapping commands share one rule ID per pass, so they must be reset here
