@@ -151,8 +151,9 @@ namespace WeltaRiaEditor.Data
             using (SqlConnection cnn = new SqlConnection(m_sPPlusConnectionString))
             {
                 cnn.Open();
+                using (SqlTransaction tx = cnn.BeginTransaction())
                 using (SqlCommand cmd = new SqlCommand("update PKClientGroupings set GroupBackendName = @GroupBackendName, GroupType = @GroupType output INSERTED.ID " +
-                    "where ClientGroupingID = @ClientGroupingID", cnn))
+                    "where ClientGroupingID = @ClientGroupingID", cnn, tx))
                 {
                     cmd.Parameters.AddWithValue("@ClientGroupingID", grouping.ClientGroupingID);
                     cmd.Parameters.AddWithValue("@GroupBackendName", grouping.GroupBackendName);
@@ -213,6 +214,7 @@ namespace WeltaRiaEditor.Data
                         cmd.Parameters[3].Value = (string.IsNullOrEmpty(child.IntegrationID2) ? DBNull.Value : (object)child.IntegrationID2);
                         cmd.ExecuteNonQuery();
                     }
+                    tx.Commit();
                 }
             }
         }
@@ -441,8 +443,9 @@ namespace WeltaRiaEditor.Data
             using (SqlConnection cnn = new SqlConnection(_partsConnectionString))
             {
                 cnn.Open();
+                using (SqlTransaction tx = cnn.BeginTransaction())
                 using (SqlCommand cmd = new SqlCommand("update PartClientGroupings set GroupBackendName = @GroupBackendName, GroupType = @GroupType output INSERTED.ID " +
-                    "where ClientGroupingID = @ClientGroupingID", cnn))
+                    "where ClientGroupingID = @ClientGroupingID", cnn, tx))
                 {
                     cmd.Parameters.AddWithValue("@ClientGroupingID", grouping.ClientGroupingID);
                     cmd.Parameters.AddWithValue("@GroupBackendName", grouping.GroupBackendName);
@@ -489,6 +492,7 @@ namespace WeltaRiaEditor.Data
                         cmd.Parameters[3].Value = (string.IsNullOrEmpty(child.IntegrationID2) ? DBNull.Value : (object)child.IntegrationID2);
                         cmd.ExecuteNonQuery();
                     }
+                    tx.Commit();
                 }
             }
         }
@@ -685,6 +689,8 @@ namespace WeltaRiaEditor.Data
             // query.
             if (!string.IsNullOrEmpty(m_sBrabeRenConnectionString) && userID != Guid.Empty)
             {
+                if (brabeRenConnection.State == ConnectionState.Closed)
+                    brabeRenConnection.Open();
                 using (SqlCommand command = new SqlCommand("select UserName from Users with (NOLOCK) where UserID = @UserID", brabeRenConnection))
                 {
                     command.Parameters.AddWithValue("@UserID", userID);
