@@ -279,12 +279,12 @@ namespace WeltaRiaEditor.Data
                     // Sorting happens once, after every case has been added.
                     group.Cases.Sort();
 
-                    List<WindowCallSizeAnswer> answers = isWindowLevel ? GetCallSizeAnswers(shortDesc, conn) : GetWindowsetCallSizeAnswers(shortDesc, conn);
+                    List<WindowCallSizeAnswer> answers = shortDesc == null ? new List<WindowCallSizeAnswer>() : (isWindowLevel ? GetCallSizeAnswers(shortDesc, conn) : GetWindowsetCallSizeAnswers(shortDesc, conn));
                     // No answers were found under the stored short description, so retry with
                     // "ClippedCorner" in place of "ClipCorner". FillWindowCallSizeCase writes
                     // shape names in the "ClipCorner" form, while answer rows may have been saved
                     // under the long form.
-                    if (answers.Count == 0 && group.Cases[0].ShortDescription.Contains("ClipCorner"))
+                    if (answers.Count == 0 && group.Cases.Count > 0 && group.Cases[0].ShortDescription.Contains("ClipCorner"))
                     {
                         shortDesc = group.Cases[0].ShortDescription.Replace("ClipCorner", "ClippedCorner");
                         answers = isWindowLevel ? GetCallSizeAnswers(shortDesc, conn) : GetWindowsetCallSizeAnswers(shortDesc, conn);
@@ -593,7 +593,7 @@ namespace WeltaRiaEditor.Data
                     sql = "SELECT * FROM WindowCallSizeGroupToShortDescription WHERE ProductConfig = @TemplateID";
                     break;
                 case TemplateTypes.ProductType:
-                    sql = "SELECT * FROM WindowCallSizeGroupToShortDescription WHERE ProductType = @TemplateID";
+                    sql = "SELECT * FROM WindowCallSizeGroupToShortDescription WHERE ProductType = @TemplateID OR BaseProductType = @TemplateID";
                     break;
                 case TemplateTypes.Series:
                     sql = "SELECT * FROM WindowCallSizeGroupToShortDescription WHERE Series = @TemplateID";
