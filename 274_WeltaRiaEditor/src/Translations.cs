@@ -1070,9 +1070,9 @@ namespace WeltaRia
 
                 IDbDataParameter parameter = command.CreateParameter();
                 parameter.ParameterName = "LCID";
-                // This uses the thread's current culture, not the culture override, so price mod
-                // names can come back in a different language from the other translations.
-                parameter.Value = System.Globalization.CultureInfo.CurrentCulture.LCID;
+                // This uses the translator's culture, so price mod names come back in the same
+                // language as the other translations.
+                parameter.Value = this.LCID;
                 command.Parameters.Add(parameter);
 
                 using (IDataReader reader = command.ExecuteReader())
@@ -1082,7 +1082,7 @@ namespace WeltaRia
                         string baseName = reader["Name"].ToString();
                         string translatedName = reader["TranslatedName"].ToString();
 
-                        TranslationHelper.AddPriceModsTranslation(System.Globalization.CultureInfo.CurrentCulture.LCID, baseName, translatedName);
+                        TranslationHelper.AddPriceModsTranslation(this.LCID, baseName, translatedName);
                     }
                 }
             }
