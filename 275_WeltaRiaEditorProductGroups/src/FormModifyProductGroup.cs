@@ -161,7 +161,7 @@ namespace WeltaRiaEditor.ProductGroups {
         }
 
         // Setting the type raises cmbType_SelectedIndexChanged, which sets Enabled on all six
-        // pickers. It runs after the checkbox step above.
+        // pickers from the type and their checkboxes. It runs after the checkbox step above.
         cmbType.SelectedItem = oPG.ProductGroupType;
 
         // loop through the ids in the client list and check the corresponding client
@@ -256,6 +256,7 @@ namespace WeltaRiaEditor.ProductGroups {
 
       using (SqlConnection dbConn = _appObject.GetOpenBrandPPConnection()) {
         using (SqlTransaction dbTrans = dbConn.BeginTransaction()) {
+          bool blnCommitted = false;
           try {
             string sSQL = null;
             SqlDataAdapter sda = null;
@@ -461,6 +462,7 @@ namespace WeltaRiaEditor.ProductGroups {
             // The change-history update below runs after Commit and with a separate connection, so
             // it is not covered by this transaction.
             dbTrans.Commit();
+            blnCommitted = true;
 
             // The new serial is compared with m_sOldSerial, which LoadData captured from the
             // unedited group.
@@ -474,7 +476,7 @@ namespace WeltaRiaEditor.ProductGroups {
 
           }
           catch (Exception exc) {
-            if (dbTrans != null) {
+            if (dbTrans != null && !blnCommitted) {
               dbTrans.Rollback();
             }
             MessageBox.Show("There was an error saving data:\n" + exc.Message +
@@ -722,12 +724,12 @@ namespace WeltaRiaEditor.ProductGroups {
         }
         else if ((ProductGroupTypes)cmbType.SelectedItem == ProductGroupTypes.Pricing)
         {
-            dtStartOrderDate.Enabled = true;
-            dtStartQuoteDate.Enabled = true;
-            dtStartShipDate.Enabled = true;
-            dtStopOrderDate.Enabled = true;
-            dtStopQuoteDate.Enabled = true;
-            dtStopShipDate.Enabled = true;
+            dtStartOrderDate.Enabled = chkOrderStartDateEnabled.Checked;
+            dtStartQuoteDate.Enabled = chkQuoteStartDateEnabled.Checked;
+            dtStartShipDate.Enabled = chkShipStartDateEnabled.Checked;
+            dtStopOrderDate.Enabled = chkOrderStopDateEnabled.Checked;
+            dtStopQuoteDate.Enabled = chkQuoteStopDateEnabled.Checked;
+            dtStopShipDate.Enabled = chkShipStopDateEnabled.Checked;
         }
     }
 
