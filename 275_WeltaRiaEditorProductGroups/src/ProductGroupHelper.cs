@@ -11,9 +11,9 @@ namespace WeltaRiaEditor.ProductGroups
     public class ProductGroupHelper
     {
         /// <summary>
-        /// Cache of whether a Deleted column exists, keyed only by database name. The ProductGroups
-        /// and ProductGroupsToClients lookups share the same key, so one recorded answer decides
-        /// the clause for both tables.
+        /// Cache of whether a Deleted column exists. ProductGroups is keyed by database name and
+        /// ProductGroupsToClients by database name plus table name, so each table has its own
+        /// recorded answer.
         /// </summary>
         private Dictionary<String, bool> m_oDeletedColumnExists;
 
@@ -101,15 +101,18 @@ namespace WeltaRiaEditor.ProductGroups
 
 						string ifExistsClauseCmd = " AND (Deleted = 0 OR Deleted is null)";
 						bool checkedForDeletedCmd = false;
-						// The cache is keyed by database, so after the first ProductGroups read
-						// this uses the ProductGroups answer, not a check of
-						// ProductGroupsToClients.
-						mainQueryCmd = GetDynamicSqlCommandText(mainQueryCmd, ifExistsClauseCmd, "", "dbo", "ProductGroupsToClients", "Deleted", PPlusConn.Database, out checkedForDeletedCmd);
+						// The clients table has its own cache key, separate from the
+						// ProductGroups answer.
+						mainQueryCmd = GetDynamicSqlCommandText(mainQueryCmd, ifExistsClauseCmd, "", "dbo", "ProductGroupsToClients", "Deleted", PPlusConn.Database + "|ProductGroupsToClients", out checkedForDeletedCmd);
 
 						SqlDataAdapter oCAdapter = new SqlDataAdapter(new SqlCommand(mainQueryCmd, PPlusConn) { CommandType = CommandType.Text });
 						DataSet oCDS = new DataSet();
                         // Runs one query per group on the same open connection.
                         oCAdapter.Fill(oCDS, "ProductGroupsToClients");
+                        if (!checkedForDeletedCmd)
+                        {
+                            m_oDeletedColumnExists[PPlusConn.Database + "|ProductGroupsToClients"] = oCDS.Tables[0].Columns.Contains("Deleted");
+                        }
                         if (oCDS.Tables[0].Rows.Count != 0)
                         {
                             foreach(DataRow cRow in oCDS.Tables[0].Rows)
@@ -138,8 +141,9 @@ namespace WeltaRiaEditor.ProductGroups
         /// <param name="PPlusConn"></param>
         /// <param name="ID"></param>
         /// <param name="LinkType"></param>
+        /// <param name="rethrowErrors">true passes a read error on instead of returning an empty list</param>
         /// <returns></returns>
-        public List<clsProductGroup> GetProductGroupsForLinkedObject(SqlConnection PPlusConn, int ID, LinkedObjectsForProductGroups LinkType)
+        public List<clsProductGroup> GetProductGroupsForLinkedObject(SqlConnection PPlusConn, int ID, LinkedObjectsForProductGroups LinkType, bool rethrowErrors = false)
         {
             List<clsProductGroup> oList = new List<clsProductGroup>();
             string mainQuery = "select ProductGroups.* from ProductGroups " +
@@ -195,11 +199,15 @@ namespace WeltaRiaEditor.ProductGroups
 
 						string ifExistsClauseCmd = " AND (Deleted = 0 OR Deleted is null)";
 						bool checkedForDeletedCmd = false;
-						mainQueryCmd = GetDynamicSqlCommandText(mainQueryCmd, ifExistsClauseCmd, "", "dbo", "ProductGroupsToClients", "Deleted", PPlusConn.Database, out checkedForDeletedCmd);
+						mainQueryCmd = GetDynamicSqlCommandText(mainQueryCmd, ifExistsClauseCmd, "", "dbo", "ProductGroupsToClients", "Deleted", PPlusConn.Database + "|ProductGroupsToClients", out checkedForDeletedCmd);
 
 						SqlDataAdapter oCAdapter = new SqlDataAdapter(new SqlCommand(mainQueryCmd, PPlusConn) { CommandType = CommandType.Text });
 						DataSet oCDS = new DataSet();
                         oCAdapter.Fill(oCDS, "ProductGroupsToClients");
+                        if (!checkedForDeletedCmd)
+                        {
+                            m_oDeletedColumnExists[PPlusConn.Database + "|ProductGroupsToClients"] = oCDS.Tables[0].Columns.Contains("Deleted");
+                        }
                         if (oCDS.Tables[0].Rows.Count != 0)
                         {
                             foreach (DataRow cRow in oCDS.Tables[0].Rows)
@@ -214,6 +222,10 @@ namespace WeltaRiaEditor.ProductGroups
             }
             catch
             {
+                if (rethrowErrors)
+                {
+                    throw;
+                }
                 //return an empty list
                 oList = new List<clsProductGroup>();
             }
@@ -256,11 +268,11 @@ namespace WeltaRiaEditor.ProductGroups
             }
             DataRow row = ds.Tables[0].Rows[0];
 
-            // Both calls pass false for isDelete, so old serials are replaced here, never removed.
+            // isDelete true removes the old serial; false replaces it with the new one.
             // Replace swaps every occurrence, including ones inside longer text.
-            row["Preferences"] = UpdateFieldXML(row["Preferences"].ToString(), sOldSerial, sNewSerial, false);
+            row["Preferences"] = UpdateFieldXML(row["Preferences"].ToString(), sOldSerial, sNewSerial, isDelete);
             row["PrefLastUpdated"] = DateTime.Now;
-            row["GlobalChanges"] = UpdateFieldXML(row["GlobalChanges"].ToString(), sOldSerial, sNewSerial, false);
+            row["GlobalChanges"] = UpdateFieldXML(row["GlobalChanges"].ToString(), sOldSerial, sNewSerial, isDelete);
             row["GCLastUpdated"] = DateTime.Now;
             // Rebuilt from the PP database as it stands now; it does not depend on the serials
             // passed in.
@@ -341,9 +353,9 @@ namespace WeltaRiaEditor.ProductGroups
                                 writer.WriteWhitespace("\n");
                                 // Groups are written relative to today's date.
                                 clsProductGroupsHelper pgHelper = new clsProductGroupsHelper(System.DateTime.Today);
-                                // A failed lookup yields an empty list, so the WSID is still
-                                // written, with no groups.
-                                pgHelper.WriteProductGroupXML(writer, GetProductGroupsForLinkedObject(PPlusConn, WSID, LinkedObjectsForProductGroups.Series));
+                                // A failed lookup throws, and the catch below keeps the
+                                // original XML.
+                                pgHelper.WriteProductGroupXML(writer, GetProductGroupsForLinkedObject(PPlusConn, WSID, LinkedObjectsForProductGroups.Series, true));
                                 writer.WriteEndElement();
                                 writer.WriteWhitespace("\n");
                             }
