@@ -91,6 +91,7 @@ namespace WeltaRiaEditor.ProductGroups
         public void Initialize(EditorAppObject appObject, LinkedObjectsForProductGroups eObjectType,int ObjectID,ProductGroupTypes type)
         {
             //Initialize Member Variables
+            m_IDisGuid = false;
             m_iObjectID = ObjectID;
             m_eProductGroupType = type;
               
@@ -142,6 +143,7 @@ namespace WeltaRiaEditor.ProductGroups
                         _appObject.DataAccess.AddProductGroupLinks(((int)oLvwItem.Tag), m_eLinkedObjectType, null, m_iObjectID);
                     }
                 }
+                m_ControlIsDirty = false;
             }
             catch (Exception ex)
             {
@@ -182,6 +184,7 @@ namespace WeltaRiaEditor.ProductGroups
         private void Initialize(EditorAppObject appObject, LinkedObjectsForProductGroups eObjectType)
         {
             _appObject = appObject;
+            m_ControlIsDirty = false;
             m_eLinkedObjectType = eObjectType; 
           
             LoadData();
