@@ -536,7 +536,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // from configuration.
                 if (!string.IsNullOrEmpty(sQuoteNumber))
                 { historyItem.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.LineItemCopiedFrom, sQuoteNumber); }
-                else { historyItem.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.LineItemCopiedFromUnsavedQuote, m_oAppConfig.SystemNameRetailQuoteSingularCaps); }
+                else { historyItem.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.LineItemCopiedFromUnsavedQuote, m_oAppConfig != null ? m_oAppConfig.SystemNameRetailQuoteSingularCaps : string.Empty); }
 				bReturn = true;
 			}
 
@@ -1012,6 +1012,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             // attribute of the node are not recorded.
                             hg.HistoryEntries.AddEntry(sParentNodeName, rootName + childNode.Name, childNode.Attributes[0].Value);
                         }
+                        else if (childNode.NodeType == System.Xml.XmlNodeType.Text)
+                        {
+                            // The text of a plain field one level below a group is recorded under the field's name.
+                            hg.HistoryEntries.AddEntry(node.ParentNode.Name + ":" + node.Name, rootName + node.Name, childNode.InnerText);
+                        }
                         else if (childNode.ChildNodes.Count == 0 || (childNode.ChildNodes.Count == 1 && childNode.ChildNodes[0].NodeType == System.Xml.XmlNodeType.Text))
                         {
                             hg.HistoryEntries.AddEntry(node.Name + ":" + childNode.Name, rootName + childNode.Name, childNode.InnerText);
@@ -1141,7 +1146,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					hei.HistoryAction = HistoryAction.Copied;
                     if (!string.IsNullOrEmpty(sNumber))
                     { hei.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.QuoteCopiedFrom, sNumber); }
-                    else { hei.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.QuoteCopiedFromUnsavedQuote, m_oAppConfig.SystemNameRetailQuoteSingularCaps); }
+                    else { hei.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.QuoteCopiedFromUnsavedQuote, m_oAppConfig != null ? m_oAppConfig.SystemNameRetailQuoteSingularCaps : string.Empty); }
 				}
 				else
 				{
