@@ -63,8 +63,23 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override void SaveLineLevelInstallationCharges(System.Guid LineItemID, TormeVex.Quotation.ChargeList InstallationCharges, bool UpdateLIMHashCode, System.Guid LineItemMasterID, string HashCode, System.Guid QuoteID)
             {
+                System.Collections.Generic.List<TormeVex.Quotation.Charge> dirtyCharges = new System.Collections.Generic.List<TormeVex.Quotation.Charge>();
+                foreach (TormeVex.Quotation.Charge oChg in InstallationCharges)
+                {
+                    if (oChg.Dirty)
+                    {
+                        dirtyCharges.Add(oChg);
+                    }
+                }
+
                 // Wrap in execute with retry.
                 this.m_oRetry.ExecuteWithRetry((conn, trans) => SaveLineLevelInstallationCharges(LineItemID, InstallationCharges, UpdateLIMHashCode, LineItemMasterID, HashCode, QuoteID, conn, trans));
+
+                // Dirty is cleared only once the whole save has completed.
+                foreach (TormeVex.Quotation.Charge oChg in dirtyCharges)
+                {
+                    oChg.Dirty = false;
+                }
             }
 
         /// <summary>
@@ -318,9 +333,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     prmCategoryName.Value = string.IsNullOrEmpty(oChg.CategoryName) ? " " : oChg.CategoryName;
 
                     oCmd.ExecuteNonQuery();
-                    // Dirty is cleared only after the procedure call returns without throwing. A
-                    // charge whose save throws stays dirty and will be written on the next save.
-                    oChg.Dirty = false;
+                    // Dirty is cleared by the public entry point after the whole save completes, so
+                    // a retried attempt writes every dirty charge again.
                     // This records that at least one charge was written. It gates the hash code
                     // and last-server-update step below, so a save with no dirty charges leaves
                     // both untouched.
@@ -436,7 +450,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // are appended in that order. The query is not limited to non-deleted
                         // charges, so it can return ranges for charges that are not in liCharges;
                         // those find no match below and are ignored.
-                        command.CommandText = "SELECT " + string.Format(LINE_ITEM_INSTALLATION_RANGE_COLUMNS, "IR.") + ",LIIC.ChargeID FROM InstallationRanges IR WITH (NOLOCK) INNER JOIN LineItemInstallationCharges LIIC WITH (NOLOCK) ON IR.ChargeID = LIIC.ChargeID INNER JOIN LineItems LI WITH (NOLOCK) ON LI.LineItemID = LIIC.LineItemID INNER JOIN LineItemMaster LIM WITH (NOLOCK) ON LIM.LineItemMasterID = LI.LineItemMasterID WHERE LIM.QuoteID = @QuoteID ORDER BY IR.MinimumBound";
+                        command.CommandText = "SELECT " + string.Format(LINE_ITEM_INSTALLATION_RANGE_COLUMNS, "IR.") + ",IR.ChargeID FROM InstallationRanges IR WITH (NOLOCK) WHERE IR.ChargeID IN (SELECT LIIC.ChargeID FROM LineItemInstallationCharges LIIC WITH (NOLOCK) INNER JOIN LineItems LI WITH (NOLOCK) ON LI.LineItemID = LIIC.LineItemID INNER JOIN LineItemMaster LIM WITH (NOLOCK) ON LIM.LineItemMasterID = LI.LineItemMasterID WHERE LIM.QuoteID = @QuoteID) ORDER BY IR.MinimumBound";
                         command.CommandTimeout = CommandTimeOut;
                         command.Parameters.AddWithValue("@QuoteID", QuoteID);
 
@@ -473,10 +487,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 liCharge.Item2.MaterialRanges.Add(range.Item2);
                             }
 
-                            // The range is attached only to the first loaded charge with a
-                            // matching ChargeID. Later charges with the same ChargeID do not
-                            // receive it.
-                            break;
+                            // The range is attached to every loaded charge with a matching
+                            // ChargeID.
                         }
                     }
                 }
