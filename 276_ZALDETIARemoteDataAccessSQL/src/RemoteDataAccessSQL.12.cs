@@ -373,9 +373,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					myCommand.Parameters.AddWithValue("@ModOrder", modCount);
 					myCommand.Parameters.AddWithValue("@Custom", pm.Custom);
 					myCommand.Parameters.AddWithValue("@OverRide", pm.Override);
-					// OriginalValue is always taken from Value here, even when pm.OriginalValue is
-					// set.
-					myCommand.Parameters.AddWithValue("@OriginalValue", Convert.ToSingle(pm.Value));
+					// An empty OriginalValue falls back to the current Value.
+					myCommand.Parameters.AddWithValue("@OriginalValue", pm.OriginalValue.Length > 0 ? Convert.ToSingle(pm.OriginalValue) : Convert.ToSingle(pm.Value));
 					myCommand.Parameters.AddWithValue("@ModItemNumber", String.IsNullOrEmpty(pm.ModItemNumber) ? DBNull.Value : (object)pm.ModItemNumber);
 					myCommand.Parameters.AddWithValue("@ModQuantity", pm.ModQuantity);
 					myCommand.Parameters.AddWithValue("@ModOverrideType", (int)pm.ModOverrideType);
