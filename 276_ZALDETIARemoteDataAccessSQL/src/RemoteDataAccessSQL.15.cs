@@ -203,10 +203,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     if (DateTime.Now < brandVersionFilterRule.EndDate && DateTime.Now > brandVersionFilterRule.StartDate)
                     {
                         // An all-clients allow rule short-circuits to the whole brand only while
-                        // no client is excluded yet. Rules come in the order returned by
-                        // LoadBrandVersionFilterRulesForBrand, so an exclusion found in a later
-                        // iteration does not undo this early return.
-                        if (brandVersionFilterRule.AllClients && clientIDsToIgnoreInAllowRule.Count == 0)
+                        // no client is excluded yet and no rule for a higher PK version exists
+                        // that could exclude clients in a later iteration.
+                        if (brandVersionFilterRule.AllClients && clientIDsToIgnoreInAllowRule.Count == 0
+                            && !brandVersionFilterRules.Any(r => r.BrandVersion > pkVersion))
                             return GetClientsForBrand(brandID);
 
                         allowRules.Add(brandVersionFilterRule);
