@@ -237,7 +237,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				sqlFromWhereOrder +=
 					", Quotes.Opportunity ";
 
-				SqlCommand cmd = new SqlCommand( sqlSelect + sqlFromWhereOrder + FromWhereOrder, conn );
+				using( SqlCommand cmd = new SqlCommand( sqlSelect + sqlFromWhereOrder + FromWhereOrder, conn ) )
 
 				using( SqlDataReader reader = cmd.ExecuteReader() )
 				{
