@@ -531,11 +531,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						{
 							if (isManufacturer)
 							{
-								aQueryString += "FROM Clients WITH (NOLOCK) INNER JOIN ClientsToClients WITH (NOLOCK) ON Clients.ClientID = ClientsToClients.ChildClientID ";
+								aQueryString += "FROM Clients WITH (NOLOCK) LEFT OUTER JOIN ClientsToClients WITH (NOLOCK) ON Clients.ClientID = ClientsToClients.ChildClientID INNER JOIN UsersToClients WITH (NOLOCK) ON UsersToClients.ClientID = Clients.ClientID ";
 							}
 							else
 							{
-								aQueryString += "FROM Clients WITH (NOLOCK) INNER JOIN ClientsToClients WITH (NOLOCK) ON Clients.ClientID = ClientsToClients.ChildClientID INNER JOIN UsersToClients WITH (NOLOCK) ON UsersToClients.ClientID = Clients.ClientID ";
+								aQueryString += "FROM Clients WITH (NOLOCK) LEFT OUTER JOIN ClientsToClients WITH (NOLOCK) ON Clients.ClientID = ClientsToClients.ChildClientID INNER JOIN UsersToClients WITH (NOLOCK) ON UsersToClients.ClientID = Clients.ClientID ";
 							}
 						}
 						else
@@ -621,12 +621,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						aCmd.Parameters.AddWithValue("@ParentClientID", parentClientID);
 						// A ClientsToClients link counts as live when Deleted is NULL or 0. Only
 						// children of @ParentClientID through a live link pass this test.
-						aQueryString += "AND EXISTS (SELECT ChildClientID FROM ClientsToClients WITH (NOLOCK) WHERE (ClientsToClients.Deleted IS NULL OR ClientsToClients.Deleted = 0) AND ClientsToClients.ClientID = @ParentClientID AND Clients.ClientID = ClientsToClients.ChildClientID) ";
+						aQueryString += "AND (EXISTS (SELECT ChildClientID FROM ClientsToClients WITH (NOLOCK) WHERE (ClientsToClients.Deleted IS NULL OR ClientsToClients.Deleted = 0) AND ClientsToClients.ClientID = @ParentClientID AND Clients.ClientID = ClientsToClients.ChildClientID) ";
 						if (!excludeParent)
 						{
 							aCmd.Parameters.AddWithValue("@ClientID", parentClientID);
-							aQueryString += "AND Clients.ClientID = @ClientID ";
+							aQueryString += "OR Clients.ClientID = @ClientID ";
 						}
+						aQueryString += ") ";
 						// User must still have permission to this client
 						if (!aCmd.Parameters.Contains("@UserID"))
 						{
