@@ -386,7 +386,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                         }
                                                         // try to take parent custom groups details from before added/removed changes in childs
                                                         // because childs may have changes too prior.
-                                                        ClientGroupingChangeLog cgChangeLog = logCG.Where(obj => obj.GroupID.Equals(oRecord.ClientGroupingID)).FirstOrDefault();
+                                                        ClientGroupingChangeLog cgChangeLog = logCG.Where(obj => obj.GroupID.Equals(ClientGroupingID)).FirstOrDefault();
                                                         if (cgChangeLog != null)
                                                         {
                                                             // Except gives a distinct set difference. A child
@@ -568,21 +568,21 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             {
                                 foreach (KeyValuePair<Guid, string> v in FindParentCustomGroups(oLog.GroupID, conn, true, trans))
                                 {
-                                    dicHierarchyIDs.Add(v.Key, v.Value);
+                                    dicHierarchyIDs[v.Key] = v.Value;
                                 }
                             }
                             if ((oLog.ClientGroupChangeActionType & ClientGroupingChangeActionType.DeletedStore) == ClientGroupingChangeActionType.DeletedStore)
                             {
                                 foreach (KeyValuePair<Guid, string> v in FindParentCustomGroups(oLog.GroupID, conn, true, trans))
                                 {
-                                    dicHierarchyIDs.Add(v.Key, v.Value);
+                                    dicHierarchyIDs[v.Key] = v.Value;
                                 }
                             }
                             // The hierarchy path walks every ancestor group, not only the direct
                             // parent.
                             foreach (KeyValuePair<Guid, string> v in FindParentCustomGroups(oLog.GroupID, conn, false, trans))
                             {
-                                dicHierarchyIDs.Add(v.Key, v.Value);
+                                dicHierarchyIDs[v.Key] = v.Value;
                             }
                             // The same log object is saved once per parent group, with its GroupID
                             // and GroupName overwritten each time. The group's own identity is not
