@@ -417,7 +417,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         item.Tax3 = Convert.ToDouble(oRDR["Tax3"]);
                         item.Tax4 = Convert.ToDouble(oRDR["Tax4"]);
                         item.TwoStepMarkupAmt = Convert.ToSingle(oRDR["TwoStepMarkupAmt"]);
-                        item.TwoStepMarkupPct = Convert.ToSingle(oRDR["TwoStepMarkupAmt"]);
+                        item.TwoStepMarkupPct = Convert.ToSingle(oRDR["TwoStepMarkupPct"]);
                         item.TwoStepPrice = Convert.ToSingle(oRDR["TwoStepPrice"]);
                         item.DealerFreight = Convert.ToSingle(oRDR["DealerFreight"]);
                         item.DealerHandling = Convert.ToSingle(oRDR["DealerHandling"]);
@@ -556,6 +556,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 needs_to_close = true;
                                 conn = new SqlConnection(strConn);
                             }
+                            try
+                            {
 
                             // One command object is pointed at each history database in turn, so
                             // the @QuoteID parameter is set once and reused for every source.
@@ -640,6 +642,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 // connection reopens it in the check above.
                                 conn.Close();
                                 // no longer using using because we want to leave the control on non Active Database open for the loop.
+                                if (needs_to_close)
+                                {
+                                    conn.Dispose();
+                                }
+                            }
+                            }
+                            finally
+                            {
                                 if (needs_to_close)
                                 {
                                     conn.Dispose();
@@ -758,7 +768,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             return m_oRetry.ExecuteWithRetry(conn =>
             {
                 HistoryEntryList heList = new HistoryEntryList();
-                string commandText = "SELECT * FROM QuoteHistory WHERE QuoteID = @QuoteID AND HistoryAction IN(" + ((int)HistoryAction.ADD).ToString() + ", " + ((int)HistoryAction.CHANGE).ToString() + ") AND SUBSTRING(AdditionalDetail, 0, " + (DetailHeaderAdditionalDetailPosition.Length.LineNumber + 1).ToString() + ") = '" + majorNumber.ToString().PadLeft(5, Convert.ToChar("0")) + "' AND SUBSTRING(AdditionalDetail, " + ((int)DetailHeaderAdditionalDetailPosition.SubLineNumberStart + 1).ToString() + ", " + (DetailHeaderAdditionalDetailPosition.Length.SubLineNumber + 1).ToString() + ") = '" + minorNumber.ToString().PadLeft(5, Convert.ToChar("0")) + "' Order BY Sequence";
+                string commandText = "SELECT * FROM QuoteHistory WHERE QuoteID = @QuoteID AND HistoryAction IN(" + ((int)HistoryAction.ADD).ToString() + ", " + ((int)HistoryAction.CHANGE).ToString() + ") AND SUBSTRING(AdditionalDetail, 0, " + (DetailHeaderAdditionalDetailPosition.Length.LineNumber + 1).ToString() + ") = '" + majorNumber.ToString().PadLeft(5, Convert.ToChar("0")) + "' AND SUBSTRING(AdditionalDetail, " + ((int)DetailHeaderAdditionalDetailPosition.SubLineNumberStart + 1).ToString() + ", " + DetailHeaderAdditionalDetailPosition.Length.SubLineNumber.ToString() + ") = '" + minorNumber.ToString().PadLeft(5, Convert.ToChar("0")) + "' Order BY Sequence";
 
                 using (SqlCommand spreviousCMD = new SqlCommand(commandText, conn))
                 {
