@@ -332,6 +332,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				{
 					myReader.Dispose();
 				}
+				oCmd.Dispose();
 			}
 
 			return colResults;
@@ -423,10 +424,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		}
 		private void UpdateLineItemPromotions(clsLineItem oLI, SqlConnection pplusConn, long? lineItemIDInt, SqlTransaction trans)
 		{
-			// An empty promotion list returns before the delete, so any promotions already stored
-			// for the line are left unchanged.
+			// An empty promotion list deletes any promotions already stored for the line and
+			// returns without inserting.
 			if (oLI.AppliedPromotions.Count == 0)
 			{
+				DeleteLineItemPromotions(lineItemIDInt, pplusConn, trans);
 				return;
 			}
 			// The existing rows are deleted and the new ones inserted under the same transaction,
