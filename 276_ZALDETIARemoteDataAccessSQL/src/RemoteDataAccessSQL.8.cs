@@ -46,8 +46,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmd.Parameters.AddWithValue("@PKVersion", PKVersion);
                         using (SqlDataReader rs = cmd.ExecuteReader())
                         {
-                            // Only the first row is read, so the list holds at most one brand ID.
-                            if (rs.Read())
+                            // Every row is read, so the list holds each brand ID of this version.
+                            while (rs.Read())
                             {
                                 if (!rs.IsDBNull(0))
                                 {
@@ -307,6 +307,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             {
                                 this.GlobalSettings["EnableCatalogVersionFilteringRules"].Value = Enabled.ToString();
                             }
+                            rs.Close();
                             return true;
                         }
                     }
