@@ -65,7 +65,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     if (!bIsInList)
                                     {
                                         iBrandID = oDLL.BrandID;
-                                        if (iBrandID == 0 || BrandsToCheck == null || !BrandsToCheck.Contains(iBrandID))
+                                        if (iBrandID == 0 || BrandsToCheck == null || BrandsToCheck.Contains(iBrandID))
                                         {
                                             // At most one entry is kept per PK version. Brands
                                             // found for a version that is already listed are
@@ -91,11 +91,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                             if (!AlreadyChecked.Contains(iVersion))
                                             {
                                                 AlreadyChecked.Add(iVersion);
-                                                // The nested call gets a fresh AlreadyChecked list
+                                                // The nested call shares this AlreadyChecked list
                                                 // and removes only iVersion from its own result. Its
                                                 // deeper dependencies are then merged into this list
                                                 // as a union of brands per version.
-                                                foreach (CommonLibrary.Brands.PKBrandDependencies oBrand in GetUsedPKVersions(ConfiguratorID, new int[] { iVersion }, new List<int>(), BrandsToCheck))
+                                                foreach (CommonLibrary.Brands.PKBrandDependencies oBrand in GetUsedPKVersions(ConfiguratorID, new int[] { iVersion }, AlreadyChecked, BrandsToCheck))
                                                 {
                                                     Brands.PKBrandDependencies oExisting = oList.GetPKBrandDependencies(oBrand.PKVersion);
                                                     if (oExisting == null)
@@ -404,7 +404,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     SQLCommand += "ORDER BY fldorder";
                 }
 
-                SqlCommand oCom = new SqlCommand(SQLCommand, conn);
+                using (SqlCommand oCom = new SqlCommand(SQLCommand, conn))
+                {
 
                 oCom.CommandType = CommandType.Text;
                 oCom.CommandTimeout = CommandTimeOut;
@@ -413,7 +414,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 oCom.Parameters.AddWithValue("@PKVersion", PKVersion.ToString());
                 // @LCID is always added, including when the query does not reference it.
                 oCom.Parameters.AddWithValue("@LCID", LCID);
-                SqlDataReader reader = oCom.ExecuteReader();
+                using (SqlDataReader reader = oCom.ExecuteReader())
+                {
 
                 // Every configurator for this PK version is read, and only the row whose ID
                 // matches is kept. If no row matches, the result is null. If several rows match,
@@ -487,6 +489,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             oStruct.Preferences = "";
                         }
                     }
+                }
+                }
                 }
 
                 return oStruct;
