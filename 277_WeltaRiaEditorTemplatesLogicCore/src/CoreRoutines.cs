@@ -280,10 +280,14 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             if (!string.IsNullOrEmpty(dateCondition))
             {
                 // " where" is needed only when nothing came before the date condition. Otherwise
-                // the date text is appended directly, with no joining word.
+                // the date text is joined with " and".
                 if (string.IsNullOrEmpty(conditionQAOverallDescription))
                 {
                     dateCondition = " where" + dateCondition;
+                }
+                else
+                {
+                    dateCondition = " and" + dateCondition;
                 }
                 retVal += dateCondition;
             }
@@ -989,7 +993,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                             }
                             else
                             {
-                                actionPart += "switch the price book to price book ID " + SourceRuleDef.PriceBookID.ToString();
+                                actionPart += "switch the price book to price book ID " + (SourceRuleDef.ActionInformation as PricingRuleAction).TargetPriceBookID.ToString();
                             }
                         }
                         else if (ruleTypeSwitch == SimpleRuleTypes.WindowQuestionVisibility || ruleTypeSwitch == SimpleRuleTypes.WrappingQuestionVisibility || ruleTypeSwitch == SimpleRuleTypes.GrilleQuestionVisibility)
@@ -1216,7 +1220,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                             }
                             else
                             {
-                                actionPart += "set the entry door group ID to " + SourceRuleDef.PriceBookID.ToString();
+                                actionPart += "set the entry door group ID to " + (SourceRuleDef.ActionInformation as EntryDoorRuleAction).TargetEntryDoorGroupID.ToString();
                             }
                         }
                         else if (ruleTypeSwitch == SimpleRuleTypes.EntryDoorGlassLocation)
@@ -4275,16 +4279,15 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             foreach (var Field in AvailableCols)
             {
                 // A field that is not allowed in new rules is skipped. If it is allowed, it is
-                // added to the list. When a current value is supplied and differs from the field,
-                // the field is neither skipped nor added.
+                // added to the list. When a current value is supplied and equals the field, the
+                // field is still added so an existing rule keeps its column.
                 if (!NFRCConfigurationValue.NFRCFieldAllowedInNewRules(Field, NFRCConfiguration, UsingDynamicNFRCRatingsTable))
                 {
-                    if (!CurrentValue.HasValue || CurrentValue.Value == Field)
+                    if (!CurrentValue.HasValue || CurrentValue.Value != Field)
                     {
                         continue;
                     }
                 }
-                else
                 {
                     var fieldValue = Field.ToString();
                     string displayName = fieldValue;
