@@ -13,9 +13,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         public object Convert(object o, Type type,
             object parameter, CultureInfo culture)
         {
-            // Only the right margin grows; level 3 gives Thickness(0,0,30,0). o must be a boxed
+            // Only the left margin grows; level 3 gives Thickness(30,0,0,0). o must be a boxed
             // int, or the cast throws.
-            return new Thickness(0,0,((int)o)* c_IndentSize,0);
+            return new Thickness(((int)o)* c_IndentSize,0,0,0);
         }
 
         public object ConvertBack(object o, Type type,
