@@ -414,6 +414,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         }
                     }
 
+                    if (IsCanceled())
+                        return null;
+
                     try
                     {
                         // Clipboard access is marshalled to the UI thread because the clipboard is
@@ -461,6 +464,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         using (XmlWriter writer = XmlWriter.Create(filePath, XmlSettingHelper.GetSettings()))
                         {
                             WriteRulesXML(writer, nodes);
+                        }
+
+                        if (IsCanceled())
+                        {
+                            File.Delete(filePath);
+                            return null;
                         }
                     }
                     catch (Exception ex)
@@ -1019,9 +1028,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             // the possibly stale ones on the UI node.
             RuleDefinition existingRule = DataAccess.LoadRuleFromDBFull(ruleToReplace.ID);
 
-            // The map is filled before saving. If SaveRule throws, this rule is still counted in
-            // change history and in the cancel count.
-            exportedIDToImportedID.Add(updatedRule.RuleID, existingRule.RuleID);
+            // The map is filled only after saving, so a rule whose save throws is not counted in
+            // change history or in the cancel count.
+            int exportedRuleID = updatedRule.RuleID;
 
             // The database keys, parent and order of the existing rule are kept so the replaced
             // rule stays in place and keeps its identity.
@@ -1075,6 +1084,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             // Save.
 
             DataAccess.EditorDataAccess.SaveRule(updatedRule);
+            exportedIDToImportedID.Add(exportedRuleID, existingRule.RuleID);
         }
 
         private void SaveNewImportedRules(RuleDefinitionList rules, int parentGroupID, Dictionary<int, int> exportedIDToImportedID)
