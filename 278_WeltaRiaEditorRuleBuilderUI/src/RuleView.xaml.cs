@@ -351,7 +351,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 
 		private void RuleView_KeyDown(object sender, KeyEventArgs e) {
 			if (e.Key == Key.Delete || e.Key == Key.Back) {
-				DeleteSelectedRules();
+				if (!ReadOnly)
+					DeleteSelectedRules();
 				return;
 			}
 
@@ -623,6 +624,16 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 		}
 
 		private void RuleView_PreviewDragLeave(object sender, DragEventArgs e) {
+			if (!new Rect(RenderSize).Contains(e.GetPosition(this)))
+				RemoveInsertionAdorner();
+		}
+
+		private void RemoveInsertionAdorner() {
+			if (insertionAdorner != null) {
+				insertionAdorner.Detach();
+				insertionAdorner = null;
+			}
+			RVI = null;
 		}
 
 		private void RuleView_PreviewDragEnter(object sender, DragEventArgs e) {
@@ -631,11 +642,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 		#region Dependency Property Stuff
 		/// <summary>
 		/// Unhooks the previous source's handlers and builds the columns and handlers for the new
-		/// ARuleCollection. OldValue is cast to RuleView, so the unhook block runs only if a
-		/// RuleView was stored as the old value.
+		/// ARuleCollection. The unhook block runs on the view itself whenever an old source was
+		/// set.
 		/// </summary>
 		private static void OnRuleCollectionSourceChanged(DependencyObject d, DependencyPropertyChangedEventArgs e) {
-			RuleView ruleCollection = (e.OldValue as RuleView);
+			RuleView ruleCollection = (e.OldValue != null ? d as RuleView : null);
 			if (ruleCollection != null) {
 				ruleCollection.ClearValue(GVRPProperty);
 				ruleCollection.ItemsSource = null;
@@ -1204,14 +1215,14 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 				}
 
 				if (continueMove) {
-					// NodeParent is replaced with a stub that holds only the new name.
+					// The destination is a stub whose parent holds only the new group's ID and name.
 					// MoveSelectedRules reads this name when it records the change.
-					cmca.SelectedRules[0].NodeParent = new RVPKRule();
-					cmca.SelectedRules[0].NodeParent.Name = newGroupArgs.NewGroupName;
+					ARuleNode destination = new RVPKRule { ID = -1, RuleType = cmca.SelectedRules[0].RuleType, Order = 1,
+						NodeParent = new RVPKRule { ID = newGroupID, Name = newGroupArgs.NewGroupName } };
 
 					// resetRuleOrder is true, so the moved items start at order 1 inside the empty
 					// new group.
-					MoveSelectedRules(cmca.SelectedRules[0], newGroupID, true, true);
+					MoveSelectedRules(destination, newGroupID, true, true);
 				} else {
 					DeleteGroupArgs deleteArgs = new DeleteGroupArgs();
 					deleteArgs.GroupID = newGroupArgs.ID;
@@ -1463,14 +1474,14 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 			ARuleNode target = GetBoundItemFromPoint(box, e.GetPosition(box));
 			if (target == null) {
 				// When the drop lands on empty space, the last top-level node becomes the target.
-				// This throws if the collection is empty.
+				// If the collection is empty, there is no target.
 				List<ARuleNode> MAIN = new List<ARuleNode>(GetRuleCollection(this).GetRawGroupedRules());
 
-				if (MAIN != null)
+				if (MAIN != null && MAIN.Count > 0)
 					target = MAIN[MAIN.Count - 1];
 			}
 
-			if (target != null && e.Data.GetDataPresent(DataFormats.UnicodeText, true)) {
+			if (target != null && box.GetValue(DraggingElementProperty) != null && e.Data.GetDataPresent(DataFormats.UnicodeText, true)) {
 				if (target != null) {
 					e.Data.GetData(DataFormats.UnicodeText, true);
 
@@ -1483,12 +1494,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 					// selection alone, even if the move failed.
 					RulesMoved = true;
 					
+					RemoveInsertionAdorner();
 					if (successMovingRules)
 						ScrollFirstSelectedItemIntoView();
-					else if (insertionAdorner != null) {
-						insertionAdorner.Detach();
-						insertionAdorner = null;
-					}
 				}
 			}
 
@@ -1590,8 +1598,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 							}
 
 							//a rule will either move within the group or to a new group
-							oldOrders.Add(node.ID, node.Order);
-							oldGroupIDs.Add(node.ID, node.ParentGroupID);
+							if (!oldOrders.ContainsKey(node.ID))
+								oldOrders.Add(node.ID, node.Order);
+							if (!oldGroupIDs.ContainsKey(node.ID))
+								oldGroupIDs.Add(node.ID, node.ParentGroupID);
 						}
 
 						if (node.IsGroup) {
@@ -1786,6 +1796,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 				DragDropEffects.Move)
 				& (int)DragDropEffects.Move) != 0) {
 			}
+			RemoveInsertionAdorner();
 		}
 
 		/// <summary>
