@@ -380,6 +380,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 // Loaded arguments are applied only when the grid already has exactly one row per
                 // stored argument; otherwise no argument values are restored here and the panel's
                 // Load handler gets a second chance through oLoadedValues.
+                this.oLoadedValues = bomActionInformation.VirtualFunctionArgs;
+
                 if (bomActionInformation.VirtualFunctionArgs != null && bomActionInformation.VirtualFunctionArgs.Length > 0 && this.dgvLookupFunctionArguments.Rows.Count == bomActionInformation.VirtualFunctionArgs.Length)
                 {
                     // The stored arguments are kept by position so the Load handler can apply them
@@ -961,7 +963,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
             // Check if the selected lookup function is one of the functions where the value input should be based on the selected question.
             //      Example, question to value functions : "Get Win Float Value (Window)"
-            if (cbxFunctionLookups.SelectedValue != null && dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex].Value != null && e.RowIndex == 0)
+            if (cbxFunctionLookups.SelectedValue != null && dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex].Value != null && e.RowIndex == 0 && dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex] is DataGridViewComboBoxCell)
             {
                 if (((DataGridViewComboBoxCell)(dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex])).Items.Contains(
                     dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex].Value))
