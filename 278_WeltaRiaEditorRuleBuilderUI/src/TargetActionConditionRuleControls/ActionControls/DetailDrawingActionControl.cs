@@ -172,7 +172,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                         break;
                     case EDML_MODEL_STRING:
                         // SelectedValue is the model name because ValueMember is "Value".
-                        oDDAction.EDMLModelName = this.cbxEDMLModelNames.SelectedValue.ToString();
+                        oDDAction.EDMLModelName = this.cbxEDMLModelNames.SelectedValue != null ? this.cbxEDMLModelNames.SelectedValue.ToString() : null;
                         break;
                     default:
                         throw new System.ApplicationException("Unrecognized source type");
@@ -334,9 +334,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             if (fileDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
             {
                 var startIndex = fileDialog.FileName.IndexOf(imgPath, StringComparison.InvariantCultureIgnoreCase);
-                // An index of 0 means the chosen file's path starts with the image folder,
-                // compared case-insensitively. Any other result rejects the file.
-                if (startIndex == 0)
+                // An index of 0 at a folder boundary means the chosen file's path lies in the image
+                // folder, compared case-insensitively. Any other result rejects the file.
+                if (startIndex == 0 && (imgPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) ||
+                    (fileDialog.FileName.Length > imgPath.Length && fileDialog.FileName[imgPath.Length] == System.IO.Path.DirectorySeparatorChar)))
                 {
                     startIndex = fileDialog.FileName.IndexOf(imgPath, StringComparison.InvariantCultureIgnoreCase) + imgPath.Length;
                     // Cutting at the folder length keeps the leading separator when the folder
