@@ -72,7 +72,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
         /// <summary>
         /// Enables this control to display either the free answers of the combobox of valid ones
         /// </summary>
-        [DefaultValue(true)]
+        [DefaultValue(false)]
         public bool ShowFreeAnswer
         {
             get { return m_bShowFreeAnswers; }
