@@ -406,7 +406,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
         private void cbxBaseProductType_SelectedIndexChanged(object sender, EventArgs e)
         {
-            OnSelectedProductTypeChanged();
+            OnSelectedBaseProductChanged();
         }
 
         private void cbxSeries_SelectedIndexChanged(object sender, EventArgs e)
