@@ -645,6 +645,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
 
          // The flag is cleared once read, so the locking applies only to this one load; the next
          // call to this method leaves every combo box enabled unless the flag is set again first.
+         this.cbxAssembly.Enabled = this.cbxPart.Enabled = this.cbxAssemblyInstruction.Enabled = this.cbxPartInstruction.Enabled = this.cbxRoutingCodes.Enabled = true;
          if(PKRuleViewUtility.LockPrimaryBomTarget)
          {
             PKRuleViewUtility.LockPrimaryBomTarget = false;
