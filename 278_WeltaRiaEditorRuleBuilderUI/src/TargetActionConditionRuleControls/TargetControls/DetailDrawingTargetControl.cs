@@ -92,11 +92,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
         public override bool SaveDetailsToRule(RuleDefinition SourceRuleDef, ref RuleDetailSaveErrorManager SaveErrors)
         {
             bool bSaved = true;
-            // Save does not check the cast; an action of another type would fail with a null
-            // reference when a drawing is selected.
+            // Save reports an error when the action is of another type or no drawing is
+            // selected.
             DetailDrawingDrawingRuleAction oDrawRuleAction = SourceRuleDef.ActionInformation as DetailDrawingDrawingRuleAction;
 
-            if (m_oSelectedDetailDrawing != null)
+            if (m_oSelectedDetailDrawing != null && oDrawRuleAction != null)
             {
                 oDrawRuleAction.DetailDrawing = m_oSelectedDetailDrawing;
             }
