@@ -713,7 +713,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
         /// Gets or sets whether nothing can be chosen from the list.
         /// This will allow the blank value to appear.
         /// </summary>
-        [DefaultValue(false)]
+        [DefaultValue(true)]
         public bool AllowBlankProperty
         {
             get { return m_bAllowBlankProperty; }
