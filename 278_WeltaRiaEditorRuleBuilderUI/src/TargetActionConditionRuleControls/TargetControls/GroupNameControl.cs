@@ -31,6 +31,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
         {
             if (rule.RuleType == SimpleRuleTypes.PriceModifier)
             {
+                this.lblPriceModType.Visible = true;
+                this.cboModType.Visible = true;
                 // Clearing first keeps repeated loads from adding each price-change type twice.
                 this.cboModType.Items.Clear();
                 // One entry a type: the generator's names for some are aliases sharing their value.
@@ -83,7 +85,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
         {
             Boolean returnVal = true;
             SourceRuleDef.GroupName = this.txtGroupName.Text;
-            if (SourceRuleDef.RuleType == SimpleRuleTypes.PriceModifier)
+            if (SourceRuleDef.RuleType == SimpleRuleTypes.PriceModifier && this.cboModType.SelectedItem != null)
             {
                 SourceRuleDef.PriceModType = (PriceModTypes)(EnumUIWrapper<PriceModTypes>)this.cboModType.SelectedItem;
             }
