@@ -116,10 +116,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
         {
             // The lookup of unique values runs only when someone is listening, which skips the
             // data access call otherwise.
-            if (SelectedNFRCFieldChanged != null)
+            if (SelectedNFRCFieldChanged != null && cboNFRCField.SelectedValue != null)
             {
-                // This cast assumes every key in NFRCFields is a defined NFRCFields value and that
-                // a selection exists; a null SelectedValue would throw here.
+                // This cast assumes every key in NFRCFields is a defined NFRCFields value; a null
+                // SelectedValue is skipped by the check above.
                 TormeVex.NFRCFields lField = (TormeVex.NFRCFields)cboNFRCField.SelectedValue;
                 SelectedNFRCFieldChanged(lField, WeltaRiaEditor.TemplatesLogicCore.CoreRoutines.LoadUniqueNFRCValues(lField, _dataAccess).ToArray());
             }
