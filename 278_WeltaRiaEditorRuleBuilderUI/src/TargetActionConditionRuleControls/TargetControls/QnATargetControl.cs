@@ -1216,7 +1216,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
 
         private BindingList<KeyValuePair<string, string>> m_oAvailableProperties = new BindingList<KeyValuePair<string, string>>();
 
-        [DefaultValue(false)]
+        [DefaultValue(true)]
         public bool AllowBlankProperty
         {
             get { return m_bAllowBlankProperty; }
@@ -1317,7 +1317,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
 
         public string CurrentProperty
         {
-            get { return cbxProperties.SelectedValue.ToString(); }
+            get { return cbxProperties.SelectedValue != null ? cbxProperties.SelectedValue.ToString() : String.Empty; }
         }
     }
 }
