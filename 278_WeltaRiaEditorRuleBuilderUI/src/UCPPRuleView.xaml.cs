@@ -409,17 +409,17 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             finally
             {
                 Mouse.OverrideCursor = null;
-            }
 
-            // Unlocking happens after the finally block, so an exception thrown inside the try
-            // leaves both locks held.
-            if (oOrderLock != null)
-            {
-                oOrderLock.ProcessUnLock(_appObject.DataAccess);
-            }
-            if (oDetailLock != null)
-            {
-                oDetailLock.ProcessUnLock(_appObject.DataAccess);
+                // Unlocking happens in the finally block, so both locks are released even when an
+                // exception is thrown inside the try.
+                if (oOrderLock != null)
+                {
+                    oOrderLock.ProcessUnLock(_appObject.DataAccess);
+                }
+                if (oDetailLock != null)
+                {
+                    oDetailLock.ProcessUnLock(_appObject.DataAccess);
+                }
             }
         }
 
@@ -544,7 +544,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                                 {
                                     e.RuleListChange = true;
                                     oNewRuleDef.ParentID = e.DestinationGroup = -1;
-                                    e.DesiredOrder = _appObject.DataAccess.GetNextAvailableRuleOrderForGroup(oNewRuleDef.ParentID, oNewRuleDef.RuleListID.Value);
+                                    oNewRuleDef.RuleOrder = e.DesiredOrder = _appObject.DataAccess.GetNextAvailableRuleOrderForGroup(oNewRuleDef.ParentID, oNewRuleDef.RuleListID.Value);
                                 }
                             }
 
@@ -634,46 +634,52 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 groupAdditionLock = LockHelper.CreateOrderLockForSingleGroup(_appObject.UserID, _appObject.UserName, m_iRuleListID, newParentId);                
             }
 
-            if (e.ParentOrderLock != null || groupAdditionLock.ProcessLock(_appObject.DataAccess, null, Strings.CouldnotGetOrderLocksForParentGroups))
+            try
             {
-                if (BOMHelperFunctions.IsBOMSimpleRuleType(oNewRuleDef.RuleType))
+                if (e.ParentOrderLock != null || groupAdditionLock.ProcessLock(_appObject.DataAccess, null, Strings.CouldnotGetOrderLocksForParentGroups))
                 {
-                    PKRuleViewUtility.LockPrimaryBomTarget = true;
-                }
-                using (RuleDetailsForm oNewRuleDetailsDialog = new RuleDetailsForm(false, _appObject))
-                {
-                    oNewRuleDetailsDialog.SourceRuleDefinition = oNewRuleDef;
-
-                    if (oNewRuleDetailsDialog.ShowDialog(GetDialogOwner()) == System.Windows.Forms.DialogResult.OK)
+                    if (BOMHelperFunctions.IsBOMSimpleRuleType(oNewRuleDef.RuleType))
                     {
-                        try
-                        {
-                            Mouse.OverrideCursor = Input.Cursors.Wait;
-                            WeltaRiaEditor.TemplatesLogicCore.CoreRoutines.SetRuleDescription(oNewRuleDef,
-                                new GenerateDescriptionsContextInformation(_appObject.DataAccess));
+                        PKRuleViewUtility.LockPrimaryBomTarget = true;
+                    }
+                    using (RuleDetailsForm oNewRuleDetailsDialog = new RuleDetailsForm(false, _appObject))
+                    {
+                        oNewRuleDetailsDialog.SourceRuleDefinition = oNewRuleDef;
 
-                            _appObject.DataAccess.SaveRule(oNewRuleDef);
-                            int secondaryTargetID;
-                            string secondaryTargetName;
-                            GetChangeControlSecondaryTarget(out secondaryTargetID, out secondaryTargetName);
-                            _appObject.ChangeControl.SaveRuleCreated(oNewRuleDef, secondaryTargetID, secondaryTargetName);
-                            e.ID = oNewRuleDef.RuleID;
-                            if (e.RefreshRulesAfterCreation)
-                            {
-                                RefreshRuleList();
-                                btnSearch_Click(null, null);
-                            }
-                        }
-                        finally
+                        if (oNewRuleDetailsDialog.ShowDialog(GetDialogOwner()) == System.Windows.Forms.DialogResult.OK)
                         {
-                            Mouse.OverrideCursor = null;
+                            try
+                            {
+                                Mouse.OverrideCursor = Input.Cursors.Wait;
+                                WeltaRiaEditor.TemplatesLogicCore.CoreRoutines.SetRuleDescription(oNewRuleDef,
+                                    new GenerateDescriptionsContextInformation(_appObject.DataAccess));
+
+                                _appObject.DataAccess.SaveRule(oNewRuleDef);
+                                int secondaryTargetID;
+                                string secondaryTargetName;
+                                GetChangeControlSecondaryTarget(out secondaryTargetID, out secondaryTargetName);
+                                _appObject.ChangeControl.SaveRuleCreated(oNewRuleDef, secondaryTargetID, secondaryTargetName);
+                                e.ID = oNewRuleDef.RuleID;
+                                if (e.RefreshRulesAfterCreation)
+                                {
+                                    RefreshRuleList();
+                                    btnSearch_Click(null, null);
+                                }
+                            }
+                            finally
+                            {
+                                Mouse.OverrideCursor = null;
+                            }
                         }
                     }
                 }
             }
-            if (groupAdditionLock != null)
+            finally
             {
-                groupAdditionLock.ProcessUnLock(_appObject.DataAccess);
+                if (groupAdditionLock != null)
+                {
+                    groupAdditionLock.ProcessUnLock(_appObject.DataAccess);
+                }
             }
         }
 
@@ -807,6 +813,14 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             finally
             {
                 Mouse.OverrideCursor = null;
+                if (oOrderLock != null)
+                {
+                    oOrderLock.ProcessUnLock(_appObject.DataAccess);
+                }
+                if (oDetailLock != null)
+                {
+                    oDetailLock.ProcessUnLock(_appObject.DataAccess);
+                }
             }
             // Change control logs the group as created even when the user cancels the form, using
             // the definition as it was loaded.
@@ -814,14 +828,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             _appObject.ChangeControl.SaveRuleCreated(oNewRuleDetailsDialog.SourceRuleDefinition, secondaryTargetID, secondaryTargetName);
             e.NewGroupName = oNewRuleDetailsDialog.SourceRuleDefinition.GroupName;
 
-            if (oOrderLock != null)
-            {
-                oOrderLock.ProcessUnLock(_appObject.DataAccess);
-            }
-            if (oDetailLock != null)
-            {
-                oDetailLock.ProcessUnLock(_appObject.DataAccess);
-            }
             return success;
         }
 
