@@ -988,9 +988,11 @@ namespace WeltaRiaEditor
                 return Strings.MessageGenerateRowsRequiresDropdownColumn;
             }
 
-            int numTotalCombinations = 1;
+            long numTotalCombinations = 1;
             foreach (List<object> columnValues in columnValueList)
             {
+                if (numTotalCombinations > int.MaxValue)
+                    break;
                 numTotalCombinations *= columnValues.Count;
             }
 
