@@ -696,14 +696,14 @@ namespace WeltaRiaEditor
             // handler asked for DoNotPaste; the cell is then left unchanged.
             if (BEA != null)
             {
-                // Cancel is preset as the "go ahead" state before the handler runs. The value is
-                // written only when the result is still Cancel afterwards, so a BeforeCommitPaste
-                // handler that sets any other result vetoes this one cell.
-                BEA.Result = iGEditResult.Cancel;
+                // Proceed is preset as the "go ahead" state before the handler runs. The value is
+                // written unless the result is Cancel or Reject afterwards, so a BeforeCommitPaste
+                // handler that sets either vetoes this one cell.
+                BEA.Result = iGEditResult.Proceed;
                 if (BeforeCommitPaste != null)
                     BeforeCommitPaste(this, BEA);
 
-                if (BEA.Result == iGEditResult.Cancel)
+                if (BEA.Result != iGEditResult.Cancel && BEA.Result != iGEditResult.Reject)
                 {
                     // Value, AuxValue and ImageIndex are all written from the event args, so a
                     // handler can replace the value, drop-down item or image before it is applied.
