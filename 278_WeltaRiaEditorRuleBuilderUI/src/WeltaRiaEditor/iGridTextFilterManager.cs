@@ -165,7 +165,7 @@ namespace WeltaRiaEditor
                 }
             }
 
-            if (queueAnotherRebuild == true)
+            if (queueAnotherRebuild == true && _filterWorker != null)
             {
                 // Try again, because text has changed since we queued
                 if (_filterWorker.IsBusy == false)
@@ -271,10 +271,11 @@ namespace WeltaRiaEditor
         }
 
         /// <summary>
-        /// Does not unhook TextChanged from FilterTextBox.
+        /// Unhooks TextChanged from FilterTextBox.
         /// </summary>
         public void Dispose()
         {
+            this.FilterTextBox.TextChanged -= FilterTextBox_TextChanged;
             if (_filterWorker != null)
             {
                 _filterWorker.Dispose();
