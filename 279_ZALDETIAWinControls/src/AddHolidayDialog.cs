@@ -50,6 +50,10 @@ namespace ZALDETIA.WinControls
 				{
 					components.Dispose();
 				}
+				if(m_pDaySelectionDialog != null)
+				{
+					m_pDaySelectionDialog.Dispose();
+				}
 			}
 			base.Dispose( disposing );
 		}		
@@ -158,9 +162,9 @@ namespace ZALDETIA.WinControls
 
 			int result;
 					
-			// When the list is empty or no DataAccess was given, nothing is reset or saved, but
-			// the cursor is still restored below.
-			if(this.lvHolidays.Items.Count>0 && m_pDataAccess != null)
+			// When no DataAccess was given, nothing is reset or saved, but the cursor is still
+			// restored below.
+			if(m_pDataAccess != null)
 			{
 				DataSet workDate;
 				
@@ -191,7 +195,7 @@ namespace ZALDETIA.WinControls
 				int mIndex, oDate;
 				string desc;
 				
-				result = -1;
+				result = 0;
 				
 				for(int i=0; i<lvHolidays.Items.Count; i++)
 				{
@@ -201,12 +205,15 @@ namespace ZALDETIA.WinControls
 					
 					// The year is fixed at 1 so that only the month and day carry meaning; the
 					// begin and end pickers decide which years the holiday covers.
-					result = m_pDataAccess.AddHoliday(
+					if(m_pDataAccess.AddHoliday(
 						m_sBranchID,
 						new DateTime(1,mIndex,oDate),
 						desc,
 						this.dtpBeginDate.Value,
-						this.dtpEndDate.Value);
+						this.dtpEndDate.Value) == -1)
+					{
+						result = -1;
+					}
 				}
 				
 				if(result == -1)
