@@ -111,7 +111,7 @@ namespace ZALDETIA.WinControls.Component
 				throw new ArgumentNullException(string.Format("Invalid Argument {0}: {1}", "value", "null"));
 			}
 
-			if (index < 0 || index >= items.Count) 
+			if (index < 0 || index > items.Count) 
 			{
 				throw new ArgumentOutOfRangeException(	"Invalid Argumnet {0}: {1}", "index", index.ToString());
 			}
@@ -218,7 +218,7 @@ namespace ZALDETIA.WinControls.Component
 		}
 
 		void IList.Clear() { Clear(); }
-		bool IList.Contains(object item) { return Contains(item as HourItem); }
+		bool IList.Contains(object item) { return item is HourItem && Contains(item); }
 		int IList.IndexOf(object item) 
 		{
 			if (item == null) 
