@@ -184,9 +184,9 @@ namespace ZALDETIA.WinControls.Data
       {
         if (Array.IndexOf(days, dtIter.DayOfWeek) >= 0)
         {
-          // The result adds up the AddDay row counts, starting from -1 rather than 0. An empty
-          // days array, or a span with no matching weekday, gives -1.
-          iRetVal += AddDay(branchID, dtIter, dayType, String.Empty, String.Empty);
+          // The result adds up the AddDay row counts. An empty days array, or a span with no
+          // matching weekday, gives -1.
+          iRetVal = (iRetVal < 0 ? 0 : iRetVal) + AddDay(branchID, dtIter, dayType, String.Empty, String.Empty);
         }
         dtIter = dtIter.AddDays(1);
       }
@@ -326,10 +326,10 @@ namespace ZALDETIA.WinControls.Data
       if (departmentID == "00000000-0000-0000-0000-000000000000")
         return -1;
 
-      SqlParameter spDepartmentID = new SqlParameter("@DepartmentID", SqlDbType.UniqueIdentifier);
-      // new Guid throws FormatException for a string that is not a valid Guid. Nothing is sent in
+      SqlParameter spDepartmentID = new SqlParameter("@DepartmentID", SqlDbType.Int);
+      // Convert.ToInt32 throws FormatException for non-numeric text. Nothing is sent in
       // that case.
-      spDepartmentID.Value = new Guid(departmentID);
+      spDepartmentID.Value = Convert.ToInt32(departmentID);
 
       SqlParameter spStartHour = new SqlParameter("@StartHour", SqlDbType.Int);
       spStartHour.Value = startHour;
@@ -472,8 +472,8 @@ namespace ZALDETIA.WinControls.Data
     /// </summary>
     public int DeleteCompanyShift(string companyID)
     {
-      SqlParameter spCompanyID = new SqlParameter("@CompanyID", SqlDbType.UniqueIdentifier);
-      spCompanyID.Value = new Guid(companyID);
+      SqlParameter spCompanyID = new SqlParameter("@CompanyID", SqlDbType.Int);
+      spCompanyID.Value = Convert.ToInt32(companyID);
 
       return ExecuteNonQuery(GetQueryStatement("DeleteCompanyShift"),
         new SqlParameter[] { spCompanyID });
