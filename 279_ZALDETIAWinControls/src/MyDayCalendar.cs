@@ -164,7 +164,7 @@ namespace ZALDETIA.WinControls
 			base.OnMouseMove (e);
 
 			// captured = button is checked
-			if( this.Capture )
+			if( this.Capture && mouseDownItem != null )
 			{
 				HourItem item = GetItemAt( e.X , e.Y);
 				
@@ -276,6 +276,7 @@ namespace ZALDETIA.WinControls
 			{
 				dayID = value;
 				// reset hour collection
+				ClearSelectedItems();
 				InitHoursCollection();
 				this.Refresh();
 			}
@@ -331,6 +332,7 @@ namespace ZALDETIA.WinControls
 				// to 10 as work hours and marks index 11 as the row where the period ends.
 				start = ((WorkTime) workTimes[i]).StartTime.Hour - 1;
 				end = ((WorkTime) workTimes[i]).EndTime.Hour - 1;
+				if( start < 0 ) start = 0;
 				// check end is 00 hrs or 24 hrs
 				bool invisibleEndHour = false;
 				// An end hour earlier than the start, for example a period ending at midnight, is
@@ -368,7 +370,8 @@ namespace ZALDETIA.WinControls
 		private void DrawControl( Graphics g , RectangleF rect )
 		{
 			// fill background
-			g.FillRectangle(new SolidBrush(this.BackColor) , rect );
+			using( Brush backBrush = new SolidBrush(this.BackColor) )
+				g.FillRectangle( backBrush , rect );
 			// pen for border
 			Pen pen = new Pen(cellFormat.TitleBackColor);
 			// brush for header
@@ -408,6 +411,7 @@ namespace ZALDETIA.WinControls
 			// draw hourly bars 
 			for( int i = 0 ; i < hoursCount ; i++ )
 			{
+				hourBrush.Dispose();
 				// Selection takes priority over work-hour shading, so a selected row hides its
 				// partial start or end band.
 				if(hours[i].Selected)
@@ -439,6 +443,7 @@ namespace ZALDETIA.WinControls
 					workStartY = pixelPerMinute * hours[i].StartMinute ;
 					if( workStartY > 0)
 					{	
+						hourBrush.Dispose();
 						hourBrush = new SolidBrush(cellFormat.WorkDayForeColor);
 						g.FillRectangle( workTimeBrush ,
 							rect.X , topY , rect.Width , workStartY );
@@ -478,6 +483,7 @@ namespace ZALDETIA.WinControls
 			// draw text to describe work time or dose task
 			if( showDescription )
 			{
+				hourBrush.Dispose();
 				hourBrush = new SolidBrush( Color.Black );
 				Brush workTimeDescriptionBoxBrush = new SolidBrush(Color.FromArgb(100 ,Color.LightYellow)) ; 
 				
