@@ -107,7 +107,7 @@ namespace ZALDETIA.WinControls
 
 		private void InitializeDefaultWeekCalendar()
 		{
-			System.TimeSpan dateDiff = startDate.Subtract(endDate);
+			System.TimeSpan dateDiff = endDate.Subtract(startDate);
 
 			int numberOfDays = dateDiff.Days;
 			// A zero or negative day count leaves the existing Days list as it was.
@@ -160,7 +160,7 @@ namespace ZALDETIA.WinControls
 
 			for(Int32 workTimeIndex=0; workTimeIndex<workTimes.Count; workTimeIndex++)
 			{
-				startHour = ((WorkTime) workTimes[workTimeIndex]).StartTime.Hour-1;
+				startHour = Math.Max(0, ((WorkTime) workTimes[workTimeIndex]).StartTime.Hour-1);
 				endHour = ((WorkTime) workTimes[workTimeIndex]).EndTime.Hour-1;
 
 				Boolean is24AM = false;
@@ -347,6 +347,7 @@ namespace ZALDETIA.WinControls
 				HourItemCollection hours = d.Hours;
 				for(rows=0; rows<numberOfHours;rows++)
 				{
+					partTimeBrush.Dispose();
 					// Selection takes priority over work shading. Each fill is one pixel short, so
 					// the gap shows as a grid line.
 					if(hours[rows].Selected)
@@ -383,6 +384,7 @@ namespace ZALDETIA.WinControls
 						partStart = partHeight*hours[rows].StartMinute;
 						if(partStart>0)
 						{
+							partTimeBrush.Dispose();
 							partTimeBrush = new SolidBrush(cellFormat.WorkDayForeColor);
 
 							g.FillRectangle(workDayBrush,
@@ -399,6 +401,7 @@ namespace ZALDETIA.WinControls
 					}
 					y += HourHeight;
 				}
+				partTimeBrush.Dispose();
 				partTimeBrush = new SolidBrush(Color.Black);
 				sf.Alignment = StringAlignment.Center;
 				sf.LineAlignment = StringAlignment.Center;
@@ -426,6 +429,7 @@ namespace ZALDETIA.WinControls
 			}
 
 
+			partTimeBrush.Dispose();
 			opaBrush.Dispose();
 			headerBrush.Dispose();
 			headerForBrush.Dispose();
