@@ -318,7 +318,10 @@ namespace ZALDETIA.WinControls
 		private void pictureTimeButton_Click(object sender, System.EventArgs e)
 		{
 			RichTextBox rtb = this.richTextNotes;
+			rtb.Select(rtb.TextLength, 0);
 			Font fnt = rtb.SelectionFont;
+			if(fnt == null)
+				fnt = rtb.Font;
 			rtb.SelectionFont = new Font(fnt,FontStyle.Bold);
 			
 			// AppendText adds at the end of the text, not at the caret, so the stamp always goes
