@@ -299,10 +299,11 @@ namespace ZALDETIA.SchedulerNET
 				LoadDefaultPreferences();
 			else
 			{
+				XmlTextReader xmlReader = null;
 				try
 				{
 					XmlDocument xmlDoc = new XmlDocument();
-					XmlTextReader xmlReader = new XmlTextReader(m_sPreferenceFile);
+					xmlReader = new XmlTextReader(m_sPreferenceFile);
 					// DTDs are refused, so the file can't pull in external entities.
 					xmlReader.DtdProcessing = DtdProcessing.Prohibit;
 					xmlDoc.Load(xmlReader);
@@ -322,6 +323,11 @@ namespace ZALDETIA.SchedulerNET
 				{
 					Console.WriteLine(ex.Message);
 					this.LoadDefaultPreferences();
+				}
+				finally
+				{
+					if (xmlReader != null)
+						xmlReader.Close();
 				}
 			}			
 
@@ -502,10 +508,12 @@ namespace ZALDETIA.SchedulerNET
                     for (int i = 0; i < this.lvComponents.Items.Count; i++)
 					{
                         tag = (LineItemViewTag)this.lvComponents.Items[i].Tag;
-                        workOrderIds += "'" + tag.WorkOrderID.ToString() + "',";
+                        if (tag != null)
+                            workOrderIds += "'" + tag.WorkOrderID.ToString() + "',";
 					}
 
-					workOrderIds = workOrderIds.Remove(workOrderIds.LastIndexOf(","));
+					if (workOrderIds.Length > 0)
+						workOrderIds = workOrderIds.Remove(workOrderIds.LastIndexOf(","));
 				}
 			}
 
@@ -652,7 +660,9 @@ namespace ZALDETIA.SchedulerNET
 			{
 				for (int i = 0; i < lvComponents.Items.Count; i++)
 				{
-					((LineItemViewTag)lvComponents.Items[i].Tag).Checked = false;
+					LineItemViewTag itemTag = (LineItemViewTag)lvComponents.Items[i].Tag;
+					if (itemTag != null)
+						itemTag.Checked = false;
 				}
 			}
 		}
@@ -660,6 +670,7 @@ namespace ZALDETIA.SchedulerNET
 
 		private void SavePreferences()
 		{
+			XmlTextWriter writer = null;
 			try
 			{
 				// The file is written with the Hidden attribute, and creating over a hidden file
@@ -667,7 +678,7 @@ namespace ZALDETIA.SchedulerNET
 				if (File.Exists(m_sPreferenceFile) == true)
 					File.Delete(m_sPreferenceFile);
 
-				XmlTextWriter writer = new XmlTextWriter(m_sPreferenceFile, new UTF8Encoding(false));
+				writer = new XmlTextWriter(m_sPreferenceFile, new UTF8Encoding(false));
 				writer.Formatting = Formatting.Indented;
 
 				writer.WriteStartDocument();
@@ -691,6 +702,11 @@ namespace ZALDETIA.SchedulerNET
 			catch (Exception ex)
 			{
 				Console.WriteLine(ex.Message);
+			}
+			finally
+			{
+				if (writer != null)
+					writer.Close();
 			}
 		}        
 
@@ -777,7 +793,9 @@ namespace ZALDETIA.SchedulerNET
 
                     for (int iSelectedIndices = 0; iSelectedIndices < lvComponents.SelectedIndices.Count; iSelectedIndices++)
                     {
-                        ((LineItemViewTag)lvComponents.Items[lvComponents.SelectedIndices[iSelectedIndices]].Tag).Checked = true;
+                        LineItemViewTag selectedTag = (LineItemViewTag)lvComponents.Items[lvComponents.SelectedIndices[iSelectedIndices]].Tag;
+                        if (selectedTag != null)
+                            selectedTag.Checked = true;
                     }
 
 					PrintLabel(sender, m_oView.GenerateReportXml(true), e);
@@ -901,7 +919,7 @@ namespace ZALDETIA.SchedulerNET
 		{
             // Exactly one selected row is required, because the tracking form opens a single
             // order.
-            if (this.lvComponents.SelectedIndices.Count == 1)
+            if (this.lvComponents.SelectedIndices.Count == 1 && this.lvComponents.Items[lvComponents.SelectedIndices[0]].Tag != null)
             {
                 LineItemViewTag tag = (LineItemViewTag)this.lvComponents.Items[lvComponents.SelectedIndices[0]].Tag;
                 // The tag ID must be a GUID string, or the Guid constructor throws
