@@ -423,10 +423,9 @@ namespace ZALDETIA.SchedulerNET
                 {
                     Filter tempFilter = new Filter();
                     tempFilter.Type = FilterType.ShipmentNumber;
-                    // numShipment allows values beyond Int32, but Convert.ToInt32 throws
-                    // OverflowException for anything above Int32.MaxValue. The filter value is
-                    // sent as the decimal digits of that integer.
-                    tempFilter.Value = Convert.ToInt32(numShipment.Value).ToString();
+                    // numShipment allows values beyond Int32, so the whole number is kept as a
+                    // decimal. The filter value is sent as the decimal digits of that integer.
+                    tempFilter.Value = decimal.Round(numShipment.Value).ToString();
                     filters.Add(tempFilter);
                 }
 

@@ -49,18 +49,19 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
-        public void AShipmentNumberBeyondAWholeNumberStopsTheSearch()
+        public void AShipmentNumberBeyondAWholeNumberIsSearchedAsTyped()
         {
             ComponentsSearchControl search = new ComponentsSearchControl();
             using (Form form = Host(search))
             {
-                bool raised = false;
-                search.ComponentSearch += (sender, t, filters, e) => raised = true;
+                FilterList raised = null;
+                search.ComponentSearch += (sender, t, filters, e) => raised = filters;
                 Find<CheckBox>(search, "chkShipmentSearch").Checked = true;
                 Find<NumericUpDown>(search, "numShipment").Value = 3000000000m;
 
-                Assert.Throws<OverflowException>(() => Find<Button>(search, "btnSearch").PerformClick());
-                Assert.False(raised);
+                Find<Button>(search, "btnSearch").PerformClick();
+
+                Assert.Equal(new[] { "ShipmentNumber 3000000000" }, raised.Select(f => f.Type + " " + f.Value).ToArray());
             }
         }
     }
