@@ -1320,6 +1320,7 @@ namespace ZALDETIA.SchedulerNET
                         actreport.QuantityToPrint = f.SelectedItems;
                         item.SubItems[2].Text = f.SelectedItems.ToString();
 					}
+					f.Dispose();
 				}
 			}
 		}
@@ -1344,6 +1345,7 @@ namespace ZALDETIA.SchedulerNET
                         actreport.QuantityToPrint = f.SelectedItems;
                         item.SubItems[2].Text = f.SelectedItems.ToString();
 					}
+					f.Dispose();
 
 				}
 			}
@@ -1393,6 +1395,7 @@ namespace ZALDETIA.SchedulerNET
                         actreport.QuantityToPrint = f.SelectedItems;
                         item.SubItems[2].Text = f.SelectedItems.ToString();
 					}
+					f.Dispose();
 				}
 			}
 		}
