@@ -1814,7 +1814,7 @@ namespace ZALDETIA.SchedulerNET
                 if (sBatchName != string.Empty)
                 {
                     sFE = sBatchName.Trim();
-                    if (oM.FileExt1 == string.Empty)
+                    if (oM.FileExt2 == string.Empty)
                         bUpdateDB = true;
                 }
                 else if (oM.FileExt2 != string.Empty)
@@ -2114,7 +2114,7 @@ namespace ZALDETIA.SchedulerNET
                 if (sBatchName != string.Empty)
                 {
                     sFE = sBatchName.Trim();
-                    if (oM.FileExt1 == string.Empty)
+                    if (oM.FileExt2 == string.Empty)
                         bUpdateDB = true;
                 }
                 else if (oM.FileExt2 != string.Empty)
@@ -2463,6 +2463,7 @@ namespace ZALDETIA.SchedulerNET
                 bSucceeded = false;
             }
 
+            oFormRelease.Dispose();
             return bSucceeded;
         }
 
@@ -2849,6 +2850,7 @@ namespace ZALDETIA.SchedulerNET
                 bSucceeded = false;
             }
 
+            oFormRelease.Dispose();
             return bSucceeded;
         }
 
@@ -3545,7 +3547,8 @@ namespace ZALDETIA.SchedulerNET
                     this.cbxList.Invalidate();
                 }
                 catch
-                {//Don't do anything just in case other thread is removing item from combobox
+                {//End the update just in case an item was removed from the combobox
+                    this.cbxList.EndUpdate();
                 }
 
                 this.m_PopulateColorLock = false;
@@ -3559,7 +3562,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 Cursor = Cursors.WaitCursor;
                 this.m_SkipLoadFromDatabase = SkipLoadFromDatabase;
-                ThreadPool.QueueUserWorkItem(new WaitCallback(this.PopulateColor));
+                this.PopulateColor(null);
                 Cursor = Cursors.Default;
             }
         }
@@ -4276,7 +4279,39 @@ namespace ZALDETIA.SchedulerNET
 
                 if (m_eScheduleView == ScheduleViews.MasterSchedule)
                 {
+                    ArrayList alLockedItems = (ArrayList)items.Clone();
                     MultiSelectRelated(ref items, m_oCurrentMasterSchedule.ScheduleID, AssemblyStatus.Pending);
+                    for (i = items.Count - 1; i >= 0; i--)
+                    {
+                        oTag = (IViewTag)items[i];
+                        bool bLocked = false;
+                        foreach (IViewTag oLockedTag in alLockedItems)
+                        {
+                            if (oLockedTag.SequenceID == oTag.SequenceID)
+                            {
+                                bLocked = true;
+                                break;
+                            }
+                        }
+                        if (bLocked)
+                            continue;
+
+                        oLock = IxraRa.RequestLock(this.m_oConfig,
+                            m_clsAppObject.User.UserID.ToString(), "CalnoVio",
+                            MasterTables.AssemblySequences, oTag.SequenceID,
+                            false, true, m_oConfig.UseFENMEROSchema);
+
+                        if (oLock != null
+                            && oLock.LockID != Guid.Empty.ToString()
+                            && oLock.LockID != "0")
+                        {
+                            alAllLock.Add(oLock);
+                        }
+                        else
+                        {
+                            items.RemoveAt(i);
+                        }
+                    }
 
                     ZALDETIA.View.IView oNewView = CreateViewWithSelectedItems();
 
