@@ -392,8 +392,9 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			}
 			else		
 			{
-				// Re-renders the items the view already holds, without querying data access again.
-				RefreshListViewItems();
+				// Queries data access again with the stored criteria, so the current view is
+				// loaded before it is rendered.
+				GenerateListViewItems();
 			}
 		}
 
@@ -477,10 +478,13 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			{
 				foreach(ListViewItem lItem in lvWorkOrders.Items)
 				{
-					// Every row's Tag must be a LineItemViewTag; any other Tag type makes this
-					// cast throw.
+					// A row's Tag is either null (placeholder rows) or a LineItemViewTag; any other
+					// Tag type makes this cast throw.
 					LineItemViewTag oViewTag = (LineItemViewTag)lItem.Tag;
-					oViewTag.Checked = lItem.Checked;
+					if(oViewTag != null)
+					{
+						oViewTag.Checked = lItem.Checked;
+					}
 				}
 			}
 		}
@@ -654,6 +658,8 @@ namespace ZALDETIA.SchedulerNET.Shipping
 
 				RefreshView();
 			}
+
+			oFormChangeView.Dispose();
 
 			// Raised whether or not the dialog was confirmed. If it was cancelled, the name is
 			// that of the unchanged view.
