@@ -131,7 +131,7 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			}
 			if(warningOverLoad)
 			{
-				if(pictureBox1.Image ==null)
+				if(!warning)
 				{
 					pictureBox1.Image = SystemIcons.Warning.ToBitmap();
 				}
@@ -209,7 +209,7 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			}
 			if(warningOverLoad)
 			{
-				if(pictureBox1.Image ==null)
+				if(!warning)
 				{
 					pictureBox1.Image = SystemIcons.Warning.ToBitmap();
 				}
