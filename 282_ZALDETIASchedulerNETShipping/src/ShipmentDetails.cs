@@ -202,19 +202,31 @@ namespace ZALDETIA.SchedulerNET.Shipping
 				// while the combo items stay in the same order as Enum.GetValues, which is how
 				// InitializeControls fills them.
 				m_oShipment.Status				= (ShipmentStatus)cbxStatus.SelectedIndex;
-				// An unchecked date picker leaves the shipment's stored date as it was, so
-				// unchecking a date on an existing shipment does not clear it.
+				// An unchecked date picker clears the shipment's stored date to DateTime.MinValue,
+				// which LoadInput treats as a date that was never set.
 				if (dtLoadDate.Checked == true)
 				{
 					m_oShipment.LoadDate		= dtLoadDate.Value;
+				}
+				else
+				{
+					m_oShipment.LoadDate		= DateTime.MinValue;
 				}
 				if (dtShipDate.Checked == true)
 				{
 					m_oShipment.ShipDate		= dtShipDate.Value;
 				}
+				else
+				{
+					m_oShipment.ShipDate		= DateTime.MinValue;
+				}
 				if (dtReturnDate.Checked == true)
 				{
 					m_oShipment.ReturnDate		= dtReturnDate.Value;
+				}
+				else
+				{
+					m_oShipment.ReturnDate		= DateTime.MinValue;
 				}
 				m_oShipment.Notes				= txtNotes.Text;
 				// Zone and method are written only when something is selected, so a shipment keeps
@@ -903,10 +915,13 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			if (TrailerNeeded != null)
 			{
 				// SelectedItem is null when the index moves to -1, for example after LoadInput
-				// clears the method on a new shipment, so this cast and NeedTrailer are reached
-				// with no method selected.
+				// clears the method on a new shipment, so TrailerNeeded is raised only when a
+				// method is selected.
 				ShippingMethod currMethod = (ShippingMethod)cbxShippingMethods.SelectedItem;
-				TrailerNeeded(sender, currMethod.NeedTrailer, e);
+				if (currMethod != null)
+				{
+					TrailerNeeded(sender, currMethod.NeedTrailer, e);
+				}
 			}
 		}
 		#endregion
