@@ -330,6 +330,11 @@ namespace ZALDETIA.SchedulerNET.Shipping
 							TormeVex.ZALDETIABox.Show("Capacity is not in valid format.", "Invalid Format", MessageBoxButtons.OK);
 							isSaved = false;
 						}
+						catch(OverflowException)
+						{
+							TormeVex.ZALDETIABox.Show("Capacity is out of range.", "Invalid Format", MessageBoxButtons.OK);
+							isSaved = false;
+						}
 					}
 					else if(this.cbxSelectTrailer.SelectedIndex == 1)
 					{
@@ -481,6 +486,7 @@ namespace ZALDETIA.SchedulerNET.Shipping
 				if(Dirty != null)
 					Dirty();
 			}
+			oTrailerForm.Dispose();
 		}
 
 		/// <summary>
