@@ -310,6 +310,9 @@ namespace ZALDETIA.SchedulerNET.Shipping
 
 			// DayOfWeek runs Sunday = 0 to Saturday = 6, so a combo index equals the day value;
 			// the shipment stores days as these indexes.
+			cbxLoadDay.Items.Clear();
+			cbxShipDay.Items.Clear();
+			cbxReturnDay.Items.Clear();
 			foreach ( DayOfWeek eDayOfWeek in Enum.GetValues(typeof(DayOfWeek)) )
 			{
 				cbxLoadDay.Items.Add(eDayOfWeek);
@@ -336,6 +339,8 @@ namespace ZALDETIA.SchedulerNET.Shipping
 				cbxShippingMethods.Items.Add(oSM);
 			}
 
+			if(m_oWeeklyShipment.LastUpdated == DateTime.MinValue)
+			{
 			// Load and ship days default to today, e.g. a Wednesday gives index 3.
 			cbxLoadDay.SelectedIndex = (int)DateTime.Today.DayOfWeek;
 			cbxShipDay.SelectedIndex = (int)DateTime.Today.DayOfWeek;
@@ -349,6 +354,30 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			// Setting this index raises SelectedIndexChanged, which writes the weight type into
 			// the shipment and raises Dirty during setup.
 			cbxWeightType.SelectedIndex = (int)WeightType.Gross;
+			}
+			else
+			{
+				// The stored zone and method are found in the lists by ID. Selecting the zone
+				// renames the shipment, so the stored name is put back afterwards.
+				string sName = m_oWeeklyShipment.Name;
+				cbxLoadDay.SelectedIndex = m_oWeeklyShipment.LoadDay;
+				cbxShipDay.SelectedIndex = m_oWeeklyShipment.ShipDay;
+				cbxReturnDay.SelectedIndex = m_oWeeklyShipment.ReturnDay;
+				cbxWeightType.SelectedIndex = (int)m_oWeeklyShipment.WeightType;
+				for(int index = 0; m_oWeeklyShipment.ShippingZone != null && index < cbxShippingZones.Items.Count; index++)
+				{
+					if(((ShippingZone)cbxShippingZones.Items[index]).ShippingZoneID == m_oWeeklyShipment.ShippingZone.ShippingZoneID)
+						cbxShippingZones.SelectedIndex = index;
+				}
+				for(int index = 0; m_oWeeklyShipment.ShippingMethod != null && index < cbxShippingMethods.Items.Count; index++)
+				{
+					if(((ShippingMethod)cbxShippingMethods.Items[index]).ShippingMethodID == m_oWeeklyShipment.ShippingMethod.ShippingMethodID)
+						cbxShippingMethods.SelectedIndex = index;
+				}
+				m_oWeeklyShipment.Name = sName;
+				txtShipmentName.Text = sName;
+				txtNotes.Text = m_oWeeklyShipment.Notes;
+			}
 			txtShipmentNumber.Text = m_oWeeklyShipment.ShipmentNumber.ToString();
 	
 		}
@@ -408,8 +437,11 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			m_oWeeklyShipment.ShippingZone = (ShippingZone)cbxShippingZones.SelectedItem;
 			// The shipment name is built as load day then zone, e.g. "Monday North"; a manual name
 			// edit is overwritten here.
-			m_oWeeklyShipment.Name = ((DayOfWeek)cbxLoadDay.SelectedIndex).ToString() + " " + m_oWeeklyShipment.ShippingZone.Name;
-			txtShipmentName.Text=m_oWeeklyShipment.Name;
+			if(m_oWeeklyShipment.ShippingZone != null)
+			{
+				m_oWeeklyShipment.Name = ((DayOfWeek)cbxLoadDay.SelectedIndex).ToString() + " " + m_oWeeklyShipment.ShippingZone.Name;
+				txtShipmentName.Text=m_oWeeklyShipment.Name;
+			}
 			if(Dirty!=null)
 				Dirty();
 		}
