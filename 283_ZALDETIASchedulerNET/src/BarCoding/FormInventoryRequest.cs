@@ -341,6 +341,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                     // Setting this stops the UOM, sub-location and quantity steps,
                                     // so no request is created.
                                     DoneProcessingPartCode = true;
+                                    m_WaitingForQuantity = false;
                                     this.itemMasterDetails1.ClearData();
                                 }
                             }
