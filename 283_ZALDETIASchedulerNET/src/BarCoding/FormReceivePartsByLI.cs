@@ -292,7 +292,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                         m_PurchaseOrderInfo = null;
                         if (m_PurchaseOrderInfo == null)
                         {
-                            scanStatusControl1.UpdateScanStatusLabel("");
+                            scanStatusControl1.UpdateScanStatusLabel("PO #" + m_sInput + " not found.");
+                            scanStatusControl1.UpdateScanStatusPanelColor(Color.Red);
                             scanStatusControl1.UpdateInputLabel("Ready to entry");
                             scanStatusControl1.Focus();
                             if (m_oDA.SchedulerConfiguration.ErrorBeep == true)
