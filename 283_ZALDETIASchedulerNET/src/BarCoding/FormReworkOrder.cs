@@ -197,7 +197,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 if (bEnable)
                 {
                     DataGridViewCellStyle dataGridViewCellStyleEnabled = new DataGridViewCellStyle();
-                    dataGridViewCellStyleEnabled.BackColor = Color.White;
+                    dataGridViewCellStyleEnabled.BackColor = ((ReworkPartInfo)dataGridViewRow.Tag).SpecialOrder ? Color.DodgerBlue : Color.White;
                     dataGridViewCellStyleEnabled.ForeColor = Color.Black;
 
                     dataGridViewRow.DefaultCellStyle = dataGridViewCellStyleEnabled;
