@@ -325,7 +325,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                         }
                         break;
                     case 1:
-                        // A branch scan equal to the old branch does nothing: the sequence stays
+                        // A branch scan equal to the old branch is discarded: the sequence stays
                         // at 1 and no status or sound is given.
                         if (m_sInput.Trim() != txtOldBranch.Text.Trim())
                         {// search for Branch entered
@@ -413,6 +413,10 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                 }
                                 scanStatusControl1.Focus();
                             }
+                        }
+                        else
+                        {
+                            m_sInput = String.Empty;
                         }
                         break;
                 }
