@@ -263,10 +263,10 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             {
                 if (dgvParts.DataSource != null)
                 {
-                    // Rows are saved to the count selected now. Changing the count first goes
+                    // Rows are saved to the count they were scanned for. Changing the count first goes
                     // through cboCount_SelectedIndexChanged, which asks about pending rows.
                     m_oDataAccess.SaveInventoryCountPartsEntriesFromScan((DataTable)dgvParts.DataSource,
-                                                            (int)cboCount.SelectedValue);
+                                                            m_iCurrentCountID);
 
                     ClearEverything();
 
@@ -313,7 +313,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             // new row never starts as DBNull. Example: a stored count of 24 with a display unit
             // whose ConversionFactor is 12 shows as 2. If no unit matches, the factor stays 1.
             if (decimal.TryParse(row["PartCount"].ToString(), out PartCount) &&
-                int.TryParse(row["DisplayUnitOfMeasureID"].ToString(), out int unitID))
+                int.TryParse(row["DisplayUnitOfMeasureID"].ToString(), out int unitID) &&
+                m_dtUnitsOfMeasure != null)
             {
                 foreach (DataRow rowUom in m_dtUnitsOfMeasure.Rows)
                 {
