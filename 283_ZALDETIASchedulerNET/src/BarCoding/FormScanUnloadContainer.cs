@@ -170,6 +170,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                 // get the childrens of container in effect of this processing
                                 List<int> ids = m_oDataAccess.GetChildContainerIDs(m_oContainer.ContainerID);
                                 ids.Add(m_oContainer.ContainerID);
+                                lOrgChildrenContainers.Clear();
                                 foreach (int ID in ids)
                                 {
                                     // Snapshots every child container and the container itself
@@ -191,6 +192,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                 // cleared before saving. btnOK_Click reloads this parent to
                                 // compare its ancestor chain after the transfer.
                                 parentContainerId = m_oContainer.ParentContainerID;
+                                alOrgParentContainerFrom = new List<ContainerWithQuantity>();
+                                alCurrParentContainerFrom = new List<ContainerWithQuantity>();
                                 // get the original parent containers of the container in effect of this processing
                                 if (parentContainerId > 0)
                                 {
@@ -372,7 +375,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             oContainerTransaction.Message = "";
 
             // menghitung jumlah dari on hand qty
-            oContainerTransaction.PrevOnHandQuantity = oConTrans.TotalQtyOnHandOfContainer;
+            oContainerTransaction.PrevOnHandQuantity = oConTrans != null ? oConTrans.TotalQtyOnHandOfContainer : oConBefore.TotalQtyOnHandOfContainer;
             oContainerTransaction.OnHandQuantity = CountOnHandQuantity(m_oDataAccess.GetAllItemsForContainer(oConAfter.ContainerID));
             oContainerTransaction.PrevParentContainerID = oConTrans != null ? oConTrans.ParentContainerID : oConBefore.ParentContainerID;
             oContainerTransaction.ParentContainerID = oConAfter.ParentContainerID;
