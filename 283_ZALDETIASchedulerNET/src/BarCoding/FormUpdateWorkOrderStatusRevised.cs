@@ -1787,7 +1787,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
                 StringBuilder sb = new StringBuilder();
                 string filterStr = string.Empty;
-                if (arrSchedulerActiveReport.Count > 0)
+                if (arrSchedulerActiveReport != null && arrSchedulerActiveReport.Count > 0)
                 {
                     foreach (Object oReport in arrSchedulerActiveReport)
                     {
