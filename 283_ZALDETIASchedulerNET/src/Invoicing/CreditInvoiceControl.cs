@@ -333,15 +333,18 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     }
                 }
 
-                // EndUpdate is only reached on success; if the search throws, the list stays in
-                // the BeginUpdate state.
-                lvClients.EndUpdate();
             }
             catch (System.Exception ex)
             {
                 ErrorHandler err = new ErrorHandler(ex);
                 err.ShowDialog();
                 err.Dispose();
+            }
+            finally
+            {
+                // EndUpdate runs whether or not the search succeeds, so the list always leaves
+                // the BeginUpdate state.
+                lvClients.EndUpdate();
             }
         }
 
