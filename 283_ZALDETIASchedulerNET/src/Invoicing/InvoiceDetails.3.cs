@@ -600,9 +600,11 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 
             if (System.IO.File.Exists(sSchedulerDatabasePath))
             {
-                StreamReader packagingSerilaziationFile = new StreamReader(sSchedulerDatabasePath);
-                m_oPackagings = new PackagingCollection();
-                m_oPackagings.LoadSerialization(packagingSerilaziationFile.ReadToEnd());
+                using (StreamReader packagingSerilaziationFile = new StreamReader(sSchedulerDatabasePath))
+                {
+                    m_oPackagings = new PackagingCollection();
+                    m_oPackagings.LoadSerialization(packagingSerilaziationFile.ReadToEnd());
+                }
                 // The button stays hidden when the file is missing or contains no packagings.
                 if (m_oPackagings.Count > 0)
                 {
