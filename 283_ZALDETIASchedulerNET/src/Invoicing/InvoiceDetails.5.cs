@@ -351,24 +351,24 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             
             if (txtSubTotal.Text.Trim() != "")
             {
-                dblSubTotal = System.Convert.ToDouble(txtSubTotal.Text);
+                double.TryParse(txtSubTotal.Text, out dblSubTotal);
             }
             if (txtCredits.Text.Trim() != "")
             {
-                dblCredits = System.Convert.ToDouble(txtCredits.Text);
+                double.TryParse(txtCredits.Text, out dblCredits);
             }
             if (txtSalesTax1.Text.Trim() != "")
             {
-                dblSalesTax1 = System.Convert.ToDouble(txtSalesTax1.Text);
+                double.TryParse(txtSalesTax1.Text, out dblSalesTax1);
             }
             if (txtSalesTax2.Text.Trim() != "")
             {
-                dblSalesTax2 = System.Convert.ToDouble(txtSalesTax2.Text);
+                double.TryParse(txtSalesTax2.Text, out dblSalesTax2);
             }
 
             if(txtDiscount.Text.Trim() != "")
             {
-                dblDiscount = System.Convert.ToDouble(txtDiscount.Text);
+                double.TryParse(txtDiscount.Text, out dblDiscount);
             }
 
             // With customer pricing, shipping, packaging and misc are left at zero and
@@ -377,21 +377,21 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             {
                 if (txtShippingNHandling.Text.Trim() != "")
                 {
-                    dblShippingNHandling = System.Convert.ToDouble(txtShippingNHandling.Text);
+                    double.TryParse(txtShippingNHandling.Text, out dblShippingNHandling);
                 }
                 if (txtPackaging.Text.Trim() != "")
                 {
-                    dblPackaging = System.Convert.ToDouble(txtPackaging.Text);
+                    double.TryParse(txtPackaging.Text, out dblPackaging);
                 }
                 if (txtMisc.Text.Trim() != "")
                 {
-                    dblMisc = System.Convert.ToDouble(txtMisc.Text);
+                    double.TryParse(txtMisc.Text, out dblMisc);
                 }
             }
 
             if (txtExtraCharges.Text.Trim() != "")
             {
-                dblExtraCharges = System.Convert.ToDouble(txtExtraCharges.Text);
+                double.TryParse(txtExtraCharges.Text, out dblExtraCharges);
             }                
 
             // Cash deposits use TryParse because the box may briefly hold a lone "-" while a
@@ -404,7 +404,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             double dblSetupCharges = 0.0;
             if (txtSetupCharges.Text.Trim() != "")
             {
-                dblSetupCharges = System.Convert.ToDouble(txtSetupCharges.Text);
+                double.TryParse(txtSetupCharges.Text, out dblSetupCharges);
             }
             #endregion
 
@@ -614,13 +614,14 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 			if(blnParsedSuccessfully == true)
 			{
 				// Rewrites the box in decimal's own format. On bad input the box is reset to
-				// "0.00", but the total is not recomputed in that branch.
+				// "0.00" and the total is recomputed.
 				txtCashDeposits.Text = dclResult.ToString();
 				RecalculateGrandTotal();
 			}
 			else
 			{
 				txtCashDeposits.Text = "0.00";
+				RecalculateGrandTotal();
 			}
 		}
 
@@ -810,6 +811,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 				// Setting the text fires txtPackaging_TextChanged, which recalculates the total.
 				txtPackaging.Text = form.TotalPackagingPrice.ToString();
 			}
+			form.Dispose();
 		}
 
 		/// <summary>
@@ -831,10 +833,11 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 					miEditQuantity.Visible = false;
 					return;
 				}
-				double dTotal = System.Convert.ToDouble(txtSubTotal.Text);
+				double dTotal;
+				double.TryParse(txtSubTotal.Text, out dTotal);
 				// The value parsed from txtSubTotal is overwritten at once by
-				// CalculateSubTotal(true). The parse still throws if the box holds non-numeric or
-				// empty text.
+				// CalculateSubTotal(true). The parse does not throw if the box holds non-numeric
+				// or empty text.
 				dTotal = CalculateSubTotal(true);
 
 
@@ -1082,6 +1085,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             formPrintInvoices form = new formPrintInvoices(m_oIcon, m_oAppObject, m_oCurrentInvoice, false);
             form.Initialize(m_oDataAccess);
             form.ShowDialog(this);
+            form.Dispose();
         }
 
 		private void btnFax_Click(object sender, System.EventArgs e)
@@ -1100,6 +1104,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             formPrintInvoices form = new formPrintInvoices(m_oIcon, m_oAppObject, m_oCurrentInvoice, true);
             form.Initialize(m_oDataAccess);
             form.ShowDialog(this);
+            form.Dispose();
         }		
 	}
 }
