@@ -16,9 +16,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 
         private void btnRefresh_Click(object sender, System.EventArgs e)
         {
-            // This check applies only in single-invoice mode; in multiple-invoice mode the call
-            // goes ahead without it.
-            if (!m_isMultipleInvoices && m_oCurrentInvoice == null)
+            // A refresh needs a current invoice in both single- and multiple-invoice mode.
+            if (m_oCurrentInvoice == null)
             {
                 ZALDETIABox.Show("You need to select an invoice first.", "Warning", MessageBoxButtons.OK);
                 return;
