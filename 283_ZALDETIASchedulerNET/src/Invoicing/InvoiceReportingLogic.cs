@@ -69,7 +69,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
         #region Public Variables
         /// <summary>
         /// Written by the print threads and read after Join. In the per-client path it stays false
-        /// unless a printer dialog was shown and confirmed.
+        /// unless at least one report was sent to a printer.
         /// </summary>
         public bool HasSelectedPrinter;
         #endregion
@@ -405,6 +405,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             bool bUseDefaultPrinter = false;
             string sPrinterName = "";
             int iQuantity = 0;
+            bool bPrinterConfirmed = false;
             HasSelectedPrinter = false;
 
             List<string> extraReportDataPaths = new List<string>();
@@ -423,13 +424,12 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                         sRpt = (SchedulerActiveReport)rpt;
                     }
                     // Reports that only generate a data source save a copy and print nothing. The
-                    // per-client path always passes the first recorded path, not this client's
-                    // file.
+                    // per-client path passes this client's file.
                     if (sRpt != null && sRpt.GenerateDataSourceOnly && !string.IsNullOrEmpty(m_SchedulerConfiguration.ReportDataSourcePath))
                     {
                         ReportingHelper.SaveReportDataSourceAndAddDataSourceInfo(sRpt,
                             m_SchedulerConfiguration.ReportDataSourcePath,
-                            m_sDataSourcePaths[0].ToString(),
+                            sDataSource,
                             m_oUser,
                             m_oDataAccess);
                         continue;
@@ -437,6 +437,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 
                     // The dialog is needed when the report uses a missing default printer or names
                     // a printer that is not valid.
+                    bool bPrintReport = true;
                     if ((rpt.DefaultPrinter && sDefaultPrinter.Length == 0) || (!rpt.DefaultPrinter && !MyUtilities.GetValidPrinter(rpt.PrinterName)))
                     {
                         // The printer is asked for at most once per run. The same printer, default
@@ -451,11 +452,11 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                             bHavePickedPrinter = true;
                             if (result == DialogResult.OK)
                             {
-                                HasSelectedPrinter = true;
+                                bPrinterConfirmed = true;
                             }
                             else
                             {
-                                HasSelectedPrinter = false;
+                                bPrinterConfirmed = false;
                             }
                             // Only the choices that were read out are kept. The dialog is released
                             // right after.
@@ -468,16 +469,18 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                             rpt.PrinterName = sPrinterName;
                             rpt.QuantityToPrint = iQuantity;
                         }
+                        bPrintReport = bPrinterConfirmed;
                     }
 
                     if (rpt.DefaultPrinter)
                     {
                         rpt.PrinterName = sDefaultPrinter;
                     }
-                    // A report that already has a valid printer still prints only if a dialog was
-                    // confirmed earlier in this run.
-                    if (HasSelectedPrinter)
+                    // A report that already has a valid printer prints without a dialog. Others
+                    // print only if the dialog in this run was confirmed.
+                    if (bPrintReport)
                     {                        
+                        HasSelectedPrinter = true;
                         m_oPrinterSettings = new PrinterSettings();
                         m_oPrinterSettings.PrinterName = rpt.PrinterName;
                         // The cast to short truncates quantities above 32767.
