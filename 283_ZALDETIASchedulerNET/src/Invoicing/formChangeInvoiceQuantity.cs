@@ -470,8 +470,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 		{
 			try
 			{
-				m_oLineItemOrder.CurrentQuantityInvoiced =  Convert.ToDouble(cbCurrentQuantityInvoiced.SelectedItem);
-                double _newValue = m_oLineItemOrder.CurrentQuantityInvoiced;
+                double _newValue = Convert.ToDouble(cbCurrentQuantityInvoiced.SelectedItem);
                 if(txtInstallationChargesToBeInvoiced.Visible)
                 {
                     decimal uninstallCharges = 0;
@@ -482,10 +481,11 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     }
                     m_oLineItemOrder.InstallChargesToBeInvoiced = uninstallCharges;
                 }
+				m_oLineItemOrder.CurrentQuantityInvoiced = _newValue;
 				//Set Value
 				ResetValue();
 				// The flags were just cleared, so they reflect only the new quantity. Completed
-				// orders are consumed in list order, rounded to whole numbers: choosing 8 from 5
+				// orders are consumed in list order: choosing 8 from 5
 				// and 3 leaves 3, then 0, marking both.
 				for(int i = 0;i< m_oLineItemOrder.WorkOrders.Count;	i++)
 				{
@@ -502,12 +502,12 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 						// choosing 3 from 5 and 3 marks only the second.
 						if(m_oLineItemOrder.ConfiguratorType != ConfiguratorTypes.Configurable_WIP)
 						{
-							_newValue = _newValue - Convert.ToInt32(_workOrderInfo.WorkOrderQuantity,System.Globalization.CultureInfo.CurrentCulture);
+							_newValue = _newValue - _workOrderInfo.WorkOrderQuantity;
 							_workOrderInfo.Invoiced = true;
 						}
-						else if(_newValue == Convert.ToInt32(_workOrderInfo.WorkOrderQuantity,System.Globalization.CultureInfo.CurrentCulture))
+						else if(_newValue == _workOrderInfo.WorkOrderQuantity)
 						{
-							_newValue = _newValue - Convert.ToInt32(_workOrderInfo.WorkOrderQuantity,System.Globalization.CultureInfo.CurrentCulture);
+							_newValue = _newValue - _workOrderInfo.WorkOrderQuantity;
 							_workOrderInfo.Invoiced = true;
 						}
 						else if(_newValue == m_oLineItemOrder.QuantityShipped - m_oLineItemOrder.QuantityInvoiced - m_oLineItemOrder.QuantityCanceled)
