@@ -1388,6 +1388,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                         }
                     }
                     ((Form)chooser).Close();
+                    ((Form)chooser).Dispose();
                     chooser = null;
 
                     //All reports have been printed, so the source Reports should be deleted
