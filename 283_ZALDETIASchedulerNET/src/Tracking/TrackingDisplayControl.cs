@@ -232,12 +232,14 @@ namespace ZALDETIA.SchedulerNET.Tracking
       // does not.
       formR.Initialize(m_oSchedulerConfig, m_clsAppObject, m_oBaseDataAccess, sequenceNumber, workOrderNumber, partSequenceNumber);
       formR.ShowDialog();
+      formR.Dispose();
     }
 
     private void trackingDisplayWorkOrderControl1_WOContainer(int containerID)
     {
       FormContainer fc = new FormContainer(this.ParentForm.Icon, m_oBaseDataAccess, m_clsAppObject, containerID, m_oSchedulerConfig);
       fc.ShowDialog();
+      fc.Dispose();
     }
 
     private void trackingDisplayWorkOrderControl1_WOComment(TormeVex.Scheduling.WorkOrder workOrder)
@@ -406,6 +408,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
       }
       finally
       {
+        m_oBaseDataAccess.IgnoreWorkOrderMfgStatusForSchedulesPaperwork = false;
         if (iPurgeViewFilterID > 0)
         {
           m_oBaseDataAccess.PurgeViewFilterIDs(iPurgeViewFilterID);
@@ -420,6 +423,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
       FormReworkOrder formR = new FormReworkOrder();
       formR.Initialize(m_oSchedulerConfig, m_clsAppObject, m_oBaseDataAccess, sequenceNumber, workOrderNumber);
       formR.ShowDialog();
+      formR.Dispose();
 
     }
 
@@ -678,10 +682,10 @@ namespace ZALDETIA.SchedulerNET.Tracking
       {
         // The sales order crumb is reused to show the not-found message. Link styling is removed
         // so it reads as plain text.
+        ChangeControlView(DisplayOptions.Main);
         toolStripStatusLabelSO.Text = "SO# " + searchString + " NOT FOUND";
         StatusStripVisibility(true, m_bShipmentSearch, true, false, false, false, false);
         toolStripStatusLabelSO.IsLink = false;
-        ChangeControlView(DisplayOptions.Main);
       }
     }
 
@@ -805,10 +809,10 @@ namespace ZALDETIA.SchedulerNET.Tracking
         }
         else
         {
+          ChangeControlView(DisplayOptions.Main);
           toolStripStatusLabelSO.Text = "WO# " + searchString + " NOT FOUND";
           StatusStripVisibility(true, m_bShipmentSearch, true, false, false, false, false);
           toolStripStatusLabelSO.IsLink = false;
-          ChangeControlView(DisplayOptions.Main);
         }
       }
       else
@@ -833,10 +837,10 @@ namespace ZALDETIA.SchedulerNET.Tracking
         else
         {
           // The not-found text shows the string with " 1of" already appended.
+          ChangeControlView(DisplayOptions.Main);
           toolStripStatusLabelSO.Text = "WO# " + searchString + " NOT FOUND";
           StatusStripVisibility(true, m_bShipmentSearch, true, false, false, false, false);
           toolStripStatusLabelSO.IsLink = false;
-          ChangeControlView(DisplayOptions.Main);
         }
       }
     }
@@ -933,10 +937,10 @@ namespace ZALDETIA.SchedulerNET.Tracking
       }
       else
       {
+        ChangeControlView(DisplayOptions.Main);
         toolStripStatusLabelSO.Text = "Sequence# " + searchString + " NOT FOUND";
         StatusStripVisibility(true, m_bShipmentSearch, true, false, false, false, false);
         toolStripStatusLabelSO.IsLink = false;
-        ChangeControlView(DisplayOptions.Main);
       }
 
     }
