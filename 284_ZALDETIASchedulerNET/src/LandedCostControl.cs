@@ -685,6 +685,10 @@ namespace ZALDETIA.SchedulerNET
 
         private void dgvLandedCosts_CellClick(object sender, DataGridViewCellEventArgs e)
         {
+            if (dgvLandedCosts.CurrentRow == null)
+            {
+                return;
+            }
             //Handle this here so that the cell can go straight in to edit mode - otherwise it would be disabled
             if ((bool)dgvLandedCosts.CurrentRow.Cells["Override"].Value && dgvLandedCosts.CurrentCell.ColumnIndex == dgvLandedCosts.Columns.IndexOf(dgvLandedCosts.Columns["RateType"]))
             {
