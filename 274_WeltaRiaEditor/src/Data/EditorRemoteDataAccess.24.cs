@@ -775,7 +775,7 @@ namespace WeltaRiaEditor.Data
                 if (bomAction.RoundingPrecision > 0)
                 {
                     fieldNames.Add("RoundingPrecision");
-                    fieldValues.Add(bomAction.RoundingPrecision.ToString());
+                    fieldValues.Add(bomAction.RoundingPrecision.ToString(CultureInfo.InvariantCulture));
                 }
                 else
                 {
