@@ -873,7 +873,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             get
             {
                 // When the blank entry is selected, this returns an empty string.
-                return cbxProperties.SelectedValue.ToString();
+                return cbxProperties.SelectedValue != null ? cbxProperties.SelectedValue.ToString() : String.Empty;
 
             }
         }
