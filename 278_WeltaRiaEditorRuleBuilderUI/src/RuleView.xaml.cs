@@ -1052,58 +1052,60 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 					return;
 				}
 
-				// Copies are appended from the next free order in the source group. The ItemsMoved
-				// call below then moves them to just after the first selected rule, at its order +
-				// 1.
-				int insertOrder = _appObject.DataAccess.GetNextAvailableRuleOrderForGroup(cmca.SelectedRules[0].ParentGroupID, RuleListID);
+				try {
+					// Copies are appended from the next free order in the source group. The ItemsMoved
+					// call below then moves them to just after the first selected rule, at its order +
+					// 1.
+					int insertOrder = _appObject.DataAccess.GetNextAvailableRuleOrderForGroup(cmca.SelectedRules[0].ParentGroupID, RuleListID);
 
-				ItemsMovedArgs imArgs = new ItemsMovedArgs();
-				imArgs.DestinationGroupID = cmca.SelectedRules[0].ParentGroupID;
-				imArgs.DestinationRule = new RVPKRule {
-					ID = -1,
-					RuleType = cmca.SelectedRules[0].RuleType,
-					Order = cmca.SelectedRules[0].Order + 1
-				};
+					ItemsMovedArgs imArgs = new ItemsMovedArgs();
+					imArgs.DestinationGroupID = cmca.SelectedRules[0].ParentGroupID;
+					imArgs.DestinationRule = new RVPKRule {
+						ID = -1,
+						RuleType = cmca.SelectedRules[0].RuleType,
+						Order = cmca.SelectedRules[0].Order + 1
+					};
 
-				AfterCopyArgs copyArgs = new AfterCopyArgs();
+					AfterCopyArgs copyArgs = new AfterCopyArgs();
 
-				foreach (ARuleNode node in selectedRules) {
-					CopyRuleArgs cra = new CopyRuleArgs();
-					cra.DesiredOrder = insertOrder++;
-					cra.SourceRuleID = node.ID;
-					// With several rules selected, the editor is bypassed for each copy. A single
-					// copy still opens for editing.
-					cra.BypassEditing = selectedRules.Count > 1;
-					cra.DestinationGroup = cmca.SelectedRules[0].ParentGroupID;
-					CopyRule.Invoke(this, cra);
+					foreach (ARuleNode node in selectedRules) {
+						CopyRuleArgs cra = new CopyRuleArgs();
+						cra.DesiredOrder = insertOrder++;
+						cra.SourceRuleID = node.ID;
+						// With several rules selected, the editor is bypassed for each copy. A single
+						// copy still opens for editing.
+						cra.BypassEditing = selectedRules.Count > 1;
+						cra.DestinationGroup = cmca.SelectedRules[0].ParentGroupID;
+						CopyRule.Invoke(this, cra);
 
-					// NONVALID_ID (-2) means the copy was cancelled or failed. Such copies are
-					// left out of the move and of the AfterCopyRule mapping.
-					if (cra.ID != NONVALID_ID) {
-						RVPKRule newRule = new RVPKRule { ID = cra.ID, RuleType = node.RuleType };
-						if (cra.RuleListChange)
-							imArgs.DestinationRule.Order = cra.DesiredOrder;
+						// NONVALID_ID (-2) means the copy was cancelled or failed. Such copies are
+						// left out of the move and of the AfterCopyRule mapping.
+						if (cra.ID != NONVALID_ID) {
+							RVPKRule newRule = new RVPKRule { ID = cra.ID, RuleType = node.RuleType };
+							if (cra.RuleListChange)
+								imArgs.DestinationRule.Order = cra.DesiredOrder;
 
-						if (cra.CreatedRule != null)
-							newRule.RuleListID = cra.CreatedRule.RuleListID;
+							if (cra.CreatedRule != null)
+								newRule.RuleListID = cra.CreatedRule.RuleListID;
 
-						imArgs.RulesMoving.Add(newRule);
+							imArgs.RulesMoving.Add(newRule);
 
-						odAuditColl.SelectItem(cra.ID, false);
+							odAuditColl.SelectItem(cra.ID, false);
 
-						copyArgs.SourceRulesToCopy.Add(cra.SourceRuleID, cra.ID);
+							copyArgs.SourceRulesToCopy.Add(cra.SourceRuleID, cra.ID);
+						}
 					}
+
+					if (imArgs.RulesMoving.Count > 0)
+						ItemsMoved.Invoke(this, imArgs);
+
+					AfterCopyRule.Invoke(copyArgs);
+
+					ScrollFirstSelectedItemIntoView();
+				} finally {
+					parentOrdLock.ProcessUnLock(_appObject.DataAccess);
+					detailsLock.ProcessUnLock(_appObject.DataAccess);
 				}
-
-				if (imArgs.RulesMoving.Count > 0)
-					ItemsMoved.Invoke(this, imArgs);
-
-				AfterCopyRule.Invoke(copyArgs);
-
-				ScrollFirstSelectedItemIntoView();
-
-				parentOrdLock.ProcessUnLock(_appObject.DataAccess);
-				detailsLock.ProcessUnLock(_appObject.DataAccess);
 			}
 		}
 
@@ -1119,41 +1121,43 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 				int parentID = parent == null ? 0 : parent.ID;
 				Lock parentOrdLock = LockHelper.CreateOrderLockForSingleGroup(_appObject.UserID, _appObject.UserName, RuleListID, parentID);
 
-				if (!this._appObject.DataAccess.CheckRuleUpToDate(cmca.SelectedRules[0].ID, 
-					cmca.SelectedRules[0].Order, cmca.SelectedRules[0].ParentGroupID)) {
-					MessageBox.Show(Strings.RuleOutOfDateMsg, Strings.RuleBuilderTitle);
-				}
-				else if (parentOrdLock.ProcessLock(_appObject.DataAccess, null, Strings.CouldnotGetOrderLockForParentGroup)) {
-
-					int parentRuleID = parent == null ? -1 : parent.ID;
-					ARuleCollection odAuditColl = GetRuleCollection(this);
-
-					newRuleArgs.DesiredOrder = _appObject.DataAccess.GetNextAvailableRuleOrderForGroup(parentRuleID, RuleListID);
-	
-					newRuleArgs.ParentGroupID = parentRuleID;
-					newRuleArgs.ParentOrderLock = parentOrdLock;
-					NewRule.Invoke(this, newRuleArgs);
-
-					if (newRuleArgs.ID != NONVALID_ID) {
-						ItemsMovedArgs imArgs = new ItemsMovedArgs();
-						imArgs.DestinationGroupID = cmca.SelectedRules[0].ParentGroupID;
-						imArgs.RulesMoving.Add(new RVPKRule { ID = newRuleArgs.ID, RuleType = cmca.SelectedRules[0].RuleType });
-
-						imArgs.DestinationRule = new RVPKRule {
-							ID = -1,
-							RuleType = cmca.SelectedRules[0].RuleType,
-							Order = cmca.SelectedRules[0].Order + 1
-						};
-
-						ItemsMoved.Invoke(this, imArgs);
-						odAuditColl.SelectItem(newRuleArgs.ID, false);
+				try {
+					if (!this._appObject.DataAccess.CheckRuleUpToDate(cmca.SelectedRules[0].ID, 
+						cmca.SelectedRules[0].Order, cmca.SelectedRules[0].ParentGroupID)) {
+						MessageBox.Show(Strings.RuleOutOfDateMsg, Strings.RuleBuilderTitle);
 					}
-					ScrollFirstSelectedItemIntoView();
-				}
+					else if (parentOrdLock.ProcessLock(_appObject.DataAccess, null, Strings.CouldnotGetOrderLockForParentGroup)) {
 
-				// This always runs, including after the stale-data branch, where ProcessLock was
-				// never called.
-				parentOrdLock.ProcessUnLock(_appObject.DataAccess);
+						int parentRuleID = parent == null ? -1 : parent.ID;
+						ARuleCollection odAuditColl = GetRuleCollection(this);
+
+						newRuleArgs.DesiredOrder = _appObject.DataAccess.GetNextAvailableRuleOrderForGroup(parentRuleID, RuleListID);
+	
+						newRuleArgs.ParentGroupID = parentRuleID;
+						newRuleArgs.ParentOrderLock = parentOrdLock;
+						NewRule.Invoke(this, newRuleArgs);
+
+						if (newRuleArgs.ID != NONVALID_ID) {
+							ItemsMovedArgs imArgs = new ItemsMovedArgs();
+							imArgs.DestinationGroupID = cmca.SelectedRules[0].ParentGroupID;
+							imArgs.RulesMoving.Add(new RVPKRule { ID = newRuleArgs.ID, RuleType = cmca.SelectedRules[0].RuleType });
+
+							imArgs.DestinationRule = new RVPKRule {
+								ID = -1,
+								RuleType = cmca.SelectedRules[0].RuleType,
+								Order = cmca.SelectedRules[0].Order + 1
+							};
+
+							ItemsMoved.Invoke(this, imArgs);
+							odAuditColl.SelectItem(newRuleArgs.ID, false);
+						}
+						ScrollFirstSelectedItemIntoView();
+					}
+				} finally {
+					// This always runs, including after the stale-data branch, where ProcessLock was
+					// never called.
+					parentOrdLock.ProcessUnLock(_appObject.DataAccess);
+				}
 			}
 		}
 
@@ -1210,28 +1214,30 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 				parentOrdLock.ProcessUnLock(_appObject.DataAccess);
 
 				bool continueMove = false;
-				if (parentOrdLock.ProcessLock(_appObject.DataAccess, null, Strings.NewGroupCreatedAndProblemGettingLockForParentGroup)) {
-					continueMove = EditNewGroup(newGroupArgs);
+				try {
+					if (parentOrdLock.ProcessLock(_appObject.DataAccess, null, Strings.NewGroupCreatedAndProblemGettingLockForParentGroup)) {
+						continueMove = EditNewGroup(newGroupArgs);
+					}
+
+					if (continueMove) {
+						// The destination is a stub whose parent holds only the new group's ID and name.
+						// MoveSelectedRules reads this name when it records the change.
+						ARuleNode destination = new RVPKRule { ID = -1, RuleType = cmca.SelectedRules[0].RuleType, Order = 1,
+							NodeParent = new RVPKRule { ID = newGroupID, Name = newGroupArgs.NewGroupName } };
+
+						// resetRuleOrder is true, so the moved items start at order 1 inside the empty
+						// new group.
+						MoveSelectedRules(destination, newGroupID, true, true);
+					} else {
+						DeleteGroupArgs deleteArgs = new DeleteGroupArgs();
+						deleteArgs.GroupID = newGroupArgs.ID;
+						deleteArgs.ParentGroupID = newGroupArgs.ParentGroupID;
+						deleteArgs.SkipReload = true;
+						DeleteGroup.Invoke(this, deleteArgs);
+					}
+				} finally {
+					parentOrdLock.ProcessUnLock(_appObject.DataAccess);
 				}
-
-				if (continueMove) {
-					// The destination is a stub whose parent holds only the new group's ID and name.
-					// MoveSelectedRules reads this name when it records the change.
-					ARuleNode destination = new RVPKRule { ID = -1, RuleType = cmca.SelectedRules[0].RuleType, Order = 1,
-						NodeParent = new RVPKRule { ID = newGroupID, Name = newGroupArgs.NewGroupName } };
-
-					// resetRuleOrder is true, so the moved items start at order 1 inside the empty
-					// new group.
-					MoveSelectedRules(destination, newGroupID, true, true);
-				} else {
-					DeleteGroupArgs deleteArgs = new DeleteGroupArgs();
-					deleteArgs.GroupID = newGroupArgs.ID;
-					deleteArgs.ParentGroupID = newGroupArgs.ParentGroupID;
-					deleteArgs.SkipReload = true;
-					DeleteGroup.Invoke(this, deleteArgs);
-				}
-
-				parentOrdLock.ProcessUnLock(_appObject.DataAccess);
 
 				if (continueMove)
 					ScrollIntoView(newGroupID, true);
