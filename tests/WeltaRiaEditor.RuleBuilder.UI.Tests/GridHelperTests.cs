@@ -94,6 +94,26 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         }
 
         [Fact]
+        public void PasteWritesTheSelectedCellsUnlessTheEditHandlerCancels()
+        {
+            using (var form = new Form())
+            {
+                var grid = Grid(form, new[] { "Name", "Color" }, new[] { "Oak", "Brown" }, new[] { "Ash", "Grey" });
+                grid.Cells[0, 0].Selected = true;
+                grid.Cells[0, 1].Selected = true;
+                Key(grid, Keys.Control | Keys.C);
+                iGridHelper.ClearGridSelections(grid, true, true);
+                grid.Cells[1, 0].Selected = true;
+                iGBeforeCommitEditEventHandler keepColor = (s, e) => { if (e.ColIndex == 1) e.Result = iGEditResult.Cancel; };
+
+                iGridHelper.KeyDown(grid, new KeyEventArgs(Keys.Control | Keys.V), false, null, null, keepColor, null);
+
+                Assert.Equal("Oak", grid.Cells[1, 0].Value);
+                Assert.Equal("Grey", grid.Cells[1, 1].Value);
+            }
+        }
+
+        [Fact]
         public void SelectedRowsMoveDownPastHiddenRows()
         {
             using (var form = new Form())

@@ -65,6 +65,24 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         }
 
         [Fact]
+        public void APriceModifierGroupWithATypeNotOfferedKeepsItWhenSavedWithoutConditions()
+        {
+            var rule = PriceModifierGroup(PriceModTypes.SumOfItems);
+            using (var form = new Form())
+            {
+                var control = new GroupNameControl();
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+                control.LoadRuleDetails(rule, ref loadErrors);
+                var saveErrors = new RuleDetailSaveErrorManager();
+
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(PriceModTypes.SumOfItems, rule.PriceModType);
+            }
+        }
+
+        [Fact]
         public void ATransformRuleShowsItsShapeTargetAndSavesTheProductTypeChosenInItsPlace()
         {
             var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowTransform, ActionInformation = new ActionInformation() };
