@@ -616,7 +616,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
       + m_oCurrentInvoice.TotalDealerMiscCharges    //total quote misc
       - (double)m_oCurrentInvoice.TotalDealerDiscount;//total quote discount
       //Get ratio
-      double fSproportion = ((subtotal + setup + shipping + packaging + misc - discount) / totalQuote);
+      double fSproportion = totalQuote != 0 ? ((subtotal + setup + shipping + packaging + misc - discount) / totalQuote) : 0;
       double tax2 = 0;
       if (!m_bIsLastInvoice)
       {
