@@ -430,11 +430,11 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 			{	
 				if (txtFreightDealerSystem.Text.Trim() != "")
 				{
-                    dblFreightDealerSystem = System.Convert.ToDouble(txtFreightDealerSystem.Text);
+                    double.TryParse(txtFreightDealerSystem.Text, out dblFreightDealerSystem);
 				}
 				if (txtLaborDealerSystem.Text.Trim() != "")
 				{
-                    dblLaborDealerSystem = System.Convert.ToDouble(txtLaborDealerSystem.Text);
+                    double.TryParse(txtLaborDealerSystem.Text, out dblLaborDealerSystem);
 				}
 			}
             double dblSurTax = 0;
