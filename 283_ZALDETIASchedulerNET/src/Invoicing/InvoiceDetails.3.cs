@@ -624,7 +624,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             ListViewItem lvLineItem = lvLineItems.FocusedItem;
             if (lvLineItem == null) return;
 
-            double fSubTotal = Convert.ToDouble(txtSubTotal.Text);
+            double fSubTotal;
+            double.TryParse(txtSubTotal.Text, out fSubTotal);
 
             LIOrder liOrder = (LIOrder)lvLineItem.Tag;
             double fQuantityAvailableForInvoicing = 0;
