@@ -55,6 +55,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         private class ScanCounts : RecordingDataAccess
         {
             public object[] Saved;
+            public int SavedTo;
 
             public override DataTable GetBranchesWithLocationType(LocationType Type)
             {
@@ -70,12 +71,14 @@ namespace ZALDETIA.SchedulerNET.Tests
                 counts.Columns.Add("InventoryCountID", typeof(int));
                 counts.Columns.Add("Name");
                 counts.Rows.Add(7, "Spring count");
+                counts.Rows.Add(9, "Fall count");
                 return counts;
             }
 
             public override void SaveInventoryCountPartsEntriesFromScan(DataTable Parts, int InventoryCountID)
             {
                 Saved = Parts.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted).Select(r => r["PartCount"]).ToArray();
+                SavedTo = InventoryCountID;
             }
         }
 
@@ -128,6 +131,22 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Null(MessageBoxCloser.Run(() => tools.Items["tsbtnConfirmCount"].PerformClick()));
                 Assert.Equal(new object[] { 4m, 5m }, data.Saved);
+            }
+        }
+
+        [Fact]
+        public void CountsConfirmedOnChoosingAnotherCountAreSavedToTheCountTheyWereScannedFor()
+        {
+            ScanCounts data = new ScanCounts();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            using (FormScanInventoryCount form = new FormScanInventoryCount(data, null))
+            {
+                ScannedParts(form, 3m);
+                ComboBox counts = (ComboBox)form.Controls.Find("cboCount", true).Single();
+
+                MessageBoxCloser.Answer(() => counts.SelectedValue = 9, box => DialogResult.Yes);
+
+                Assert.Equal(7, data.SavedTo);
             }
         }
     }

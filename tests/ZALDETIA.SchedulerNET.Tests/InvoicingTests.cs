@@ -50,6 +50,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
             Assert.Equal(new List<bool> { true, false, false }, Accept(line, 5.0));
             Assert.Equal(5, line.CurrentQuantityInvoiced);
+            Assert.Equal(new List<bool> { true, false, false }, Accept(Line(ConfiguratorTypes.WindowAndDoor, 0, 2.5, 2.5), 2.5));
         }
 
         [Fact]

@@ -192,6 +192,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 ToolStripStatusLabel crumb = (ToolStripStatusLabel)Find<StatusStrip>(window, "statusStripView").Items["toolStripStatusLabelSO"];
                 Assert.Equal("SO# SO-404 NOT FOUND", crumb.Text);
+                Assert.True(crumb.Visible);
                 Assert.False(crumb.IsLink);
                 Assert.Equal(new[] { "GetSalesOrderNumBased SO-404" }, data.Asked);
                 Assert.Empty(window.Controls.Find("lvItems", true).Where(list => list.Parent.Visible));
