@@ -584,7 +584,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 var parentCustomClientGroupings = FindParentCustomGroups(clientGroupingChangeLog.GroupID, conn, true);
                                 foreach (KeyValuePair<Guid, string> parentGroup in parentCustomClientGroupings)
                                 {
-                                    unsignedClientGroupings.Add(parentGroup.Key, parentGroup.Value);
+                                    unsignedClientGroupings[parentGroup.Key] = parentGroup.Value;
                                 }
 
                             }
@@ -593,13 +593,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 var parentCustomGroupSearches = FindParentCustomGroups(clientGroupingChangeLog.GroupID, conn, true);
                                 foreach (KeyValuePair<Guid, string> parentGroup in parentCustomGroupSearches)
                                 {
-                                    unsignedClientGroupings.Add(parentGroup.Key, parentGroup.Value);
+                                    unsignedClientGroupings[parentGroup.Key] = parentGroup.Value;
                                 }
                             }
                             var parentClientGroupings = FindParentCustomGroups(clientGroupingChangeLog.GroupID, conn, false);
                             foreach (KeyValuePair<Guid, string> parentGroup in parentClientGroupings)
                             {
-                                unsignedClientGroupings.Add(parentGroup.Key, parentGroup.Value);
+                                unsignedClientGroupings[parentGroup.Key] = parentGroup.Value;
                             }
                             #endregion
 
