@@ -307,7 +307,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         private void UpdateLineItemPromotions(clsLineItem lineItem, SqlConnection conn, long? lineItemIDInt)
         {
-            if (lineItem.AppliedPromotions.Count == 0)
+            if (lineItem.AppliedPromotions.Count == 0 && !lineItemIDInt.HasValue)
                 return;
             if (!lineItemIDInt.HasValue)
                 throw new NullReferenceException("Line item promotions require that the LineItems table be updated to use LineItemIDInt values.");
