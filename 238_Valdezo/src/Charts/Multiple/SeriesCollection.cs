@@ -149,8 +149,8 @@ namespace Valdezo.Charts.Multiple
   {
    if (item==null)
     throw new System.ArgumentNullException(string.Format("Invalid Argument {0}: {1}","value","null"));
-   // An index equal to Count is rejected, so Insert cannot append. Use Add for that.
-   if (index<0 || index >= InnerArray.Count)
+   // An index equal to Count appends.
+   if (index<0 || index > InnerArray.Count)
     throw new System.ArgumentOutOfRangeException("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
    InnerArray.Insert(index,item);
    this[index].PropertiesChanged+=new EventHandler(SeriesPropertiesChanged);
