@@ -236,9 +236,8 @@ namespace Valdezo.Charts
 				throw new ArgumentNullException(
 					string.Format("Invalid Argument {0}: {1}",
 					"value","null"));
-			// Index equal to Count is rejected, so Insert cannot append at the end; use Add for
-			// that.
-			if(index<0||index>=InnerArray.Count)
+			// Index equal to Count appends.
+			if(index<0||index>InnerArray.Count)
 				throw new ArgumentOutOfRangeException
 					("index", index, string.Format("Invalid Argumnet {0}: {1}", "index", index.ToString()));
 			MDebug.Log(" Addd ");
