@@ -72,6 +72,7 @@ namespace ZALDETIA.WinControls
 			{
 				dayID = value;
 				// Changing DayID rebuilds every hour row, which drops any current selection flags.
+				ClearSelectedItems();
 				InitHoursCollection();
 				this.Refresh();
 			}
@@ -213,7 +214,8 @@ namespace ZALDETIA.WinControls
 		private void DrawControl(Graphics g, RectangleF rect)
 		{
 			// 1) Draw backrground
-			g.FillRectangle(new SolidBrush(this.BackColor), rect);
+			using (Brush backBrush = new SolidBrush(this.BackColor))
+				g.FillRectangle(backBrush, rect);
 
 			// create a pen
 			Pen drawingPen = new Pen(cellFormat.TitleBackColor);
@@ -275,6 +277,7 @@ namespace ZALDETIA.WinControls
 			// draw each line
 			for (int i = 0; i < count; i++)
 			{
+				fgBrush.Dispose();
 				if (hours[i].Selected)
 				{
 					fgBrush = new SolidBrush(cellFormat.SelectionForeColor);
@@ -321,6 +324,7 @@ namespace ZALDETIA.WinControls
 					startMinutePos = minPosY * hours[i].StartMinute;
 					if (startMinutePos > 0)
 					{
+						fgBrush.Dispose();
 						fgBrush = new SolidBrush(cellFormat.WorkDayForeColor);
 						g.FillRectangle(workDayBrush,
 							rect.X, 
@@ -390,6 +394,7 @@ namespace ZALDETIA.WinControls
 
 			if (showDescription)
 			{
+				fgBrush.Dispose();
 				fgBrush = new SolidBrush(Color.Black);
 				descBgBrush = new SolidBrush(Color.FromArgb(100,Color.LightYellow));
 				sf.Alignment = StringAlignment.Center;
@@ -471,7 +476,7 @@ namespace ZALDETIA.WinControls
 		{
 			base.OnMouseMove (e);
 			
-			if (this.Capture)
+			if (this.Capture && mouseDownItem != null)
 			{
 				// get hour item
 				HourItem hitem = GetItemAt(e.X, e.Y);
