@@ -151,7 +151,7 @@ namespace ZALDETIA.WinControls
 				// Hours are stored in a 24-slot list where slot 0 holds Hour 1, so a clock hour h
 				// maps to index h - 1; a work time starting at 9:30 marks slot 8 and records 30 as
 				// its StartMinute.
-				int startHour = ((WorkTime)workTimes[i]).StartTime.Hour - 1;
+				int startHour = Math.Max(0, ((WorkTime)workTimes[i]).StartTime.Hour - 1);
 				int stopHour = ((WorkTime)workTimes[i]).EndTime.Hour - 1;
                 bool over = false;
 				// An end earlier than the start, or an end hour that maps to 24, is clamped to the
@@ -303,6 +303,7 @@ namespace ZALDETIA.WinControls
                 HourItemCollection hs = d.Hours;
                 for (j = 0; j < hours; j++)
                 {
+                    backBrush.Dispose();
                     if (hs[j].Selected)
                     {
                         backBrush = new SolidBrush(m_oCellFormat.SelectionForeColor);
@@ -334,6 +335,7 @@ namespace ZALDETIA.WinControls
                             hrOffset = subHourHeight * hs[j].StartMinute;
                             if (hrOffset > 0)
                             {
+                                backBrush.Dispose();
                                 backBrush = new SolidBrush(m_oCellFormat.WorkDayForeColor);
                                 g.FillRectangle(workdayBrush, left, yPos, dayWidth - 1, hrOffset);
                                 g.FillRectangle(noActiveBrush, left, yPos + hrOffset, dayWidth - 1, hourHeight - 1 - hrOffset);
@@ -347,6 +349,7 @@ namespace ZALDETIA.WinControls
                     yPos += hourHeight;
                 }
 
+                backBrush.Dispose();
                 backBrush = new SolidBrush(Color.Black);
 
                 sf.Alignment = StringAlignment.Center;
@@ -371,6 +374,7 @@ namespace ZALDETIA.WinControls
                 left = left + dayWidth;
             }
             
+            backBrush.Dispose();
             highlightBrush.Dispose();
             titleBrush.Dispose();
             titleTextBrush.Dispose();
@@ -426,7 +430,7 @@ namespace ZALDETIA.WinControls
 			if (this.Capture)
 			{
 				HourItem h = this.GetHourAt(e.X, e.Y);
-				if (h == null)
+				if (h == null || mouseDownItem == null)
 					return;
 				mouseMoveItem = h;
 				if (selectedHours.Contains(h) == false)
