@@ -136,9 +136,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     oCmd.Parameters.AddWithValue("@ModOrder", intIndex);
                     oCmd.Parameters.AddWithValue("@Custom", oNV.Custom);
                     oCmd.Parameters.AddWithValue("@OverRide", oNV.Override);
-                    // Customer modifiers always store the current value as OriginalValue; any
-                    // OriginalValue on the item is not used here.
-                    oCmd.Parameters.AddWithValue("@OriginalValue", Convert.ToSingle(oNV.Value));
+                    // As above, an empty OriginalValue falls back to the current value.
+                    oCmd.Parameters.AddWithValue("@OriginalValue", oNV.OriginalValue.Length > 0 ? Convert.ToSingle(oNV.OriginalValue) : Convert.ToSingle(oNV.Value));
                     oCmd.Parameters.AddWithValue("@ModItemNumber", !string.IsNullOrEmpty(oNV.ModItemNumber) ? (object)oNV.ModItemNumber : DBNull.Value);
                     oCmd.Parameters.AddWithValue("@ModQuantity", oNV.ModQuantity);
                     oCmd.Parameters.AddWithValue("@ModOverrideType", (int)oNV.ModOverrideType);
