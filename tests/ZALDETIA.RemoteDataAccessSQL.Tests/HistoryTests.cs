@@ -121,6 +121,21 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
             Assert.Equal(new[] { "QuoteHeaderXML:CreateByEDI=False>True", "QuoteHeader:comment=Rush>Hold", "QuoteHeader:commission:Ann=60>55" }, changes);
         }
 
+        /// <summary>The plain text fields of a group one level below the header's root are compared each under its own name.</summary>
+        [Fact]
+        public void HeaderXmlGroupsTextFieldsAreComparedEachUnderItsName()
+        {
+            const string header = "<QuoteHeaderXML><Delivery><Dock>{0}</Dock><Gate>G1</Gate></Delivery></QuoteHeaderXML>";
+            clsQuotation quote = LoadedQuote();
+            quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(header, "North") };
+            QuoteHistory checkedOut = m_oHistory.CreateQuoteHistoryXML(quote);
+
+            quote.QuoteHeader.QuoteHeaderXML = string.Format(header, "South");
+            HistoryEntry entry = m_oHistory.GenerateQuoteHistory(quote, m_oHistory.CreateQuoteHistoryXML(quote), checkedOut, null);
+
+            Assert.Equal(new[] { "Delivery:Dock=North>South" }, entry.HistoryEntryDetailHeaderList.SelectMany(h => h.Details.Select(d => d.FieldName + "=" + d.OldValue + ">" + d.NewValue)));
+        }
+
         /// <summary>
         /// A saved master's unit configuration: its attribute XML (as the save writes it) before and
         /// after the edit gives one detail per changed answer, under the unit's number.

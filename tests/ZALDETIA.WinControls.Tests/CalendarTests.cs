@@ -120,6 +120,21 @@ namespace ZALDETIA.WinControls.Tests
 		}
 
 		[Fact]
+		public void WeekCalendarShadesAWorkTimeStartingAtMidnight()
+		{
+			MyWeekCalendar week = new MyWeekCalendar();
+			week.Initialize(null);
+			DayItem monday = (DayItem)week.Days[0];
+			WorkTime night = new WorkTime();
+			night.StartTime = new DateTime(2004, 3, 1, 0, 0, 0);
+			night.EndTime = new DateTime(2004, 3, 1, 4, 0, 0);
+			monday.WorkTimes.Add(night);
+
+			week.InvalidateWorkTimeOfWeek();
+			Assert.Equal(new[] { 1, 2, 3 }, monday.Hours.Cast<HourItem>().Where(h => h.IsWorkHours).Select(h => h.Hour));
+		}
+
+		[Fact]
 		public void ShiftsOverlapOnlyWhenOneEndsAfterTheOtherStarts()
 		{
 			WorkDayCalendarDataAccess da = new WorkDayCalendarDataAccess("", false);
