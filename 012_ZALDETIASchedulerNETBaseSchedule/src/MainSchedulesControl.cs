@@ -1415,7 +1415,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 if (sBatchName != string.Empty)
                 {
                     text2 = sBatchName.Trim();
-                    if (oM.FileExt1 == string.Empty)
+                    if (oM.FileExt2 == string.Empty)
                     {
                         flag = true;
                     }
@@ -1700,7 +1700,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 if (sBatchName != string.Empty)
                 {
                     text2 = sBatchName.Trim();
-                    if (oM.FileExt1 == string.Empty)
+                    if (oM.FileExt2 == string.Empty)
                     {
                         flag = true;
                     }
