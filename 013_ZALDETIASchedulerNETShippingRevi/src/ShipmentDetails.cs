@@ -235,15 +235,22 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 // retrive Shipment status
                 m_oShipment.Status = (ShipmentStatus)cbxStatus.SelectedIndex;
 
-                // An unchecked picker leaves the stored date as it was; it is not cleared.
+                // An unchecked picker clears the stored date to MinValue, which LoadInput reads as
+                // no date.
                 if (this.dtLoadDate.Checked)
                     m_oShipment.LoadDate = this.dtLoadDate.Value;
+                else
+                    m_oShipment.LoadDate = DateTime.MinValue;
 
                 if (this.dtShipDate.Checked)
                     m_oShipment.ShipDate = this.dtShipDate.Value;
+                else
+                    m_oShipment.ShipDate = DateTime.MinValue;
 
                 if (this.dtReturnDate.Checked)
                     m_oShipment.ReturnDate = this.dtReturnDate.Value;
+                else
+                    m_oShipment.ReturnDate = DateTime.MinValue;
 
 
                 // retrieve notes
@@ -571,7 +578,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (TrailerNeeded != null)
             {
                 ShippingMethod method = (ShippingMethod)cbxShippingMethods.SelectedItem;
-                TrailerNeeded(sender, method.NeedTrailer, e);
+                if (method != null)
+                    TrailerNeeded(sender, method.NeedTrailer, e);
             }
         }
 
