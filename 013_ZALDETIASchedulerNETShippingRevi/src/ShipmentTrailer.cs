@@ -358,8 +358,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     {
                         m_oShipment.TrailerType = txtType.Text;
                         // ValidateInput parsed this as a double, so a value inside double range
-                        // but outside float range can still fail here; the FormatException catch
-                        // covers text that float rejects after double accepted it.
+                        // but outside float range can still fail here; the OverflowException catch
+                        // covers it.
                         m_oShipment.TrailerCapacity = float.Parse(txtCapacity.Text);
                         m_oShipment.TruckObj = null;
                         bIsValid = true;
@@ -367,6 +367,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     catch(FormatException)
                     {
                         ZALDETIABox.Show("Capacity is not in valid format.", "Invalid Format", MessageBoxButtons.OK);
+                        bIsValid = false;
+                    }
+                    catch(OverflowException)
+                    {
+                        ZALDETIABox.Show("Capacity is out of range.", "Invalid Format", MessageBoxButtons.OK);
                         bIsValid = false;
                     }
                 }
@@ -548,6 +553,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     Dirty();    //Fire dirty event
                 }
             }
+            selectTrailersForm.Dispose();
         }
 
         private void cbxSelectTrailer_SelectedIndexChanged(object sender, System.EventArgs e)
