@@ -331,6 +331,49 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
             Assert.Equal(new[] { "save Route 9 trailer 0" }, data.Loads);
         }
 
+        /// <summary>
+        /// A typed-in trailer capacity that is a number but too large for the shipment's capacity is refused with a message,
+        /// as it is typed and on save, and the shipment is not saved (typing it threw).
+        /// </summary>
+        [Fact]
+        public void ATrailerCapacityTooLargeToStoreIsRefusedAndNothingIsSaved()
+        {
+            Shipment shipment = new Shipment { ID = 3, Name = "Route 9", TrailerType = "Flatbed" };
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            List<string> said;
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration(), shipment, true))
+            {
+                form.Show();
+                said = MessageBoxCloser.Answer(() =>
+                {
+                    form.Controls.Find("txtCapacity", true)[0].Text = "1e39";
+                    ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick();
+                }, dialog => DialogResult.OK);
+            }
+
+            Assert.Equal(new[] { "Capacity is out of range.", "Capacity is out of range." }, said);
+            Assert.Empty(data.Loads);
+        }
+
+        /// <summary>A date the user unchecks on an edited shipment is taken off it when the shipment is saved (it stayed).</summary>
+        [Fact]
+        public void ADateUncheckedOnAnEditedShipmentIsClearedWhenItIsSaved()
+        {
+            Shipment shipment = new Shipment { ID = 3, Name = "Route 9", TrailerType = "Flatbed", LoadDate = new DateTime(2024, 5, 6) };
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration(), shipment, true))
+            {
+                form.Show();
+                ((DateTimePicker)form.Controls.Find("dtLoadDate", true)[0]).Checked = false;
+                MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick(), dialog => DialogResult.OK);
+            }
+
+            Assert.Equal(new[] { "save Route 9 trailer 0" }, data.Loads);
+            Assert.Equal(DateTime.MinValue, shipment.LoadDate);
+        }
+
         private static int[] BranchIDs(Control screen)
         {
             return ((DataTable)((ComboBox)screen.Controls.Find("cbxBranches", true)[0]).DataSource).Rows.Cast<DataRow>().Select(r => Convert.ToInt32(r["BranchID"])).ToArray();
