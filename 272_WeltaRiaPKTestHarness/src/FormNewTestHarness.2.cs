@@ -211,7 +211,17 @@ namespace WeltaRia.PKTestHarness
                 // With multi-select, an edit can return additional masters in LineItemMasterList.
                 // Those are added after the existing line is updated.
                 oConfigurator.AllowMultiSelect = true;
-				bRC = oConfigurator.EditLineItemMaster(ref cliSerialized);
+				try
+				{
+					bRC = oConfigurator.EditLineItemMaster(ref cliSerialized);
+				}
+				catch
+				{
+					// A configurator that throws is still released before the error goes on.
+					ReleaseConfigurator(ref oConfigurator);
+					AfterReleaseConfigurator();
+					throw;
+				}
                 configuratorLineItem.LoadSerialization(cliSerialized);
                 newLims = configuratorLineItem.LineItemMasterList;
                 oLIM = configuratorLineItem.LineItemMaster;
