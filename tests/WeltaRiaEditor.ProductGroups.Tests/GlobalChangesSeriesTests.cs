@@ -1,4 +1,3 @@
-using System.Linq;
 using Xunit;
 
 namespace WeltaRiaEditor.ProductGroups.Tests
@@ -17,18 +16,18 @@ namespace WeltaRiaEditor.ProductGroups.Tests
         }
 
         [Fact]
-        public void EachWindowSetOfTheSeriesListGetsOneProductGroupBlockInTheOrderFirstListed()
+        public void ASeriesWhoseWindowSetsGroupsCannotBeReadIsReportedAndKeptAsItWas()
         {
-            string xml = "<GlobalChangesSeries><SeriesList><Series><WSIDS><WSID>3</WSID><WSID>1</WSID></WSIDS></Series>"
-                + "<Series><WSIDS><WSID>3</WSID></WSIDS></Series></SeriesList></GlobalChangesSeries>";
-            // No PK database here: each window set's groups read as none.
+            string xml = "<GlobalChangesSeries><SeriesList><Series><WSIDS><WSID>3</WSID><WSID>1</WSID></WSIDS></Series></SeriesList>"
+                + "<ProductGroupWSIDS><WSID><ID>3</ID><ProductGroups><ProductGroup>Stock</ProductGroup></ProductGroups></WSID></ProductGroupWSIDS></GlobalChangesSeries>";
+            // No PK database here: the window sets' groups cannot be read.
             var database = new System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,1;Initial Catalog=PK;Connect Timeout=2;User ID=pk;Password=pk");
 
-            var updated = new System.Xml.XmlDocument();
-            updated.LoadXml(new ProductGroupHelper().UpdateGlobalChangesSeriesXML(xml, database));
+            string updated = null;
+            string said = MessageBoxCloser.Run(() => updated = new ProductGroupHelper().UpdateGlobalChangesSeriesXML(xml, database));
 
-            Assert.Equal(new[] { "3", "1" }, updated.SelectNodes("GlobalChangesSeries/ProductGroupWSIDS/WSID/ID").Cast<System.Xml.XmlNode>().Select(n => n.InnerText));
-            Assert.Equal(2, updated.SelectNodes("GlobalChangesSeries/ProductGroupWSIDS/WSID/ProductGroups").Count);
+            Assert.Equal(xml, updated);
+            Assert.Equal("Invalid WSID present. Please correct before trying to add Product Group information.", said);
         }
 
         [Fact]
