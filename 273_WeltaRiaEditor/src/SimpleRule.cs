@@ -261,9 +261,9 @@ namespace WeltaRiaEditor
         /// </summary>
         public virtual void DeepCopy(SimpleRule SourceObject)
         {
-            // A null Source, like null subrule lists, leaves this object's current value in place,
-            // so DeepCopy gives an exact copy only when called on a freshly built rule. A null
-            // filter rule is copied as null.
+            // A null Source, like a null OR list, leaves this object's current value in place, so
+            // DeepCopy gives an exact copy only when called on a freshly built rule. A null ANDed
+            // list or filter rule is copied as null.
             if (SourceObject.Source != null)
             {
                 Source = new SimpleRuleQuestion();
@@ -292,6 +292,10 @@ namespace WeltaRiaEditor
 
                     m_lAndedRules.Add(NewR);
                 }
+            }
+            else
+            {
+                m_lAndedRules = null;
             }
 
             ProductType = SourceObject.ProductType;
