@@ -133,7 +133,7 @@ namespace WeltaRiaEditor
                         ((oEnd != null) ?
                         Comparer<object>.Default.Compare(oStart, oEnd) :
                         1)
-                        : -1;
+                        : ((oEnd != null) ? -1 : 0);
 
                     if (this.sortDirection == ListSortDirection.Descending)
                     {
@@ -427,7 +427,7 @@ namespace WeltaRiaEditor
                         ((oEnd != null) ?
                         Comparer<object>.Default.Compare(oStart, oEnd) :
                         1)
-                        : -1;
+                        : ((oEnd != null) ? -1 : 0);
 
                     if (this.sortDirection == ListSortDirection.Descending)
                     {
