@@ -95,7 +95,7 @@ namespace WeltaRiaEditor
                         int comparison;
 
                         // A null left value counts as smaller even when the right value is also
-                        // null, matching the ordering that ApplySortCore uses.
+                        // null.
                         if (lhsVal == null)
                         {
                             comparison = -1;
@@ -155,7 +155,11 @@ namespace WeltaRiaEditor
 
                     // Nulls are put first in ascending order. The negation below then moves them
                     // last in descending order.
-                    if (lhsVal == null)
+                    if (lhsVal == null && rhsVal == null)
+                    {
+                        val = 0;
+                    }
+                    else if (lhsVal == null)
                     {
                         val = -1;
                     }
