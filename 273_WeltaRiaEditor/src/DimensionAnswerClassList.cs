@@ -172,8 +172,8 @@ namespace WeltaRiaEditor
         protected override PropertyDescriptor SortPropertyCore { get { return this.sortProperty; } }
         ListSortDirection sortDirection; PropertyDescriptor sortProperty;
         /// <summary>
-        /// Sorts the backing list in place without raising ListChanged. Null items or null values
-        /// go first when ascending and last when descending.
+        /// Sorts the backing list in place, then raises a Reset ListChanged. Null items or null
+        /// values go first when ascending and last when descending.
         /// </summary>
         protected override void ApplySortCore(PropertyDescriptor prop, ListSortDirection direction)
         {
@@ -202,6 +202,8 @@ namespace WeltaRiaEditor
                 }
                 return 0;
             });
+
+            this.OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
         /// <summary>
         /// Clears the sort settings but leaves the items in their current order.
