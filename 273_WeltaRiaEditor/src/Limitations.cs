@@ -191,8 +191,8 @@ namespace WeltaRiaEditor
         protected override PropertyDescriptor SortPropertyCore { get { return this.sortProperty; } }
         ListSortDirection sortDirection; PropertyDescriptor sortProperty;
         /// <summary>
-        /// Sorts in place with null values first when ascending and raises no ListChanged event
-        /// here.
+        /// Sorts in place with null values first when ascending, then raises a Reset ListChanged
+        /// event.
         /// </summary>
         protected override void ApplySortCore(PropertyDescriptor prop, ListSortDirection direction)
         {
@@ -206,7 +206,9 @@ namespace WeltaRiaEditor
                     var lhsValue = (lhs == null) ? (null) : (sortProp.GetValue(lhs));
                     var rhsValue = (rhs == null) ? (null) : (sortProp.GetValue(rhs));
                     int diff;
-                    if (lhsValue == null)
+                    if (lhsValue == null && rhsValue == null)
+                        diff = 0;
+                    else if (lhsValue == null)
                         diff = -1;
                     else if (rhsValue == null)
                         diff = 1;
@@ -219,6 +221,8 @@ namespace WeltaRiaEditor
                 }
                 return 0;
             });
+
+            this.OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
         protected override void RemoveSortCore()
         {
