@@ -79,8 +79,8 @@ namespace WeltaRiaEditor
         protected override PropertyDescriptor SortPropertyCore { get { return this.sortProperty; } }
         ListSortDirection sortDirection; PropertyDescriptor sortProperty;
         /// <summary>
-        /// Sorts the backing List&lt;T&gt; in place; this method itself raises no ListChanged
-        /// event. A null item or null property value sorts first when ascending and last when
+        /// Sorts the backing List&lt;T&gt; in place, then raises a Reset ListChanged event. A
+        /// null item or null property value sorts first when ascending and last when
         /// descending. Non-null values are compared through Comparer&lt;object&gt;.Default.
         /// </summary>
         protected override void ApplySortCore(PropertyDescriptor prop, ListSortDirection direction)
@@ -95,7 +95,9 @@ namespace WeltaRiaEditor
                     var lhsValue = (lhs == null) ? (null) : (sortProp.GetValue(lhs));
                     var rhsValue = (rhs == null) ? (null) : (sortProp.GetValue(rhs));
                     int diff;
-                    if (lhsValue == null)
+                    if (lhsValue == null && rhsValue == null)
+                        diff = 0;
+                    else if (lhsValue == null)
                         diff = -1;
                     else if (rhsValue == null)
                         diff = 1;
@@ -108,6 +110,8 @@ namespace WeltaRiaEditor
                 }
                 return 0;
             });
+
+            this.OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
         /// <summary>
         /// Only forgets the sort settings; the items keep their current order.
