@@ -335,7 +335,7 @@ namespace ZALDETIA.EDMLCore.Elements.Model
                             // applied when it is connected, around the connection point. Passing
                             // it here as well would rotate that child twice, so the angle is
                             // dropped and 0 is sent.
-                            if (oConnection.ModelB.ChildID == oInfo.ChildID) //possible the rotation would've been incorporated into the connections since this is the child, in which case there wouldn't be a reason to include it.
+                            if (oConnection.ModelB != null && oConnection.ModelB.ChildID == oInfo.ChildID) //possible the rotation would've been incorporated into the connections since this is the child, in which case there wouldn't be a reason to include it.
                             {
                                 boHasRotAngle = false;
                                 break;
@@ -476,7 +476,7 @@ namespace ZALDETIA.EDMLCore.Elements.Model
                     // around its own start point.
                     foreach (ModelToModelDetail oConnection in ModelConnections)
                     {
-                        if (oConnection.ModelB.ChildID == oInfo.ChildID)
+                        if (oConnection.ModelB != null && oConnection.ModelB.ChildID == oInfo.ChildID)
                         {
                             boRotationalConsolidation = false;
                             break;
