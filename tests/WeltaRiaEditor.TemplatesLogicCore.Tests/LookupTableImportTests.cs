@@ -55,6 +55,12 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
                         table.ParentLookup = new RuleLookup { ID = 4, Name = "Offsets", UseType = (RuleLookupUseTypes)args[1], LookupType = RuleLookupTypes.DatabaseLookup };
                         result = table;
                         break;
+                    case "GetPriceBookNames":
+                        result = new NameIDList();
+                        break;
+                    case "GetEntryDoorGroupNames":
+                        result = new KeyValuePair<string, int>[0];
+                        break;
                     case "AddLock":
                         result = new LockResult { Succeeded = true };
                         break;

@@ -31,6 +31,35 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         }
 
         [Fact]
+        public void ABOMRulesQuestionAndDateConditionsAreJoinedWithAnd()
+        {
+            RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.WindowAssemblyExclusion);
+            rule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Unit, QuoteEffectiveDate = new System.DateTime(2024, 3, 1), Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.LayoutQuestion, QuestionName = "Stacking", AnswerValue = "Twin", QuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer } };
+            int splitPoint;
+
+            Assert.Contains("Stacking Layout Question  and the quote's effective date is 2024-03-01", CoreRoutines.GenerateRuleDescription(rule, new GenerateDescriptionsContextInformation(null), out splitPoint));
+        }
+
+        [Fact]
+        public void APriceBookOrEntryDoorGroupNotFoundIsDescribedByTheTargetsID()
+        {
+            // No price book or entry door group has the target's ID; the rule's own price book is another.
+            var dataAccess = (Data.IEditorDataAccess)new LookupTableImportTests.RecordingDataAccess().GetTransparentProxy();
+            RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.DynamicPricingLookupValue);
+            rule.PriceBookID = 3;
+            rule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Unit };
+            rule.ActionInformation = new PricingRuleAction { TargetPriceBookID = 8 };
+            int splitPoint;
+            Assert.Equal("Switch the price book to price book ID 8 for all units.", CoreRoutines.GenerateRuleDescription(rule, new GenerateDescriptionsContextInformation(dataAccess), out splitPoint));
+
+            rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.EntryDoorPricing);
+            rule.PriceBookID = 3;
+            rule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Unit };
+            rule.ActionInformation = new EntryDoorRuleAction { TargetEntryDoorGroupID = 8 };
+            Assert.Equal("Set the entry door group ID to 8 for all units.", CoreRoutines.GenerateRuleDescription(rule, new GenerateDescriptionsContextInformation(dataAccess), out splitPoint));
+        }
+
+        [Fact]
         public void ARuleWithoutAConditionIsNotValid()
         {
             string[] errors;

@@ -75,6 +75,19 @@ namespace ZALDETIA.EDMLCore.Tests
             Assert.Equal("Width", models[0].Properties[0].ID);
         }
 
+        [Fact]
+        public void AComplexModelWhoseConnectionHasNoSecondChildYetStillGeneratesItsScript()
+        {
+            ComplexModel frame = new ComplexModel { ID = "Frame" };
+            ComplexModelChildModelDetail sill = new ComplexModelChildModelDetail { ChildID = "Bottom", Model = Sill(), RotationalAngle = new StaticValue("90", "Double") };
+            frame.Models.Add(sill);
+            frame.ModelConnections.Add(new ModelToModelDetail { ModelA = sill });
+
+            // Both the full and the reduced script take the child's rotation into account.
+            foreach (WeltaRia.ScriptGenerationParameters parameters in new[] { null, new WeltaRia.ScriptGenerationParameters(null) { ValidVersionForEDMLScriptReduction = true } })
+                Assert.Contains("public class Frame : AEDMLElement", frame.GenerateStandaloneScript(new CSharpCodeProvider(), parameters));
+        }
+
         // Each component gets a new ID.
         private static string Strip(string script)
         {
