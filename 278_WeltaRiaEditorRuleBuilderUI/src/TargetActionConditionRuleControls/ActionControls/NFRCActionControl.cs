@@ -348,10 +348,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                                 }
                                 else if (eField == CommonLibrary.NFRCFields.CPDIdentifier)
                                 {
-                                    string[] rgParams = oValue.Value.Split(new char[] { '-' }, 3);
+                                    string[] rgParams = oValue.Value.Split('-');
                                     string szMFG = rgParams[0];
                                     string szIA = rgParams.Length > 1 ? rgParams[1] : string.Empty;
-                                    string szComments = rgParams.Length > 2 ? rgParams[2] : string.Empty;
 
                                     _dataAccess.GetCPDManufacturerIdentifierID(szMFG);
 
