@@ -63,20 +63,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override void SaveLineLevelInstallationCharges(System.Guid LineItemID, TormeVex.Quotation.ChargeList InstallationCharges, bool UpdateLIMHashCode, System.Guid LineItemMasterID, string HashCode, System.Guid QuoteID)
             {
-                System.Collections.Generic.List<TormeVex.Quotation.Charge> dirtyCharges = new System.Collections.Generic.List<TormeVex.Quotation.Charge>();
-                foreach (TormeVex.Quotation.Charge oChg in InstallationCharges)
-                {
-                    if (oChg.Dirty)
-                    {
-                        dirtyCharges.Add(oChg);
-                    }
-                }
-
                 // Wrap in execute with retry.
                 this.m_oRetry.ExecuteWithRetry((conn, trans) => SaveLineLevelInstallationCharges(LineItemID, InstallationCharges, UpdateLIMHashCode, LineItemMasterID, HashCode, QuoteID, conn, trans));
 
                 // Dirty is cleared only once the whole save has completed.
-                foreach (TormeVex.Quotation.Charge oChg in dirtyCharges)
+                foreach (TormeVex.Quotation.Charge oChg in InstallationCharges)
                 {
                     oChg.Dirty = false;
                 }
