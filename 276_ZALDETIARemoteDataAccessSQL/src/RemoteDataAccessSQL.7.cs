@@ -424,13 +424,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		}
 		private void UpdateLineItemPromotions(clsLineItem oLI, SqlConnection pplusConn, long? lineItemIDInt, SqlTransaction trans)
 		{
-			// An empty promotion list deletes any promotions already stored for the line and
-			// returns without inserting.
-			if (oLI.AppliedPromotions.Count == 0)
-			{
-				DeleteLineItemPromotions(lineItemIDInt, pplusConn, trans);
-				return;
-			}
 			// The existing rows are deleted and the new ones inserted under the same transaction,
 			// so a failure rolls back both steps together.
 			DeleteLineItemPromotions(lineItemIDInt, pplusConn, trans);
