@@ -641,15 +641,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 // the shared ones. The next source that maps to the same
                                 // connection reopens it in the check above.
                                 conn.Close();
-                                // no longer using using because we want to leave the control on non Active Database open for the loop.
-                                if (needs_to_close)
-                                {
-                                    conn.Dispose();
-                                }
                             }
                             }
                             finally
                             {
+                                // no longer using using because we want to leave the control on non Active Database open for the loop.
                                 if (needs_to_close)
                                 {
                                     conn.Dispose();
