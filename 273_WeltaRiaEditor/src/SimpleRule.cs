@@ -711,23 +711,6 @@ namespace WeltaRiaEditor
                     {
                         return true;
                     }
-                    if (SR.Source != null)
-                    {
-                        switch (SR.Source.Type)
-                        {
-                            case SimpleRuleQuestionTypes.CommonQuestion:
-                            case SimpleRuleQuestionTypes.DataItemQuestion:
-                            case SimpleRuleQuestionTypes.SystemValueQuestion:
-                            case SimpleRuleQuestionTypes.GrillePatternQuestion:
-                                {
-                                    return true;
-                                }
-                            default:
-                                {
-                                    break;
-                                }
-                        }
-                    }
                 }
             }
 
