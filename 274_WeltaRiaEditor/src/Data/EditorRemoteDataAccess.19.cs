@@ -785,17 +785,11 @@ namespace WeltaRiaEditor.Data
                 DimensionAnswers du = GetDimensionAnswersByRatioID(upOrDownRatioID);
                 if (da == null || du == null) return;
                 StringBuilder stb = new StringBuilder();
-                if (du != null)
-                {
-                    // @SlectAnswerOrder holds the order of the selected answer, and it is written
-                    // to the other answer. The two parameter names are crossed on purpose, and
-                    // that is what makes the swap.
-                    stb.AppendLine("UPDATE DimensionAnswers SET AnswerOrder = @SlectAnswerOrder WHERE AnswerID = '" + du.AnswerID.ToString() + "'");
-                }
-                if (da != null)
-                {
-                    stb.AppendLine("UPDATE DimensionAnswers SET AnswerOrder = @UpDownAnswerOrder WHERE AnswerID = '" + da.AnswerID.ToString() + "'");
-                }
+                // @SlectAnswerOrder holds the order of the selected answer, and it is written
+                // to the other answer. The two parameter names are crossed on purpose, and
+                // that is what makes the swap.
+                stb.AppendLine("UPDATE DimensionAnswers SET AnswerOrder = @SlectAnswerOrder WHERE AnswerID = '" + du.AnswerID.ToString() + "'");
+                stb.AppendLine("UPDATE DimensionAnswers SET AnswerOrder = @UpDownAnswerOrder WHERE AnswerID = '" + da.AnswerID.ToString() + "'");
                 // Both updates go in one batch and one command. No transaction is opened here.
                 using (SqlCommand cmd = new SqlCommand(stb.ToString(), conn))
                 {
