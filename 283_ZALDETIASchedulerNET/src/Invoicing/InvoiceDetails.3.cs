@@ -625,7 +625,6 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             if (lvLineItem == null) return;
 
             double fSubTotal;
-            double.TryParse(txtSubTotal.Text, out fSubTotal);
 
             LIOrder liOrder = (LIOrder)lvLineItem.Tag;
             double fQuantityAvailableForInvoicing = 0;

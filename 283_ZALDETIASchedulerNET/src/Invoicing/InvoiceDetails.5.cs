@@ -833,12 +833,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 					miEditQuantity.Visible = false;
 					return;
 				}
-				double dTotal;
-				double.TryParse(txtSubTotal.Text, out dTotal);
-				// The value parsed from txtSubTotal is overwritten at once by
-				// CalculateSubTotal(true). The parse does not throw if the box holds non-numeric
-				// or empty text.
-				dTotal = CalculateSubTotal(true);
+				double dTotal = CalculateSubTotal(true);
 
 
                 object oSelected = item.Tag;
