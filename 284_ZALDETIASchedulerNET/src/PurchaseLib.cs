@@ -273,8 +273,8 @@ namespace ZALDETIA.SchedulerNET
                     {
                         // Closing a line as Received on a short receipt takes off the whole
                         // outstanding amount, not just this receipt. Example: 10 ordered, 2
-                        // before, 3 now, factor 1 gives -5.
-                        dRetVal = -((OrderedQuantity - QuantityToBeReceived - PreviousQuantityReceived) * ConversionFactor);
+                        // before, 3 now, factor 1 gives -8.
+                        dRetVal = -((OrderedQuantity - PreviousQuantityReceived) * ConversionFactor);
                     }
                     else if (OldPurchaseStatus == PurchasedPartStatusEnum.Received)
                     {

@@ -104,7 +104,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             double change = PurchaseLib.CalculateOrderedQuantity(10, 3, 2, PurchasedPartStatusEnum.Received,
                 PurchasedPartStatusEnum.Open, 1, PurchasedPartStatusEnum.Received);
 
-            Assert.Equal(-5, change);
+            Assert.Equal(-8, change);
         }
     }
 }
