@@ -1009,7 +1009,8 @@ namespace ZALDETIA.SchedulerNET
 			aPart.m_dtPromisedDate = this.m_dtPromisedDate;
 			aPart.m_oPurchasedPartGroupParts = this.m_oPurchasedPartGroupParts;
 			aPart.m_isInProperOrder = this.m_isInProperOrder;
-			// The previous status is not copied, so the clone keeps that field's default value.
+			// The previous status is copied as well.
+			aPart.m_enuPreviousStatus = this.m_enuPreviousStatus;
 			aPart.Reintegrate = this.m_bReintegrate;
 			
 			aPart.Volume=this.m_fVolume;
@@ -1031,6 +1032,9 @@ namespace ZALDETIA.SchedulerNET
 
 			LoadPart(PartSequenceID);
 
+			//Get the part's vendor
+			m_sVendorID = m_tda.GetPartVendorID( m_sPartID ); 
+
 		}
 		/// <summary>
 		/// Same as Initialize but fills the line from an already fetched row, avoiding a query per
@@ -1041,6 +1045,9 @@ namespace ZALDETIA.SchedulerNET
 			InitializeCommon(oDA);
 
 			LoadPartFromSingleQuery(dr);
+
+			//Get the part's vendor
+			m_sVendorID = m_tda.GetPartVendorID( m_sPartID ); 
 
 		}
 		private void InitializeCommon(BaseDataAccess oDA)
@@ -1059,10 +1066,6 @@ namespace ZALDETIA.SchedulerNET
 				m_sItemMasterID = "0";
 				m_sID = "0";
 			}
-
-			//Get the part's vendor
-			m_sVendorID = m_tda.GetPartVendorID( m_sPartID ); 
-
 		}
 
 		private void LoadPart(string PartSequenceID)
