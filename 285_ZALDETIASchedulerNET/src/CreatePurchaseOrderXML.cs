@@ -40,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
                 PurchaseOrder po = POList[i];
                 // Both branches build the fragment the same way; the condition here only mirrors
                 // the one that later picks the output folder.
-                if (oRpt != null && oRpt.GenerateDataSourceOnly && string.IsNullOrEmpty(oDA.SchedulerConfiguration.ReportDataSourcePath))
+                if (oRpt != null && oRpt.GenerateDataSourceOnly && !string.IsNullOrEmpty(oDA.SchedulerConfiguration.ReportDataSourcePath))
                 {
                     poXml += GenerateReportXml(po, oDA, ReportViewId);
                 }
@@ -50,10 +50,9 @@ namespace ZALDETIA.SchedulerNET
             }
             poXml += "</PurchaseOrderXMLs>";
             string file = string.Empty;
-            // The data-source-only branch is taken only when ReportDataSourcePath is null or
-            // empty, so the file name below is combined with that same empty path and lands
-            // relative to the working directory rather than in Path.
-            if (oRpt != null && oRpt.GenerateDataSourceOnly && string.IsNullOrEmpty(oDA.SchedulerConfiguration.ReportDataSourcePath))
+            // The data-source-only branch is taken only when ReportDataSourcePath is set, so the
+            // file name below is combined with that configured folder rather than with Path.
+            if (oRpt != null && oRpt.GenerateDataSourceOnly && !string.IsNullOrEmpty(oDA.SchedulerConfiguration.ReportDataSourcePath))
             {
                 // The timestamp uses a 12-hour clock with an AM/PM suffix, so two runs of the same
                 // report within one second map to the same name and the second write replaces the
@@ -112,7 +111,7 @@ namespace ZALDETIA.SchedulerNET
                 // Same selection as the list overload, but here the folder and file name are
                 // passed through ReportingHelper to strip characters that Path.Combine or the file
                 // system would reject, such as a report name with a slash.
-                if (oRpt != null && oRpt.GenerateDataSourceOnly && string.IsNullOrEmpty(oDA.SchedulerConfiguration.ReportDataSourcePath))
+                if (oRpt != null && oRpt.GenerateDataSourceOnly && !string.IsNullOrEmpty(oDA.SchedulerConfiguration.ReportDataSourcePath))
                 {
                     // Wrapping a single order in PurchaseOrderXMLs keeps the file shape identical
                     // to the multi-order overload, so one report layout serves both.
