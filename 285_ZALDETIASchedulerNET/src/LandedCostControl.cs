@@ -781,7 +781,7 @@ namespace ZALDETIA.SchedulerNET
                         field = "-" + field;
                     }
                     if ((field.StartsWith("$") && !LandedCostLib.IsNumeric(field.Substring(1))) ||
-                        (field.EndsWith("$") && !LandedCostLib.IsNumeric(field.Substring(0, field.Length-2))) ||
+                        (field.EndsWith("$") && !LandedCostLib.IsNumeric(field.Substring(0, field.Length-1))) ||
                         (!field.StartsWith("$") && !field.EndsWith("$") && !LandedCostLib.IsNumeric(field)))
                     {
                         MessageBox.Show("Rate values must be numeric", "Landed Cost Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -867,7 +867,7 @@ namespace ZALDETIA.SchedulerNET
                     dgvLandedCosts.Rows[e.RowIndex].Cells["PartInstructionForRateType"].ReadOnly = false;
                     if (((LandedCost)dgvLandedCosts.Rows[e.RowIndex].DataBoundItem).PartInstructionError == null)
                     {
-                        dgvLandedCosts.Rows[e.RowIndex].Cells["PartInstructionForRateType"].Style = m_dataGridViewCellStyle1;
+                        dgvLandedCosts.Rows[e.RowIndex].Cells["PartInstructionForRateType"].Style.BackColor = m_dataGridViewCellStyle1.BackColor;
                     }
                 }
             }
@@ -905,7 +905,7 @@ namespace ZALDETIA.SchedulerNET
                 if (e.ColumnIndex == dgvLandedCosts.Columns["PartInstructionForRateType"].Index || e.ColumnIndex == dgvLandedCosts.Columns["PartInstructionForDistMethod"].Index)
                 {
                     //refresh grid to update any changed values
-                    RefreshGrid();
+                    BeginInvoke(new MethodInvoker(RefreshGrid));
                 }
             }
         }
