@@ -179,6 +179,7 @@ namespace ZALDETIA.SchedulerNET
             }
             catch (Exception ex)
             {
+                this.Cursor = Cursors.Default;
                 ErrorHandler oErrorHandler = new ErrorHandler(ex);
                 oErrorHandler.ShowDialog();
                 oErrorHandler.Dispose();
@@ -216,6 +217,7 @@ namespace ZALDETIA.SchedulerNET
                             {
                                 PurchaseOrder entireOrder = m_oDA.LoadPurchaseOrder(order.PurchaseOrderID, true);
                                 LandedCostList landedCosts = new LandedCostList();
+                                List<KeyValuePair<int, LandedCost>> remainingLandedCosts = new List<KeyValuePair<int, LandedCost>>(shipmentLandedCosts);
                                 foreach (LandedCost landedCost in entireOrder.LandedCosts)
                                 {
                                     if (landedCost.CalculateAcrossShipment)
@@ -227,19 +229,19 @@ namespace ZALDETIA.SchedulerNET
                                         // added to the new list, so it is dropped when the list is
                                         // saved.
                                         int indexToRemove = -1;
-                                        for (int i = 0; i < shipmentLandedCosts.Count; i++)
+                                        for (int i = 0; i < remainingLandedCosts.Count; i++)
                                         {
-                                            KeyValuePair<int, LandedCost> shipmentLandedCost = shipmentLandedCosts[i];
+                                            KeyValuePair<int, LandedCost> shipmentLandedCost = remainingLandedCosts[i];
                                             if (shipmentLandedCost.Key == landedCost.LandedCostTemplateID)
                                             {
-                                                landedCosts.Add(shipmentLandedCost.Value);
+                                                landedCosts.Add((LandedCost)shipmentLandedCost.Value.Clone());
                                                 indexToRemove = i;
                                                 break;
                                             }
                                         }
                                         if (indexToRemove > -1)
                                         {
-                                            shipmentLandedCosts.RemoveAt(indexToRemove);
+                                            remainingLandedCosts.RemoveAt(indexToRemove);
                                         }
                                     }
                                     else
@@ -290,6 +292,7 @@ namespace ZALDETIA.SchedulerNET
                             {
                                 PurchaseOrder entireOrder = m_oDA.LoadPurchaseOrder(order.PurchaseOrderID, true);
                                 VendorDiscountList discounts = new VendorDiscountList();
+                                List<KeyValuePair<int, VendorDiscount>> remainingDiscounts = new List<KeyValuePair<int, VendorDiscount>>(shipmentDiscounts);
                                 foreach (VendorDiscount discount in entireOrder.Discounts)
                                 {
                                     if (discount.CalculateAcrossShipment)
@@ -299,19 +302,19 @@ namespace ZALDETIA.SchedulerNET
                                         // once per order, and unmatched shipment-wide discounts
                                         // are not carried over.
                                         int indexToRemove = -1;
-                                        for (int i = 0; i < shipmentDiscounts.Count; i++)
+                                        for (int i = 0; i < remainingDiscounts.Count; i++)
                                         {
-                                            KeyValuePair<int, VendorDiscount> shipmentDiscount = shipmentDiscounts[i];
+                                            KeyValuePair<int, VendorDiscount> shipmentDiscount = remainingDiscounts[i];
                                             if (shipmentDiscount.Key == discount.VendorDiscountTemplateID)
                                             {
-                                                discounts.Add(shipmentDiscount.Value);
+                                                discounts.Add((VendorDiscount)shipmentDiscount.Value.Clone());
                                                 indexToRemove = i;
                                                 break;
                                             }
                                         }
                                         if (indexToRemove > -1)
                                         {
-                                            shipmentDiscounts.RemoveAt(indexToRemove);
+                                            remainingDiscounts.RemoveAt(indexToRemove);
                                         }
                                     }
                                     else
