@@ -709,7 +709,11 @@ namespace ZALDETIA.SchedulerNET
                 if (txtShippingCost.Text.Length > 0)
                 {
                     // A leading "$" is stripped, so "$12.50" is stored as 12.5.
-                    shipCost = (double)Convert.ToDecimal(txtShippingCost.Text.Replace("$", ""));
+                    decimal parsedShipCost;
+                    if (decimal.TryParse(txtShippingCost.Text.Replace("$", ""), out parsedShipCost))
+                    {
+                        shipCost = (double)parsedShipCost;
+                    }
                 }
                 m_oPurchaseOrder.ShippingCost = shipCost;
                 CalculateTotalPartCost();
