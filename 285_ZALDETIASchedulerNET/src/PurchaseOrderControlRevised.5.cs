@@ -361,6 +361,7 @@ namespace ZALDETIA.SchedulerNET
                                     break;
                                 }
                             }
+                            sndStepPostBranch = false;
                         }
                         else
                         {
@@ -869,6 +870,7 @@ namespace ZALDETIA.SchedulerNET
                         {
                             tlbCancel.Enabled = true;
                         }
+                        mnuCancel.Enabled = tlbCancel.Enabled;
                     }
                 }
             }
