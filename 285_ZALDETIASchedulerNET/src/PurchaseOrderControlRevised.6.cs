@@ -485,6 +485,10 @@ namespace ZALDETIA.SchedulerNET
             {
                 m_sPartsCellCurrentValue = dgvParts.CurrentRow.Cells[e.ColumnIndex].Value.ToString();
             }
+            else
+            {
+                m_sPartsCellCurrentValue = string.Empty;
+            }
 
             if (!m_ManualEditHasStarted)
             {
@@ -832,7 +836,7 @@ namespace ZALDETIA.SchedulerNET
         {
             // Editing on enter is allowed only where the editable-index map marks the cell with 1.
             // Header clicks (row -1) are skipped.
-            if (e.RowIndex > -1 && m_oPartsEditableFieldIndices[e.RowIndex, e.ColumnIndex] == 1)
+            if (e.RowIndex > -1 && e.ColumnIndex > -1 && m_oPartsEditableFieldIndices[e.RowIndex, e.ColumnIndex] == 1)
             {
                 dgvParts.EditMode = DataGridViewEditMode.EditOnEnter;
             }
