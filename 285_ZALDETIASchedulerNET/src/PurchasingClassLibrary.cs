@@ -297,10 +297,10 @@ namespace ZALDETIA.SchedulerNET
                                 lot.ReceivedQuantity = 0;
                             }
                         }
-                        for (int j = i + 1; j < filteredLotList.Count; j++)
+                        for (int j = i; j < filteredLotList.Count; j++)
                         {
                             // Reset all unused lots affected to original quantity received
-                            filteredLotList[i].ReceivedQuantity = filteredLotList[i].OriginalReceivedQuantity;
+                            filteredLotList[j].ReceivedQuantity = filteredLotList[j].OriginalReceivedQuantity;
                         }
                     }
                     else if (quantityDifference > 0)
