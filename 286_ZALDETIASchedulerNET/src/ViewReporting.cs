@@ -420,7 +420,19 @@ namespace ZALDETIA.SchedulerNET
 						}
 						PrinterSetting.PrinterName = CurrentReportSchedulerActiveReport.PrinterName;
 						PrinterSetting.Copies = (short)CurrentReportSchedulerActiveReport.QuantityToPrint;
-						ASITBox.Show(new Thread(new ThreadStart(PrintReportThreadWithSchedulerActiveReport)), "Printing " + CurrentReportSchedulerActiveReport.Name, "Paradigm Nexus");
+						// The print routine deletes the file it prints from, so each print gets its
+						// own copy of the shared XML.
+						string sharedPath = Path;
+						Path = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(sharedPath), Guid.NewGuid().ToString() + ".xml");
+						File.Copy(sharedPath, Path);
+						try
+						{
+							ASITBox.Show(new Thread(new ThreadStart(PrintReportThreadWithSchedulerActiveReport)), "Printing " + CurrentReportSchedulerActiveReport.Name, "Paradigm Nexus");
+						}
+						finally
+						{
+							Path = sharedPath;
+						}
 					}							
 				}
 			}
@@ -653,6 +665,10 @@ namespace ZALDETIA.SchedulerNET
 					frmReportPrintingOption = null;
 				}
 
+				if(Report.DefaultPrinter)
+				{
+					Report.PrinterName = defaultPrinter;
+				}
 				if (Report.PrinterName == null || Report.PrinterName.Length == 0)
 				{
 					PrintDialog dlgPrint = new PrintDialog();
