@@ -157,6 +157,7 @@ namespace ZALDETIA.SchedulerNET
 				//This is used by Scheduler Manager Attachment Handling
 				m_PrintClicked = viewer.PrintClicked;
 			}
+			viewer.Dispose();
 			// Added even when the viewer failed, so DeleteDataSourceFiles later removes it;
 			// duplicates are skipped by AddDataSourcePath.
 			AddDataSourcePath(report.DataSourceFileName);
@@ -178,6 +179,7 @@ namespace ZALDETIA.SchedulerNET
 				//This is used by Scheduler Manager Attachment Handling.
 				m_PrintClicked = viewer.PrintClicked;
 			}
+			viewer.Dispose();
 		}
 
 		public string PrintReportsWithoutCreatingDataWithDataSourcePath(System.Collections.ArrayList Reports)
@@ -252,10 +254,10 @@ namespace ZALDETIA.SchedulerNET
 					}
 
 
-					// This check runs for every report, including ones set to use the default
-					// printer, so a printer name missing from the back-end list always stops the
-					// whole batch with an exception.
-					if (!MyUtilities.GetAvailableBackEndPrinters().Contains(m_oCurrentReport.PrinterName))
+					// This check runs for every report not cancelled in the settings dialog,
+					// including ones set to use the default printer, so a printer name missing
+					// from the back-end list stops the whole batch with an exception.
+					if (drReportResult == DialogResult.OK && !MyUtilities.GetAvailableBackEndPrinters().Contains(m_oCurrentReport.PrinterName))
 					{
 						//This is not an issue with the default printer since it could not be out of service.
 						//This is an issue with how the printer was setup in the report.
@@ -273,13 +275,15 @@ namespace ZALDETIA.SchedulerNET
 						m_oPrinterSettings.PrinterName = m_oCurrentReport.PrinterName;
 						m_oPrinterSettings.Copies = (short)report.QuantityToPrint;
 
-						// One thread is started per stored path, all sharing m_oCurrentReport and
-						// m_oPrinterSettings; those fields are replaced for the next report while
-						// background threads may still be reading them.
+						// One thread is started per stored path, each given this report and its
+						// printer settings, so replacing those fields for the next report does not
+						// affect threads still running.
+						IActiveReport oThreadReport = m_oCurrentReport;
+						PrinterSettings oThreadPrinterSettings = m_oPrinterSettings;
 						for (int i = 0; i < m_sDataSourcePaths.Count; i++)
 						{
 							//Set up the thread
-							System.Threading.Thread printThread = new System.Threading.Thread(PrintReportWithoutCreatingDataThreadWithDataSourcePath);
+							System.Threading.Thread printThread = new System.Threading.Thread(() => PrintReportWithoutCreatingDataThreadWithDataSourcePath(oThreadReport, oThreadPrinterSettings));
 							if (RunPrintInBackground)
 							{
 								printThread.Start();
@@ -309,6 +313,7 @@ namespace ZALDETIA.SchedulerNET
 			PaperSource oPageSource = null;
 			string strDataSourcePath = string.Empty;
 			DialogResult drReportResult = DialogResult.OK;
+			System.Threading.Thread oLastPrintThread = null;
 
 			foreach (IActiveReport report in Reports)
 			{
@@ -320,8 +325,8 @@ namespace ZALDETIA.SchedulerNET
 					{ oSchedulerActiveReport = (SchedulerActiveReport)report; }
 
 					// A missing file is treated like no file name: the data source is asked for
-					// again through the event, and the orientation is taken from the report's page
-					// settings only on that path.
+					// again through the event. The orientation is taken from the report's page
+					// settings on both paths.
 					if (report.DataSourceFileName.Length == 0 || !File.Exists(report.DataSourceFileName))
 					{
 
@@ -335,6 +340,10 @@ namespace ZALDETIA.SchedulerNET
 					else
 					{
 						strDataSourcePath = report.DataSourceFileName;
+						if (oSchedulerActiveReport != null)
+						{
+							blnUseLandscape = oSchedulerActiveReport.PageSettings.Orientation == "Landscape";
+						}
 					}
 
 					// Reports that only save their data files skip printing; setting
@@ -355,6 +364,7 @@ namespace ZALDETIA.SchedulerNET
 					if (report.DataSourceFileName.Length > 0)
 					{
 						m_oCurrentReport = report;
+						drReportResult = DialogResult.OK;
 						// Paper width and height are multiplied by 100 because PaperSize takes
 						// hundredths of an inch, e.g. 8.5 x 11 becomes 850 x 1100.
 						oPageSize = new PaperSize("PrinterSettings", Convert.ToInt32(((SchedulerActiveReport)m_oCurrentReport).PageSettings.PaperWidth * 100), Convert.ToInt32(((SchedulerActiveReport)m_oCurrentReport).PageSettings.PaperHeight * 100));
@@ -362,6 +372,10 @@ namespace ZALDETIA.SchedulerNET
 						oPageSource.SourceName = ((SchedulerActiveReport)m_oCurrentReport).PageSettings.PaperSourceName;
 						oPageSource.RawKind = Convert.ToInt32(((SchedulerActiveReport)m_oCurrentReport).PageSettings.PaperSourceKind);
 						m_oPrinterSettings = new PrinterSettings();
+						if (!m_oCurrentReport.DefaultPrinter && m_oCurrentReport.PrinterName != "")
+						{
+							m_oPrinterSettings.PrinterName = m_oCurrentReport.PrinterName;
+						}
 
 						//Get the rawkind
 						if (oPageSource.Kind == PaperSourceKind.Custom)
@@ -419,10 +433,13 @@ namespace ZALDETIA.SchedulerNET
 							m_oPrinterSettings.Copies = (short)report.QuantityToPrint;
 
 							//Set up the thread
-							System.Threading.Thread printThread = new System.Threading.Thread(PrintReportWithoutCreatingDataThread);
+							IActiveReport oThreadReport = m_oCurrentReport;
+							PrinterSettings oThreadPrinterSettings = m_oPrinterSettings;
+							System.Threading.Thread printThread = new System.Threading.Thread(() => PrintReportWithoutCreatingDataThread(oThreadReport, oThreadPrinterSettings));
 							if (RunPrintInBackground)
 							{
 								printThread.Start();
+								oLastPrintThread = printThread;
 							}
 							else
 							{
@@ -435,7 +452,7 @@ namespace ZALDETIA.SchedulerNET
 
 						//This is done here and not with the default printer check because this Object
 						//can be not set to null by a possible "Cancel" button click event.
-						if ((m_oCurrentReport.DefaultPrinter && defaultPrinter.Length == 0) || (!m_oCurrentReport.DefaultPrinter && !MyUtilities.GetValidPrinter(m_oCurrentReport.PrinterName)))
+						if (oFormReportSettingsNotView != null)
 						{
 							oFormReportSettingsNotView.Dispose();
 							oFormReportSettingsNotView.Close();
@@ -445,11 +462,16 @@ namespace ZALDETIA.SchedulerNET
 				}
 			}
 
-			// drReportResult keeps the value from the last dialog shown, so a Cancel on any
-			// earlier report also hides this warning.
+			// drReportResult holds the result for the last report that had data, so a Cancel
+			// there also hides this warning.
 			if (!blnRecordsFound && drReportResult != DialogResult.Cancel && !RunPrintInBackground)
 			{
 				MessageBox.Show("No records were found. It is possible that they were filtered out by the report's view.", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+			}
+
+			if (oLastPrintThread != null)
+			{
+				oLastPrintThread.Join();
 			}
 
 			//Delete the data used for the datasource files.
@@ -537,18 +559,28 @@ namespace ZALDETIA.SchedulerNET
 		#region Thread Functions
 		private void PrintReportWithoutCreatingDataThread()
 		{
+			PrintReportWithoutCreatingDataThread(m_oCurrentReport, m_oPrinterSettings);
+		}
+
+		private void PrintReportWithoutCreatingDataThread(IActiveReport oReport, PrinterSettings oPrinterSettings)
+		{
 			// In the foreground an empty file name shows a warning, but printing is still
 			// attempted afterwards.
-			if (m_oCurrentReport.DataSourceFileName.Length == 0 && !RunPrintInBackground)
+			if (oReport.DataSourceFileName.Length == 0 && !RunPrintInBackground)
 			{
 				ZALDETIABox.Show("No Record(s) found", "Warning", MessageBoxButtons.OK);
 			}
 
-			ReportingShared.PrintReport(m_oCurrentReport.DataSourceFileName, m_oCurrentReport.Name, m_oCurrentReport.Definition, m_oCurrentReport.RecordSetPattern, new System.Collections.ArrayList(), m_oPrinterSettings, RunPrintInBackground, m_oCurrentReport.ReportPrinterSettings, m_oCurrentReport.ReportPageSettings, m_oCurrentReport.LayoutType, m_oCurrentReport.ScriptReferences, m_oDataAccess);
+			ReportingShared.PrintReport(oReport.DataSourceFileName, oReport.Name, oReport.Definition, oReport.RecordSetPattern, new System.Collections.ArrayList(), oPrinterSettings, RunPrintInBackground, oReport.ReportPrinterSettings, oReport.ReportPageSettings, oReport.LayoutType, oReport.ScriptReferences, m_oDataAccess);
 
 		}
 
 		private void PrintReportWithoutCreatingDataThreadWithDataSourcePath()
+		{
+			PrintReportWithoutCreatingDataThreadWithDataSourcePath(m_oCurrentReport, m_oPrinterSettings);
+		}
+
+		private void PrintReportWithoutCreatingDataThreadWithDataSourcePath(IActiveReport oReport, PrinterSettings oPrinterSettings)
 		{
 			//Threaded in the PrintReportsWithoutCreatingDataWithDataSourcePath() function.
 			int iCurrentPrintNumber = GetCurrentPrintNumber();
@@ -556,7 +588,7 @@ namespace ZALDETIA.SchedulerNET
 			// The index comes from the shared counter and not from the loop that started the
 			// thread, so each thread started for one report gets a different path in the order the
 			// threads run, not the order they were created.
-			ReportingShared.PrintReport(Convert.ToString(m_sDataSourcePaths[iCurrentPrintNumber]), m_oCurrentReport.Name, m_oCurrentReport.Definition, m_oCurrentReport.RecordSetPattern, new System.Collections.ArrayList(), m_oPrinterSettings, RunPrintInBackground, m_oCurrentReport.ReportPrinterSettings, m_oCurrentReport.ReportPageSettings, m_oCurrentReport.LayoutType, m_oCurrentReport.ScriptReferences, m_oDataAccess);
+			ReportingShared.PrintReport(Convert.ToString(m_sDataSourcePaths[iCurrentPrintNumber]), oReport.Name, oReport.Definition, oReport.RecordSetPattern, new System.Collections.ArrayList(), oPrinterSettings, RunPrintInBackground, oReport.ReportPrinterSettings, oReport.ReportPageSettings, oReport.LayoutType, oReport.ScriptReferences, m_oDataAccess);
 		}
 		#endregion
 		#region Public Properties
