@@ -1577,9 +1577,10 @@ namespace ZALDETIA.SchedulerNET
 
                 }
             }
-            catch
+            catch (Exception ex)
             {
-                MessageBox.Show("Error on menuItemChangePlanShipDate");
+                Cursor = Cursors.Default;
+                MessageBox.Show("Error on menuItemChangePlanShipDate: " + ex.Message);
 
             }
         }
