@@ -72,7 +72,7 @@ namespace ZALDETIA.View
             {
               newIView = new AssemblyView();
             }
-            else if(nodeName.EndsWith("PartView"))
+            else if(nodeName.EndsWith("PartView") && !nodeName.EndsWith("SpecialOrderPartView"))
             {
               newIView = new PartView();
             }
