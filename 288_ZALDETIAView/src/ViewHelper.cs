@@ -1002,6 +1002,15 @@ namespace ZALDETIA.View
 			return value == null ? null : value.Replace("'", "''");
 		}
 
+		/// <summary>
+		/// "A, B" gives "A','B" for an IN list: each name is trimmed, as lists are typed with
+		/// spaces after the commas.
+		/// </summary>
+		private static string EscapeSqlInList(string value)
+		{
+			return string.Join("','", Array.ConvertAll(EscapeSqlString(value).Split(','), s => s.Trim()));
+		}
+
 		#region Processing Fields that Come From Assembly Instructions
 
 		public static ViewFieldProcessingResults ProcessAssemblyInstructionField(ViewField field,
@@ -1371,7 +1380,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					newJoin += " AND Asm.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					newJoin += " AND Asm.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
