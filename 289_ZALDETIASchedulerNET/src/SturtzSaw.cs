@@ -25,9 +25,8 @@ namespace ZALDETIA.SchedulerNET
 		#region Construction and properties
 		public string OutputFilePath1
 		{
-			// The getter returns m_DefaultFilePath1, which is never assigned here, so it stays
-			// empty whatever value was set.
-			get{return m_DefaultFilePath1;}
+			// The getter returns the configured output path.
+			get{return m_OutputFilePath1;}
 			set{m_OutputFilePath1 = value;}
 		}
 		public string OutputFilePath2
@@ -346,9 +345,9 @@ namespace ZALDETIA.SchedulerNET
 				oEntry.barLength = GetConversion(dr["CutLength"].ToString());
 			else
 				oEntry.barLength = "0";
-			// Offset is written as read, without the unit conversion applied to CutLength.
+			// Offset gets the same unit conversion as CutLength.
 			if (dr["Offset"] != System.DBNull.Value)
-				oEntry.offsetValue = dr["Offset"].ToString(); 
+				oEntry.offsetValue = GetConversion(dr["Offset"].ToString()); 
 			else
 				oEntry.offsetValue = "0";
 			oEntry.freeField = dr["Comment"].ToString();
