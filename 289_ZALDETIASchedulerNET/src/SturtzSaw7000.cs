@@ -35,7 +35,7 @@ namespace ZALDETIA.SchedulerNET
 		#region Construction and properties
 		public string OutputFilePath1
 		{
-			get{return m_sDefaultFilePath1;}
+			get{return m_sOutputFilePath1;}
 			set{m_sOutputFilePath1 = value;}
 		}
 		public string OutputFilePath2
