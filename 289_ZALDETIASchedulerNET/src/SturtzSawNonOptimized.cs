@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
+using System.Globalization;
 using System.IO;
 using System.Text;
 using System.Xml;
@@ -672,8 +673,8 @@ namespace ZALDETIA.SchedulerNET
                         break;
                     default:
                         double dLength;
-                        dLength = Math.Round(Convert.ToDouble(lengthStripped), 2);
-                        lengthStripped = String.Format("{0:0.00}", dLength);
+                        dLength = Math.Round(Convert.ToDouble(lengthStripped, CultureInfo.InvariantCulture), 2);
+                        lengthStripped = String.Format(CultureInfo.InvariantCulture, "{0:0.00}", dLength);
                         break;
                 }
                 lengthStripped = lengthStripped.Replace(".", string.Empty);
