@@ -19,12 +19,11 @@ namespace ZALDETIA.SchedulerNET
         private ZALDETIA.View.ViewTypes m_oCurrentViewType;
 
         /// <summary>
-        /// The getter returns m_DefaultFilePath1, which nothing here assigns, so it does not echo
-        /// back the value given to the setter.
+        /// The getter returns the value given to the setter.
         /// </summary>
         public string OutputFilePath1
         {
-            get { return m_DefaultFilePath1; }
+            get { return m_OutputFilePath1; }
             set { m_OutputFilePath1 = value; }
         }
 
