@@ -1,6 +1,7 @@
 #region Using Directives
 using System;
 using System.Xml;
+using System.Globalization;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 #endregion
@@ -26,14 +27,14 @@ namespace ZALDETIA.SchedulerNET
             {
                 // I have to convert the imperial value to a metric value by
                 // multiplying it by 25.4
-                sConvertedValue = (Double.Parse(sValue) * 25.4).ToString();
-                double cv = Double.Parse(sConvertedValue);
+                sConvertedValue = (Double.Parse(sValue, CultureInfo.InvariantCulture) * 25.4).ToString("R", CultureInfo.InvariantCulture);
+                double cv = Double.Parse(sConvertedValue, CultureInfo.InvariantCulture);
                 // so I can round to the nearest tenth of a millimeter ...
                 cv = Math.Round(cv,1);
                 // and then multiply it by 10 to make it an integer
                 // so the machine will not look at the number past the decimal.
                 cv *= 10;
-                sConvertedValue = cv.ToString();
+                sConvertedValue = cv.ToString(CultureInfo.InvariantCulture);
             }
             catch
             {}
