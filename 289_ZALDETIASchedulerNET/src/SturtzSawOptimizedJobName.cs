@@ -170,7 +170,8 @@ namespace ZALDETIA.SchedulerNET
 	    }
         /// <summary>
         /// Returns the inner text of the first direct child whose name matches regardless of case,
-        /// or Default when there is none.
+        /// or Default when there is none. A part's Length goes through GetConversion, like the
+        /// bar's MaterialLength.
         /// </summary>
         public virtual string GetChildValue(XmlNode node, string ChildName, string Default)
         {
@@ -178,7 +179,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 if ( childNode.Name.ToUpper() == ChildName.ToUpper() )
                 {
-                    return childNode.InnerText;
+                    return ChildName.ToUpper() == "LENGTH" ? GetConversion(childNode.InnerText) : childNode.InnerText;
                 }
             }
             
@@ -196,6 +197,15 @@ namespace ZALDETIA.SchedulerNET
             }
 
             return null;
+        }
+
+        private static string AddSuffixBeforeExtension(string sPath, string sExtension, string sSuffix)
+        {
+            if (sExtension.Length == 0)
+            {
+                return sPath + sSuffix;
+            }
+            return sPath.Replace(sExtension, sSuffix + sExtension);
         }
 
         public bool CreateOutputFile(int WorkOrderID, string AssemblySequenceIDs)
@@ -247,18 +257,18 @@ namespace ZALDETIA.SchedulerNET
                         string sOutputPath2 = string.Empty;
                         if (makeNode != null && makeNode.InnerText != string.Empty)
                         {
-                            sOutputPath1 = sDefaultPath1.Replace(path.Extension, "_" + makeNode.InnerText + path.Extension);
+                            sOutputPath1 = AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + makeNode.InnerText);
                             if (sDefaultPath2.Length > 0)
                             {
-                                sOutputPath2 = sDefaultPath2.Replace(path.Extension, "_" + makeNode.InnerText + path.Extension);
+                                sOutputPath2 = AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + makeNode.InnerText);
                             }
                         }
                         else
                         {
-                            sOutputPath1 = sDefaultPath1.Replace(path.Extension, "_" + i + path.Extension);
+                            sOutputPath1 = AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + i);
                             if (sDefaultPath2.Length > 0)
                             {
-                                sOutputPath2 = sDefaultPath2.Replace(path.Extension, "_" + i + path.Extension);
+                                sOutputPath2 = AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + i);
                             }
                         }
                         CreateMaterialCutListFile(sOutputPath1, node.SelectNodes("MaterialCutList"));
