@@ -28,7 +28,7 @@ namespace ZALDETIA.SchedulerNET
         {
             get
             {
-                return m_DefaultFilePath1;
+                return m_OutputFilePath1;
             }
             set
             {
