@@ -24,7 +24,7 @@ namespace ZALDETIA.SchedulerNET
         {
             get
             {
-                return m_DefaultFilePath1;
+                return m_OutputFilePath1;
             }
             set
             {
