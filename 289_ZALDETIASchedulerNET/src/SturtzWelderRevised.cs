@@ -172,7 +172,7 @@ namespace ZALDETIA.SchedulerNET
                         builder.AppendLine(integrationBuilder.MakeIntegrationString(row));
                     }
 
-                    string fileName = MakeFileName(OutputFilePath1, scheduleName, batchNumber);
+                    string fileName = MakeFileName(OutputFilePath1.Length > 0 ? OutputFilePath1 : OutputFilePath2, scheduleName, batchNumber);
                     FileInfo fileInfo = new FileInfo(fileName);
                     using (TextWriter writer = fileInfo.CreateText())
                     {
@@ -180,7 +180,8 @@ namespace ZALDETIA.SchedulerNET
                     }
 
                     // if file output allowed in second location..write the file again to the alternate location
-                    if ((File.Exists(fileName)) && OutputFilePath1 != OutputFilePath2 && OutputFilePath2.Trim().Length > 0)
+                    if ((File.Exists(fileName)) && OutputFilePath1 != OutputFilePath2 && OutputFilePath2.Trim().Length > 0
+                        && !string.Equals(Path.GetFullPath(fileName), Path.GetFullPath(MakeFileName(OutputFilePath2, scheduleName, batchNumber)), StringComparison.OrdinalIgnoreCase))
                         File.Copy(fileName, MakeFileName(OutputFilePath2, scheduleName, batchNumber), true);
                     
                 }
