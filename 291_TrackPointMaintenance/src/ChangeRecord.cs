@@ -1,3 +1,4 @@
+using System.Text;
 using System.Xml;
 
 namespace TrackPointMaintenance
@@ -13,10 +14,18 @@ namespace TrackPointMaintenance
             w.WriteStartElement("ChangeRecord");
             w.WriteElementString("OldValue", OldValue);
             w.WriteElementString("NewValue", NewValue);
-            XmlWriter xw = w;
-            xw.WriteEndElement();
+            w.WriteEndElement();
 
-            return xw.ToString();
+            var sb = new StringBuilder();
+            using (XmlWriter xw = XmlWriter.Create(sb, new XmlWriterSettings { OmitXmlDeclaration = true, ConformanceLevel = ConformanceLevel.Fragment }))
+            {
+                xw.WriteStartElement("ChangeRecord");
+                xw.WriteElementString("OldValue", OldValue);
+                xw.WriteElementString("NewValue", NewValue);
+                xw.WriteEndElement();
+            }
+
+            return sb.ToString();
         }
 
         public ChangeRecord()
