@@ -91,6 +91,8 @@ namespace TrackPointMaintenance
             // cell, so the owning column must be a DataGridViewAutoCompleteDropDownColumn.
             if (this.Value != null && this.Value != DBNull.Value)
                 EditingDropDown.Text = (string)this.Value;
+            else
+                EditingDropDown.Text = string.Empty;
                     DataGridViewAutoCompleteDropDownColumn Column = this.OwningColumn as
                     DataGridViewAutoCompleteDropDownColumn;
                     EditingDropDown.MaxLength = Column.MaxInputLength;
