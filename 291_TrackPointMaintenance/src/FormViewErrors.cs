@@ -103,6 +103,7 @@ private System.Windows.Forms.HelpProvider hpHelpProvider;
             if(appIcon != null)
                 this.Icon = appIcon;
             this.Text = formText;
+            m_HasData = false;
 
             if (itemMasterErrors != null && itemMasterErrors.Rows.Count > 0)
             {
