@@ -74,7 +74,7 @@ namespace TrackPointMaintenance
                 if (row.RowState != DataRowState.Deleted && row.RowState != DataRowState.Detached
                     && row.RowState != DataRowState.Unchanged && Convert.ToInt32(row["GroupID"]) != 0)
                 {
-                    if (row["Name"] == DBNull.Value || row["Name"].ToString().Length == 0)
+                    if (row["Name"] == DBNull.Value || row["Name"].ToString().Trim().Length == 0)
                     {
                         DataRow errorRow = itemGroupErrors.NewRow();
                         errorRow["Identifier"] = "<Empty>";
@@ -230,6 +230,7 @@ namespace TrackPointMaintenance
             {
                 frmViewErrors.ShowDialog();
             }
+            frmViewErrors.Dispose();
         }
 
         #endregion
