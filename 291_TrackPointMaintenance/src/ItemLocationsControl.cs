@@ -222,6 +222,10 @@ namespace TrackPointMaintenance
                     if (!tsbtnShowDeleted.Checked)
                         filterItemMasters += " AND (IsDeleted = 0 OR IsDeleted IS NULL) ";
 
+                    // Keeps the Code column's lookup list consistent with the grid.
+                    if (_bsItemMastersForColumn != null)
+                        _bsItemMastersForColumn.Filter = tsbtnShowDeleted.Checked ? "" : "(IsDeleted = 0 OR IsDeleted IS NULL)";
+
                     // The rows matching the item master filter decide which IDs go into the
                     // ItemMasterID list.
                     var rows = tblItemMasters.Select(filterItemMasters);
@@ -494,7 +498,7 @@ namespace TrackPointMaintenance
                         }
                     }
 
-                    if (count > 1)
+                    if (count > 1 && locationId != 0)
                     {
                         errorMessage = "The entered branch has already been selected for this ItemMaster, Please choose another";
                         // Resets the duplicate to branch 0, which forces the user to pick again.
@@ -676,7 +680,7 @@ namespace TrackPointMaintenance
                 string sIdentifier = string.Empty;
                 // During Formatting the combo's FormattedValue is itself what fails, so the code
                 // text is read only in other contexts.
-                if (e.Context != DataGridViewDataErrorContexts.Formatting && dgvItemLocations.Columns.Contains(chItemLocationItemMasterCode) &&
+                if ((e.Context & DataGridViewDataErrorContexts.Formatting) == 0 && dgvItemLocations.Columns.Contains(chItemLocationItemMasterCode) &&
                     dgvItemLocations.Rows[e.RowIndex].Cells[chItemLocationItemMasterCode.Index].FormattedValue != null)
                     sIdentifier = dgvItemLocations.Rows[e.RowIndex].Cells[chItemLocationItemMasterCode.Index].FormattedValue.ToString();
                 if (dgvItemLocations.Rows[e.RowIndex].Cells[chLocation.Index].Value != null)
