@@ -255,18 +255,19 @@ namespace TrackPointMaintenance
                 // Combo and check box cells report a value change while still in edit mode, so the
                 // row is marked then. Text box cells change outside edit mode only through paste
                 // or code, because typed changes are handled on end edit.
-                if (dgvStandardCosting.CurrentCell.GetType() == typeof(DataGridViewComboBoxCell) ||
-                    dgvStandardCosting.CurrentCell.GetType() == typeof(DataGridViewCheckBoxCell))
+                DataGridViewCell changedCell = dgvStandardCosting.Rows[e.RowIndex].Cells[e.ColumnIndex];
+                if (changedCell.GetType() == typeof(DataGridViewComboBoxCell) ||
+                    changedCell.GetType() == typeof(DataGridViewCheckBoxCell))
                 {
-                    if (dgvStandardCosting.CurrentCell.IsInEditMode)
+                    if (changedCell.IsInEditMode)
                     {
                         SharedFunctions.UpdateDataGridRowChanged(dgvStandardCosting);
                     }
                 }
-                else if (dgvStandardCosting.CurrentCell.GetType() == typeof(DataGridViewTextBoxCell))
+                else if (changedCell.GetType() == typeof(DataGridViewTextBoxCell))
                 {
                     // if the cell is not yet in edit mode, then the value modifed is not from direct data entry.
-                    if (!dgvStandardCosting.CurrentCell.IsInEditMode)
+                    if (!changedCell.IsInEditMode)
                     {
                         SharedFunctions.UpdateDataGridRowChanged(dgvStandardCosting);
                     }
