@@ -343,11 +343,13 @@ namespace TrackPointMaintenance
 
 		private void tsbtnViewDataErrors_Click(object sender, EventArgs e)
 		{
-			FormViewErrors frmViewErrors = new FormViewErrors(false);
-			frmViewErrors.Initialize(m_oAppIcon, "Data Errors", null, null, null, m_oVendorDataErrors, null, null, null, null, null, null);
-			if (frmViewErrors.HasData)
+			using (FormViewErrors frmViewErrors = new FormViewErrors(false))
 			{
-				frmViewErrors.ShowDialog();
+				frmViewErrors.Initialize(m_oAppIcon, "Data Errors", null, null, null, m_oVendorDataErrors, null, null, null, null, null, null);
+				if (frmViewErrors.HasData)
+				{
+					frmViewErrors.ShowDialog();
+				}
 			}
 		}
 	}
