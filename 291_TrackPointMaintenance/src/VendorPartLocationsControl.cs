@@ -102,7 +102,7 @@ namespace TrackPointMaintenance
                         // A branch or vendor of 0 counts as missing, the same as null.
                         if (oCurRow["BranchID"] == null || oCurRow["BranchID"] == DBNull.Value || (int)oCurRow["BranchID"] == 0 || oCurRow["VendorID"] == null || oCurRow["VendorID"] == DBNull.Value || (int)oCurRow["VendorID"] == 0 || oCurRow["VendorPartNumber"] == null || oCurRow["VendorPartNumber"] == DBNull.Value || string.IsNullOrEmpty(oCurRow["VendorPartNumber"].ToString()))
                         {
-                            DataRow[] itemMasterRows = m_dsTrackPoint.Tables["ItemMasters"].Select("ID = " + oCurRow["ItemMasterID"].ToString());
+                            DataRow[] itemMasterRows = oCurRow["ItemMasterID"] == DBNull.Value ? new DataRow[0] : m_dsTrackPoint.Tables["ItemMasters"].Select("ID = " + oCurRow["ItemMasterID"].ToString());
                             if (itemMasterRows.Length > 0)
                             {
                                 if (itemMasterRows[0]["Code"] != null && itemMasterRows[0]["Code"] != DBNull.Value)
@@ -616,7 +616,7 @@ namespace TrackPointMaintenance
                     oDrvCboCell.DataSource = m_bsBaseCostUnitsFiltered;
 
                 // Allow only units of measures for the selected item master, or 0
-                int itemMasterID = Convert.ToInt32(dgvVendorPartLocations.Rows[e.RowIndex].Cells[chItemMasterID.Index].Value);
+                int itemMasterID = dgvVendorPartLocations.Rows[e.RowIndex].Cells[chItemMasterID.Index].Value == DBNull.Value ? 0 : Convert.ToInt32(dgvVendorPartLocations.Rows[e.RowIndex].Cells[chItemMasterID.Index].Value);
                 string itemMasterUnitsFilter = string.Empty;
                 DataRow[] itemMasterUnitRows = m_dsTrackPoint.Tables["UnitsOfMeasure"].Select("ItemMasterID = " + itemMasterID.ToString());
                 if (itemMasterUnitRows.Length > 0)
@@ -669,7 +669,7 @@ namespace TrackPointMaintenance
                 if (row != null)
                 {
                     DataRow itemMasterRow = row.Row.GetParentRow("ItemMastersToVendorPartLocations");
-                    object specialOrder = itemMasterRow["SpecialOrder"];
+                    object specialOrder = itemMasterRow != null ? itemMasterRow["SpecialOrder"] : DBNull.Value;
                     // The part instruction can be edited only when the parent item master has
                     // SpecialOrder set to true. DBNull counts as not set.
                     if (specialOrder == DBNull.Value || !(bool)specialOrder)
