@@ -370,6 +370,7 @@ namespace WeltaRia
         public List<double> GetNumberWideAnswerValuesForWindowSet(int windowSetID)
         {
             List<double> values = new List<double>();
+            lock (this)
             using (IDbCommand command = pplusConn.CreateCommand())
             {
                 command.CommandType = CommandType.Text;
