@@ -364,8 +364,11 @@ namespace WeltaRia
             // FirstChild must be the list element itself; any whitespace or comment node placed
             // before it would be passed instead, and the list's name check would silently load
             // nothing.
+            this.WindowsetTestCases.Clear();
             this.WindowsetTestCases.LoadSerialization(rootNode.SelectSingleNode("WindowsetTestCases").FirstChild);
+            this.QuickCodeTestCases.Clear();
             this.QuickCodeTestCases.LoadSerialization(rootNode.SelectSingleNode("QuickCodeTestCases").FirstChild);
+            this.ConfiguredPartTestCases.Clear();
             this.ConfiguredPartTestCases.LoadSerialization(rootNode.SelectSingleNode("ConfiguredPartTestCases").FirstChild);
             // get the conformance rule info from the pieces that were left uninterpretted
             XmlNode rulesNode = rootNode.SelectSingleNode("PKConformanceRuleList");
