@@ -1618,6 +1618,7 @@ namespace ZALDETIA.UpdatePK
 			bool autoIncrementLine = false;
 			int currentInsertIndex = 0;
 			clsLineItemMaster lineItemMaster = null;
+			clsLineItemMaster lastAddedLineItemMaster = null;
 
 			bool useCustomerListPriceCodes = (quote.ClientID != System.Guid.Empty) && m_oAppObject.UseCustomerListPriceCodes(quote.ClientID);
 			List<Tuple<Guid,bool>> linesToSetResetQtyEvents = new List<Tuple<Guid, bool>>();
@@ -1787,6 +1788,7 @@ namespace ZALDETIA.UpdatePK
 						quote.AddLineItemMaster(lineItemMaster);
 					}
 					success = true;
+					lastAddedLineItemMaster = lineItemMaster;
 					if (m_oProgrammingPoints.DoesTieredPricingExistForBrand(tpParameters))
 					{
 						LineItemMasterList limsQuote = quote.GetLineItemMastersToReprice(lineItemMaster.BrandID);
@@ -1849,7 +1851,7 @@ namespace ZALDETIA.UpdatePK
 					m_oProgrammingPoints.RefreshQuote = false;
 					results.DisplayQuote = true;
 				}
-				results.LineToSelect = lineItemMaster.LineItemMasterID;
+				results.LineToSelect = lastAddedLineItemMaster.LineItemMasterID;
 				results.QuoteSetDirty = true;
 			}
 
@@ -2908,10 +2910,10 @@ tempLINew.LineItems[0].SpecialOrderUnit == true)
 			bool isInvalid = false;
 			if (m_oAppObject.AppConfig.UseProductGroupDates || m_oAppObject.AppConfig.EnforceLineItemDates)
 			{
-				// Any useable LIM with at least one line not canceled or deleted is reported
-				// invalid before its dates are examined. The date checks run only for the rest.
+				// A LIM with at least one line not canceled or deleted that its PK filtered out
+				// (not useable) is invalid; the date checks run for the rest.
 				if (oLIM.AllLinesCanceledOrDeleted() == false &&
-				    oLIM.UseablePermission == UseablePermissions.Useable &&
+				    oLIM.UseablePermission != UseablePermissions.Useable &&
 				    oLIM.LineItemCount() > 0)
 				{
 					isInvalid = true;

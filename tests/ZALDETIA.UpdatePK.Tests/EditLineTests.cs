@@ -36,7 +36,7 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
-        public void WithProductGroupDates_AnEditAsksToUpdateThePKOfAUseableLine()
+        public void WithProductGroupDates_AnEditDoesNotAskToUpdateThePKOfAUseableLineOnTheLatestPK()
         {
             string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -75,7 +75,7 @@ namespace ZALDETIA.UpdatePK.Tests
                         box => DialogResult.Cancel).Count;
                 };
 
-                Assert.Equal(1, questions(line => { }));
+                Assert.Equal(0, questions(line => { }));
                 // A line on an older PK than the newest installed (5) is asked through its version, not its dates.
                 Assert.Equal(1, questions(line => { line.ProductKnowledgeVer = 4; line.UseablePermission = UseablePermissions.e_ProductGroupFilter; }));
 
