@@ -298,7 +298,8 @@ namespace ZALDETIA.View.ViewGridAdapter
             {
                 sObj1Sub = sObj1Master.Substring(0, tmpIndex);
                 sObj1Sub = sObj1Sub.Trim();                
-                sObj1Of = sObj1Master.Substring(tmpIndex, sObj1Master.IndexOf("of") - tmpIndex);
+                int of1Index = sObj1Master.IndexOf("of", tmpIndex);
+                sObj1Of = of1Index < 0 ? sObj1Master.Substring(tmpIndex) : sObj1Master.Substring(tmpIndex, of1Index - tmpIndex);
                 sObj1Of = sObj1Of.Trim();
             }
             
@@ -311,7 +312,8 @@ namespace ZALDETIA.View.ViewGridAdapter
             {
                 sObj2Sub = sObj2Master.Substring(0, tmpIndex);
                 sObj2Sub = sObj2Sub.Trim();
-                sObj2Of = sObj2Master.Substring(tmpIndex, sObj2Master.IndexOf("of", tmpIndex) - tmpIndex);
+                int of2Index = sObj2Master.IndexOf("of", tmpIndex);
+                sObj2Of = of2Index < 0 ? sObj2Master.Substring(tmpIndex) : sObj2Master.Substring(tmpIndex, of2Index - tmpIndex);
                 sObj2Of = sObj2Of.Trim();
             }
             
