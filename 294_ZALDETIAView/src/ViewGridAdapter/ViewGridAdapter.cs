@@ -208,7 +208,7 @@ namespace ZALDETIA.View.ViewGridAdapter
                     // Only numeric text is mapped to an enum name. Other text, or a number with no
                     // matching member, is passed on as given.
                     if (Int32.TryParse(value.ToString(), out intValue))
-                        return Enum.GetName(field.ColumnType, intValue);
+                        return Enum.GetName(field.ColumnType, intValue) ?? value;
                     return value;
                 };
             }
