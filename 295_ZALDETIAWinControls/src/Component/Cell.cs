@@ -323,10 +323,9 @@ namespace ZALDETIA.WinControls.Component
 			clientLocation.Y = TopLevelControl.Bounds.Height
 				- TopLevelControl.ClientRectangle.Height + TopLevelControl.Bounds.Y;
 
-			// e.X and e.Y arrive in screen coordinates. Adding the top-level window's frame height
-			// (title bar plus border) to its Y, then subtracting this cell's top, gives a Y
-			// relative to the cell. The extra 3 pixels account for the border.
-			int y = e.Y - (this.Bounds.Y + clientLocation.Y) + 3; // 3 is from the border
+			// e.X and e.Y arrive in screen coordinates. PointToClient converts them to a Y
+			// relative to the cell.
+			int y = this.PointToClient(new Point(e.X, e.Y)).Y;
 
 			int iShiftHeight = 0;
 			int iShiftStartY = 0;
@@ -345,7 +344,7 @@ namespace ZALDETIA.WinControls.Component
 				// pixels, and y=40 ends with index 1 (band 34..54). The same rule is used in
 				// OnMouseDown and DrawCell, so drop, click and painting agree on which shift is
 				// where.
-				while (iShiftStartY < y)
+				while (iShiftStartY < y && iIndex < m_oShifts.Count)
 				{
 					iIndex ++;
 					iShiftStartY += iShiftHeight;
@@ -402,7 +401,7 @@ namespace ZALDETIA.WinControls.Component
 				int iShiftHeight = (rect.Height - this.headHeight)/ m_oShifts.Count;
 				int iShiftStartY = rect.Y + this.headHeight;
 				int iIndex = -1;
-				while (iShiftStartY < e.Y)
+				while (iShiftStartY < e.Y && iIndex < m_oShifts.Count)
 				{
 					iIndex ++;
 					iShiftStartY += iShiftHeight;
@@ -529,11 +528,14 @@ namespace ZALDETIA.WinControls.Component
 
 			if (this.selected)
 			{
+				brush.Dispose();
+				fontbrush.Dispose();
 				brush = new SolidBrush(this.cellformat.SelectionBackColor);
 				fontbrush = new SolidBrush(this.cellformat.SelectionForeColor);
 			
 				g.FillRectangle(brush, rect);
-				g.DrawRectangle( new Pen(this.CellFormat.SelectionBorderColor), rect);
+				using (Pen pen = new Pen(this.CellFormat.SelectionBorderColor))
+					g.DrawRectangle(pen, rect);
 			}
 
             StringFormat m_oStringFormat = new StringFormat();
@@ -570,7 +572,7 @@ namespace ZALDETIA.WinControls.Component
 
 			if(this.m_oShifts != null && this.m_oShifts.Count >0)
 			{
-				int iShiftHeight = (rect.Height - this.headHeight)/ m_oShifts.Count;
+				int iShiftHeight = (this.ClientRectangle.Height - this.headHeight)/ m_oShifts.Count;
 				int iShiftStartY = rect.Y + this.headHeight;
 
 				// This font is two points smaller than the control font. The control Font must
@@ -603,6 +605,7 @@ namespace ZALDETIA.WinControls.Component
 						g.FillRectangle(shiftBrush,shiftIconRect);
 
 					g.DrawString(m_oShifts[i].Description, shiftFont, fontbrush, shiftTextRect, m_oStringFormat);
+					shiftBrush.Dispose();
 
 					if (i == m_iSelectedShift)
 					{
@@ -610,11 +613,14 @@ namespace ZALDETIA.WinControls.Component
 					}
 				}
 
+				shiftFont.Dispose();
+
 				// The selection border is drawn after every band is filled, so no later fill
 				// covers it.
 				if (selectedShiftRect != Rectangle.Empty)
 				{
-					g.DrawRectangle( new Pen(this.CellFormat.SelectionShiftBorderColor), selectedShiftRect);
+					using (Pen pen = new Pen(this.CellFormat.SelectionShiftBorderColor))
+						g.DrawRectangle(pen, selectedShiftRect);
 				}
 
 			}
