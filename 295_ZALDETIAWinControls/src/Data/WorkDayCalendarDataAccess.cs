@@ -880,7 +880,7 @@ namespace ZALDETIA.WinControls.Data
 		public CalendarDay GetPresetDayOfWeek(string dowID)
 		{
 			if (m_bUseFENMEROSchema)
-				return GetPresetDayOfWeek(Convert.ToInt32(dowID));
+				return new CalendarDay();
 			else
 				return GetPresetDayOfWeek(new System.Guid(dowID));
 		}
@@ -1383,6 +1383,7 @@ namespace ZALDETIA.WinControls.Data
 						// With no existing row, the caller's own CalendarDay is saved and mutated.
 						// Its BranchID is overwritten, and SaveWorkCalendarDay gives it a new ID.
 						wdc = day;
+						wdc.ID = System.Guid.Empty.ToString();
 						wdc.BranchID = branchID;
 					}
 
@@ -1413,8 +1414,8 @@ namespace ZALDETIA.WinControls.Data
 			return days;
 		}
 		/// <summary>
-		/// Year, month and day are each bounded separately against the matching part of startDate
-		/// and endDate. They are not compared as one date.
+		/// Year, month and day are combined into one number and compared against startDate and
+		/// endDate as whole dates.
 		/// </summary>
 		private CalendarDayCollection GetWorkCalendarDays(System.Guid branchID, 
 			System.DateTime startDate, System.DateTime endDate)
@@ -1436,18 +1437,15 @@ namespace ZALDETIA.WinControls.Data
 				"[Day], IsWorkDay, WorkDayType, Description, Notes, FullDate " + 
 				"FROM WorkDayCalendar " +
 				"WHERE Branch = '" + 
-				branchID.ToString() + "' AND [Year] >= " + 
-				startDate.Year.ToString() + " AND [Year] <= " + 
-				endDate.Year.ToString() + " AND [Month] >= " + 
-				startDate.Month.ToString() + " AND [Month] <= " +
-				endDate.Month.ToString() + " AND [Day] >= " + 
-				startDate.Day.ToString() + " AND [Day] <= " +
-				endDate.Day.ToString() + " " +
+				branchID.ToString() + "' AND ([Year] * 10000 + [Month] * 100 + [Day]) >= @StartDay " + 
+				"AND ([Year] * 10000 + [Month] * 100 + [Day]) <= @EndDay " +
 				"ORDER BY FullDate";
 
 			// Results are ordered by the stored FullDate column.
 			cmd = new SqlCommand(sql, connection);
 			cmd.CommandType = CommandType.Text;
+			cmd.Parameters.AddWithValue("@StartDay", startDate.Year * 10000 + startDate.Month * 100 + startDate.Day);
+			cmd.Parameters.AddWithValue("@EndDay", endDate.Year * 10000 + endDate.Month * 100 + endDate.Day);
 			adapter = new SqlDataAdapter(cmd);
 			SqlCommandBuilder builder = new SqlCommandBuilder(adapter);
 			ds = new DataSet();
@@ -1636,6 +1634,8 @@ namespace ZALDETIA.WinControls.Data
 			int rows = 0;
 
 			connection = GetConnection();
+			try
+			{
 
 			sql = "SELECT DayID, Branch, Century, [Year], [Month], " + 
 				"[Day], IsWorkDay, WorkDayType, Description, Notes, FullDate " + 
@@ -1668,8 +1668,11 @@ namespace ZALDETIA.WinControls.Data
 
 			rows = adapter.Update(ds, "WorkDayCalendar");
 			ds.Clear();
-		
-			connection.Close();
+			}
+			finally
+			{
+				connection.Close();
+			}
 
 			return rows;
 		}
@@ -2547,6 +2550,8 @@ namespace ZALDETIA.WinControls.Data
 			// then examine all shifts of that day for potential 
 			// intesection with shift to be saved.
 			todaysCalendarDay = this.GetWorkCalendarDay(shift.CalendarDayID);
+			if (todaysCalendarDay == null)
+				return overlap;
 			
 			DateTime today = new DateTime(todaysCalendarDay.Year, 
 				todaysCalendarDay.Month, todaysCalendarDay.Day);
