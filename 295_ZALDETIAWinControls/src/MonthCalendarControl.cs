@@ -483,7 +483,7 @@ namespace ZALDETIA.WinControls
 				{
 					// Right-click opens the day menu at the bottom-right corner of the clicked
 					// cell before the host is told of the mouse-down.
-					calendarMenus.Show(this, new Point(currentCell.Right, currentCell.Bottom));
+					calendarMenus.Show(myMonthCalendar1, new Point(currentCell.Right, currentCell.Bottom));
 				}
 			}
  
@@ -567,6 +567,7 @@ namespace ZALDETIA.WinControls
 					sender.Shifts = m_oDataAccess.GetShiftInstances(sender.CalendarDayObject.ID);
 					sender.Invalidate(true);
 			}
+			dlg.Dispose();
 		}
 
 		private void OnCellFormatChanged(object sender, System.EventArgs e)	
@@ -624,6 +625,7 @@ namespace ZALDETIA.WinControls
 				// The dialog result is not checked. The shifts are reloaded either way, so any
 				// change the dialog saved shows up after it closes.
 				editShiftDialog.ShowDialog(this);
+				editShiftDialog.Dispose();
 				currentCell.Shifts = m_oDataAccess.GetShiftInstances(currentCell.CalendarDayObject.ID);
 				currentCell.Invalidate(true);
 			}
