@@ -130,7 +130,9 @@ namespace ZALDETIA.WinControls
 				{
 					// The font is copied from the family, size and style of the value passed in,
 					// so the control does not share the caller's Font object.
+					Font oldFont = font;
 					font = new Font(value.FontFamily, value.Size, value.Style);
+					if (oldFont != null) oldFont.Dispose();
 					OnStyleChanged(EventArgs.Empty);
 				}
 			}
@@ -409,6 +411,10 @@ namespace ZALDETIA.WinControls
 				{
 					components.Dispose();
 				}
+				if (font != null)
+				{
+					font.Dispose();
+				}
 			}
 			base.Dispose(disposing);
 		}
@@ -495,6 +501,7 @@ namespace ZALDETIA.WinControls
 			g.DrawString(m_oCurrentDate.ToString("MMMM, yyyy"), m_oCellFormat.TitleFont, 
 				foreBrush, rect, format);
 
+			format.Dispose();
 			foreBrush.Dispose();
 			headerBackBrush.Dispose();
 			gridPen.Dispose();
@@ -534,6 +541,7 @@ namespace ZALDETIA.WinControls
 			g.DrawLine(gridPen, bodyRect.Left, bodyRect.Bottom, bodyRect.Right, bodyRect.Bottom);
 
 			gridPen.Dispose();
+			format.Dispose();
 			foreBrush.Dispose();
 			backgroundBrush.Dispose();
 		}
@@ -756,11 +764,11 @@ namespace ZALDETIA.WinControls
 				// keep it.
 				if (note == "")
 				{
-					RemoveIconFromSelectedCells(IconTypes.Notes);
+					m_oSelectedCells[0].Images.Remove(IconTypes.Notes.ToString());
 				}
-				else
+				else if (!m_oSelectedCells[0].Images.ContainsKey(IconTypes.Notes.ToString()))
 				{
-					AddIconToSelectedCells(IconTypes.Notes);
+					m_oSelectedCells[0].Images.Add(IconTypes.Notes.ToString(), m_oIcons.Images[(int)IconTypes.Notes]);
 				}
 
 				m_oSelectedCells[0].CalendarDayObject.Notes = note;
@@ -974,9 +982,14 @@ namespace ZALDETIA.WinControls
 		protected void OnCellDragDrop2(object data, System.Windows.Forms.DragEventArgs e)
 		{
 			// The payload of the second drop event is expected to convert to a DateTime. The
-			// target date is dragDate, which is never assigned in this file and so keeps its
-			// default value.
+			// target date is dragDate, taken from the cell under the drop point.
 			DateTime sourceDate = Convert.ToDateTime(data);
+			Point dropPoint = PointToClient(new Point(e.X, e.Y));
+			for (int i = 0; i < m_oDays.Count; i++)
+			{
+				if (m_oDays[i].Bounds.Contains(dropPoint))
+					dragDate = m_oDays[i].CellDate;
+			}
 
 			if (CellDragDrop2 != null)
 			{
