@@ -299,6 +299,7 @@ namespace ZALDETIA.WinControls
 				font = richTextNotes.Font;
 			// This font carries only Bold, so italic, underline or strikeout of the selection are
 			// dropped.
+			richTextNotes.Select(richTextNotes.TextLength, 0);
 			richTextNotes.SelectionFont = new Font(font, FontStyle.Bold);
 			// AppendText always writes at the end of the text, not at the caret.
 			richTextNotes.AppendText("\r\n" + DateTime.Now.ToString("d") + "   " + DateTime.Now.ToLongTimeString() + "\r\n---------------------------\r\n");
