@@ -724,9 +724,12 @@ namespace ZALDETIA.WinControls
                     // Once for each of the years
                     for( int year = firstSectionYear; year <= lastSectionYear; year++)
                     {
-                        // Presets hold only month and day, and the year comes from the loop. For a
-                        // preset of 29 February, this constructor throws
-                        // ArgumentOutOfRangeException in a year that is not a leap year.
+                        // Presets hold only month and day, and the year comes from the loop. A
+                        // preset of 29 February is skipped in a year that is not a leap year.
+                        if (day.Day > DateTime.DaysInMonth(year, day.Month))
+                        {
+                            continue;
+                        }
                         DateTime dtTemp = new DateTime(year, day.Month, day.Day);
 
                         TimeSpan ts = dtTemp.Subtract(dtpStartRange.Value);
@@ -994,6 +997,7 @@ namespace ZALDETIA.WinControls
 				CalendarDay selDay = (CalendarDay) lvi.Tag;
 				lvHolidays.Items.RemoveAt(lvHolidays.SelectedIndices[0]);
 				m_oDataAccess.DeletePresetHoliday(selDay) ;
+				InitializeHolidaysListView();
 			}
 		}
 
@@ -1052,6 +1056,7 @@ namespace ZALDETIA.WinControls
 				FloatingHoliday selDay = (FloatingHoliday) lvi.Tag;
 				lvFloatingHolidays.Items.RemoveAt(lvFloatingHolidays.SelectedIndices[0]);
 				m_oDataAccess.DeletePresetFloatingHoliday(selDay) ;
+				InitializeFloatingHolidaysListView();
 			}
 		}
 
