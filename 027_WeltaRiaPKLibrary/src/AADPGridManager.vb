@@ -1725,8 +1725,8 @@ Public MustInherit Class AADPGridManager
                     If Me.Cells(lCurrentRowIndex, lCurrentColumnIndex) IsNot Nothing Then
                         Dim oADPSearcher As New GeneralShapeParametric()
                         Dim dCurrentColumnCalcWidth As Double = Me.GetColumnCalculatedWidth(Me.ColumnDefinitions(lCurrentColumnIndex))
-                        ' X advances only inside this branch. It moves past a column only when
-                        ' the cell is set and the column is wider than 0.001.
+                        ' X moves past a column only when the column is wider than 0.001,
+                        ' whether or not the cell is set.
                         If dCurrentColumnCalcWidth > 0.001 Then
                             oADPSearcher.Shape = ExtendedShapes.Rectangle
                             oADPSearcher.StartX = dCurrentX
@@ -1760,6 +1760,9 @@ Public MustInherit Class AADPGridManager
                             If Double.IsNaN(Me.CellHeightDeltas(lCurrentRowIndex, lCurrentColumnIndex)) Then Me.CellHeightDeltas(lCurrentRowIndex, lCurrentColumnIndex) = 1
                             dCurrentX += dCurrentColumnCalcWidth
                         End If
+                    Else
+                        Dim dEmptyColumnCalcWidth As Double = Me.GetColumnCalculatedWidth(Me.ColumnDefinitions(lCurrentColumnIndex))
+                        If dEmptyColumnCalcWidth > 0.001 Then dCurrentX += dEmptyColumnCalcWidth
                     End If
                 Next lCurrentColumnIndex
             End If
@@ -2182,6 +2185,7 @@ Public MustInherit Class AADPGridManager
             ' looked up by reference, so an item placed in two cells is written twice with its
             ' first position.
             For Each oADP As AAdvacnedDrawingParametric In Me.Cells
+                If oADP Is Nothing Then Continue For
                 Dim oGridPosition As ADPGridPosition = Me.GetADPPosition(oADP)
                 Writer.WriteStartElement("Cell")
                 Writer.WriteAttributeString("Row", oGridPosition.Row)
