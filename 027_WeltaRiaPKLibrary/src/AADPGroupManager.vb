@@ -112,6 +112,7 @@ Public MustInherit Class AADPGroupManager
         If Not Me.RawADPs.Contains(SourceADP) Then
             Me.RawADPs.Add(SourceADP)
             SourceADP.ParentADP = Me
+            Me.ADPLockedStates.Item(SourceADP) = Locked
             Me.AssignedADPsChanged = True
             Return True
         Else
@@ -576,7 +577,7 @@ Public MustInherit Class AADPGroupManager
                                 bState = Boolean.Parse(oAtt.Value)
                         End Select
                     Next
-                    Me.ADPLockedStates.Add(oADP, bState)
+                    If Not oADP Is Nothing Then Me.ADPLockedStates.Add(oADP, bState)
                 Next
 
             Case "ADPMatchings"
