@@ -50,7 +50,7 @@ Public MustInherit Class AADPPairManager
         Set(ByVal value As ADPPairingMethods)
             If oPairingMethod <> value Then
                 oPairingMethod = value
-                OnPropertyChanged("ParringMethod")
+                OnPropertyChanged("PairingMethod")
             End If
         End Set
     End Property
