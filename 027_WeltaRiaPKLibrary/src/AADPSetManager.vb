@@ -163,9 +163,11 @@ Public MustInherit Class AADPSetManager
     Public Overrides Function GetChildADPs(ByVal SearchRecursively As Boolean) As AAdvacnedDrawingParametric()
         Dim oValues As New List(Of AAdvacnedDrawingParametric)(MyBase.GetChildADPs(SearchRecursively))
         For Each oADP In Cells
-            oValues.Add(oADP)
-            If SearchRecursively Then
-                oValues.AddRange(oADP.GetChildADPs(SearchRecursively))
+            If oADP IsNot Nothing Then
+                oValues.Add(oADP)
+                If SearchRecursively Then
+                    oValues.AddRange(oADP.GetChildADPs(SearchRecursively))
+                End If
             End If
         Next
         Return oValues.ToArray
@@ -204,7 +206,7 @@ Public MustInherit Class AADPSetManager
         'check if they are all currently locked
         bAllLocked = True
         For iIterationVar = 0 To Cells.GetUpperBound(0)
-            If Cells(iIterationVar).HoldSize = False Then
+            If Cells(iIterationVar) IsNot Nothing AndAlso Cells(iIterationVar).HoldSize = False Then
                 bAllLocked = False
                 Exit For
             End If
@@ -212,7 +214,7 @@ Public MustInherit Class AADPSetManager
         If bAllLocked Then
             'Set All to Unlocked
             For Each oADP In Cells
-                oADP.HoldSize = False
+                If oADP IsNot Nothing Then oADP.HoldSize = False
             Next
         End If
         Select Case Orientation
@@ -340,7 +342,7 @@ Public MustInherit Class AADPSetManager
         ' Cells are drawn after the manager's own layers, in position order.
         If DrawChildrenParametrics Then
             For Position As Integer = 0 To Cells.GetUpperBound(0)
-                oALReturnLayers.AddRange(Cells(Position).DrawMeLayers(oALLayers))
+                If Cells(Position) IsNot Nothing Then oALReturnLayers.AddRange(Cells(Position).DrawMeLayers(oALLayers))
             Next Position
         End If
         Return oALReturnLayers
@@ -378,7 +380,7 @@ Public MustInherit Class AADPSetManager
             Writer.WriteStartElement("Cells")
             For Each oADP In Cells
                 Writer.WriteStartElement("Cell")
-                Writer.WriteRaw(oADP.GetSerialization(ForStandard, ForHashCode))
+                If oADP IsNot Nothing Then Writer.WriteRaw(oADP.GetSerialization(ForStandard, ForHashCode))
                 Writer.WriteEndElement()
             Next oADP
             Writer.WriteEndElement()
@@ -430,7 +432,9 @@ Public MustInherit Class AADPSetManager
                 If Cells.Length = SourceNode.ChildNodes.Count Then
                     For Position As Integer = 0 To SourceNode.ChildNodes.Count - 1
                         ' Each Cell element wraps one serialized parametric as its first child. A
-                        ' cell that fails to load leaves its slot unchanged.
+                        ' cell that fails to load, or an empty Cell written for an empty slot,
+                        ' leaves its slot unchanged.
+                        If SourceNode.ChildNodes(Position).FirstChild Is Nothing Then Continue For
                         Dim oADP As AAdvacnedDrawingParametric = AAdvacnedDrawingParametric.GetADPFromSerialization(SourceNode.ChildNodes(Position).FirstChild, CheckPKUpdate)
                         If oADP IsNot Nothing Then
                             oADP.ParentADP = Me
