@@ -100,7 +100,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                     Case "RecalculationMethod"
                         If FoundStandardValue.Length > 0 Then RecalculationMethod = CType(CInt(FoundStandardValue), RecalculationMethods)
                     Case "ShapeLookupList"
-                        If FoundStandardValue.Length > 0 Then AutoGenerateComponenets = CInt(FoundStandardValue)
+                        If FoundStandardValue.Length > 0 Then ShapeLookupList = CInt(FoundStandardValue)
                     Case "DrawingSettings" : oDrawingSettings.LoadSerialization(PropertyNode.FirstChild, CheckPKUpdate)
                     Case "SubUnitCreationAttributes" : SubUnitCreationAttributes.LoadSerialization(PropertyNode.FirstChild, CheckPKUpdate)
                     Case "DrawChildrenParametrics"
@@ -186,7 +186,10 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                     If (ADPNode.Attributes("AssemblyName") IsNot Nothing) And (ADPNode.Attributes("ClassName") IsNot Nothing) Then
                         Dim LoadedAssembly = System.Reflection.Assembly.Load(ADPNode.Attributes("AssemblyName").Value)
                         If Not LoadedAssembly Is Nothing Then
-                            returnADP = LoadedAssembly.CreateInstance(ADPNode.Attributes("ClassName").Value, False, Reflection.BindingFlags.CreateInstance, Nothing, ConstructorOptions, Nothing, Nothing)
+                            Dim ADPClassType As Type = LoadedAssembly.GetType(ADPNode.Attributes("ClassName").Value, False, False)
+                            If ADPClassType IsNot Nothing AndAlso GetType(AAdvacnedDrawingParametric).IsAssignableFrom(ADPClassType) Then
+                                returnADP = LoadedAssembly.CreateInstance(ADPNode.Attributes("ClassName").Value, False, Reflection.BindingFlags.CreateInstance, Nothing, ConstructorOptions, Nothing, Nothing)
+                            End If
                         End If
                     End If
             End Select
