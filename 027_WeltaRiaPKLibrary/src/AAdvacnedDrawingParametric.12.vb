@@ -266,7 +266,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                 Next
                                 ' No crossing lay on the real arc, so try again against the same
                                 ' sweep moved on to start at the arc's old end, reaching past its
-                                ' end. If that also fails, the list holds PointD.Empty.
+                                ' end. If that also fails, the list is left empty.
                                 If Intersectionpoint = PointD.Empty Then
                                     Dim TempRadius As New RadiusComponent(CType(OriginalVCToNewVC(PreviousComponent), RadiusComponent))
                                     Dim SweepAngle As Double = TempRadius.SweepAngle
@@ -282,7 +282,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                     Next
                                 End If
                                 PrevCompIntersectionPoints.Clear()
-                                PrevCompIntersectionPoints.Add(Intersectionpoint)
+                                If Not (Intersectionpoint = PointD.Empty) Then PrevCompIntersectionPoints.Add(Intersectionpoint)
                             End If
 
                             ' From the next arc, keep the crossing with the smallest non-negative
@@ -312,7 +312,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                     Next
                                 End If
                                 NextCompIntersectionPoints.Clear()
-                                NextCompIntersectionPoints.Add(Intersectionpoint)
+                                If Not (Intersectionpoint = PointD.Empty) Then NextCompIntersectionPoints.Add(Intersectionpoint)
                             End If
 
                             'Get the closest point
@@ -338,7 +338,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                     LeastDistanceToNextComp = tempVector2.Magnitude
                                 End If
                             Next
-                            If Not IsNothing(StartVertexOfLineComponent) And Not IsNothing(EndVertexOfLineComponent) Then
+                            If LeastDistanceToPrevComp < Double.MaxValue And LeastDistanceToNextComp < Double.MaxValue Then
                                 Dim L As New LineComponent(CType(VC, LineComponent))
                                 L.StartPoint = StartVertexOfLineComponent
                                 L.EndPoint = EndVertexOfLineComponent
