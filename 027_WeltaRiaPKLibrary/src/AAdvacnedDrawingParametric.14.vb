@@ -394,7 +394,11 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                             Next
                         Next
                         For Each idx In remidx
-                            dist.Remove(idx)
+                            Dim k As Integer = dist.IndexOf(idx)
+                            If k >= 0 Then
+                                dist.RemoveAt(k)
+                                dirs.RemoveAt(k)
+                            End If
                         Next
                         dist.Sort()
                         dirs.Sort()
