@@ -313,7 +313,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                 End If
                                 ' This compares the signs of the original and recalculated
                                 ' sweeps; the comparison binds after both > tests.
-                                If CType(CurrentComponent, RadiusComponent).SweepAngle > 0 <> newRad.SweepAngle > 0 Then
+                                If (CType(CurrentComponent, RadiusComponent).SweepAngle > 0) <> (newRad.SweepAngle > 0) Then
                                     Dim tmp As Double = newRad.EndAngle
                                     newRad.EndAngle = newRad.StartAngle
                                     newRad.StartAngle = tmp
