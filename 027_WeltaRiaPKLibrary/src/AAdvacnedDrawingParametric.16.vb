@@ -214,7 +214,15 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                     ' If the way from NextPoint to the line's start matches
                                     ' the line's own start-to-end direction, the next call
                                     ' must search in the line's own direction.
-                                    If Math.Abs(StartVector.AbsoluteDirection - ComponentVector.AbsoluteDirection) < 0.001 Then
+                                    Dim StartDirection As Double = StartVector.AbsoluteDirection
+                                    Dim StartComponentDirection As Double = ComponentVector.AbsoluteDirection
+                                    If Math.Abs(StartDirection - Math.PI * 2) < 0.0001 Then
+                                        StartDirection = 0
+                                    End If
+                                    If Math.Abs(StartComponentDirection - Math.PI * 2) < 0.0001 Then
+                                        StartComponentDirection = 0
+                                    End If
+                                    If Math.Abs(StartDirection - StartComponentDirection) < 0.001 Then
                                         NextReverse = True
                                     Else
                                         NextReverse = False
