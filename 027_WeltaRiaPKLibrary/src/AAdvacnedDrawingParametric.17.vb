@@ -232,7 +232,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                 Dim BottommostPoint As PointD = PointD.Empty
                 Dim TopmostPoint As PointD = PointD.Empty
                 BottommostPoint = SharedLibrary.DrawingHelpers.GetBottomLeftPoint(Me.GetAllVerticies)
-                TopmostPoint = SharedLibrary.DrawingHelpers.GetBottomLeftPoint(Me.GetAllVerticies)
+                TopmostPoint = SharedLibrary.DrawingHelpers.GetTopLeftPoint(Me.GetAllVerticies)
 
                 If TopmostPoint.Y > BottommostPoint.Y Then
                     FacingDirection = FacingTypes.Bottom
