@@ -703,7 +703,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                   ' End points move during this inner loop, so a segment found later can still
                   ' join the extended one in the same pass.
                   For Each oOtherComponent As IComponent In Me.Components
-                     If oComponent IsNot oOtherComponent Then
+                     If oComponent IsNot oOtherComponent AndAlso oNewComponentList.Contains(oOtherComponent) = False Then
                         Select Case oOtherComponent.ComponentType
                            Case ComponentTypes.Line
                               Dim oOtherLineVector As New VectorComponent
@@ -725,7 +725,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                   Next
                Case ComponentTypes.Radius
                   For Each oOtherComponent As IComponent In Me.Components
-                     If oComponent IsNot oOtherComponent AndAlso oOtherComponent.ComponentType = ComponentTypes.Radius Then
+                     If oComponent IsNot oOtherComponent AndAlso oOtherComponent.ComponentType = ComponentTypes.Radius AndAlso oNewComponentList.Contains(oOtherComponent) = False Then
                         If Math.Abs(DirectCast(oComponent, RadiusComponent).BrabeRen.X - DirectCast(oOtherComponent, RadiusComponent).BrabeRen.X) < 0.001 And Math.Abs(DirectCast(oComponent, RadiusComponent).BrabeRen.Y - DirectCast(oOtherComponent, RadiusComponent).BrabeRen.Y) < 0.001 Then
                            If Math.Abs(DirectCast(oComponent, RadiusComponent).StartPoint.X - DirectCast(oOtherComponent, RadiusComponent).EndPoint.X) < 0.001 And Math.Abs(DirectCast(oComponent, RadiusComponent).StartPoint.Y - DirectCast(oOtherComponent, RadiusComponent).EndPoint.Y) < 0.001 Then
                               DirectCast(oComponent, RadiusComponent).StartAngle = DirectCast(oOtherComponent, RadiusComponent).StartAngle
@@ -788,6 +788,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
       For Each component As IComponent In Me.Components
          componentList.Add(component.GetTransformedComponent(transform))
       Next
+      transform.Dispose()
 
       Return componentList.ToArray
    End Function
