@@ -61,6 +61,16 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         RecalculatedEvent = Nothing
         SubParametricAddedEvent = Nothing
         DefaultPropertyRequestedEvent = Nothing
+        ResettingPropertyBindingsEvent = Nothing
+        SyncingFromAssignedDimensionEvent = Nothing
+        SyncingFromAssignedQuestionEvent = Nothing
+        SyncingFromAssignedOtherEvent = Nothing
+        SyncingToAssignedDimensionEvent = Nothing
+        SyncingToAssignedQuestionEvent = Nothing
+        SyncingToAssignedOtherEvent = Nothing
+        DeterminingSyncingRequiredForDimensionEvent = Nothing
+        DeterminingSyncingRequiredForQuestionEvent = Nothing
+        DeterminingSyncingRequiredForOtherEvent = Nothing
     End Sub
 
 
@@ -480,8 +490,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Set(value As Double)
             If InsideFaceDimension <> value Then
                 dInsideFaceDimension = value
-                OnDimensionChanged("FaceDimension")
-                OnPropertyChanged("FaceDimension")
+                OnDimensionChanged("InsideFaceDimension")
+                OnPropertyChanged("InsideFaceDimension")
             End If
         End Set
     End Property
@@ -491,7 +501,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             Return SharedLibrary.DrawingHelpers.GetLeftBottomPoint(GetAllVerticies()).Y
         End Get
         Set(value As Double)
-            StartY = value - SharedLibrary.DrawingHelpers.GetLeftBottomPoint(GetAllVerticies()).Y - StartY
+            StartY = StartY + value - SharedLibrary.DrawingHelpers.GetLeftBottomPoint(GetAllVerticies()).Y
             OnPropertyChanged("FaceLocation")
         End Set
     End Property
@@ -615,7 +625,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Get
         Set(value As Boolean)
             bAutoGenerateComponents = value
-            OnPropertyChanged("AutoGenerateComponents")
+            OnPropertyChanged("AutoGenerateComponenets")
         End Set
     End Property
 
