@@ -422,21 +422,18 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
         'Find the dimension associated with the one that was changed.
         For Each dim1 In PropertyToDimension
-            ' Matching is by BackendName, not by reference, and the loop stops at the first hit.
-            ' Only the first property mapped to a dimension with that name is synced by this call,
-            ' even when several properties share it. The changed instance, not the mapped one, is
-            ' what gets passed on.
-            If dim1.Value.BackendName = ChangedDimension.BackendName Then
+            ' Matching is by BackendName, not by reference, and every property mapped to a
+            ' dimension with that name is synced when it needs a sync. The changed instance, not
+            ' the mapped one, is what gets passed on.
+            If dim1.Value.BackendName = ChangedDimension.BackendName AndAlso IsSyncRequiredForDimension(dim1.Key, ChangedDimension) Then
                 Handled = True
                 KVP = dim1
-                Exit For
+                Me.SyncFromAssignedOnDimensionChanged(KVP.Key, ChangedDimension)
             End If
         Next
 
-        ' KVP only holds a real pair when Handled is True, and AndAlso keeps the sync check from
-        ' running on the empty default pair.
-        If (Handled AndAlso IsSyncRequiredForDimension(KVP.Key, ChangedDimension)) Then
-            Me.SyncFromAssignedOnDimensionChanged(KVP.Key, ChangedDimension)
+        ' Handled is True only when at least one property was synced above.
+        If (Handled) Then
             Return True
         Else
             Return False
@@ -466,18 +463,16 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
         'Find the Question associated with the one that was changed.
         For Each que1 In PropertyToQuestion
-            ' The same rule applies as for dimensions: the first property whose question shares
-            ' the BackendName is synced, and any others mapped to that question are not synced
-            ' here. The changed instance is passed on.
-            If que1.Value.BackendName = ChangedQuestion.BackendName Then
+            ' The same rule applies as for dimensions: every property whose question shares the
+            ' BackendName is synced when it needs a sync. The changed instance is passed on.
+            If que1.Value.BackendName = ChangedQuestion.BackendName AndAlso IsSyncRequiredForQuestion(que1.Key, ChangedQuestion) Then
                 Handled = True
                 KVP = que1
-                Exit For
+                Me.SyncFromAssignedOnQuestionChanged(KVP.Key, ChangedQuestion)
             End If
         Next
 
-        If (Handled AndAlso IsSyncRequiredForQuestion(KVP.Key, ChangedQuestion)) Then
-            Me.SyncFromAssignedOnQuestionChanged(KVP.Key, ChangedQuestion)
+        If (Handled) Then
             Return True
         Else
             Return False
