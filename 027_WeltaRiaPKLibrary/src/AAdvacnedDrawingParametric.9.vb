@@ -577,6 +577,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             tempLowerRightRadius = tempLowerRightRadius.GenerateReverseLine
 
             tempLowerLeftRadius.CalculateFromStartPointEndPointRadius(tempRightUpperOgeeControlArc.EndPoint, tempMiddleIntersectionPoint, tempRightUpperOgeeControlArc.Radius)
+            tempLowerLeftRadius = tempLowerLeftRadius.GenerateReverseLine
         End If
 
         oComponents.Add(tempLeftSide)
