@@ -67,9 +67,9 @@ Public MustInherit Class ACalculationSpecification
         End Get
         Set(ByVal Value As ParallelingRadiusDrawingTypes)
             oParallelingRadiusDrawingType = Value
-            ' The name raised differs from the property name, so bindings listening for
-            ' "ParallelingRadiusDrawingType" are not notified.
-            OnPropertyChanged("RadiusRailDrawingType")
+            ' The name raised matches the property name, so bindings listening for
+            ' "ParallelingRadiusDrawingType" are notified.
+            OnPropertyChanged("ParallelingRadiusDrawingType")
         End Set
     End Property
 
