@@ -140,7 +140,7 @@ Public MustInherit Class ACasementParametric
                 Else
                     unitValue = Operation.ToString
                 End If
-                If TargetQuestion.CurrentAnswer.BackendName <> unitValue Then Return True
+                If TargetQuestion.CurrentAnswer Is Nothing OrElse TargetQuestion.CurrentAnswer.BackendName <> unitValue Then Return True
         End Select
 
         'if here, then nothing changed
@@ -308,7 +308,7 @@ Public MustInherit Class ACasementParametric
 
         'copy the local properties
         Operation = SourceObject.Operation
-        Portion = SourceObject.Portion.Clone
+        Portion = If(SourceObject.Portion Is Nothing, Nothing, SourceObject.Portion.Clone)
     End Sub
 
     ''' <summary>
