@@ -271,7 +271,8 @@ Public Class ADPGridManagerColumn
 
                 Dim PropertyNodeValue As String = ""
                 'If there is no Value attribute this datum needs to be ignored
-                If Not IsNothing(PropertyNode.Attributes("Value")) Then PropertyNodeValue = PropertyNode.Attributes("Value").Value
+                If IsNothing(PropertyNode.Attributes("Value")) Then Continue For
+                PropertyNodeValue = PropertyNode.Attributes("Value").Value
                 Dim PropertyNodeName As String = PropertyNode.Name
 
                 ' now we can run through the different cases
