@@ -59,7 +59,7 @@ Public MustInherit Class ADimensionComponent
         Set(ByVal value As DimensionReportingTypes)
             If oReportType <> value Then
                 oReportType = value
-                OnPropertyChanged("Orientation")
+                OnPropertyChanged("ReportType")
             End If
         End Set
     End Property
@@ -275,6 +275,7 @@ Public MustInherit Class ADimensionComponent
         oRotateMatrix.Translate(oMidPoint.X - (minX + ((maxX - minX) / 2)), oMidPoint.Y - (minY + ((maxY - minY) / 2)))
         oRotateMatrix.TransformPoints(oGPs)
         oRotateMatrix.TransformPoints(oStartPoint)
+        oRotateMatrix.Dispose()
         oDimensionText.X1 = oStartPoint(0).X
         oDimensionText.Y1 = oStartPoint(0).Y
 
