@@ -149,6 +149,7 @@ Public Class CircleInsetConfigurationCalculationSpecifications
     Public Overrides Sub Dispose()
         MyBase.Dispose()
         InsideGlassCalculationSpecifications.Dispose()
+        WoodPanelSpecifications.Dispose()
     End Sub
 
     Private oWoodPanelSpecifications As StileAndRailWoodPanelCalculationSpecifications
