@@ -64,10 +64,12 @@ Public MustInherit Class ASashParametric
     Public Overrides Function GetChildADPs(ByVal SearchRecursively As Boolean) As AAdvacnedDrawingParametric()
         Dim ReturnADPs As New List(Of AAdvacnedDrawingParametric)(MyBase.GetChildADPs(SearchRecursively))
 
-        ' Requires Glass to be set by CreateChildADPs or a load.
-        ReturnADPs.Add(Glass)
-        If SearchRecursively = True Then
-            ReturnADPs.AddRange(Glass.GetChildADPs(SearchRecursively))
+        ' Glass is included only once set by CreateChildADPs or a load.
+        If Glass IsNot Nothing Then
+            ReturnADPs.Add(Glass)
+            If SearchRecursively = True Then
+                ReturnADPs.AddRange(Glass.GetChildADPs(SearchRecursively))
+            End If
         End If
 
         Return ReturnADPs.ToArray
