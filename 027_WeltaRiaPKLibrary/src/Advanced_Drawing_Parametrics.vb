@@ -111,6 +111,7 @@ Public Class SpecialConfigurationParametric
         Dim ALReturn As New System.Collections.ArrayList
         Dim NewClone As New SpecialConfigurationParametric
         NewClone.CopyFromExisting(Me)
+        NewClone.oChildParametrics = New List(Of AAdvacnedDrawingParametric)
         NewClone.Translate(New PointD(NewClone.StartX, NewClone.StartY), New PointD(XLocation, YLocation))
         ALReturn.AddRange(NewClone.DrawMeLayers(Nothing))
         XLocation += NewClone.Width + 5
