@@ -88,6 +88,7 @@ Public Class BowCalculationProperties
         ' constructor.
         For Each tmpWindow As Window In SourceWindowset.Windows
             tmpWindow.Dimensions.SetDimensionValue("Frame Width", CSng(Me.dUnitFrameWidth(SourceWindowset.Windows.IndexOf(tmpWindow))))
+            tmpWindow.Dimensions.SetDimensionValue("Frame Height", CSng(Me.dUnitFrameHeight(SourceWindowset.Windows.IndexOf(tmpWindow))))
             tmpWindow.Dimensions.SetDimensionValue("Opening Width", CSng(Me.dUnitOpeningWidth(SourceWindowset.Windows.IndexOf(tmpWindow))))
             tmpWindow.Dimensions.SetDimensionValue("Opening Height", CSng(Me.dUnitOpeningHeight(SourceWindowset.Windows.IndexOf(tmpWindow))))
         Next
@@ -162,9 +163,9 @@ Public Class BowCalculationProperties
                     dTemp = 0
                 End If
                 Me.dUnitOpeningWidth(i) = SharedLibrary.MathHelpers.SolvePythagorian(2 * Double.Epsilon, dTemp, Me.dUnitFrameWidth(i))
-                ' This limit is one half-unit wider than the one in the opening-width branch.
-                ' For an even NumberWide it also counts the first unit past the centre.
-                If i < (Me.NumberWide / 2) + 0.5 Then
+                ' This limit matches the one in the opening-width branch, so only the units
+                ' before the centre are summed.
+                If i < (Me.NumberWide / 2) Then
                     Me.dProjection += dTemp
                 End If
             Next
