@@ -192,6 +192,8 @@ Public Class CircleInsertConfigurationParametric
             Me.oCirclePanel = Nothing
         End If
 
+        Me.dCirclePanelRadius = SourceObject.dCirclePanelRadius
+
     End Sub
 
     Public Function Clone() As CircleInsertConfigurationParametric
