@@ -128,6 +128,7 @@ Public MustInherit Class ACrossSectionADP
 
         SelectionLine.GetVector.Magnitude = 99999
         'create the inverse area line ("other side" of the selection line)
+        oAreaVector.GenerateFromMagnitudeAndDirection(99999, oAreaVector.Direction + Math.PI)
         oInverseAreaLine = New LineComponent(SelectionLine.EndPoint, oAreaVector.GetDestinationPoint(SelectionLine.EndPoint), False)
 
         For Each ADP As AAdvacnedDrawingParametric In SelectionADPs
@@ -268,7 +269,7 @@ Public MustInherit Class ACrossSectionADP
 
         For i As Integer = 0 To oStartPoints.Count - 1
 
-            Dim curADP As AAdvacnedDrawingParametric = oComponentsToADPs(oComponentsToIntersectPoints(oStartPoints(i)))
+            Dim curADP As AAdvacnedDrawingParametric = oComponentsToADPs(oComponentsToIntersectPoints(oStartPoints(i))(0))
 
             'create the crossSection adp and if appropriate the subADPs (from next point to point in startpoint collection
             If i > 0 Then
@@ -276,7 +277,7 @@ Public MustInherit Class ACrossSectionADP
                 For j As Integer = i - 1 To 0 Step -1
 
                     Dim prevADP As AAdvacnedDrawingParametric = curADP
-                    Dim subADP As AAdvacnedDrawingParametric = oComponentsToADPs(oComponentsToIntersectPoints(oEndPoints(i)))
+                    Dim subADP As AAdvacnedDrawingParametric = oComponentsToADPs(oComponentsToIntersectPoints(oStartPoints(j))(0))
 
                 Next
 
