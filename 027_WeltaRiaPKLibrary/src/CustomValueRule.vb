@@ -16,9 +16,11 @@ Public Class CustomValueRule
         SetType(ValueRuleTypes.Custom)
     End Sub
     Public Sub New(NewCustomHook As CustomHookDelegate)
+        Me.New()
         CustomHook = NewCustomHook
     End Sub
     Public Sub New(NewCustomHook As CustomHookDelegate, NewHookIdentifier As String)
+        Me.New()
         CustomHook = NewCustomHook
         HookIdentifier = NewHookIdentifier
     End Sub
