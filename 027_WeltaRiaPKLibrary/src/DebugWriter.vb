@@ -139,7 +139,7 @@ Public Class DebugWriter
         sReturn += SourceException.Message & vbCrLf & SourceException.StackTrace
 
         If Not IsNothing(SourceException.InnerException) Then
-            sReturn += IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
+            sReturn += vbCrLf & IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
         End If
 
         Return sReturn
@@ -399,7 +399,7 @@ Public Class DebugWriter
                     sbBody.Append(nl & tab & tab & "Backend Name: " & NewQuestion.CurrentAnswer.BackendName)
                     sbBody.Append(nl & tab & tab & "Display Name: " & NewQuestion.CurrentAnswer.DisplayName)
                     sbBody.Append(nl & tab & tab & "String Value: " & NewQuestion.CurrentAnswer.StringValue)
-                    sbBody.Append(nl & tab & tab & "Visible: " & NewQuestion.Visible.ToString)
+                    sbBody.Append(nl & tab & tab & "Visible: " & NewQuestion.CurrentAnswer.Visible.ToString)
                 End If
             End If
             If Not OldQuestion Is Nothing Then
@@ -415,7 +415,7 @@ Public Class DebugWriter
                     sbBody.Append(nl & tab & tab & "Backend Name: " & OldQuestion.CurrentAnswer.BackendName)
                     sbBody.Append(nl & tab & tab & "Display Name: " & OldQuestion.CurrentAnswer.DisplayName)
                     sbBody.Append(nl & tab & tab & "String Value: " & OldQuestion.CurrentAnswer.StringValue)
-                    sbBody.Append(nl & tab & tab & "Visible: " & OldQuestion.Visible.ToString)
+                    sbBody.Append(nl & tab & tab & "Visible: " & OldQuestion.CurrentAnswer.Visible.ToString)
                 End If
             End If
             WriteLog(Header & " - " & window.ShortDescription, sbBody.ToString, StackTrace)
