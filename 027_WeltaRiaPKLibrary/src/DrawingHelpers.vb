@@ -25,8 +25,9 @@ Partial Public Class SharedLibrary
                         If CurrentComponent.ComponentType = ComponentTypes.Line And SimplificationComponent.ComponentType = ComponentTypes.Line Then
 
                             ' A line is covered when both of its end points lie on the other
-                            ' line, as judged by IsPointOnLine.
-                            If SimplificationComponent.IsPointOnLine(CurrentComponent.StartPoint) And SimplificationComponent.IsPointOnLine(CurrentComponent.EndPoint) Then
+                            ' line, as judged by IsPointOnLine. Of two lines that cover each
+                            ' other, the first one is kept.
+                            If SimplificationComponent.IsPointOnLine(CurrentComponent.StartPoint) And SimplificationComponent.IsPointOnLine(CurrentComponent.EndPoint) And Not (CurrentComponent.IsPointOnLine(SimplificationComponent.StartPoint) And CurrentComponent.IsPointOnLine(SimplificationComponent.EndPoint) And Array.IndexOf(SourceComponents, SimplificationComponent) > Array.IndexOf(SourceComponents, CurrentComponent)) Then
 
                                 IncludeComponent = False
 
@@ -42,7 +43,7 @@ Partial Public Class SharedLibrary
 
                                     ' The arc is covered when its angle range lies within the
                                     ' other arc's range, allowing 0.001 rad at each end.
-                                    If DirectCast(CurrentComponent, RadiusComponent).StartAngle >= DirectCast(SimplificationComponent, RadiusComponent).StartAngle - 0.001 And DirectCast(CurrentComponent, RadiusComponent).EndAngle <= DirectCast(SimplificationComponent, RadiusComponent).EndAngle + 0.001 Then
+                                    If DirectCast(CurrentComponent, RadiusComponent).StartAngle >= DirectCast(SimplificationComponent, RadiusComponent).StartAngle - 0.001 And DirectCast(CurrentComponent, RadiusComponent).EndAngle <= DirectCast(SimplificationComponent, RadiusComponent).EndAngle + 0.001 And Not (DirectCast(SimplificationComponent, RadiusComponent).StartAngle >= DirectCast(CurrentComponent, RadiusComponent).StartAngle - 0.001 And DirectCast(SimplificationComponent, RadiusComponent).EndAngle <= DirectCast(CurrentComponent, RadiusComponent).EndAngle + 0.001 And Array.IndexOf(SourceComponents, SimplificationComponent) > Array.IndexOf(SourceComponents, CurrentComponent)) Then
                                         IncludeComponent = False
 
                                     End If
@@ -104,7 +105,9 @@ Partial Public Class SharedLibrary
                             ' to X is not strictly inside the half turn that follows the
                             ' line's own direction. Points within 1e-6 rad of either bound,
                             ' including points on the line, are counted.
-                            If TestVector.Direction > SourceVector.Direction + 0.000001 And TestVector.Direction < SourceVector.Direction + Math.PI - 0.000001 Then
+                            Dim RelativeDirection As Double = (TestVector.Direction - SourceVector.Direction) Mod (Math.PI * 2)
+                            If RelativeDirection < 0 Then RelativeDirection += Math.PI * 2
+                            If RelativeDirection > 0.000001 And RelativeDirection < Math.PI - 0.000001 Then
 
 
                             Else
@@ -145,7 +148,9 @@ Partial Public Class SharedLibrary
 
                             ' This is the same test as for lines, written in its inverted
                             ' form. Points on or outside the open half turn are counted.
-                            If TestVector.Direction <= SourceVector.Direction + 0.000001 Or TestVector.Direction >= SourceVector.Direction + Math.PI - 0.000001 Then
+                            Dim RelativeDirection As Double = (TestVector.Direction - SourceVector.Direction) Mod (Math.PI * 2)
+                            If RelativeDirection < 0 Then RelativeDirection += Math.PI * 2
+                            If RelativeDirection <= 0.000001 Or RelativeDirection >= Math.PI - 0.000001 Then
                                 OverlapCount += 1
                             End If
                     End Select
@@ -360,9 +365,9 @@ Partial Public Class SharedLibrary
                         Dim WorkingVector As VectorComponent = WorkingComponent.GetVector
 
                         ' The first matching test wins, so the order of these tests matters. A
-                        ' direction within 1e-4 rad of 0 or π/2 is labelled Head before any
+                        ' direction within 1e-4 rad of 0 or 2π is labelled Head before any
                         ' other band is checked.
-                        If Math.Abs(WorkingVector.Direction) < 0.0001 Or Math.Abs(WorkingVector.Direction - Math.PI / 2) < 0.0001 Then
+                        If Math.Abs(WorkingVector.Direction) < 0.0001 Or Math.Abs(WorkingVector.Direction - Math.PI * 2) < 0.0001 Then
                             WorkingComponent.ComponentLocation = ComponentLocations.Head
                         ElseIf Math.Abs(WorkingVector.Direction - Math.PI) < 0.0001 Then
                             WorkingComponent.ComponentLocation = ComponentLocations.Sill
@@ -386,7 +391,7 @@ Partial Public Class SharedLibrary
                             Dim WorkingComponent As New LineComponent(MasterComponent.StartPoint, MasterComponent.EndPoint, False)
                             Dim WorkingVector As VectorComponent = WorkingComponent.GetVector
 
-                            If Math.Abs(WorkingVector.Direction) < 0.0001 Or Math.Abs(WorkingVector.Direction - Math.PI / 2) < 0.0001 Then
+                            If Math.Abs(WorkingVector.Direction) < 0.0001 Or Math.Abs(WorkingVector.Direction - Math.PI * 2) < 0.0001 Then
                                 WorkingComponent.ComponentLocation = ComponentLocations.Head
                             ElseIf Math.Abs(WorkingVector.Direction - Math.PI) < 0.0001 Then
                                 WorkingComponent.ComponentLocation = ComponentLocations.Sill
@@ -403,6 +408,7 @@ Partial Public Class SharedLibrary
                             ElseIf WorkingVector.Direction > Math.PI * 1.5 And WorkingVector.Direction < Math.PI * 2 Then
                                 WorkingComponent.ComponentLocation = ComponentLocations.RightHead
                             End If
+                            DirectCast(MasterComponent, RadiusComponent).ComponentLocation = WorkingComponent.ComponentLocation
 
                         Else
 
