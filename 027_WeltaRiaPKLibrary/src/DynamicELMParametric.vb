@@ -241,6 +241,8 @@ Public Class DynamicELMParametric
         StartELM.FlipVertically(ReferencePoint)
         EndELM.FlipVertically(ReferencePoint)
         LengthReferenceLine.FlipVertically(ReferencePoint)
+        ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
         RecalcuatePropertiesFromComponents()
     End Sub
 
@@ -248,6 +250,8 @@ Public Class DynamicELMParametric
         StartELM.FlipHorizontally(ReferencePoint)
         EndELM.FlipHorizontally(ReferencePoint)
         LengthReferenceLine.FlipHorizontally(ReferencePoint)
+        ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
         RecalcuatePropertiesFromComponents()
     End Sub
 
