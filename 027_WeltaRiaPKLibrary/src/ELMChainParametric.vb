@@ -495,7 +495,11 @@ Public Class ELMChainParametric
 
             End Select
 
+            oELMItems.Add(oELM)
+
         Next
+
+        RecalcuatePropertiesFromComponents()
     End Sub
 
     ''' <summary>
