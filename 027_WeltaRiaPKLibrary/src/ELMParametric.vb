@@ -407,8 +407,14 @@ Public Class ELMParametric
             ExtenderPoints(oPt.Key) = New PointD(oPt.Value.X, oPt.Value.Y + ((ReferencePoint.Y - oPt.Value.Y) * 2))
         Next
 
+        BottomLeftPoint = New PointD(BottomLeftPoint.X, BottomLeftPoint.Y + ((ReferencePoint.Y - BottomLeftPoint.Y) * 2))
+        TopLeftPoint = New PointD(TopLeftPoint.X, TopLeftPoint.Y + ((ReferencePoint.Y - TopLeftPoint.Y) * 2))
+        TopRightPoint = New PointD(TopRightPoint.X, TopRightPoint.Y + ((ReferencePoint.Y - TopRightPoint.Y) * 2))
+        BottomRightPoint = New PointD(BottomRightPoint.X, BottomRightPoint.Y + ((ReferencePoint.Y - BottomRightPoint.Y) * 2))
+
         LengthReferenceLine.FlipVertically(ReferencePoint)
         ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
 
@@ -444,8 +450,14 @@ Public Class ELMParametric
             ExtenderPoints(oPt.Key) = New PointD(oPt.Value.X + ((ReferencePoint.X - oPt.Value.X) * 2), oPt.Value.Y)
         Next
 
+        BottomLeftPoint = New PointD(BottomLeftPoint.X + ((ReferencePoint.X - BottomLeftPoint.X) * 2), BottomLeftPoint.Y)
+        TopLeftPoint = New PointD(TopLeftPoint.X + ((ReferencePoint.X - TopLeftPoint.X) * 2), TopLeftPoint.Y)
+        TopRightPoint = New PointD(TopRightPoint.X + ((ReferencePoint.X - TopRightPoint.X) * 2), TopRightPoint.Y)
+        BottomRightPoint = New PointD(BottomRightPoint.X + ((ReferencePoint.X - BottomRightPoint.X) * 2), BottomRightPoint.Y)
+
         LengthReferenceLine.FlipHorizontally(ReferencePoint)
         ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
     End Sub
