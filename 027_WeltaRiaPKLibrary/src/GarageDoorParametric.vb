@@ -514,10 +514,10 @@ Public MustInherit Class AELMParametric
 
         If ReportLocations.ELMLength Then
             Dim offset As Double = ReportLocations.ELMReportingOffset
-            ' The offset is applied at rotationAngle + π/2, which is the element angle plus π.
-            ' This shifts the dimension line by -offset along the element's own angle. With an
-            ' angle of 0 and an offset of 5, both ends move 5 in negative X and keep their Y.
-            Dim rotationAngle As Double = GetAbsoluteRotationalAngle() + (Math.PI / 2)
+            ' The offset is applied at rotationAngle + π/2, perpendicular to the element.
+            ' This shifts the dimension line by offset away from the element. With an
+            ' angle of 0 and an offset of 5, both ends move 5 in positive Y and keep their X.
+            Dim rotationAngle As Double = GetAbsoluteRotationalAngle()
 
             Dim LengthText As String
             ' A non-empty override replaces the measured length. Otherwise the length is
