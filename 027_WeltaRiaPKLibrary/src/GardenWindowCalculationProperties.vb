@@ -302,7 +302,7 @@ Public Class GardenWindowCalculationProperties
         End If
 
         ' The top transom height excludes the horizontal mull beneath the transom.
-        If dTransomCenterUnitFrameHeight > 0 Then
+        If CosTheta > 0 And dFlankerUnitsFrameWidth > 0 And dTransomCenterUnitFrameHeight > 0 Then
             dTransomCenterUnitFrameHeight = dTransomCenterUnitFrameHeight - Me.GetHorizontalMullHeight
 
 
