@@ -331,9 +331,9 @@ Public Class GridLayoutParametric
                     'Check if this is a previous GridItemParametric
                     If Not IsNothing(oPreviousGridItems) _
                     AndAlso (irowcount <= UBound(oPreviousGridItems, 1) And icolumncount <= UBound(oPreviousGridItems, 2)) Then
-                        ' An item inside the old bounds is reused with its old position, size
-                        ' and hold flags. Items outside the new bounds are dropped from the
-                        ' array without being disposed.
+                        ' An item inside the old bounds is reused with its hold flags, and its
+                        ' position and size are set again below. Items outside the new bounds
+                        ' are dropped from the array without being disposed.
                         oGridItems(irowcount, icolumncount) = oPreviousGridItems(irowcount, icolumncount)
                     Else
                         'Create a new GridItemParamtric
@@ -363,7 +363,29 @@ Public Class GridLayoutParametric
                     End If
                 Next
             Next
+            PositionGridItems()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Sets the position and size of each GridItem from the current proportions
+    ''' </summary>
+    Private Sub PositionGridItems()
+        For iRow As Integer = 0 To UBound(oGridItems, 1)
+            For iColumn As Integer = 0 To UBound(oGridItems, 2)
+                Dim oGIP As GridItemParametric = oGridItems(iRow, iColumn)
+                oGIP.StartX = StartX
+                For iICount As Integer = 0 To iColumn - 1
+                    oGIP.StartX += (Width * oColumnProportions(iICount))
+                Next
+                oGIP.StartY = StartY
+                For iICount As Integer = 0 To iRow - 1
+                    oGIP.StartY += (Height * oRowProportions(iICount))
+                Next
+                oGIP.Width = Width * oColumnProportions(iColumn)
+                oGIP.Height = Height * oRowProportions(iRow)
+            Next
+        Next
     End Sub
 
     ''' <summary>
@@ -539,14 +561,15 @@ Public Class GridLayoutParametric
         ' GridItemParametric objects.
         oGridItems = SourceObject.oGridItems
 
-        oRowProportions = SourceObject.oRowProportions
-        oColumnProportions = SourceObject.oColumnProportions
-
         ' Setting RowCount and ColumnCount calls RegenerateGridItems, which replaces the
         ' proportion arrays with equal shares and keeps the item objects taken from the
         ' source.
         RowCount = SourceObject.RowCount
         ColumnCount = SourceObject.ColumnCount
+
+        oRowProportions = CType(SourceObject.oRowProportions.Clone(), Double())
+        oColumnProportions = CType(SourceObject.oColumnProportions.Clone(), Double())
+        PositionGridItems()
 
         SizingOption = SourceObject.SizingOption
         DrawGridItems = SourceObject.DrawGridItems
