@@ -251,6 +251,8 @@ Public Class IntermediateItemContainerParametric
             If oAdvP.HoldLocation Then
                 If ConfigurationOrientationComponent.IsPointOnLine(oAdvP.FaceLocationReferencePoint) Then
                     blnIPSet = True
+                    oAPPoint = oAdvP.FaceLocationReferencePoint
+                    bln = True
                 Else
 
                     Select Case ConfigurationOrientationComponent.ComponentType
