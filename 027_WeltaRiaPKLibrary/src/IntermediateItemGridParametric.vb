@@ -17,6 +17,7 @@ Public Class IntermediateItemGridParametric
 
     Public ReadOnly Property AssignedItemCount() As Integer
         Get
+            If oAssignedParametrics Is Nothing Then Return 0
             Return oAssignedParametrics.Length
         End Get
 
