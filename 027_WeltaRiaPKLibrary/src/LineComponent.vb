@@ -251,6 +251,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
 
     Public ReadOnly Property XIntercept() As Double
         Get
+            If GetLineOrientation() = LineComponentOrientations.Vertical Then Return StartX
             Return -1 * YIntercept / SlopeValue
         End Get
     End Property
@@ -647,6 +648,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
             Me.KeepColorWhenSelected = SourceLineComponent.KeepColorWhenSelected
             Me.StartPoint = SourceLineComponent.StartPoint
             Me.EndPoint = SourceLineComponent.EndPoint
+            Return True
         End If
     End Function
 
