@@ -43,8 +43,9 @@ Public Class MultiPanelSlidingDoorHelper
                 oNewPanel.Copy(oPanel)
                 Me.AddPanel(oNewPanel)
             Next
-            ' Ends are copied into the ones this door already has. Its configuration type must be
+            ' Ends are copied into the ones this door already has. Its configuration type is
             ' set first, and a missing end on either door skips that side.
+            Me.TrackEndConfigurationType = SourceHelper.TrackEndConfigurationType
             If Not IsNothing(SourceHelper.LeftTrackEnd) AndAlso Not IsNothing(Me.LeftTrackEnd) Then
                 Me.LeftTrackEnd.Copy(SourceHelper.LeftTrackEnd)
             End If
