@@ -33,6 +33,11 @@ Public Class ObservableKeyValuePair(Of TKey, TValue)
             Return oKey
         End Get
         Set(ByVal value As TKey)
+            Dim oldKey As System.ComponentModel.INotifyPropertyChanged = TryCast(CObj(oKey), System.ComponentModel.INotifyPropertyChanged)
+            If oldKey IsNot Nothing Then
+                RemoveHandler oldKey.PropertyChanged, AddressOf Me.KeyPropertyChanged
+            End If
+
             oKey = value
 
             ' GetType is called on the new key, so the key must not be Nothing. The interface
@@ -51,9 +56,14 @@ Public Class ObservableKeyValuePair(Of TKey, TValue)
             Return oValue
         End Get
         Set(ByVal value As TValue)
+            Dim oldValue As System.ComponentModel.INotifyPropertyChanged = TryCast(CObj(oValue), System.ComponentModel.INotifyPropertyChanged)
+            If oldValue IsNot Nothing Then
+                RemoveHandler oldValue.PropertyChanged, AddressOf Me.ValuePropertyChanged
+            End If
+
             oValue = value
 
-            If Not Me.oValue.GetType.GetInterface("INotifyPropertyChanged") Is Nothing Then
+            If CObj(Me.oValue) IsNot Nothing AndAlso Not Me.oValue.GetType.GetInterface("INotifyPropertyChanged") Is Nothing Then
                 AddHandler CType(CObj(Me.oValue), System.ComponentModel.INotifyPropertyChanged).PropertyChanged, AddressOf Me.ValuePropertyChanged
             End If
 
