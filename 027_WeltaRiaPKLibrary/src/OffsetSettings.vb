@@ -37,14 +37,14 @@ Public Class OffsetSettings
         Dim OSet As New OffsetSettings
 
         ' Order is fixed: "1.5,2,0,-3" gives Left 1.5, Right 2, Top 0, Bottom -3. Double.Parse
-        ' here uses the current culture, matching ToString, and throws on text that is not a
+        ' here uses the invariant culture, matching ToString, and throws on text that is not a
         ' number.
         For I As Integer = 0 To StringParts.GetUpperBound(0)
             Select Case I
-                Case 0 : OSet.LeftSideOffset = Double.Parse(StringParts(I))
-                Case 1 : OSet.RightSideOffset = Double.Parse(StringParts(I))
-                Case 2 : OSet.TopOffset = Double.Parse(StringParts(I))
-                Case 3 : OSet.BottomOffset = Double.Parse(StringParts(I))
+                Case 0 : OSet.LeftSideOffset = Double.Parse(StringParts(I), System.Globalization.CultureInfo.InvariantCulture)
+                Case 1 : OSet.RightSideOffset = Double.Parse(StringParts(I), System.Globalization.CultureInfo.InvariantCulture)
+                Case 2 : OSet.TopOffset = Double.Parse(StringParts(I), System.Globalization.CultureInfo.InvariantCulture)
+                Case 3 : OSet.BottomOffset = Double.Parse(StringParts(I), System.Globalization.CultureInfo.InvariantCulture)
             End Select
         Next
 
@@ -214,11 +214,11 @@ Public Class OffsetSettings
     End Operator
 
     ''' <summary>
-    ''' Current-culture formatting, read back by Parse. The XML form uses the invariant culture
-    ''' instead.
+    ''' Invariant-culture formatting, read back by Parse. The XML form uses the invariant culture
+    ''' as well.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return dLeftSideOffset.ToString & "," & dRightSideOffset.ToString & "," & dTopOffset.ToString & "," & dBottomOffset.ToString
+        Return dLeftSideOffset.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & dRightSideOffset.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & dTopOffset.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & dBottomOffset.ToString(System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
