@@ -177,11 +177,12 @@ Public Class PKDataAccess
             ' DataSet.
             If m_SQLConnStr.Length > 0 Then
                 m_SQLConn.Open()
-
-                m_SQLDA = New SqlDataAdapter(Command, m_SQLConn)
-                m_SQLDA.Fill(ds)
-
-                m_SQLConn.Close()
+                Try
+                    m_SQLDA = New SqlDataAdapter(Command, m_SQLConn)
+                    m_SQLDA.Fill(ds)
+                Finally
+                    m_SQLConn.Close()
+                End Try
             Else
                 Throw New Exception("Connect string not set")
 
@@ -199,11 +200,12 @@ Public Class PKDataAccess
 
             If m_OleDbConnStr.Length > 0 Then
                 m_OleDbConn.Open()
-
-                m_OleDbDA = New OleDbDataAdapter(Command, m_OleDbConn)
-                m_OleDbDA.Fill(ds)
-
-                m_OleDbConn.Close()
+                Try
+                    m_OleDbDA = New OleDbDataAdapter(Command, m_OleDbConn)
+                    m_OleDbDA.Fill(ds)
+                Finally
+                    m_OleDbConn.Close()
+                End Try
             Else
                 Throw New Exception("Connect string not set")
 
