@@ -25,6 +25,9 @@ Public Class PocketEndHelper
 			Me.PocketWidth = SourceHelper.PocketWidth
 			Me.HookStripWidth = SourceHelper.HookStripWidth
 			Me.HookStripOverlap = SourceHelper.HookStripOverlap
+			Me.PocketDepth = SourceHelper.PocketDepth
+			Me.InsideWallDepth = SourceHelper.InsideWallDepth
+			Me.OutsideWallDepth = SourceHelper.OutsideWallDepth
             ' Copied into this pocket's own track end, so the source's track end is never shared.
             Me.InsideTrackEnd.Copy(SourceHelper.InsideTrackEnd)
         End If
