@@ -1440,7 +1440,7 @@ Public Class RadiusComponent
         If SweepCount >= Math.PI Then
             'If we have a sweep of greater then 180 degrees, be sure to make the correct call
             'We will pass tration through here under the assumption that at least something has been found after fixing compseg orientations
-            If SweepAngle > 0 Or (SweepAngle < 0 And RadiusDirection = ArcDirections.CounterClockwise) Then
+            If SweepAngle > 0 Then
                 ' The sweep flag is 1 for a positive sweep.
                 PathString = "M " & StartPoint.X.ToString("F3", Globalization.CultureInfo.InvariantCulture) & "," & (StartPoint.Y * -1).ToString("F3",
                     Globalization.CultureInfo.InvariantCulture) & " A " & Radius.ToString("F3", Globalization.CultureInfo.InvariantCulture) & " " &
@@ -1454,7 +1454,7 @@ Public Class RadiusComponent
             End If
         Else
             'Otherwise, pass flow through here, again under the assumption that at least something was found after fixing compseg orientations
-            If SweepAngle > 0 Or (SweepAngle < 0 And RadiusDirection = ArcDirections.CounterClockwise) Then
+            If SweepAngle > 0 Then
                 PathString = "M " & StartPoint.X.ToString("F3", Globalization.CultureInfo.InvariantCulture) & "," & (StartPoint.Y * -1).ToString("F3",
                     Globalization.CultureInfo.InvariantCulture) & " A " & Radius.ToString("F3", Globalization.CultureInfo.InvariantCulture) & " " &
                     Radius.ToString("F3", Globalization.CultureInfo.InvariantCulture) & " 0.0 " & "0 1 " & EndPoint.X.ToString("F3", Globalization.CultureInfo.InvariantCulture) & " " &
