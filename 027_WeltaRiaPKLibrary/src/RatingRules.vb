@@ -165,8 +165,8 @@ Public Class RatingHelperRoutines
         ' Question types not listed here always count as a match.
         Select Case RequiredQuestion.QuestionType
             Case QuestionTypes.FLOAT
-                ' CDbl throws InvalidCastException when AnswerName is not numeric text.
-                If RequiredQuestion.CurrentFloatValue <> CDbl(RuleRequirement.AnswerName) Then bIsAnswerMatch = False
+                ' CSng throws InvalidCastException when AnswerName is not numeric text.
+                If RequiredQuestion.CurrentFloatValue <> CSng(RuleRequirement.AnswerName) Then bIsAnswerMatch = False
             Case QuestionTypes.TEXT
                 ' Plain = on strings compares case-sensitively under the default Option Compare
                 ' Binary. AnswerName was trimmed on load, but the current value is not.
