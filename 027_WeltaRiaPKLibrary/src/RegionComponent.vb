@@ -36,11 +36,11 @@ Public Class RegionComponent
         For Each regionItem As Object In newComponents
             Select Case regionItem.GetType
                 Case GetType(ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine)
-                    Dim rLine As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionItem).Item
+                    Dim rLine As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine)
                     Dim lineComp As New LineComponent(New PointD(rLine.X1, rLine.Y1), New PointD(rLine.X2, rLine.Y2), Me.FillColor.ToArgb, False)
                     Me.Components.Add(lineComp)
                 Case GetType(ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc)
-                    Dim rArc As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionItem).Item
+                    Dim rArc As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc)
                     Dim arcComp As New RadiusComponent(rArc.Radius, New PointD(rArc.CenterX, rArc.CenterY), rArc.StartAngle, rArc.EndAngle, Me.FillColor.ToArgb)
                     Me.Components.Add(arcComp)
                 Case Else
@@ -59,11 +59,11 @@ Public Class RegionComponent
         For Each regionItem As Object In newComponents
             Select Case regionItem.GetType
                 Case GetType(ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine)
-                    Dim rLine As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionItem).Item
+                    Dim rLine As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine)
                     Dim lineComp As New LineComponent(New PointD(rLine.X1, rLine.Y1), New PointD(rLine.X2, rLine.Y2), Me.FillColor.ToArgb, False)
                     Me.Components.Add(lineComp)
                 Case GetType(ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc)
-                    Dim rArc As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionItem).Item
+                    Dim rArc As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc = CType(regionItem, ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionArc)
                     Dim arcComp As New RadiusComponent(rArc.Radius, New PointD(rArc.CenterX, rArc.CenterY), rArc.StartAngle, rArc.EndAngle, Me.FillColor.ToArgb)
                     Me.Components.Add(arcComp)
                 Case Else
