@@ -204,9 +204,9 @@ Partial Public Class SharedLibrary
                 For i As Integer = 0 To UBound(SourceSeg)
                     Dim RadSeg As RadiusSegment
                     If SourceSeg(i).OSRadius > 0 Then
-                        dblRadiusEndAngle = SourceCompSeg(i).RadiusEndAngle
-                        dblRadiusStartAngle = SourceCompSeg(i).RadiusStartAngle
-                        dblRadiusSweepAngle = SourceCompSeg(i).RadiusSweepAngle
+                        dblRadiusEndAngle = SourceSeg(i).RadiusEndAngle
+                        dblRadiusStartAngle = SourceSeg(i).RadiusStartAngle
+                        dblRadiusSweepAngle = SourceSeg(i).RadiusSweepAngle
 
                         ' The arc starts at end angle minus sweep. Example: end 0 and sweep
                         ' 2*PI give a start of -2*PI.
