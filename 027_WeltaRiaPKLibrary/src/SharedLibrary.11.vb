@@ -170,9 +170,9 @@ Partial Public Class SharedLibrary
         ''' zero-length line makes the denominator 0 and the result non-finite.
         ''' </summary>
         Public Shared Function CalculatePointToLineDistance(ByVal SourcePoint As PointD, ByVal SourceLineStartPoint As PointD, ByVal SourceLineEndPoint As PointD) As Double
-            Dim A As Double = -Math.Abs(SourceLineStartPoint.Y - SourceLineEndPoint.Y)
-            Dim B As Double = Math.Abs(SourceLineStartPoint.X - SourceLineEndPoint.X)
-            Dim C As Double = New LineComponent(SourceLineStartPoint, SourceLineEndPoint, False).YIntercept
+            Dim A As Double = SourceLineStartPoint.Y - SourceLineEndPoint.Y
+            Dim B As Double = SourceLineEndPoint.X - SourceLineStartPoint.X
+            Dim C As Double = SourceLineStartPoint.X * SourceLineEndPoint.Y - SourceLineEndPoint.X * SourceLineStartPoint.Y
 
             Return (A * SourcePoint.X + B * SourcePoint.Y + C) / System.Math.Sqrt((System.Math.Pow(System.Math.Abs(A), 2)) + System.Math.Pow(B, 2))
         End Function
@@ -225,14 +225,15 @@ Partial Public Class SharedLibrary
             'so that they can be sorted.
             SourceDirectionList = New List(Of Double)(SourceDirectionArray)
             SourceDirectionList.Sort()
+            Dim SortedPoints As PointD() = CType(SourcePoints.Clone(), PointD())
+            Array.Sort(CType(SourceDirectionArray.Clone(), Double()), SortedPoints)
 
             'Use the sorted values to add the points to 
             'the return list in order starting at -pi radians.
             For Each Direction As Double In SourceDirectionList
-                ' IndexOf returns the first match, so points sharing a direction from
-                ' BrabeRen all map to the earliest one. That point repeats and the others
-                ' are left out.
-                ReturnList.Add(SourcePoints(Array.IndexOf(Of Double)(SourceDirectionArray, Direction)))
+                ' SortedPoints was sorted by the same directions, so each position holds
+                ' its own point, including points sharing a direction from BrabeRen.
+                ReturnList.Add(SortedPoints(ReturnList.Count))
             Next
 
             'Return the points in directional order.
