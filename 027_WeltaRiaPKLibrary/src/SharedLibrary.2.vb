@@ -345,6 +345,7 @@ Partial Public Class SharedLibrary
     oNewDimension.BackendName = BackendName
     oNewDimension.DisplayName = DisplayName
     oNewDimension.Visible = Visible
+    oNewDimension.Value = DefaultValue
     oNewDimension.ConvertUOM = ConvertUOM
     oNewDimension.QuestionType = QuestionType
     oNewDimension.MeasurementKind = MeasurementType
