@@ -305,9 +305,9 @@ Partial Public Class SharedLibrary
                                                                                             End If
                                                                                         End If
                                                                                         If lOffsets.Count = 0 Then
-                                                                                            lOffsets = dolSeries.SubSet(intSeriesIDFallBack, ptProductTypeFallBack, wtShapeFallBack, ptBaseProductTypeFallBack, pcConfiguration)
+                                                                                            lOffsets = dolSeriesNoMatch.SubSet(intSeriesIDFallBack, ptProductTypeFallBack, wtShapeFallBack, ptBaseProductTypeFallBack, pcConfiguration)
                                                                                             If lOffsets.Count = 0 Then
-                                                                                                lOffsets = dolSeries.SubSet(intSeriesIDFallBack, ptProductTypeFallBack, wtShapeFallBack, ptBaseProductTypeFallBack, pcConfigurationFallBack)
+                                                                                                lOffsets = dolSeriesNoMatch.SubSet(intSeriesIDFallBack, ptProductTypeFallBack, wtShapeFallBack, ptBaseProductTypeFallBack, pcConfigurationFallBack)
                                                                                             End If
                                                                                         End If
                                                                                     End If
@@ -416,10 +416,11 @@ Partial Public Class SharedLibrary
         ''' primes, or when anything in the block throws.
         ''' </summary>
         Public Shared Function LoadDXFToPrimeContainer(ByVal dxfPath As String) As ArrayList
+            Dim sr As StreamReader = Nothing
             Try
                 Dim oFI As FileInfo = New FileInfo(dxfPath)
                 If oFI.Exists Then
-                    Dim sr As StreamReader = File.OpenText(dxfPath)
+                    sr = File.OpenText(dxfPath)
                     ' Note here that we have passed a file stream to the DXF renderer.
                     Dim dxf_primes As ArrayList = New ZALDETIA.Controls.RenderControl.DrawDXF.RenderDXF().RenderDXFDrawing(sr)
                     If dxf_primes IsNot Nothing AndAlso dxf_primes.Count > 0 Then
@@ -442,6 +443,8 @@ Partial Public Class SharedLibrary
             Catch ex As Exception
                 ' We have an exception get out and do not start renderer.
                 Return Nothing
+            Finally
+                If sr IsNot Nothing Then sr.Close()
             End Try
             Return Nothing
         End Function
