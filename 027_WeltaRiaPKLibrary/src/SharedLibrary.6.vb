@@ -108,7 +108,10 @@ Partial Public Class SharedLibrary
                         oSegs(i).Seg = oSeg
                         oSegs(i).Orientation = Orientation.Right
                     Catch
-                        ReDim Preserve oSegs(i - 1)
+                        oPrimes.RemoveAt(i)
+                        ReDim Preserve oSegs(oPrimes.Count - 1)
+                        i -= 1
+                        If i >= oPrimes.Count - 1 Then Exit For
                     End Try
                 End Try
             Next
@@ -299,10 +302,11 @@ Partial Public Class SharedLibrary
                             End If
                         Next
                         ' With more than one frame layer, the frame layers are discarded and only
-                        ' layers containing "outside" are kept. If none match, the container stays
-                        ' empty.
+                        ' layers containing "outside" are kept. If none match, the frame layers
+                        ' are kept.
                         If LayerCount > 1 Then
                             'Check if outside layer exist and use it
+                            Dim prmFrame As Primes.PrimeContainer = prmContain
                             prmContain = New Primes.PrimeContainer
                             RegExp = _
                             New System.Text.RegularExpressions.Regex("outside", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.IgnorePatternWhitespace)
@@ -310,6 +314,7 @@ Partial Public Class SharedLibrary
                                 prmLayer = CType(oAwindow, WeltaRia.AWindow).oPC.oLayers(j)
                                 If RegExp.IsMatch(prmLayer.sLayerName) Then prmContain.AddLayer(prmLayer)
                             Next
+                            If prmContain.oLayers.Count = 0 Then prmContain = prmFrame
                         End If
                     End If
                     ' The frame container is added even when empty.
