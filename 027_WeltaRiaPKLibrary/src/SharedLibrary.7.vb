@@ -264,11 +264,11 @@ Partial Public Class SharedLibrary
                 If CompSegs(i).Seg.SegmentType = SegmentTypes.LineSeg Then
                     If CompSegs(i).Orientation = Orientation.Diagonal Then
                         ' Only Diagonal lines change, and only when the ends differ in X by less
-                        ' than 0.03125 either way. The direction of travel in Y picks the value.
+                        ' than 0.03125 either way. Such lines become Vertical whichever way they run in Y.
                         ' Other orientations stay as given.
                         If (CompSegs(i).LineSeg.StartX + 0.03125 > CompSegs(i).LineSeg.EndX) And (CompSegs(i).LineSeg.StartX - 0.03125 < CompSegs(i).LineSeg.EndX) Then
                             If CompSegs(i).LineSeg.StartY < CompSegs(i).LineSeg.EndY Then
-                                CompSegs(i).Orientation = Orientation.Horizontal
+                                CompSegs(i).Orientation = Orientation.Vertical
                             Else
                                 CompSegs(i).Orientation = Orientation.Vertical
                             End If
@@ -377,7 +377,7 @@ Partial Public Class SharedLibrary
                 StartAngle = StartAngle + (2 * Math.PI)
                 EndAngle = EndAngle + (2 * Math.PI)
             End If
-            If (StartAngle <= Math.PI And EndAngle >= Math.PI) Or (StartAngle <= 2 * Math.PI And EndAngle >= 2 * Math.PI) Then
+            If (StartAngle <= Math.PI And EndAngle >= Math.PI) Or (StartAngle <= 3 * Math.PI And EndAngle >= 3 * Math.PI) Then
                 X = CenterX - Radius
             Else
                 Ang1 = Math.Abs(Math.PI - StartAngle)
