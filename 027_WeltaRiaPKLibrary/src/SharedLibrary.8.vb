@@ -532,9 +532,9 @@ Partial Public Class SharedLibrary
                                                     oCutFormats(1) = CSettings.RightSideO + CSettings.RightSideT
                                                 End If
                                         End Select
-                                        ' Here straight-through is detected by exact equality with
-                                        ' π, and it replaces whatever the Select above produced.
-                                        If fTempAngle = Math.PI Then
+                                        ' Here straight-through is detected within 1/32 of π, and
+                                        ' it replaces whatever the Select above produced.
+                                        If fTempAngle + 0.03125 > Math.PI And fTempAngle - 0.03125 < Math.PI Then
                                             iFmtCorner = ConstructionType.Miter
                                             oCutFormats(0) = CSettings.HeadO + CSettings.HeadT
                                             oCutFormats(1) = CSettings.HeadO + CSettings.HeadT
