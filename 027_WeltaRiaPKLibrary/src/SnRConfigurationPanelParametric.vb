@@ -286,9 +286,9 @@ Public Class SnRConfigurationPanelParametric
                 For IndexValue As Integer = Me.PanelCount To Me.oPanels.Length - 1
                     ''We are just going to remove the last members of the array
                     oPanels.RemoveAt(oPanels.Count - 1)
-                    ' Shrinking drops the last panel and the last divider together, one pair
-                    ' per step.
-                    oIntermediateItems.RemoveAt(oIntermediateItems.Count - 1)
+                    ' Shrinking drops the last panel and, while any remain, the last divider
+                    ' with it.
+                    If oIntermediateItems.Count > 0 Then oIntermediateItems.RemoveAt(oIntermediateItems.Count - 1)
 
                 Next
 
@@ -296,10 +296,10 @@ Public Class SnRConfigurationPanelParametric
 
             ''In either case we have modifies one or both of the arrays in question so now lets reset their values
 
-            Me.Panels = oPanels.ToArray
-            ' Both setters overwrite iPanelCount from the array length. With one divider fewer
-            ' than panels, both give the same count.
             Me.IntermediateItems = oIntermediateItems.ToArray
+            ' Both setters overwrite iPanelCount from the array length. Panels is set last so
+            ' its count stands, including when no panels remain.
+            Me.Panels = oPanels.ToArray
 
         End If
 
@@ -316,6 +316,11 @@ Public Class SnRConfigurationPanelParametric
         ''Here we will create the proper assigned panel.
 
         If Me.PanelCount >= 1 And Not Me.AssignedPanelType = SnRPanelTypes.Complex Then Me.AssignedPanelType = SnRPanelTypes.Complex
+
+        If Not IsNothing(Me.oAssignedPanelParametric) Then
+            Me.oAssignedPanelParametric.Dispose()
+            Me.oAssignedPanelParametric = Nothing
+        End If
 
         Select Case Me.AssignedPanelType
             Case SnRPanelTypes.Glass
@@ -697,9 +702,9 @@ Public Class SnRConfigurationPanelParametric
 
             Case SnRConfigurationTypes.ByColumn
 
-                For Each oWoodPanel As SnRWoodPanelParametric In oBreakOutSlab.IntermediateItems
-                    YLocation -= oWoodPanel.Height + 5
-                    oRetLayers.AddRange(oWoodPanel.DrawComponentBreakout(XLocation, YLocation, DrawReporting, ReportingSettings))
+                For Each oVerticalStile As SnRIntermediateStileParametric In oBreakOutSlab.IntermediateItems
+                    YLocation -= oVerticalStile.Height + 5
+                    oRetLayers.AddRange(oVerticalStile.DrawComponentBreakout(XLocation, YLocation, DrawReporting, ReportingSettings))
                 Next
 
         End Select
