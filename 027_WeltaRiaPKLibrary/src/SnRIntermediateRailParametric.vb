@@ -258,11 +258,15 @@ Public Class SnRIntermediateRailParametric
     End Property
 
     ''' <summary>
-    ''' Getter: StartY minus half the face dimension.
+    ''' Getter: StartY plus half of the larger of Height and FaceDimension.
     ''' </summary>
     Public Property RailLocation() As Double
         Get
-            Return StartY - Me.FaceDimension / 2
+            If Height > FaceDimension Then
+                Return StartY + Height / 2
+            Else
+                Return StartY + FaceDimension / 2
+            End If
         End Get
         Set(ByVal value As Double)
             ' The setter offsets StartY by half of the larger of Height and FaceDimension. For
