@@ -71,6 +71,9 @@ Public Class SnRSpecialPanelParametric
         End Get
         Set(ByVal Value As SpecialConfigurationParametric.StandardSpecialTypes)
             ' Setting the type always runs the regeneration, even when the value is unchanged.
+            If Value <> oInsideSpecialConfigurationStandardType Then
+                oInsideSpecialConfiguration = Nothing
+            End If
             oInsideSpecialConfigurationStandardType = Value
             RegenerateInsideSpecialConfiguration()
             OnPropertyChanged("StandardSpecialPanelType")
@@ -85,8 +88,8 @@ Public Class SnRSpecialPanelParametric
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub RegenerateInsideSpecialConfiguration()
-        ' A new object is built only when none exists. Changing the type afterwards keeps the
-        ' existing object and only re-parents it.
+        ' A new object is built only when none exists. Changing the type afterwards clears the
+        ' existing object first, so one of the matching type is built.
         If IsNothing(Me.InsideSpecialConfiguration) Then
             Select Case Me.StandardSpecialPanelType
                 Case SpecialConfigurationParametric.StandardSpecialTypes.CrossBuck
@@ -132,9 +135,11 @@ Public Class SnRSpecialPanelParametric
         MyBase.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
 
         ' Pushes the panel's freshly recalculated base values into the inside object before that
-        ' object recalculates. Requires InsideSpecialConfiguration to be set.
-        Me.InsideSpecialConfiguration.CopyFromExisting(Me)
-        Me.InsideSpecialConfiguration.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
+        ' object recalculates. Skipped when there is no inside object.
+        If Not IsNothing(Me.InsideSpecialConfiguration) Then
+            Me.InsideSpecialConfiguration.CopyFromExisting(Me)
+            Me.InsideSpecialConfiguration.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
+        End If
     End Sub
 
     ''' <summary>
@@ -147,7 +152,9 @@ Public Class SnRSpecialPanelParametric
 
         ' Only the inside configuration's layers are returned; no base panel layers are added
         ' here.
-        oAL.AddRange(Me.InsideSpecialConfiguration.DrawMeLayers(oALLayers))
+        If Not IsNothing(Me.InsideSpecialConfiguration) Then
+            oAL.AddRange(Me.InsideSpecialConfiguration.DrawMeLayers(oALLayers))
+        End If
 
         Return oAL
     End Function
@@ -192,8 +199,12 @@ Public Class SnRSpecialPanelParametric
     Public Overloads Sub CopyFromExisting(ByVal SourceObject As SnRSpecialPanelParametric)
         MyBase.CopyFromExisting(SourceObject)
         ' Clones rather than shares the inside object, so edits to the copy leave the source
-        ' untouched. The source must have an inside configuration.
-        Me.oInsideSpecialConfiguration = SourceObject.oInsideSpecialConfiguration.Clone
+        ' untouched. A source without an inside configuration leaves this one without one.
+        If IsNothing(SourceObject.oInsideSpecialConfiguration) Then
+            Me.oInsideSpecialConfiguration = Nothing
+        Else
+            Me.oInsideSpecialConfiguration = SourceObject.oInsideSpecialConfiguration.Clone
+        End If
     End Sub
 
     ''' <summary>
