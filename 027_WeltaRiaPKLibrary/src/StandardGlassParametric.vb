@@ -43,8 +43,10 @@ Public Class StandardGlassParametric
             ' Every opening assigned here is forced closed and filled. This includes the one
             ' CopyFromExisting passes in, which is the same object the source holds.
             oDLOComponent = Value
-            oDLOComponent.CloseShape = True
-            oDLOComponent.FillStyle = ZALDETIA.Controls.RenderControl.Primes.PrimeFill.Fill
+            If Not IsNothing(oDLOComponent) Then
+                oDLOComponent.CloseShape = True
+                oDLOComponent.FillStyle = ZALDETIA.Controls.RenderControl.Primes.PrimeFill.Fill
+            End If
             OnPropertyChanged("DaylightOpeningComponent")
         End Set
     End Property
@@ -104,12 +106,13 @@ Public Class StandardGlassParametric
             End If
         End Get
         Set(ByVal Value As GeneralShapeParametric)
-            ' The opening is replaced only when one already exists. In both cases Value's
+            ' The opening is replaced only when one already exists. Otherwise Value's
             ' properties are copied onto this glass.
             If Not IsNothing(oDLOComponent) Then
                 oDLOComponent = Value
+            Else
+                MyBase.CopyFromExisting(Value)
             End If
-            MyBase.CopyFromExisting(Value)
         End Set
     End Property
 
