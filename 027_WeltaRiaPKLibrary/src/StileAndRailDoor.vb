@@ -117,9 +117,8 @@ Public Class StileAndRailDoor
     End Property
 
     Private Sub RegenerateInsideItems()
-        ' The lists are only extended here. A smaller SlabCount leaves the existing slabs and
-        ' interlocks in place.
-        If Slabs.Count <> SlabCount AndAlso SlabCount > Slabs.Count Then
+        ' The lists are extended or trimmed here so that they match SlabCount.
+        If Slabs.Count <> SlabCount Then
 
             Dim iStart As Int32 = Slabs.Count
 
@@ -141,8 +140,20 @@ Public Class StileAndRailDoor
 
             Next i
 
-            ' Existing widths are kept and new entries are added. With no interlocks the bound
-            ' is -1, which gives an empty array.
+            'Remove surplus slabs and interlocks, last first, and report each one removed
+            Do While Slabs.Count > Math.Max(SlabCount, 0)
+                Dim oOldSlab As StileAndRailSlab = Slabs(Slabs.Count - 1)
+                Slabs.RemoveAt(Slabs.Count - 1)
+                Me.OnSubParametricRemoved(oOldSlab)
+            Loop
+            Do While Interlocks.Count > Math.Max(SlabCount - 1, 0)
+                Dim oOldInterlock As AAdvacnedDrawingParametric = Interlocks(Interlocks.Count - 1)
+                Interlocks.RemoveAt(Interlocks.Count - 1)
+                Me.OnSubParametricRemoved(oOldInterlock)
+            Loop
+
+            ' Existing widths are kept and the array is resized to the interlock count. With no
+            ' interlocks the bound is -1, which gives an empty array.
             ReDim Preserve CalculationSpecifications.InterlockWidths(Interlocks.Count - 1)
 
         End If
