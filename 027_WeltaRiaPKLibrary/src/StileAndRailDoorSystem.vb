@@ -438,19 +438,21 @@ Public Class StileAndRailDoorSystem
             ' There is one intermediate item per linked rail, and item i mirrors rail i of
             ' this slab's list.
             iDoorElement.Key.OpeningConfiguration.IntermediateItemCount = iDoorElement.Value.Count
-            For iSlabRail As Integer = 0 To iDoorElement.Key.OpeningConfiguration.IntermediateItems.Length - 1
+            Dim iSlabItem As Integer = 0
+            For iSlabRail As Integer = 0 To iDoorElement.Value.Count - 1
                 Dim oIntersection As AAdvacnedDrawingParametric = iDoorElement.Key.OpeningConfiguration.GetIntersectionObject(iDoorElement.Value.Item(iSlabRail))
                 ' A rail that does not intersect this opening lowers the item count by one.
-                ' The loop bound was fixed when the loop began.
+                ' Items are filled from the front, so only unused items remain at the end.
                 If Not IsNothing(oIntersection) Then
                     ' The item takes the intersection's geometry, is pinned, and is linked
                     ' back to its continuous rail so ClearContinuousRails can unlink it later.
-                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabRail), SnRIntermediateRailParametric).SimpleCopyFromExisting(oIntersection)
-                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabRail), SnRIntermediateRailParametric).FixedPosition = True
-                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabRail), SnRIntermediateRailParametric).InheritedContinuousRail = iDoorElement.Value.Item(iSlabRail)
-                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabRail), SnRIntermediateRailParametric).IsInheritedFromContinuousRail = True
-                    iDoorElement.Value.Item(iSlabRail).InheratingIntermediateRails.Add(DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabRail), SnRIntermediateRailParametric))
-                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabRail), SnRIntermediateRailParametric).Recalculate()
+                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabItem), SnRIntermediateRailParametric).SimpleCopyFromExisting(oIntersection)
+                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabItem), SnRIntermediateRailParametric).FixedPosition = True
+                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabItem), SnRIntermediateRailParametric).InheritedContinuousRail = iDoorElement.Value.Item(iSlabRail)
+                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabItem), SnRIntermediateRailParametric).IsInheritedFromContinuousRail = True
+                    iDoorElement.Value.Item(iSlabRail).InheratingIntermediateRails.Add(DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabItem), SnRIntermediateRailParametric))
+                    DirectCast(iDoorElement.Key.OpeningConfiguration.IntermediateItems(iSlabItem), SnRIntermediateRailParametric).Recalculate()
+                    iSlabItem += 1
                 Else
                     iDoorElement.Key.OpeningConfiguration.IntermediateItemCount -= 1
                 End If
