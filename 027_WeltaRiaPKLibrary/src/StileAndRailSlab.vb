@@ -487,18 +487,18 @@ Public Class StileAndRailSlab
             Dim oOffset As Double = 4
             Select Case oComp.ComponentLocation
                 Case ComponentLocations.Head, ComponentLocations.LeftHead, ComponentLocations.RightHead
-                    ' A component at a head location needs HeadRail already set, and the same
-                    ' holds for sill, left and right, because its face dimension is read here.
+                    ' When HeadRail is already set its face dimension is read here, and the
+                    ' same holds for sill, left and right; a missing member keeps the offset.
                     ' This overwrites AutoGenerateOffsets, so offsets set by hand or loaded
                     ' are replaced by the member face dimensions for every side the outline
-                    ' has.
-                    Me.AutoGenerateOffsets.TopOffset = Me.HeadRail.FaceDimension
+                    ' has with an existing member.
+                    If Not IsNothing(Me.HeadRail) Then Me.AutoGenerateOffsets.TopOffset = Me.HeadRail.FaceDimension
                 Case ComponentLocations.Sill, ComponentLocations.LeftSill, ComponentLocations.RightSill
-                    Me.AutoGenerateOffsets.BottomOffset = Me.SillRail.FaceDimension
+                    If Not IsNothing(Me.SillRail) Then Me.AutoGenerateOffsets.BottomOffset = Me.SillRail.FaceDimension
                 Case ComponentLocations.LeftSide
-                    Me.AutoGenerateOffsets.LeftSideOffset = Me.LeftStile.FaceDimension
+                    If Not IsNothing(Me.LeftStile) Then Me.AutoGenerateOffsets.LeftSideOffset = Me.LeftStile.FaceDimension
                 Case ComponentLocations.RightSide
-                    Me.AutoGenerateOffsets.RightSideOffset = Me.RightStile.FaceDimension
+                    If Not IsNothing(Me.RightStile) Then Me.AutoGenerateOffsets.RightSideOffset = Me.RightStile.FaceDimension
             End Select
 
             Select Case oComp.ComponentLocation
