@@ -17,6 +17,7 @@ Public Class SubRoutineMutator
     ''' </summary>
     ''' <param name="NewAssignedFunction">The <see cref="IFunctionDefinition"></see> being used in this rule.</param>
     Public Sub New(NewAssignedFunction As IFunctionDefinition)
+        Me.New()
         ' The definition is stored as given, so rules built from the same definition share one
         ' instance.
         AssignedFunction = NewAssignedFunction
