@@ -79,11 +79,9 @@ Public Class TextComponent
 		' Size=0.5 gives (9.5, 4.5).
 		Me.StartPoint = New PointD(SourceDrawDimensionLine.X1 - SourceDrawDimensionLine.Size, SourceDrawDimensionLine.Y1 - SourceDrawDimensionLine.Size)
 		Me.Text = SourceDrawDimensionLine.DimensionText
-		' Math.Atan returns radians between -π/2 and π/2, so after CInt rounding this Angle is
-		' always -2, -1, 0, 1 or 2. Equal Y values give ±Infinity and round to ±2 (±1.5708).
-		' When both differences are zero the result is NaN, and CInt throws an
-		' OverflowException.
-		Me.Angle = CInt(Math.Atan((SourceDrawDimensionLine.X2 - SourceDrawDimensionLine.X1) / (SourceDrawDimensionLine.Y2 - SourceDrawDimensionLine.Y1)))
+		' Math.Atan2 returns radians between -π and π, converted here to whole degrees, so a
+		' horizontal line gives 0. A zero-length line gives 0.
+		Me.Angle = CInt(Math.Atan2(SourceDrawDimensionLine.Y2 - SourceDrawDimensionLine.Y1, SourceDrawDimensionLine.X2 - SourceDrawDimensionLine.X1) * 180.0 / Math.PI)
 		Me.Size = SourceDrawDimensionLine.Size
 		Me.Color = SourceDrawDimensionLine.FontColor
 	End Sub
