@@ -395,6 +395,22 @@ Public Class ThreeBottomTwoTopConfigurationParametric
                             ' A panel that is still empty gets a new glass panel, announced
                             ' through OnSubParametricAdded.
                             oInsideParametric = New SnRGlassPanelParametric
+                            Select Case oInsidePointDictionary(oPoint)
+                                Case "Bottom Left"
+                                    Me.BottomLeftParametric = oInsideParametric
+                                Case "Center Left"
+                                    Me.CenterLeftParametric = oInsideParametric
+                                Case "Top Left"
+                                    Me.TopLeftParametric = oInsideParametric
+                                Case "Bottom Right"
+                                    Me.BottomRightParametric = oInsideParametric
+                                Case "Center Right"
+                                    Me.CenterRightParametric = oInsideParametric
+                                Case "Top Right"
+                                    Me.TopRightParametric = oInsideParametric
+                                Case "Bottom Center"
+                                    Me.BottomCenterParametric = oInsideParametric
+                            End Select
                             OnSubParametricAdded(Me, oInsideParametric)
                         End If
                     End If
