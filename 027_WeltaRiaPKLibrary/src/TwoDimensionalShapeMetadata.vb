@@ -637,7 +637,7 @@ Public Class TwoDimensionalShapeMetadata
             .RadiusLineCount = 1
             .HorizontalLineCount = 1
             .VerticalLineCount = 2
-            .FullArchCount = 1
+            .FullQuarterArchCount = 1
             .CounterClockwiseRadiusLines = 1
         End With
         oReturn.Add(ExtendedShapes.ExtendedQuarterRound, oExtendedQuarterRoundMetadata)
@@ -1216,9 +1216,9 @@ Public Class TwoDimensionalShapeMetadata
                     Dim dEndAngleDistanceFromRightAngle As Double = 0
 
                     ''0 - 180 degrees
-                    If (oRadius.StartAngle >= 0 And oRadius.StartAngle < Math.PI) And (oRadius.EndAngle >= 0 And oRadius.EndAngle < Math.PI) Then
+                    If (oRadius.StartAngle >= 0 And oRadius.StartAngle <= Math.PI) And (oRadius.EndAngle >= 0 And oRadius.EndAngle <= Math.PI) Then
 
-                        ' Both ends must lie in [0, π) for this branch. Distances are measured
+                        ' Both ends must lie in [0, π] for this branch. Distances are measured
                         ' from π/2, so equal distances mean the arc is symmetric about the top of
                         ' the half circle. For example, start π/6 and end 5π/6 both lie π/3 away,
                         ' giving a partial arch. Start π/6 and end π/2 lie π/3 and 0 away; those
@@ -1254,11 +1254,11 @@ Public Class TwoDimensionalShapeMetadata
                         End If
 
                         ''180 - 360 degrees
-                    ElseIf (oRadius.StartAngle >= Math.PI And oRadius.StartAngle < (Math.PI * 2)) And (oRadius.EndAngle >= Math.PI And oRadius.EndAngle < (Math.PI * 2)) Then
+                    ElseIf (oRadius.StartAngle >= Math.PI And oRadius.StartAngle <= (Math.PI * 2)) And (oRadius.EndAngle >= Math.PI And oRadius.EndAngle <= (Math.PI * 2)) Then
 
-                        ' Same test mirrored onto the lower half: both ends must lie in [π, 2π),
+                        ' Same test mirrored onto the lower half: both ends in [π, 2π],
                         ' and distances are taken from 3π/2. An arc with one end in each half, or
-                        ' an angle outside [0, 2π), falls into neither branch and adds to no arch
+                        ' an angle outside [0, 2π], falls into neither branch and adds to no arch
                         ' count. It still counts as a radius line and still gets a rotation.
                         Dim dInverseRightAngle As Double = (Math.PI * 1.5)
                         dStartAngleDistanceFromRightAngle = Math.Abs(dInverseRightAngle - oRadius.StartAngle)
