@@ -490,7 +490,7 @@ Public Class WindowGroupADPGroupManager
 
         'Apply the inverse: First to all Wrappers.
         For Each oWrapper As AAdvacnedDrawingParametric In WrapperADPs.Values
-            If oWrapper IsNot TargetWrapperADPKey Then
+            If Not WrapperADPs.ContainsKey(TargetWrapperADPKey) OrElse oWrapper IsNot WrapperADPs(TargetWrapperADPKey) Then
                 oWrapper.SimpleCopyFromExisting(GenerateOffsetShape(oWrapper.AssignedOffsetSettings.GenerateInverseOffsetSettings()))
             End If
         Next
