@@ -82,10 +82,10 @@ Public Class WindowsetGridManager
                 End Select
 
             Case "RowCount"
-                AssignedWindowset.NumberHigh = RowCount - (RowCount - 1)
+                AssignedWindowset.NumberHigh = (RowCount + 1) \ 2
 
             Case "ColumnCount"
-                AssignedWindowset.NumberWide = ColumnCount - (ColumnCount - 1)
+                AssignedWindowset.NumberWide = (ColumnCount + 1) \ 2
         End Select
     End Sub
 
@@ -177,7 +177,7 @@ Public Class WindowsetGridManager
                         If GridColumn < ColumnCount - 1 Then
                             TempADP = Nothing
 
-                            TempMull = TempWindow.RightMull
+                            TempMull = If(TempWindow Is Nothing, Nothing, TempWindow.RightMull)
                             If TempMull IsNot Nothing Then
                                 TempADP = TempMull.ADP
 
@@ -216,7 +216,7 @@ Public Class WindowsetGridManager
 
                             ' The window's TopMull fills the mull lane at GridRow + 1, just as the
                             ' right mull fills the column lane.
-                            TempMull = TempWindow.TopMull
+                            TempMull = If(TempWindow Is Nothing, Nothing, TempWindow.TopMull)
                             If TempMull IsNot Nothing Then
                                 TempADP = TempMull.ADP
 
@@ -363,7 +363,7 @@ Public Class WindowsetGridManager
                         If GridColumn < ColumnCount - 1 Then
                             TempADP = Nothing
 
-                            TempMull = TempWindow.RightMull
+                            TempMull = If(TempWindow Is Nothing, Nothing, TempWindow.RightMull)
                             If TempMull IsNot Nothing Then
                                 TempADP = TempMull.ADP
 
@@ -384,7 +384,7 @@ Public Class WindowsetGridManager
                         If GridRow < RowCount - 1 Then
                             TempADP = Nothing
 
-                            TempMull = TempWindow.TopMull
+                            TempMull = If(TempWindow Is Nothing, Nothing, TempWindow.TopMull)
                             If TempMull IsNot Nothing Then
                                 TempADP = TempMull.ADP
 
