@@ -34,9 +34,8 @@ Public Class WrappedWindowGroupADPManager
     Public Overrides Function GetChildADPs(ByVal SearchRecursively As Boolean) As AAdvacnedDrawingParametric()
         Dim oChildADPs As New List(Of AAdvacnedDrawingParametric)(MyBase.GetChildADPs(SearchRecursively))
 
-        oChildADPs.Add(GroupADP)
-
         If Not GroupADP Is Nothing Then
+            oChildADPs.Add(GroupADP)
             If SearchRecursively Then
                 ' With recursion, the group manager's descendants follow the group manager itself
                 ' in the returned array.
