@@ -416,7 +416,7 @@ Public Class CommonConstants
     ''' <summary>
     ''' Builds the settings dictionary from the encrypted file. Keys are the MilenixPKSetting
     ''' member names and values are strings. The function returns Nothing when the file is
-    ''' absent, or when decryption, XML parsing or any Add throws, because the empty Catch falls
+    ''' absent, or when decryption, XML parsing or any Add throws, because the Catch traces and falls
     ''' through to the end of the function without a Return. It returns an empty dictionary when
     ''' the decrypted text is empty. An element or attribute missing from the file leaves out
     ''' only its own key.
@@ -857,6 +857,7 @@ Public Class CommonConstants
                         Return dictMilenixPKSettings
                     End With
                 Catch ex As Exception
+                    System.Diagnostics.Trace.TraceError("MilenixSettings.config.enc could not be loaded: " & ex.ToString())
                 End Try
             End If
         Else
@@ -1267,10 +1268,10 @@ Public Class CommonConstants
             ' Assigning to Integer throws for values outside the Integer range, and the Catch
             ' then returns Num.ToString.
             iWholeNumber = Fix(Num)
-            sFractionalPart = Num - Fix(Num)
+            sFractionalPart = Math.Abs(Num - Fix(Num))
             ' For 2.75 the fractional part prints as "0.75". That is 4 characters, minus 2 for
             ' "0.", so the scale is 10^2 and the fraction is 75/100.
-            sNumerator = sFractionalPart * (10 ^ (Len(CStr(sFractionalPart)) - 2))
+            sNumerator = Math.Round(sFractionalPart * (10 ^ (Len(CStr(sFractionalPart)) - 2)))
             sDenominator = (10 ^ (Len(CStr(sFractionalPart)) - 2))
 
             If sNumerator = 0 Then
@@ -1291,7 +1292,7 @@ Public Class CommonConstants
 
                 ' With no whole part the text has no leading number: 0.25 gives "1/4".
                 If iWholeNumber = 0 Then
-                    strReturnString = CStr((sNumerator / sNum)) & "/" & CStr((sDenominator / sNum))
+                    strReturnString = If(Num < 0, "-", "") & CStr((sNumerator / sNum)) & "/" & CStr((sDenominator / sNum))
                 Else
                     strReturnString = CStr(iWholeNumber) & " " & CStr((sNumerator / sNum)) & "/" & CStr((sDenominator / sNum))
                 End If
