@@ -545,7 +545,7 @@ Public Class MullHelpers
                         For Each oBottomMull As Mull In oWindowset.BottomMulls
                             If oBottomMull Is mull Or oBottomMull.MullID.ToString = mull.MullID.ToString Then
                                 Dim i As Integer = oWindowset.Windows.Count - 1
-                                alLeftWindows.Add(oWindowset.Windows(i))
+                                alBottomWindows.Add(oWindowset.Windows(i))
                             End If
                         Next
                     End If
