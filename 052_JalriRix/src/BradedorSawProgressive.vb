@@ -43,7 +43,7 @@ Public Class BradedorSawProgressive
         Dim oCNC_Connection As New SqlConnection(mGetMilenixConnectionString())
         Dim oCNC_Command As New SqlCommand
         Dim oSystematixData As New DataSet
-        Dim oSystematixFileStreamWriter As StreamWriter
+        Dim oSystematixFileStreamWriter As StreamWriter = Nothing
         Dim oAssemblyProgramData As New DataTable
         Dim oSystematixFileName As String
         Dim sStoredProcedure As String = ""
@@ -126,6 +126,9 @@ Public Class BradedorSawProgressive
             Catch ex As Exception
                 WriteExceptionLog(ex)
                 Throw New Exception("Error on call to stored procedure " & sStoredProcedure & " in method CreateOutputFile", ex)
+            Finally
+                If oSystematixFileStreamWriter IsNot Nothing Then oSystematixFileStreamWriter.Close()
+                oCNC_Connection.Close()
             End Try
 
         End If
