@@ -43,7 +43,7 @@ Public Class BradedorSawSystematix
         Dim oCNC_Connection As New SqlConnection(mGetMilenixConnectionString())
         Dim oCNC_Command As New SqlCommand
         Dim oSystematixData As New DataSet
-        Dim oSystematixFileStreamWriter As StreamWriter
+        Dim oSystematixFileStreamWriter As StreamWriter = Nothing
         Dim oAssemblyProgramData As New DataTable
         Dim oSystematixFileName As String
         Dim sStoredProcedure As String = ""
@@ -125,6 +125,11 @@ Public Class BradedorSawSystematix
                 ' Logged here, then rethrown with the procedure name for the caller.
                 WriteExceptionLog(ex)
                 Throw New Exception("Error on call to stored procedure " & sStoredProcedure & " in method CreateOutputFile", ex)
+            Finally
+                If oSystematixFileStreamWriter IsNot Nothing Then
+                    oSystematixFileStreamWriter.Close()
+                End If
+                oCNC_Connection.Close()
             End Try
 
         End If
