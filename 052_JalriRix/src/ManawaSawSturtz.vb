@@ -170,11 +170,16 @@ Public Class ManawaSawSturtz
                         ' EDISawFileName reopen the file in append mode through the check above.
                         HTFile.Close()
                     End While
+                    success = True
                 Catch ex As Exception
                     WriteExceptionLog(ex)
                     ' The exception is logged first, then rethrown with the procedure name so the
                     ' scheduler sees the failure.
                     Throw New Exception("Error on call to stored procedure " & strSQL & " in method CreateOutputFile", ex)
+                Finally
+                    If HTFile IsNot Nothing Then HTFile.Close()
+                    If rsData IsNot Nothing Then rsData.Close()
+                    cn.Close()
                 End Try
             End With
         End If
