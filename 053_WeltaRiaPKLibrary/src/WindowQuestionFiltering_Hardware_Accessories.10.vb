@@ -274,7 +274,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         If Not EdgeBoreSize Is Nothing And (SashMaterial = "Fiberglass" Or SashMaterial.Contains("Steel")) And Not IsAllStat And Not IsStatSash And (UnitType = "Complete Unit" Or UnitType = "Mull Kit" Or UnitType = "Sash Only" Or UnitType = "Astragal Only") Then
             ' And binds before Or, so two pairings qualify: Mortise Bore with display-bore or
             ' flush-bolt no-lock, or Drive Bore with display-bore or multi-point flush-bolt lock.
-            If EdgeBore = "Mortise Bore" And (LockType = "No Lock - Display Bore Options" Or LockType = "No Lock - w/ 2 Point Flush Bolt") Or EdgeBore = "Drive Bore" And (LockType = "No Lock - Display Bore Options" Or LockType = "Multi-Point Lock w/ 2 Point Flush Bolt") Then
+            If EdgeBore = "Mortise Bore" And (LockType = "No Lock - Display Bore Options" Or LockType = "No Lock - Bore Options w/ 2 Point Flush Bolt") Or EdgeBore = "Drive Bore" And (LockType = "No Lock - Display Bore Options" Or LockType = "Multi-Point Lock w/ 2 Point Flush Bolt") Then
                 EdgeBoreSize.Visible = True
             End If
         End If
