@@ -63,10 +63,10 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                         PanelHeightAdjustFlag = 1
                     End If
                     ' VB evaluates this Or bitwise, with True as -1, so any flag of 1 or any true
-                    ' condition shows the question. Both branches exit, so only the first
-                    ' component-part sub-unit is ever checked.
+                    ' condition shows the question. A panel within limits moves on to the next
+                    ' component-part sub-unit; the first one that shows the question exits.
                     If (PanelWidthAdjustFlag Or PanelHeightAdjustFlag Or SubUnitType = "Complete Unit" Or SubUnitType = "Mull Kit" Or Is4Wide214GA) = False Then
-                        Exit For
+                        Continue For
                     Else
                         MeetingStileBrackets.Visible = True
                         MeetingStileBrackets.Answers.SetVisible(False, "White")
@@ -196,9 +196,9 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                     ' stays hidden even on the pass that would have shown it. The same holds for
                     ' the next line.
                     If WindowSeries = "Windquest Series" And VinylPerformance = "Non-Impact" Then If AuxiliarySecurityLock.Answers("Clay (Rustic)") IsNot Nothing Then AuxiliarySecurityLock.Answers("Clay (Rustic)").Visible = False
-                    ' Contains matches any performance value with "Impact" in it, "Non-Impact"
-                    ' included.
-                    If Is4500 = True And VinylPerformance.Contains("Impact") Then If AuxiliarySecurityLock.Answers("No") IsNot Nothing Then AuxiliarySecurityLock.Answers("No").Visible = False
+                    ' Contains matches any performance value with "Impact" in it, so "Non-Impact"
+                    ' is excluded separately.
+                    If Is4500 = True And VinylPerformance.Contains("Impact") And VinylPerformance <> "Non-Impact" Then If AuxiliarySecurityLock.Answers("No") IsNot Nothing Then AuxiliarySecurityLock.Answers("No").Visible = False
                 Next
             End If
         Else
