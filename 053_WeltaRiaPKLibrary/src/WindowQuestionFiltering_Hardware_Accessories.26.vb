@@ -381,7 +381,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
 
 
         'Rule to override Solid Brass hinge color to Yellow Zinc on Spring Hinge
-        If (HingeTypeResponse = "Spring Hinge") Then
+        If (HingeTypeResponse = "Spring Hinges") Then
 
             If HingeColor.CurrentAnswer Is Nothing Then
 
