@@ -392,7 +392,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                     End If
                 End If
             Else
-                If GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Custom Hardware Color Approval", False) = "Yes" Then
+                If GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Custom Sash Lift Handle Color Approval", False) = "Yes" Then
                     CustomSashLiftHandleColorApprovedBy.Visible = True
                     CustomSashLiftHandleColorApprovedBy.Locked = True
                     CustomSashLiftHandleColorApprovedBy.CommonLocked = CommonLock.OmniLocked
