@@ -362,7 +362,9 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories : Inherits VSA
                             qHandleStyle.Answers("Ruby Lever").Visible = True
                         End If
 
+                        ValidateCurrentQuestion(qHandleStyle, Nothing)
                         qDoorHandleColor.Visible = True
+                        strSashSOComboQuestion = ""
 
                         ' For Ultra, the color key follows the currently chosen handle style: the
                         ' 180 inset handle uses LS3 and any other style uses LS1.
@@ -428,6 +430,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories : Inherits VSA
                     If blnVistaLuxeAL = False Then
                         ' Location is shown only once a handle style is set, and not for a hinging
                         ' list of just "S" or an all-stationary unit.
+                        strSashSOComboQuestion = ""
                         If strHandleStyle <> "" Then
                             If strPanelList <> "S" And blnIsAllStat = False Then
                                 qHandleLocation.Visible = True
