@@ -640,8 +640,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                     LS_EdgePull.InfoLinkIconURL = "QA\Milenix\Images\General\InfoLinkIcon.ico"
                     LS_FingerPull.Visible = True
                     ' The colour suffix picks the inset-handle finger pull set, for example Matte
-                    ' Black gives LS3-BK. Any other colour with the inset handle keeps the
-                    ' previous key.
+                    ' Black gives LS3-BK. Any other colour with the inset handle uses the
+                    ' standard LS2 set.
                     If LS_DoorHandleTypeBackEndValue = "180 Inset Handle" Then
                         If LS_HardwareColorBackEndValue = "Matte Black" Then
                             LS_SearchKeys = "LS3-BK"
@@ -649,6 +649,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                             LS_SearchKeys = "LS3-RU"
                         ElseIf LS_HardwareColorBackEndValue = "Silver" Then
                             LS_SearchKeys = "LS3-SV"
+                        Else
+                            LS_SearchKeys = "LS2"
                         End If
                     Else
                         LS_SearchKeys = "LS2"
@@ -680,6 +682,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                                 LS_SearchKeys = "LS3-RU"
                             ElseIf LS_HardwareColorBackEndValue = "Silver" Then
                                 LS_SearchKeys = "LS3-SV"
+                            Else
+                                LS_SearchKeys = "LS2"
                             End If
                         Else
                             LS_SearchKeys = "LS2"
@@ -714,6 +718,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                                 LS_SearchKeys = "LS3-RU"
                             ElseIf LS_HardwareColorBackEndValue = "Silver" Then
                                 LS_SearchKeys = "LS3-SV"
+                            Else
+                                LS_SearchKeys = "LS2"
                             End If
                         Else
                             LS_SearchKeys = "LS2"
