@@ -508,6 +508,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
 
             If MaxMotorValue < 2 Then
                 PanelAutomationInvertedMotorKits.Answers.SetVisible(False, "2")
+            Else
+                PanelAutomationInvertedMotorKits.Answers.SetVisible(True, "2")
             End If
 
             ' "1" and "0" are re-shown on every Specify pass, so switching back from Standard or
