@@ -98,7 +98,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
             End If
             If bIsFrenchCasement Then 'PK995
                 If strPerformance = "High Velocity Hurricane Zone" Then
-                    If Sourcewindow.Width = 38.312 And Sourcewindow.Height <= 72.024 Then
+                    If Sourcewindow.Width >= 38.312 And Sourcewindow.Height <= 72.024 Then
                         FrictionStay.Answers.SetVisible(True, "Yes")
                     End If
                     If Sourcewindow.Width >= 59.453 And Sourcewindow.Height <= 84 And strWindowHandleLocation = "Centered" Then
