@@ -817,7 +817,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                             If Not DoorHardware.Answers("Single Point Ashland Prep") Is Nothing Then DoorHardware.Answers("Single Point Ashland Prep").Visible = True
                             If Not DoorHardware.Answers("Single Point Ashland Lock w/ Guts Only") Is Nothing Then DoorHardware.Answers("Single Point Ashland Lock w/ Guts Only").Visible = True
 
-                        ElseIf ComponentPart = "Handleset" OrElse ComponentPart = "Mortise Latch" Then
+                        ElseIf ComponentPart = "Handleset" Then
                             If Not DoorHardware.Answers("Single Point Lock") Is Nothing Then DoorHardware.Answers("Single Point Lock").Visible = False
                             If Not DoorHardware.Answers("Single Point Ashland Lock") Is Nothing Then DoorHardware.Answers("Single Point Ashland Lock").Visible = True
 
