@@ -126,7 +126,7 @@ Partial Public Class BillOfMaterials_Screens
         Transom_GWidth1 = 0
         Transom_GWidth2 = 0
         Transom_GWidth3 = 0
-        Meeting_GHeight1 = 0
+        Meeting_GHeight1 = oWindow.glass(1).Height
         Meeting_GHeight2 = 0
         ' Every lookup part below is tagged with this frame sequence code.
         Dim FrameSequenceCode As String = CSSharedFunctions.CustomString("ReturnProductSequenceCodeFrame", oWindow.ParentCommon, oWindow)
@@ -319,10 +319,10 @@ Partial Public Class BillOfMaterials_Screens
                                             ' carries none.
                                             BevelAngle = 0.0
                                             PartDescription = BOM_CreatePartDescription(PartName, "", "", Orientation)
-                                            ' Meeting_GHeight1 was set to zero near the top, so
-                                            ' SlotADistance is 0.3125 here. That gives SlotA =
-                                            ' 0.3125 / 2 + 0.3906 = 0.54685, SlotB = 0.3125 +
-                                            ' 1.953 = 2.2655 and SlotD = 0.3125 + 0.9375 = 1.25.
+                                            ' Meeting_GHeight1 holds the glass(1) height, so
+                                            ' SlotADistance is that height plus 0.3125. With a zero
+                                            ' height that gives SlotA = 0.3125 / 2 + 0.3906 = 0.54685,
+                                            ' SlotB = 0.3125 + 1.953 = 2.2655 and SlotD = 1.25.
                                             Dim SlotADistance As Single = Meeting_GHeight1 + 0.3125
                                             ' Slot values are assigned only for DoubleHung units
                                             ' in Ultra or Classic series. Every other case
@@ -443,16 +443,12 @@ Partial Public Class BillOfMaterials_Screens
                                                         SlotADistance = BraceAllowance + 1.734
                                                         SlotA = SlotADistance
                                                     End If
-                                                    ' For Heritage the sill slot instructions are added
-                                                    ' only when CalledOutWidth equals the current Call
-                                                    ' Width display name. The head case adds them
-                                                    ' unconditionally.
-                                                    ExtraInstructions.Add(New MultilevelBomInstruction("Slot 1 Location", CType(Slot1, String)))
-                                                    ExtraInstructions.Add(New MultilevelBomInstruction("Slot A Location", CType(SlotA, String)))
-                                                    ExtraInstructions.Add(New MultilevelBomInstruction("Notch Locations", "| " & Slot1 & " | " & SlotA & " |"))
-
-
                                                 End If
+                                                ' For Heritage the sill slot instructions are added
+                                                ' unconditionally, as in the head case.
+                                                ExtraInstructions.Add(New MultilevelBomInstruction("Slot 1 Location", CType(Slot1, String)))
+                                                ExtraInstructions.Add(New MultilevelBomInstruction("Slot A Location", CType(SlotA, String)))
+                                                ExtraInstructions.Add(New MultilevelBomInstruction("Notch Locations", "| " & Slot1 & " | " & SlotA & " |"))
                                             Else
 
                                             End If
@@ -1057,7 +1053,7 @@ Partial Public Class BillOfMaterials_Screens
                                                 End If
 
                                                 If Orientation = "RightSide" Then
-                                                    PartNumber = "B1310" 'Sill Insert Frame'
+                                                    PartNumber = "B1308" 'Sill Insert Frame'
                                                     ExtraInstructions.Add(New MultilevelBomInstruction("Saw Part Type", "Latch Channel"))
                                                 ElseIf Orientation = "LeftSide" Then
                                                     PartNumber = "B1306" 'Head Insert Frame'
@@ -1324,7 +1320,7 @@ Partial Public Class BillOfMaterials_Screens
                                                 SillSlanting = 0.429
                                             End If
 
-                                            If Orientation = "RightSide" Then
+                                            If Orientation = "LeftSide" Then
                                                 StileSill = "SD"
                                             Else
                                                 StileSill = ""
