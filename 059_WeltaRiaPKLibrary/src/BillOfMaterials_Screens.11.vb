@@ -93,7 +93,7 @@ Partial Public Class BillOfMaterials_Screens
     Private Shared Function GetBomPartInstructionValue(ByVal part As MultilevelBomPart, ByVal instruction As String) As Double
         Dim result As Double
         ' A value that cannot be parsed returns 0, the same as a real zero.
-        If Double.TryParse(part.Instructions(instruction).Value, result) Then
+        If part.Instructions(instruction) IsNot Nothing AndAlso Double.TryParse(part.Instructions(instruction).Value, result) Then
             Return result
         End If
         Return 0
@@ -155,11 +155,12 @@ Partial Public Class BillOfMaterials_Screens
         Dim dt As DataTable = Nothing
 
         FillAttributeDataset(sqlStatement, dt)
+        If dt Is Nothing Then Return RetAttr
 
         ' Only the first row is read. An empty table returns "".
         For Each dr As DataRow In dt.Rows
             If Not dr Is Nothing Then
-                RetAttr = dr(WhichAttr)
+                If Not IsDBNull(dr(WhichAttr)) Then RetAttr = dr(WhichAttr)
                 Exit For
             End If
         Next
