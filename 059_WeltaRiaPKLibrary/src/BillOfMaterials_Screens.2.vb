@@ -514,17 +514,17 @@ Partial Public Class BillOfMaterials_Screens
                     sScreenName = "Left Screen"
                 End If
 
-                ' And binds tighter than Or here, so the part code is added when the assembly is
-                ' "Screen", or the unit is vinyl, or it is triple sliding, or it is a quad half
-                ' screen on "Screen - Flanker Left". Vinyl exterior doors never get it.
-                If (sAssemblyName = "Screen" Or (bIsVinyl Or bIsTripleSliding Or bIsQuadSliding And sMeshType = "Half Screen" _
+                ' The part code is added when the assembly is "Screen", or when the unit is vinyl,
+                ' triple sliding or a quad half screen and the assembly is "Screen - Flanker Left".
+                ' Vinyl exterior doors never get it.
+                If (sAssemblyName = "Screen" Or ((bIsVinyl Or bIsTripleSliding Or bIsQuadSliding And sMeshType = "Half Screen") _
                     And sAssemblyName = "Screen - Flanker Left")) And Not (bIsVinyl And bIsExteriorDoor) Then
                     Dim oScreenPartCodeInstruction As New MultilevelBomInstruction("Screen Part Code (Testing Reference Only)", sScreenPartCode)
                     oPart.Instructions.Add(oScreenPartCodeInstruction)
                 End If
                 'here would also be the spot for adding the piece part information
 
-                If (bIsVinyl And (bIsTripleSlider Or bIsPictureSlider) Or bIsTripleSlider Or bIsQuadSliding And sMeshType = "Half Screen") _
+                If (bIsVinyl And (bIsTripleSlider Or bIsPictureSlider) Or bIsTripleSliding Or bIsQuadSliding And sMeshType = "Half Screen") _
                     And sAssemblyName = "Screen - Flanker Right" Then
                     ' Flanker Right uses the second part code. The same holds for the astragal
                     ' screen on quad sliding doors.
