@@ -84,16 +84,16 @@ Partial Public Class BillOfMaterials_Screens
             If strComponentProduct.Contains("Swinging Screen") And bIsExterior = False Or strComponentProduct.Contains("Wrap") Or strComponentProduct.Contains("Retractable") And bIsVinylScreen = False And bIsTiltTurn = False And bIsSingleSliding = False And bIsDoubleSliding = False And bIsTripleSliding = False And bIsQuadSliding = False Then
                 bIsEquipartScreen = True
             End If
-            ' The first matching text wins, so "Retractable Screen" is tested before the
-            ' longer retractable names.
+            ' The first matching text wins, so the longer retractable names are tested
+            ' before "Retractable Screen".
             If strComponentProduct.Contains("Swinging Screen") Then
                 strProductionLineCode = "Swinging Screen"
+            ElseIf strComponentProduct.Contains("Multi Slide Door Retractable Screen") Or strComponentProduct.Contains("Folding Door Retractable Screen") Or strComponentProduct.Contains("Folding Window Retractable Screen") Then
+                strProductionLineCode = "Pleated Retractable Sliding Screen"
             ElseIf strComponentProduct.Contains("Retractable Screen") Then
                 strProductionLineCode = "Retractable Screen"
             ElseIf strComponentProduct.Contains("Half Screen") Then
                 strProductionLineCode = "Half Screen"
-            ElseIf strComponentProduct.Contains("Multi Slide Door Retractable Screen") Or strComponentProduct.Contains("Folding Door Retractable Screen") Or strComponentProduct.Contains("Folding Window Retractable Screen") Then
-                strProductionLineCode = "Pleated Retractable Sliding Screen"
             End If
         End If
         Dim strScreenPlungerPinLocation As String = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Plunger/Pin Location")
@@ -146,17 +146,20 @@ Partial Public Class BillOfMaterials_Screens
                         ' Retractable Screen name in the same colour.
                         strScreenProduct = DataAccess.LookupDimAttr("Pleated Retractable Sliding Screen " & strScreenDefaultColor, "30", dScreenWidth, dScreenHeight, Nothing)
                         If strScreenProduct = "" Or strScreenProduct = "Not Available" Then strScreenProduct = ("Special Retractable Screen " & strScreenDefaultColor)
-                        ' oTempList is not cleared between the two lookups. The track kit part
-                        ' gets Screen Location plus both pairs of cut width and height
-                        ' instructions.
+                        ' The track kit part gets its own list: Screen Location plus one pair
+                        ' of cut width and height instructions.
+                        Dim oTrackKitList As New CommonLibrary.MultilevelBomInstructionList
+                        For Each oLocationInstruction As CommonLibrary.MultilevelBomInstruction In oTempList
+                            oTrackKitList.Add(oLocationInstruction)
+                        Next
                         oTempList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Width", CStr(dScreenWidth)))
                         oTempList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Height", CStr(dScreenHeight)))
                         CreatePartByLookup(oAssembly, "Screen", "BSCFD", "", strScreenProduct, 1, strScreenDefaultColor, "Screen", strProductSequenceCode, oTempList)
                         strScreenProduct = DataAccess.LookupDimAttr("Pleated Retractable Sliding Screen Frame " & strBackFrame & " " & strScreenDefaultColor, "30", dScreenWidth, dScreenHeight, Nothing)
                         If strScreenProduct = "" Or strScreenProduct = "Not Available" Then strScreenProduct = ("Special Retractable Screen Frame " & strBackFrame & " " & strScreenDefaultColor)
-                        oTempList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Width", CStr(dScreenWidth)))
-                        oTempList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Height", CStr(dScreenHeight)))
-                        CreatePartByLookup(oAssembly, "Screen", "BSCFD", "", strScreenProduct, 1, strScreenDefaultColor, "Screen Track Kit", strProductSequenceCode, oTempList)
+                        oTrackKitList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Width", CStr(dScreenWidth)))
+                        oTrackKitList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Height", CStr(dScreenHeight)))
+                        CreatePartByLookup(oAssembly, "Screen", "BSCFD", "", strScreenProduct, 1, strScreenDefaultColor, "Screen Track Kit", strProductSequenceCode, oTrackKitList)
                         oAssembly.Instructions.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Width", CStr(dScreenWidth)))
                         ' The fractional string carries a trailing inch mark.
                         oAssembly.Instructions.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Width (Fractional Inches)", CommonLibrary.GeneralMath.ConvertDecimalToFraction(dScreenWidth) & """"))
