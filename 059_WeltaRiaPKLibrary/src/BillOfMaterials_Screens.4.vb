@@ -587,7 +587,7 @@ Partial Public Class BillOfMaterials_Screens
             oScreenPart.Description = "Stock Screen"
             stockscreen = "Yes"
             oScreenPart.SpecialOrder = False
-        Else ' 2/9/15 - Screen PT Key - Vinyl - If no Screen key match found then switch OSM Height and Width values
+        ElseIf bIsCottageSplit = False Then ' 2/9/15 - Screen PT Key - Vinyl - If no Screen key match found then switch OSM Height and Width values
             ' No stock match and a known width and height: only awning screens get a second
             ' lookup. Width and height are swapped and "Awnings" becomes "Casement" in the product
             ' type, then the lookup runs again. All three values are put back right after the
