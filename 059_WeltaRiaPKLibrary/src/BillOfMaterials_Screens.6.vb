@@ -1075,7 +1075,7 @@ Partial Public Class BillOfMaterials_Screens
             partFrame = New MultilevelBomPart(strSpecialMaterialCode, 1)
             partFrame.SpecialOrder = True
             partFrame.Description = "Screen Guide Rail " & strColor & " " & strORF
-            partFrame.Id = strSpecialMaterialCode
+            partFrame.Id = "5149600"
             sngCutLength = (oWindow.Height) - 5.609375
 
             AddNewPartInstruction(partFrame, "Profile", strSpecialMaterialCode)
