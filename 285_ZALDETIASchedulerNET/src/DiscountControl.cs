@@ -1046,7 +1046,7 @@ namespace ZALDETIA.SchedulerNET
                     // instead of being reset to the normal row style.
                     if (!this.m_dcDiscountPIErrors.ContainsKey(vd))
                     {
-                        this.dgvDiscounts.Rows[e.RowIndex].Cells["PartInstructionForRateType"].Style = this.m_oDGVCellStyle1;
+                        this.dgvDiscounts.Rows[e.RowIndex].Cells["PartInstructionForRateType"].Style.BackColor = this.m_oDGVCellStyle1.BackColor;
                     }
                 }
             }
@@ -1066,7 +1066,7 @@ namespace ZALDETIA.SchedulerNET
                 e.ColumnIndex == this.dgvDiscounts.Columns["PartInstructionForRateType"].Index)
             {
                 // the string has changed, so refresh the grid - could be a modified part instruction which affects the cost
-                this.RefreshGrid();
+                this.BeginInvoke(new MethodInvoker(this.RefreshGrid));
             }
         }
 
