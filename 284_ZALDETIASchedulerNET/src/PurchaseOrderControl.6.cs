@@ -436,9 +436,10 @@ namespace ZALDETIA.SchedulerNET
                 // An empty box stores -9999 as the shipping cost, not 0. Code that reads
                 // ShippingCost has to treat that value as "not entered".
                 double dShippingCost = -9999;
-                if (txtShippingCost.Text.Length > 0)
+                decimal dParsedShippingCost;
+                if (txtShippingCost.Text.Length > 0 && Decimal.TryParse(txtShippingCost.Text, out dParsedShippingCost))
                 {
-                    dShippingCost = (Double)Convert.ToDecimal(txtShippingCost.Text);
+                    dShippingCost = (Double)dParsedShippingCost;
                 }
 
                 m_oPurchaseOrder.ShippingCost = dShippingCost;
