@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using TormeVex.Purchasing;
 using TormeVex.Scheduling;
 using Xunit;
@@ -94,6 +95,46 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Exception refused = Assert.Throws<Exception>(() => PurchasingClassLibrary.CreatePurchaseOrderIntegrationFile(13, 3, "1043", true, true, data));
                 Assert.Equal("FilePath '" + data.Folder + "' does not exist.", refused.Message);
                 Assert.Equal(new[] { 12 }, data.Sent);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        /// <summary>The stock database of an item with no units of measure.</summary>
+        private class NoUnitsData : VendorData
+        {
+            public override System.Data.DataTable GetUnitsOfMeasureForItemMaster(int ItemMasterID, bool IncludeInactive, System.Data.SqlClient.SqlConnection Connection) { return new System.Data.DataTable(); }
+        }
+
+        [Fact]
+        public void LoweringTheReceiptTakesItFromTheFirstLotAndPutsEveryLaterLotBackAsReceived()
+        {
+            PurchaseOrder order = new PurchaseOrder();
+            foreach (double received in new[] { 5.0, 5.0, 3.0 })
+                order.PurchaseLots.Add(new PurchaseLot { ItemMasterID = 7, PurchasedPartsGroupsID = 1, ReceivedQuantity = received, OriginalReceivedQuantity = 5 });
+            PurchasedPartsGroup line = new PurchasedPartsGroup { PurchasedPartsGroupID = 1, ItemMasterID = 7, Quantity = 20, PreviousQuantityReceived = 13, Type = PurchaseOrderType.SpecialOrder };
+
+            PurchasingClassLibrary.UpdatePurchasedPartsGroupQuantities(order, line, new NoUnitsData(), 20, 11, true, null);
+
+            Assert.Equal(new[] { 3.0, 5.0, 5.0 }, order.PurchaseLots.Select(lot => lot.ReceivedQuantity));
+        }
+
+        [Fact]
+        public void ADataSourceOnlyReportWritesThePurchaseOrdersIntoTheConfiguredDataSourceFolder()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "podata-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            try
+            {
+                VendorData data = new VendorData();
+                data.SchedulerConfiguration.ReportDataSourcePath = folder;
+
+                string file = CreatePurchaseOrderXML.CreateReportXml(new List<PurchaseOrder>(), data, Path.GetTempPath(), 0, new SchedulerActiveReport { Name = "Orders", GenerateDataSourceOnly = true });
+
+                Assert.Equal(folder, Path.GetDirectoryName(file));
+                Assert.Equal("<PurchaseOrderXMLs></PurchaseOrderXMLs>", File.ReadAllText(file));
             }
             finally
             {
