@@ -1419,7 +1419,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					newJoin += " AND Asm.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					newJoin += " AND Asm.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
@@ -1476,7 +1476,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					newJoin += " AND Asm.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					newJoin += " AND Asm.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
@@ -1518,7 +1518,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					newJoin += " AND Asm.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					newJoin += " AND Asm.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
@@ -1570,7 +1570,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					newJoin += " AND Asm.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					newJoin += " AND Asm.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
@@ -1610,7 +1610,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					newJoin += " AND Asm.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					newJoin += " AND Asm.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
@@ -2882,7 +2882,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					partInstructionDescription += " AND ASInner.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					partInstructionDescription += " AND ASInner.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
@@ -2923,7 +2923,7 @@ namespace ZALDETIA.View
 			{
 				if(field.AssemblyName.IndexOf(",") > 0)
 				{
-					partInstructionValue += " AND ASInner.Name IN ('" + EscapeSqlString(field.AssemblyName).Replace(",", "','") + "')";
+					partInstructionValue += " AND ASInner.Name IN ('" + EscapeSqlInList(field.AssemblyName) + "')";
 				}
 				else
 				{
