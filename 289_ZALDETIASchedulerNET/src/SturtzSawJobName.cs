@@ -24,7 +24,7 @@ namespace ZALDETIA.SchedulerNET
 		#region Construction and properties
 		public string OutputFilePath1
 		{
-			get{return m_DefaultFilePath1;}
+			get{return m_OutputFilePath1;}
 			set{m_OutputFilePath1 = value;}
 		}
 		public string OutputFilePath2
@@ -330,9 +330,9 @@ namespace ZALDETIA.SchedulerNET
 				oEntry.barLength = GetConversion(dr["CutLength"].ToString());
 			else
 				oEntry.barLength = "0";
-			// Offset is passed through unconverted, as in SturtzSaw.
+			// Offset gets the same unit conversion as CutLength.
 			if (dr["Offset"] != System.DBNull.Value)
-				oEntry.offsetValue = dr["Offset"].ToString(); 
+				oEntry.offsetValue = GetConversion(dr["Offset"].ToString()); 
 			else
 				oEntry.offsetValue = "0";
 			oEntry.freeField = dr["Comment"].ToString();
