@@ -1,6 +1,7 @@
 #region Using Directives
 using System;
 using System.Xml;
+using System.Globalization;
 using System.IO;
 using System.Data;
 using System.Data.SqlClient;
@@ -20,9 +21,7 @@ namespace ZALDETIA.SchedulerNET
 
         public string OutputFilePath1
         {
-            // The getter returns m_DefaultFilePath1, which nothing here assigns, so it does not
-            // echo back the value given to the setter.
-            get { return m_DefaultFilePath1; }
+            get { return m_OutputFilePath1; }
             set { m_OutputFilePath1 = value; }
         }
 
@@ -75,11 +74,11 @@ namespace ZALDETIA.SchedulerNET
             {
                 if ( m_bConvertToImperial )
                 {
-                    sConvertedValue = (Convert.ToDouble(sValue) / 25.4).ToString();
+                    sConvertedValue = (Convert.ToDouble(sValue, CultureInfo.InvariantCulture) / 25.4).ToString(CultureInfo.InvariantCulture);
                 }
                 else if ( m_bConvertToMetric )
                 {
-                    sConvertedValue = Math.Round(Convert.ToDouble(sValue) * 25.4).ToString();
+                    sConvertedValue = Math.Round(Convert.ToDouble(sValue, CultureInfo.InvariantCulture) * 25.4).ToString(CultureInfo.InvariantCulture);
                 }
             }
             catch
