@@ -1,6 +1,7 @@
 #region Using Directives
 using System;
 using System.Xml;
+using System.Globalization;
 using System.IO;
 using System.Data;
 using System.Data.SqlClient;
@@ -76,13 +77,13 @@ namespace ZALDETIA.SchedulerNET
             {
                 if ( m_bConvertToImperial )
                 {
-                    sConvertedValue = (Convert.ToDouble(sValue) / 25.4).ToString();
+                    sConvertedValue = (Convert.ToDouble(sValue, CultureInfo.InvariantCulture) / 25.4).ToString(CultureInfo.InvariantCulture);
                 }
                 else if ( m_bConvertToMetric )
                 {
                     // The metric result is rounded to whole millimetres, so 10.02 inches gives
                     // 254.508 and is written as "255".
-                    sConvertedValue = Math.Round(Convert.ToDouble(sValue) * 25.4).ToString();
+                    sConvertedValue = Math.Round(Convert.ToDouble(sValue, CultureInfo.InvariantCulture) * 25.4).ToString(CultureInfo.InvariantCulture);
                 }
             }
             catch
@@ -175,7 +176,8 @@ namespace ZALDETIA.SchedulerNET
 	    }
         /// <summary>
         /// Returns the inner text of the first child whose name matches regardless of case, or
-        /// Default when there is none. Only direct children are searched.
+        /// Default when there is none. Only direct children are searched. A part's Length goes
+        /// through GetConversion, like the bar's MaterialLength.
         /// </summary>
         public virtual string GetChildValue(XmlNode node, string ChildName, string Default)
         {
@@ -183,7 +185,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 if ( childNode.Name.ToUpper() == ChildName.ToUpper() )
                 {
-                    return childNode.InnerText;
+                    return ChildName.ToUpper() == "LENGTH" ? GetConversion(childNode.InnerText) : childNode.InnerText;
                 }
             }
             
@@ -201,6 +203,15 @@ namespace ZALDETIA.SchedulerNET
             }
 
             return null;
+        }
+
+        private static string AddSuffixBeforeExtension(string sPath, string sExtension, string sSuffix)
+        {
+            if (sExtension.Length == 0)
+            {
+                return sPath + sSuffix;
+            }
+            return sPath.Replace(sExtension, sSuffix + sExtension);
         }
 
         public bool CreateOutputFile(int WorkOrderID, string AssemblySequenceIDs)
@@ -257,18 +268,18 @@ namespace ZALDETIA.SchedulerNET
                         {
                             // A group with a Name is written as e.g. "STURTZ_A.SAW". Unnamed
                             // groups use their 1-based position instead, e.g. "STURTZ_2.SAW".
-                            sOutputPath1 = sDefaultPath1.Replace(path.Extension, "_" + makeNode.InnerText + path.Extension);
+                            sOutputPath1 = AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + makeNode.InnerText);
                             if (sDefaultPath2.Length > 0)
                             {
-                                sOutputPath2 = sDefaultPath2.Replace(path.Extension, "_" + makeNode.InnerText + path.Extension);
+                                sOutputPath2 = AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + makeNode.InnerText);
                             }
                         }
                         else
                         {
-                            sOutputPath1 = sDefaultPath1.Replace(path.Extension, "_" + i + path.Extension);
+                            sOutputPath1 = AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + i);
                             if (sDefaultPath2.Length > 0)
                             {
-                                sOutputPath2 = sDefaultPath2.Replace(path.Extension, "_" + i + path.Extension);
+                                sOutputPath2 = AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + i);
                             }
                         }
                         CreateMaterialCutListFile(sOutputPath1, node.SelectNodes("MaterialCutList"));
@@ -379,8 +390,6 @@ namespace ZALDETIA.SchedulerNET
                             sAllLines += "\r\n";
                         }
                         string sMatLen = GetChildValue(fixtureGroupNode, "MaterialLength", "0");
-                        // Only the bar length goes through GetConversion here. Part lengths are
-                        // converted only by a subclass's GetChildValue override.
                         sMatLen = GetConversion(sMatLen);
                         sAllLines += "K" + s("NEWBAR", 10)	                                              +
                             "P" + s(GetChildValue(fixtureGroupNode, "Profile", ""), 5)      		   +
