@@ -17,6 +17,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         public DataTable SawParts;
         public List<PartOptimization> Optimizations = new List<PartOptimization>();
         public Dictionary<int, string> CutLengths = new Dictionary<int, string>();
+        public List<Part> BatchParts = new List<Part>();
 
         /// <summary>A data access initialized with a configuration read from an encrypted file holding the given settings.</summary>
         public static RecordingDataAccess Configured(string settings)
@@ -133,6 +134,11 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             Writes.Add(AssemblySequenceIDs);
             return SawParts;
+        }
+
+        public override List<Part> GetAllPartsForMachineAndBatch(int BatchID, int MachineID)
+        {
+            return BatchParts;
         }
 
         public override List<PartOptimization> GetAllPartOptimization()

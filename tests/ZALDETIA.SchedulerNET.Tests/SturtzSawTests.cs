@@ -18,7 +18,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             parts.Columns.Add("CutLength", typeof(object));
             parts.Columns.Add("Offset", typeof(object));
             parts.Rows.Add("5", "Q100", "7", "PR1", "WH", "c1", "1", "254", DBNull.Value);
-            parts.Rows.Add("6", "Q101", "8", "PR1", "WH", "c2", "1", "508", "1");
+            parts.Rows.Add("6", "Q101", "8", "PR1", "WH", "c2", "1", "508", "25.4");
             RecordingDataAccess data = new RecordingDataAccess { SawParts = parts };
             data.SequenceIDs.AddRange(new[] { 5, 6 });
 
@@ -78,6 +78,35 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(2, bars.Count);
             Assert.Equal(2, bars[0].SelectNodes("CutParts/*").Count);
             Assert.Equal(1, bars[1].SelectNodes("CutParts/*").Count);
+        }
+
+        [Fact]
+        public void AnOptimizedFileWithoutAnExtensionIsWrittenPerFixtureGroupWithPartsInTheBarsUnit()
+        {
+            RecordingDataAccess data = new RecordingDataAccess();
+            data.Optimizations.Add(new PartOptimization { PartNumber = "P1", FixtureGroup = "F1", Length = 254 });
+            data.BatchParts.Add(new Part { PartID = 1, Code = "P1", JobName = "AB-1", LIMNumber = "100" });
+            data.CutLengths[1] = "127";
+            XmlDocument config = new XmlDocument();
+            config.LoadXml("<SturtzSawOptimized><config ConvertToMetric=\"true\" /></SturtzSawOptimized>");
+            string file = Path.Combine(Path.GetTempPath(), "sturtz-" + Guid.NewGuid().ToString("N"));
+            // The scheduler's settings, beside the program, as the scheduler ships them.
+            string settings = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "scheduler.config.enc");
+            new TormeVex.Security.Encryption().Encrypt("<scheduler><config /></scheduler>", settings);
+            SturtzSawOptimizedJobName saw = new SturtzSawOptimizedJobName { DataAccess = data, ConfigXML = config.DocumentElement, OutputFilePath1 = file };
+            try
+            {
+                Assert.True(saw.CreateOutputFile(new CreateOutputFileParameters { BatchID = 3, MachineID = 2, ViewData = new List<string>() }));
+
+                string[] lines = File.ReadAllLines(file + "_F1");
+                Assert.EndsWith("L 6452F0", lines[0]);
+                Assert.EndsWith("L 3226F0", lines[1]);
+            }
+            finally
+            {
+                File.Delete(file + "_F1");
+                File.Delete(settings);
+            }
         }
     }
 }

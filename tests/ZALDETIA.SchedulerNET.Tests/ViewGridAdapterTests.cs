@@ -104,6 +104,22 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AWorkOrderWithAPieceButNoOfSortsByItsPiece()
+        {
+            BaseView view = new BaseView();
+            view.Fields.Add(new ViewField { ID = 1, Name = "Work Order", ColumnType = typeof(WorkOrder), DefaultSortIndex = 0 });
+            foreach (string number in new[] { "100 10 of 12", "100 2" })
+                AddRow(view, new ViewTag(), number);
+
+            using (GroupGridControl grid = new GroupGridControl())
+            {
+                new ManufacturingViewGridAdapter(grid).LoadData(view);
+
+                Assert.Equal(new[] { "100 2", "100 10 of 12" }, Shown(grid, 1));
+            }
+        }
+
+        [Fact]
         public void AValueTheColumnsTypeCantReadStaysAsGivenAndNotFoundIsAnEmptyCellSortedFirst()
         {
             BaseView view = new BaseView();
