@@ -48,10 +48,10 @@ Public MustInherit Class ACasementParametric
             Return oPortion
         End Get
         Set(ByVal Value As AAdvacnedDrawingParametric)
-            ' Compared by reference. Listeners are notified under the name "Glass", not "Portion".
+            ' Compared by reference.
             If Not oPortion Is Value Then
                 oPortion = Value
-                OnPropertyChanged("Glass")
+                OnPropertyChanged("Portion")
             End If
         End Set
     End Property
