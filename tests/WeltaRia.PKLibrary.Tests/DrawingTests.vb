@@ -97,4 +97,67 @@ Public Class DrawingTests
         Assert.False(sashes.IsSyncRequiredForQuestions())
     End Sub
 
+    <Fact>
+    Public Sub AGridPlacesTheCellAfterAnEmptiedOneInItsOwnColumnAndStillSaves()
+        Dim grid As New GenericADPGridManager With {.Shape = ExtendedShapes.Rectangle, .Width = 30, .Height = 10}
+        grid.RowCount = 1
+        grid.ColumnCount = 3
+        grid.SetCellADP(0, 1, Nothing, True)
+
+        grid.Recalculate()
+
+        Assert.Equal(20.0, grid.GetCellADP(0, 2).StartX, 3)
+        Assert.Equal(2, Reload(grid).ChildNodes.Cast(Of Xml.XmlNode).Single(Function(n) n.Name = "Cells").ChildNodes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ASetManagerWithEmptySlotsLaysOutSavesAndLoadsBack()
+        Dim cells As New GenericADPSetManager With {.Shape = ExtendedShapes.Rectangle, .Width = 30, .Height = 10, .Count = 2}
+
+        cells.Recalculate()
+        Dim loaded = DirectCast(AAdvacnedDrawingParametric.GetADPFromSerialization(Reload(cells), False), GenericADPSetManager)
+
+        Assert.Equal(2, loaded.Count)
+        Assert.Null(loaded.GetCellADP(1))
+    End Sub
+
+    <Fact>
+    Public Sub AShapeLoadsBackItsShapeLookupListAndLeavesItsAutoGenerateFlag()
+        Dim rail As New GeneralShapeParametric With {.ShapeLookupList = TwoDimensionalShapeMetadataLists.RailList}
+
+        Dim loaded = AAdvacnedDrawingParametric.GetADPFromSerialization(Reload(rail), False)
+
+        Assert.Equal((TwoDimensionalShapeMetadataLists.RailList, rail.AutoGenerateComponenets), (loaded.ShapeLookupList, loaded.AutoGenerateComponenets))
+    End Sub
+
+    <Fact>
+    Public Sub SettingTheFaceLocationMovesTheShapeToThatHeight()
+        Dim shape As New GeneralShapeParametric With {.Shape = ExtendedShapes.Rectangle, .StartY = 5, .Width = 10, .Height = 10}
+        shape.Recalculate()
+
+        shape.FaceLocation = 8
+
+        Assert.Equal(8.0, shape.StartY, 3)
+    End Sub
+
+    <Fact>
+    Public Sub CarvingByTwoShapesTakesBothAwayFromTheShape()
+        Dim square As New GeneralShapeParametric With {.Shape = ExtendedShapes.Rectangle, .Width = 10, .Height = 10}
+        square.Recalculate()
+        Dim right As New GeneralShapeParametric With {.Shape = ExtendedShapes.Rectangle, .StartX = 8, .Width = 4, .Height = 10}
+        right.Recalculate()
+        Dim top As New GeneralShapeParametric With {.Shape = ExtendedShapes.Rectangle, .StartY = 8, .Width = 10, .Height = 4}
+        top.Recalculate()
+
+        Dim carved = square.GetCarvedObject(right, top)
+
+        Assert.Equal((8.0, 8.0), (Math.Round(carved.Width, 3), Math.Round(carved.Height, 3)))
+    End Sub
+
+    Private Shared Function Reload(ByVal shape As AAdvacnedDrawingParametric) As Xml.XmlNode
+        Dim document As New Xml.XmlDocument
+        document.LoadXml(shape.GetSerialization(False, False))
+        Return document.DocumentElement
+    End Function
+
 End Class
