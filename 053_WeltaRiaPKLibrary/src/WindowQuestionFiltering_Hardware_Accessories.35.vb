@@ -41,9 +41,9 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim LS_LockHeight As Question
         Dim LS_LockingLugsPrep As Question
         Dim LS_KeywordList As New List(Of String)
-        ' LS_SearchKeys is shared by every section below and is never cleared between them. Where
-        ' a section assigns no key, it filters with whatever key an earlier section left. Adding a
-        ' section that relies on an empty key needs an explicit reset first.
+        ' LS_SearchKeys is shared by every section below and is cleared only before Lock Height.
+        ' Where another section assigns no key, it filters with whatever key an earlier section
+        ' left. Adding a section that relies on an empty key needs an explicit reset first.
         Dim LS_SearchKeys As String = ""
 
         ' Hardware lists
@@ -472,9 +472,11 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                     Else
                         'Live Data
                     End If
+                    ValidateCurrentQuestion(LS_DoorHandleType, Nothing)
                     LS_HardwareColor.Visible = True
-                    ' Ultra with "180 Inset Handle" selected filters colours by LS3, otherwise by
-                    ' LS1. A non-Ultra unit, or one with no handle chosen, keeps the earlier key.
+                    ' Ultra with "180 Inset Handle" selected, after the handle type is validated,
+                    ' filters colours by LS3, otherwise by LS1. A non-Ultra unit keeps the earlier
+                    ' key.
                     If LS_IsUltra = True Then
                         If LS_DoorHandleType.CurrentAnswer IsNot Nothing AndAlso LS_DoorHandleType.Answers("180 Inset Handle") IsNot Nothing Then
                             If LS_DoorHandleType.CurrentAnswer Is LS_DoorHandleType.Answers("180 Inset Handle") Then
@@ -520,6 +522,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim LS_PanelHeight As Single = 999.0F
         If LS_LockHeight IsNot Nothing Then
             If (LS_UnitType = "Complete Unit" Or LS_UnitType = "Mull Kit" Or LS_UnitType = "Sash Only" And LS_SubUnitType = "All") And Not LS_IsVistaLuxeAL Then
+                LS_SearchKeys = ""
                 If LS_DoorHandleTypeBackEndValue <> "" Then
                     'CCTNUVIS-1250 - shows for stationary and least active panel - PK 3.0.1.2
                     If Not LS_UnitHinging = "S" And Not LS_IsAllStat Then
@@ -546,7 +549,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
 
                     ' Example panel heights: 40 gives LOC1, 56 gives LOC2, 67 gives LOC3 because
                     ' the upper bound is inclusive, and 67.5 gives LOC4. A height below 36 assigns
-                    ' no key, so the previous key remains.
+                    ' no key.
                     If LS_PanelHeight >= 36 And LS_PanelHeight < 54 Then
                         LS_SearchKeys = "LOC1"
                     ElseIf LS_PanelHeight >= 54 And LS_PanelHeight < 58 Then
@@ -558,8 +561,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                     End If
                 End If
 
-                ' This runs even when Door Handle Type has no answer. In that case it uses a key
-                ' carried over from earlier sections.
+                ' With no Door Handle Type answer, or no height band, the key is empty and the
+                ' answers are left unfiltered.
                 If LS_SearchKeys <> "" And LS_LockHeight IsNot Nothing Then
                     LS_LockHeight.HideAllAnswers()
                     For Each LS_ANSILockHeightAnswer As Answer In LS_LockHeight.Answers
