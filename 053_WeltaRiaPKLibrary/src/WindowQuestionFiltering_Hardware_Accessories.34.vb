@@ -544,7 +544,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories : Inherits VSA
                             qFingerPull.Visible = True
                             ' With the 180 inset handle, the finger pull key follows the handle
                             ' color: Matte Black uses LS3-BK, Rustic Umber uses LS3-RU and Silver
-                            ' uses LS3-SV. Other handle styles use LS2.
+                            ' uses LS3-SV. Other colours and other handle styles use LS2.
                             If strHandleStyle = "180 Inset Handle" Then
                                 If strDoorHandleColor = "Matte Black" Then
                                     strSashSOComboQuestion = "LS3-BK"
@@ -552,6 +552,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories : Inherits VSA
                                     strSashSOComboQuestion = "LS3-RU"
                                 ElseIf strDoorHandleColor = "Silver" Then
                                     strSashSOComboQuestion = "LS3-SV"
+                                Else
+                                    strSashSOComboQuestion = "LS2"
                                 End If
                             Else
                                 strSashSOComboQuestion = "LS2"
@@ -582,6 +584,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories : Inherits VSA
                                         strSashSOComboQuestion = "LS3-RU"
                                     ElseIf strDoorHandleColor = "Silver" Then
                                         strSashSOComboQuestion = "LS3-SV"
+                                    Else
+                                        strSashSOComboQuestion = "LS2"
                                     End If
                                 Else
                                     strSashSOComboQuestion = "LS2"
@@ -619,6 +623,8 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories : Inherits VSA
                                         strSashSOComboQuestion = "LS3-RU"
                                     ElseIf strDoorHandleColor = "Silver" Then
                                         strSashSOComboQuestion = "LS3-SV"
+                                    Else
+                                        strSashSOComboQuestion = "LS2"
                                     End If
                                 Else
                                     strSashSOComboQuestion = "LS2"
