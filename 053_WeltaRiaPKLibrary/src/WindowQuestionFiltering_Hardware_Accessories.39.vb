@@ -556,16 +556,19 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         If PanelAutomation = "Specify" And Not isSlidingdoor Then
             PanelAutomation90DegreeGearBoxKits.Visible = True
             Dim MaxInvertedKits As Integer = 2
-            ' Unlike the inverted motor kit filter, this block does not re-show "1" or "0", so
-            ' they keep whatever visibility they already had.
+            ' As in the inverted motor kit filter, "2" and "1" are re-shown on every Specify
+            ' pass, so switching back from Peak, Standard or Premium offers them again.
             If MotorType.Contains("Peak") Then
                 MaxInvertedKits = 1
             End If
 
             If MaxInvertedKits < 2 Then
                 PanelAutomation90DegreeGearBoxKits.Answers.SetVisible(False, "2")
+            Else
+                PanelAutomation90DegreeGearBoxKits.Answers.SetVisible(True, "2")
             End If
 
+            PanelAutomation90DegreeGearBoxKits.Answers.SetVisible(True, "1")
             If MaxInvertedKits < 1 Then
                 PanelAutomation90DegreeGearBoxKits.Answers.SetVisible(False, "1")
             End If
