@@ -315,4 +315,12 @@ Public Class SharedFunctionsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ADecimalBecomesOneLowestTermsFractionWithItsSignOnce()
+        ' 2.3 less 2 is not exactly 0.3 in binary; the numerator is still a whole 3.
+        Assert.Equal("2 3/10", CommonConstants.Num2Frac(2.3))
+        Assert.Equal("-2 3/4", CommonConstants.Num2Frac(-2.75))
+        Assert.Equal("-1/2", CommonConstants.Num2Frac(-0.5))
+    End Sub
+
 End Class
