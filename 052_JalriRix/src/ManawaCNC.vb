@@ -39,7 +39,7 @@ Public Class ManawaCNC
         Dim oCNC_Connection As New SqlConnection(mGetMilenixConnectionString())
         Dim oCNC_Command As New SqlCommand
         Dim oSystematixData As New DataSet
-        Dim oSystematixFileStreamWriter As StreamWriter
+        Dim oSystematixFileStreamWriter As StreamWriter = Nothing
         Dim oAssemblyProgramData As New DataTable
         Dim oSystematixFileName As String
         Dim oSystematixFilePath As String
@@ -144,6 +144,9 @@ Public Class ManawaCNC
                 ' caller unwrapped.
                 WriteExceptionLog(ex)
                 Throw New Exception("Error on call to stored procedure " & oSystematixFileType & " in method CreateOutputFile", ex)
+            Finally
+                If oSystematixFileStreamWriter IsNot Nothing Then oSystematixFileStreamWriter.Close()
+                oCNC_Connection.Close()
             End Try
 
         End If
