@@ -89,10 +89,9 @@ namespace ZALDETIA.WinControls
 			m_dtEndDate = new DateTime(end.Year, end.Month, end.Day);	
 			m_oCurrentBranch = branch;
 			
-			// The loop starts from the caller's start value, not the truncated m_dtStartDate, so a
-			// start with a time of day still compares against the midnight end; the end day is
-			// included.
-			for (DateTime t = start; t.CompareTo(m_dtEndDate) <= 0; t = t.AddDays(1))
+			// The loop starts from the truncated m_dtStartDate, so a start with a time of day
+			// still compares midnight to midnight against the end; the end day is included.
+			for (DateTime t = m_dtStartDate; t.CompareTo(m_dtEndDate) <= 0; t = t.AddDays(1))
 			{
 				// Days are appended to m_oDays without clearing it, so each call adds to the days
 				// already loaded.
@@ -368,7 +367,8 @@ namespace ZALDETIA.WinControls
                     itemHeight = (float)workTime.Duration * hourHeight;
                     RectangleF temp = new RectangleF(itemLeft, itemTop, itemWidth, itemHeight);
                     g.FillRectangle(highlightBrush, temp);
-                    g.DrawString(workTime.Description, this.m_oCellFormat.Font, backBrush, temp);
+                    if (this.showDescription)
+                        g.DrawString(workTime.Description, this.m_oCellFormat.Font, backBrush, temp);
                     g.DrawRectangle(borderPen, Rectangle.Round(temp));
                 }
                 left = left + dayWidth;
