@@ -121,7 +121,10 @@ namespace ZALDETIA.WinControls
                 {
                     components.Dispose();
                 }
-
+                if (font != null)
+                {
+                    font.Dispose();
+                }
             }
             base.Dispose(disposing);
         }
@@ -219,6 +222,7 @@ namespace ZALDETIA.WinControls
             sf.LineAlignment = StringAlignment.Center;
             g.DrawString(currentMonth.ToString("MMMM, yyyy"), cellFormat.TitleFont, fontBrush, rect, sf);
 
+            sf.Dispose();
             fontBrush.Dispose();
             backBrush.Dispose();
             gridPen.Dispose();
@@ -257,6 +261,7 @@ namespace ZALDETIA.WinControls
             gridPen.Width = 3;
             g.DrawLine(gridPen, bodyRect.Left, bodyRect.Bottom, bodyRect.Right, bodyRect.Bottom);
             gridPen.Dispose();
+            sf.Dispose();
             fontBrush.Dispose();
             backBrush.Dispose();
         }
@@ -631,7 +636,9 @@ namespace ZALDETIA.WinControls
 				{
 					// A copy of the font is stored, so later changes to the caller's Font object
 					// do not affect this control.
+					Font oldFont = font;
 					font = new Font( value.FontFamily , value.Size , value.Style);
+					if( oldFont != null ) oldFont.Dispose();
 					this.OnStyleChanged( EventArgs.Empty );
 				}
 			}
