@@ -12,6 +12,7 @@ namespace ZALDETIA.WinControls.Tests
 		public Company Company = new Company { Name = "Plant" };
 		public ShiftCollection BranchShifts = new ShiftCollection();
 		public Dictionary<DateTime, CalendarDay> Days = new Dictionary<DateTime, CalendarDay>();
+		public CalendarDayCollection Holidays = new CalendarDayCollection();
 		public List<CalendarDay> Saved = new List<CalendarDay>();
 		public Tuple<Branch, DateTime, DateTime, ShiftCollection> Applied;
 
@@ -26,19 +27,19 @@ namespace ZALDETIA.WinControls.Tests
 		public DepartmentCollection GetDepartmentsForBranch(string branchID) => throw new NotSupportedException();
 		public Department GetDepartment(string departmentID) => throw new NotSupportedException();
 		public void SaveDepartment(Department dept) => throw new NotSupportedException();
-		public CalendarDayCollection GetAllPresetHolidays() => throw new NotSupportedException();
+		public CalendarDayCollection GetAllPresetHolidays() { CalendarDayCollection read = new CalendarDayCollection(); read.AddRange(Holidays); return read; }
 		public CalendarDay GetPresetHoliday(string holidayID) => throw new NotSupportedException();
 		public void SavePresetHoliday(CalendarDay holiday) => throw new NotSupportedException();
-		public void DeletePresetHoliday(CalendarDay holiday) => throw new NotSupportedException();
+		public void DeletePresetHoliday(CalendarDay holiday) => Holidays.Remove(holiday);
 		public CalendarDayCollection GetPresetDayOfWeeks() => throw new NotSupportedException();
-		public CalendarDayCollection GetPresetWeekdays() => throw new NotSupportedException();
-		public CalendarDayCollection GetPresetWeekends() => throw new NotSupportedException();
+		public CalendarDayCollection GetPresetWeekdays() => new CalendarDayCollection();
+		public CalendarDayCollection GetPresetWeekends() => new CalendarDayCollection();
 		public CalendarDay GetPresetDayOfWeek(string dowID) => throw new NotSupportedException();
 		public CalendarDay GetPresetDayOfWeek(int dayOfWeek) => null;
 		public void SavePresetDayOfWeeks(CalendarDayCollection days) => throw new NotSupportedException();
 		public void SavePresetDayOfWeek(CalendarDay day) => throw new NotSupportedException();
 		public void CreatePresetDayOfWeeks() => throw new NotSupportedException();
-		public FloatingHolidayCollection GetPresetFloatingHolidays() => throw new NotSupportedException();
+		public FloatingHolidayCollection GetPresetFloatingHolidays() => null;
 		public FloatingHoliday GetPresetFloatingHoliday(string doubleingHolidayID) => throw new NotSupportedException();
 		public FloatingHoliday GetPresetFloatingHoliday(int month, int dayOfWeek, FloatingOfMonth week) => throw new NotSupportedException();
 		public void SavePresetFloatingholidays(FloatingHolidayCollection days) => throw new NotSupportedException();

@@ -79,6 +79,9 @@ namespace ZALDETIA.WinControls.Tests
 			Raise(cell, "OnMouseDown", Press(10));   // on the header: no shift
 			Raise(cell, "OnClick", EventArgs.Empty);
 			Assert.Null(clicked);
+
+			cell.Bounds = new Rectangle(0, 0, 100, 16);   // bands of no height: the press must not hang
+			Assert.True(System.Threading.Tasks.Task.Run(() => Raise(cell, "OnMouseDown", Press(15))).Wait(5000));
 		}
 
 		[Fact]

@@ -90,6 +90,29 @@ namespace ZALDETIA.WinControls.Tests
 		}
 
 		[Fact]
+		public void ApplyingDaysSkipsTheLeapDayInOtherYearsAndADeletedHoliday()
+		{
+			CalendarData data = new CalendarData();
+			data.Holidays.Add(new CalendarDay { Month = 2, Day = 29, Description = "Leap" });
+			data.Holidays.Add(new CalendarDay { Month = 12, Day = 25, Description = "Closed" });
+			using (SetupDaysForm form = new SetupDaysForm())
+			{
+				form.Initialize(data);
+				ListView holidays = Field<ListView>(form, "lvHolidays");
+				Assert.NotEqual(IntPtr.Zero, holidays.Handle);   // Mono selects list items only once the handle exists
+				holidays.Items.Cast<ListViewItem>().Single(i => i.SubItems[2].Text == "Closed").Selected = true;
+				typeof(SetupDaysForm).GetMethod("btnDeleteHoliday_Click", Private).Invoke(form, new object[] { null, EventArgs.Empty });
+				Field<DateTimePicker>(form, "dtpStartRange").Value = new DateTime(2004, 1, 1);
+				Field<DateTimePicker>(form, "dtpEndRange").Value = new DateTime(2005, 12, 31);
+
+				typeof(SetupDaysForm).GetMethod("btnApply_Click", Private).Invoke(form, new object[] { null, EventArgs.Empty });
+
+				CalendarDay leap = Assert.Single(form.Holidays.Cast<CalendarDay>());
+				Assert.Equal(new[] { 2004, 2, 29 }, new[] { leap.Year, leap.Month, leap.Day });
+			}
+		}
+
+		[Fact]
 		public void WithNoServerTheMonthFailsWithTheConnectionsError()
 		{
 			WorkDayCalendarDataAccess data = new WorkDayCalendarDataAccess("Data Source=localhost;Initial Catalog=WorkCalendar;User ID=calendar;Password=none;Connect Timeout=5", false);
