@@ -71,8 +71,7 @@ Public Class BayCalculationProperties
 
     ''' <summary>
     ''' Writes values back narrowed to Single. Both flankers receive the same values, and so do
-    ''' all center units. Per-window Frame Height is left as it is; only widths and opening
-    ''' heights are written.
+    ''' all center units.
     ''' </summary>
     Public Sub ApplyPropertiesToWindowset(ByVal SourceWindowset As WeltaRia.AWindowset)
         SourceWindowset.Dimensions.SetDimensionValue("Overall Frame Width", CSng(dOverallFrameWidth))
@@ -88,11 +87,13 @@ Public Class BayCalculationProperties
             Select Case CurrentWindow.WindowLocation
                 Case WeltaRia.StandardWindowLocations.LeftSide, WeltaRia.StandardWindowLocations.RightSide
                     CurrentWindow.Dimensions.SetDimensionValue("Frame Width", CSng(dFlankerUnitsFrameWidth))
+                    CurrentWindow.Dimensions.SetDimensionValue("Frame Height", CSng(dFlankerUnitsFrameHeight))
                     CurrentWindow.Dimensions.SetDimensionValue("Opening Width", CSng(dFlankerUnitsOpeningWidth))
                     CurrentWindow.Dimensions.SetDimensionValue("Opening Height", CSng(dFlankerUnitsOpeningHeight))
                 Case Else
 
                     CurrentWindow.Dimensions.SetDimensionValue("Frame Width", CSng(dCenterUnitsFrameWidth))
+                    CurrentWindow.Dimensions.SetDimensionValue("Frame Height", CSng(dCenterUnitsFrameHeight))
                     CurrentWindow.Dimensions.SetDimensionValue("Opening Width", CSng(dCenterUnitsOpeningWidth))
                     CurrentWindow.Dimensions.SetDimensionValue("Opening Height", CSng(dCenterUnitsOpeningHeight))
 
