@@ -263,6 +263,8 @@ Public Class ELMChainParametric
         Next
 
         LengthReferenceLine.FlipVertically(ReferencePoint)
+        ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
     End Sub
@@ -275,6 +277,8 @@ Public Class ELMChainParametric
         Next
 
         LengthReferenceLine.FlipHorizontally(ReferencePoint)
+        ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
     End Sub
