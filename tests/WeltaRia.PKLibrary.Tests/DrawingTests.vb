@@ -39,6 +39,21 @@ Public Class DrawingTests
     End Sub
 
     <Fact>
+    Public Sub ARectangularPanesOutlineNamesEachSideByTheWayItRuns()
+        ' Drawn clockwise with y up: the left side rises, the head runs right, the right side falls and the sill runs left.
+        Dim pane As New Glass
+        pane.GlassSegments.Add(New LineSegment(0, 0, 0, 20))
+        pane.GlassSegments.Add(New LineSegment(0, 20, 30, 20))
+        pane.GlassSegments.Add(New LineSegment(30, 20, 30, 0))
+        pane.GlassSegments.Add(New LineSegment(30, 0, 0, 0))
+
+        Dim outline = BillOfMaterials_Glass.GenerateADPFromGlass(pane)
+
+        Assert.Equal({ComponentLocations.Head, ComponentLocations.LeftSide, ComponentLocations.RightSide, ComponentLocations.Sill},
+                     outline.Components.Select(Function(c) c.ComponentLocation).OrderBy(Function(l) l.ToString()).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub AForgentCasementsGlassComesAQuarterCloserToTheNarrowMullPostBesideIt()
         Using database As New LocalDatabase()
             Dim group As New WindowGroup
