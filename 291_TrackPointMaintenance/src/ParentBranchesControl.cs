@@ -73,7 +73,7 @@ namespace TrackPointMaintenance
                     // Inactive rows may have an empty name.
                     if (oDataRow["IsActive"] != DBNull.Value && Convert.ToBoolean(oDataRow["IsActive"]))
                     {
-                        if (oDataRow["Name"] == DBNull.Value || oDataRow["Name"].ToString().Length == 0)
+                        if (oDataRow["Name"] == DBNull.Value || oDataRow["Name"].ToString().Trim().Length == 0)
                         {
                             DataRow oErrorRow = parentBranchErrors.NewRow();
                             oErrorRow["Identifier"] = "<Empty>";
@@ -277,6 +277,7 @@ namespace TrackPointMaintenance
             {
                 oFormViewErrors.ShowDialog();
             }
+            oFormViewErrors.Dispose();
         }
     }
 }
