@@ -81,7 +81,7 @@ namespace TrackPointMaintenance
 						if (Convert.ToInt32(dr["VendorID"]) != 0)
 						{
 							if ((dr["Name"] == DBNull.Value
-								|| dr["Name"].ToString().Length == 0))
+								|| dr["Name"].ToString().Trim().Length == 0))
 							{
 								DataRow drError = vendorErrors.NewRow();
 								drError["Identifier"] = "<Empty>";
