@@ -882,15 +882,16 @@ namespace TrackPointMaintenance
                 {
                     // Combo and check box edits are committed as soon as they change, so the row
                     // is marked changed now. Text cells not in edit mode changed through a paste.
-                    if (dgvItemLocations.CurrentCell.GetType() == typeof (DataGridViewComboBoxCell) ||
-                        dgvItemLocations.CurrentCell.GetType() == typeof (DataGridViewCheckBoxCell))
+                    DataGridViewCell changedCell = dgvItemLocations.Rows[e.RowIndex].Cells[e.ColumnIndex];
+                    if (changedCell.GetType() == typeof (DataGridViewComboBoxCell) ||
+                        changedCell.GetType() == typeof (DataGridViewCheckBoxCell))
                     {
-                        if (dgvItemLocations.CurrentCell.IsInEditMode)
+                        if (changedCell.IsInEditMode)
                         {
                             SharedFunctions.UpdateDataGridRowChanged(dgvItemLocations);
                         }
                     }
-                    else if (dgvItemLocations.CurrentCell.GetType() == typeof(DataGridViewTextBoxCell) && !dgvItemLocations.CurrentCell.IsInEditMode)
+                    else if (changedCell.GetType() == typeof(DataGridViewTextBoxCell) && !changedCell.IsInEditMode)
                     {
                         // Catch pastes:
                         SharedFunctions.UpdateDataGridRowChanged(dgvItemLocations);
@@ -1384,6 +1385,7 @@ namespace TrackPointMaintenance
 
             if (viewErrors.HasData)
                 viewErrors.ShowDialog();
+            viewErrors.Dispose();
         }
 
         /// <summary>
