@@ -621,20 +621,21 @@ namespace TrackPointMaintenance
                     // Combo and check box cells raise value changes while still in edit mode, so
                     // the row is marked changed at that point. Text cells are marked once editing
                     // has ended.
-                    if (dgvParadigmPlusParts.CurrentCell.GetType() == typeof(DataGridViewComboBoxCell)
-                        || dgvParadigmPlusParts.CurrentCell.GetType() == typeof(DataGridViewCheckBoxCell))
+                    DataGridViewCell changedCell = dgvParadigmPlusParts.Rows[e.RowIndex].Cells[e.ColumnIndex];
+                    if (changedCell.GetType() == typeof(DataGridViewComboBoxCell)
+                        || changedCell.GetType() == typeof(DataGridViewCheckBoxCell))
                     {
-                        // Change the edit mode if the current cell is this combobox.
-                        if (dgvParadigmPlusParts.CurrentCell.IsInEditMode)
+                        // Change the edit mode if the changed cell is this combobox.
+                        if (changedCell.IsInEditMode)
                         {
                             SharedFunctions.UpdateDataGridRowChanged(dgvParadigmPlusParts);
                         }
                     }
 
-                    if (dgvParadigmPlusParts.CurrentCell.GetType() == typeof(DataGridViewTextBoxCell)
-                        && !dgvParadigmPlusParts.CurrentCell.IsInEditMode)
+                    if (changedCell.GetType() == typeof(DataGridViewTextBoxCell)
+                        && !changedCell.IsInEditMode)
                     {
-                        // Change the edit mode if the current cell is not edit mode.
+                        // Change the edit mode if the changed cell is not edit mode.
                         SharedFunctions.UpdateDataGridRowChanged(dgvParadigmPlusParts);
                     }
                 }
