@@ -426,14 +426,15 @@ namespace TrackPointMaintenance
 
                 // Combo and check cells count as changed while still in edit mode. Text cells
                 // count as changed only after the edit has been committed.
-                if (dgvUnitsOfMeasure.CurrentCell.GetType() == typeof(DataGridViewComboBoxCell) || dgvUnitsOfMeasure.CurrentCell.GetType() == typeof(DataGridViewCheckBoxCell))
+                DataGridViewCell changedCell = dgvUnitsOfMeasure.Rows[e.RowIndex].Cells[e.ColumnIndex];
+                if (changedCell.GetType() == typeof(DataGridViewComboBoxCell) || changedCell.GetType() == typeof(DataGridViewCheckBoxCell))
                 {
-                    if (dgvUnitsOfMeasure.CurrentCell.IsInEditMode)
+                    if (changedCell.IsInEditMode)
                     {
                         SharedFunctions.UpdateDataGridRowChanged(dgvUnitsOfMeasure);
                     }
                 }
-                else if (dgvUnitsOfMeasure.CurrentCell.GetType() == typeof(DataGridViewTextBoxCell) && !dgvUnitsOfMeasure.CurrentCell.IsInEditMode)
+                else if (changedCell.GetType() == typeof(DataGridViewTextBoxCell) && !changedCell.IsInEditMode)
                 {
                     SharedFunctions.UpdateDataGridRowChanged(dgvUnitsOfMeasure);
                 }
