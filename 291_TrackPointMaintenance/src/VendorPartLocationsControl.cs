@@ -756,14 +756,15 @@ namespace TrackPointMaintenance
                 // Combo box and check box cells commit as soon as they change, so a change made
                 // while in edit mode is counted. Text cells are counted only after their edit
                 // ends.
-                if (dgvVendorPartLocations.CurrentCell.GetType() == typeof(DataGridViewComboBoxCell) || dgvVendorPartLocations.CurrentCell.GetType() == typeof(DataGridViewCheckBoxCell))
+                DataGridViewCell changedCell = dgvVendorPartLocations.Rows[e.RowIndex].Cells[e.ColumnIndex];
+                if (changedCell.GetType() == typeof(DataGridViewComboBoxCell) || changedCell.GetType() == typeof(DataGridViewCheckBoxCell))
                 {
-                    if (dgvVendorPartLocations.CurrentCell.IsInEditMode)
+                    if (changedCell.IsInEditMode)
                     {
                         SharedFunctions.UpdateDataGridRowChanged(dgvVendorPartLocations);
                     }
                 }
-                else if (dgvVendorPartLocations.CurrentCell.GetType() == typeof(DataGridViewTextBoxCell) && !dgvVendorPartLocations.CurrentCell.IsInEditMode)
+                else if (changedCell.GetType() == typeof(DataGridViewTextBoxCell) && !changedCell.IsInEditMode)
                 {
                     SharedFunctions.UpdateDataGridRowChanged(dgvVendorPartLocations);
                 }
