@@ -541,6 +541,23 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void AnAddedVendorPartWithNoItemMasterYetIsReportedInvalid()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["VendorPartLocations"].Columns.Add("VendorPartNumber");
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 5, "V-1");
+            ds.Tables["VendorPartLocations"].Rows.Add(null, 0, 0, "");
+            using (Form form = new Form())
+            using (VendorPartLocationsControl vendorParts = new VendorPartLocationsControl())
+            {
+                Tab(form, vendorParts, () => vendorParts.Initialize(ds, null, false), "dgvVendorPartLocations");
+                DataTable errors;
+
+                Assert.False(vendorParts.ValidateData(out errors));
+            }
+        }
+
+        [Fact]
         public void APartsAvailableDateAfterItsObsoleteDateIsReportedAsSuch()
         {
             DataSet ds = PartsData();

@@ -23,12 +23,12 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         // The client's configuration from BraberenIP.config, with these settings.
-        private EditItemShared Editor(string settings, string security = null)
+        private EditItemShared Editor(string settings, string security = null, ProgrammingPoints points = null)
         {
             Directory.CreateDirectory(m_sFolder);
             File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><settings " + settings + " /></config>");
             var appObject = new clsApplicationObject { User = new clsUser { SecurityXML = security }, AppConfig = new clsApplicationConfiguration(m_sFolder) };
-            return new EditItemShared(appObject, new ProgrammingPoints(), null);
+            return new EditItemShared(appObject, points ?? new ProgrammingPoints(), null);
         }
 
         private static clsLineItemMaster Line(int number, float quantity)
@@ -217,6 +217,22 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.Equal(new[] { 1, 2, 3 }, quote.LineItemMasters.Select(line => line.Number));
             Assert.Equal(new[] { newLines[0].LineItemMasterID, newLines[2].LineItemMasterID }, results.AddedLines);
             Assert.Equal(newLines[2].LineItemMasterID, results.LineToSelect);
+        }
+
+        private class RefusingANewLine : ProgrammingPoints
+        {
+            public clsLineItemMaster Refused;
+            public override bool AfterNewLineItem(clsQuotation oQuote, clsLineItemMaster oNewLIM, clsApplicationObject oAppObject) { return oNewLIM != Refused; }
+        }
+
+        [Fact]
+        public void NewLinesWhoseLastTheCustomersCodeRefuses_SelectTheLastLineAdded()
+        {
+            clsQuotation quote = Quote(Line(1, 1));
+            var newLines = new LineItemMasterList { Line(0, 1), Line(0, 1) };
+
+            Assert.True(Editor("", null, new RefusingANewLine { Refused = newLines[1] }).AfterNewItems(quote, newLines, false, 0, -1, false, 0, out EditItemSharedResults results));
+            Assert.Equal(newLines[0].LineItemMasterID, results.LineToSelect);
         }
 
         [Fact]
