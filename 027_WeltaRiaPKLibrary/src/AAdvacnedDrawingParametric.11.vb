@@ -98,7 +98,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                     Case "SyncingEnabled"
                         If FoundStandardValue.Length > 0 Then SyncingEnabled = CBool(FoundStandardValue)
                     Case "RecalculationMethod"
-                        If FoundStandardValue.Length > 0 Then RecalculationMethod = CType(CInt(FoundStandardValue), RecalculationMethods)
+                        If FoundStandardValue.Length > 0 Then RecalculationMethod = CType([Enum].Parse(GetType(RecalculationMethods), FoundStandardValue), RecalculationMethods)
                     Case "ShapeLookupList"
                         If FoundStandardValue.Length > 0 Then ShapeLookupList = CInt(FoundStandardValue)
                     Case "DrawingSettings" : oDrawingSettings.LoadSerialization(PropertyNode.FirstChild, CheckPKUpdate)

@@ -128,11 +128,13 @@ Public Class DrawingTests
     <Fact>
     Public Sub ASetManagerWithEmptySlotsLaysOutSavesAndLoadsBack()
         Dim cells As New GenericADPSetManager With {.Shape = ExtendedShapes.Rectangle, .Width = 30, .Height = 10, .Count = 2}
+        cells.SetCellADP(0, New GeneralShapeParametric With {.Shape = ExtendedShapes.Rectangle})
 
         cells.Recalculate()
         Dim loaded = DirectCast(AAdvacnedDrawingParametric.GetADPFromSerialization(Reload(cells), False), GenericADPSetManager)
 
         Assert.Equal(2, loaded.Count)
+        Assert.Equal(RecalculationMethods.FromParent, loaded.GetCellADP(0).RecalculationMethod)
         Assert.Null(loaded.GetCellADP(1))
     End Sub
 
