@@ -24,8 +24,7 @@ Public MustInherit Class AHungParametric
         Set(ByVal Value As AAdvacnedDrawingParametric)
             If Not oTopPortion Is Value Then
                 oTopPortion = Value
-                ' Listeners are notified under "TopGlass", not the property name.
-                OnPropertyChanged("TopGlass")
+                OnPropertyChanged("TopPortion")
             End If
         End Set
     End Property
@@ -38,8 +37,7 @@ Public MustInherit Class AHungParametric
         Set(ByVal Value As AAdvacnedDrawingParametric)
             If Not oBottomPortion Is Value Then
                 oBottomPortion = Value
-                ' Listeners are notified under "BottomGlass", not the property name.
-                OnPropertyChanged("BottomGlass")
+                OnPropertyChanged("BottomPortion")
             End If
         End Set
     End Property
@@ -325,7 +323,7 @@ Public Class SingleHungParametric
         Select Case PropertyName
             Case "Operation"
                 ' Compared against the enum member name, the same key SyncToAssignedQuestion uses.
-                If TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
+                If TargetQuestion.CurrentAnswer Is Nothing OrElse TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
         End Select
 
         'if here, then nothing changed
