@@ -112,7 +112,7 @@ Public Class DoubleHungParametric : Inherits AHungParametric
         Select Case PropertyName
             Case "Operation"
                 ' Compares backend name to enum name: a sync is needed whenever they differ.
-                If TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
+                If TargetQuestion.CurrentAnswer Is Nothing OrElse TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
         End Select
 
         Return False
