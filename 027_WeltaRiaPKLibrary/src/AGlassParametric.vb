@@ -602,7 +602,7 @@ Public MustInherit Class AGlassParametric
         MyBase.CopyFromExisting(SourceObject)
         ' The DLO is cloned so the copy does not share it. Grille bars and lites are not copied by
         ' this method.
-        DLO = SourceObject.DLO.Clone()
+        If SourceObject.DLO IsNot Nothing Then DLO = SourceObject.DLO.Clone()
 
     End Sub
 
