@@ -170,6 +170,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
         Dim dt As DataTable = Nothing
 
         Me.FillAttributeDataset(sqlStatement, dt)
+        If dt Is Nothing Then Return strReturn
         For Each r In dt.Rows
             If Not r Is Nothing Then
                 ' This returns the named column of the first non-null row, or an empty string
