@@ -206,6 +206,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         Dim oDt As DataTable = Nothing
 
         FillAttributeDataset(sqlStatement, oDt)
+        If oDt Is Nothing Then Return sReturnValue
 
         ' This returns the WhichAttr column of the first row only. With zero rows the result is
         ' "".
