@@ -464,7 +464,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
         ' A value that does not parse as a Double returns 0, the same result as a real zero.
         ' Parsing uses the current culture.
-        If (Double.TryParse(part.Instructions(instruction).Value, val)) Then
+        If part.Instructions(instruction) IsNot Nothing AndAlso Double.TryParse(part.Instructions(instruction).Value, val) Then
             Return val
         End If
 
