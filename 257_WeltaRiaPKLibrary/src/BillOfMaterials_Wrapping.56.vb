@@ -256,6 +256,7 @@ Partial Public Class BillOfMaterials_Wrapping
     Dim sReturn As String = ""
     Dim dt As DataTable = Nothing
     FillAttributeDataset(sqlStatement, dt)
+    If dt Is Nothing Then Return sReturn
     For Each dRow As DataRow In dt.Rows
       If Not (dRow Is Nothing) Then
         If Not IsDBNull(dRow(WhichAttr)) Then sReturn = dRow(WhichAttr)
