@@ -454,6 +454,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim oDT As DataTable = Nothing
 
         FillAttributeDataset(sqlStatement, oDT)
+        If oDT Is Nothing Then Return sRetCode
 
         ' Returns the named column of the first non-null row. No rows gives "".
         For Each oDR As DataRow In oDT.Rows
