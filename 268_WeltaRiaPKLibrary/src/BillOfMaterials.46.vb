@@ -334,6 +334,7 @@ Partial Public Class BillOfMaterials
         Dim ResultVal As String = ""
 
         FillAttributeDataset(sqlStatement, oDT)
+        If oDT Is Nothing Then Return ResultVal
 
         For Each r As DataRow In oDT.Rows
             If Not (r Is Nothing) Then
