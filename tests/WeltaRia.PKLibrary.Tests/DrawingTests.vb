@@ -177,4 +177,12 @@ Public Class DrawingTests
         Return document.DocumentElement
     End Function
 
+    <Fact>
+    Public Sub AHalfRoundDrawnFromItsShapeIsKnownAgainAsAHalfRound()
+        Dim shape As New GeneralShapeParametric With {.Shape = ExtendedShapes.HalfRound, .Width = 20, .Height = 10, .Radius = 10}
+        shape.GenerateComponentsFromShape()
+
+        Assert.Contains(ExtendedShapes.HalfRound, TwoDimensionalShapeMetadata.GenerateMetadataInformation(shape).GetMatchedStandardExtendedShapes())
+    End Sub
+
 End Class

@@ -50,6 +50,8 @@ Public Class RatingFilterTests
         Dim tint As New Question With {.BackendName = "Tint", .QuestionType = QuestionTypes.LIST}
 
         Assert.True(RatingHelperRoutines.IsRatingRequirementApplied(Nothing, rule, Requirement("Thickness", "0.75"), thickness))
+        thickness.CurrentFloatValue = 2.1F
+        Assert.True(RatingHelperRoutines.IsRatingRequirementApplied(Nothing, rule, Requirement("Thickness", "2.1"), thickness))
         Assert.False(RatingHelperRoutines.IsRatingRequirementApplied(Nothing, rule, Requirement("Coating", "low-e"), coating))
         ' A list question with no answer chosen never matches; with one, its backend name must.
         Assert.False(RatingHelperRoutines.IsRatingRequirementApplied(Nothing, rule, Requirement("Tint", "Bronze"), tint))

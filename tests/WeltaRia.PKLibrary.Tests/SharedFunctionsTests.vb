@@ -157,6 +157,7 @@ Public Class SharedFunctionsTests
 
         Assert.Equal(New String() {"Frame Width", "Frame Height"}, standard.Dimensions.Select(Function(d) d.BackendName).ToArray())
         Assert.Equal(New String() {"Glass Width", "Glass Height"}, subUnit.Dimensions.Select(Function(d) d.BackendName).ToArray())
+        Assert.Equal(New Single() {20, 30}, standard.Dimensions.Select(Function(d) d.Value).ToArray())
         Assert.Equal("Colors", standard.QuestionGroups(0).Name)
         Assert.Equal("WHITE", color.CurrentAnswer.BackendName)
         Assert.Same(standard.GetGrilleApp(5), standard.Grilleapp)
