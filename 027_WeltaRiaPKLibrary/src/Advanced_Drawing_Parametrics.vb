@@ -515,12 +515,13 @@ Public Class StandardFrameParametric
         End Get
         Set(ByVal value As GeneralShapeParametric)
             ' An existing inside component is replaced, but none is created when it is absent;
-            ' use InsideFrameComponent for that. In either case the value's properties are
-            ' copied into this frame.
+            ' use InsideFrameComponent for that. Otherwise the value's properties are copied
+            ' into this frame.
             If Not IsNothing(oInsideFrameComponent) Then
                 oInsideFrameComponent = value
+            Else
+                MyBase.CopyFromExisting(value)
             End If
-            MyBase.CopyFromExisting(value)
         End Set
     End Property
     Public Property InsideFrameComponent() As GeneralShapeParametric
