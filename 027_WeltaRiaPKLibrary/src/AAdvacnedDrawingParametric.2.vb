@@ -148,7 +148,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' any derived constructor run, so the specifications object must not read derived-class state
     ''' while it is being built.
     ''' </summary>
-    Protected oCalculationSpecifications As StandardCalculationSpecifications = New StandardCalculationSpecifications(Me)
+    Protected oCalculationSpecifications As ACalculationSpecification = New StandardCalculationSpecifications(Me)
 
     Protected bDrawChildrenParametrics As Boolean = False
 

@@ -171,6 +171,15 @@ Public Class DrawingTests
         Assert.Equal((8.0, 8.0), (Math.Round(carved.Width, 3), Math.Round(carved.Height, 3)))
     End Sub
 
+    <Fact>
+    Public Sub AStileAndRailDoorKeepsOneSlabPerSlabCountAndAnInterlockBetweenEach()
+        Dim door As New StileAndRailDoor With {.SlabCount = 3}
+
+        door.SlabCount = 1
+
+        Assert.Equal((1, 0), (door.Slabs.Count, door.Interlocks.Count))
+    End Sub
+
     Private Shared Function Reload(ByVal shape As AAdvacnedDrawingParametric) As Xml.XmlNode
         Dim document As New Xml.XmlDocument
         document.LoadXml(shape.GetSerialization(False, False))
