@@ -1542,6 +1542,7 @@ Public Class RadiusComponent
             EndAngle = SourceRadComp.EndAngle
             Color = SourceRadComp.Color
             KeepColorWhenSelected = SourceRadComp.KeepColorWhenSelected
+            Return True
         End If
     End Function
 #Region "Drag Point Updates"
