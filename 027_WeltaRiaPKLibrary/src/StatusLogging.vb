@@ -76,7 +76,7 @@ Public Class StatusLogging
         FinalMessage &= SourceException.Message & vbCrLf & SourceException.StackTrace
 
         If Not IsNothing(SourceException.InnerException) Then
-            FinalMessage &= SharedLibrary.IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
+            FinalMessage &= vbCrLf & SharedLibrary.IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
         End If
 
         Return FinalMessage
