@@ -126,7 +126,6 @@ Partial Public Class BillOfMaterials_Screens
         Transom_GWidth1 = 0
         Transom_GWidth2 = 0
         Transom_GWidth3 = 0
-        Meeting_GHeight1 = oWindow.glass(1).Height
         Meeting_GHeight2 = 0
         ' Every lookup part below is tagged with this frame sequence code.
         Dim FrameSequenceCode As String = CSSharedFunctions.CustomString("ReturnProductSequenceCodeFrame", oWindow.ParentCommon, oWindow)
