@@ -149,9 +149,7 @@ Partial Public Class BillOfMaterials_Screens
                         ' The track kit part gets its own list: Screen Location plus one pair
                         ' of cut width and height instructions.
                         Dim oTrackKitList As New CommonLibrary.MultilevelBomInstructionList
-                        For Each oLocationInstruction As CommonLibrary.MultilevelBomInstruction In oTempList
-                            oTrackKitList.Add(oLocationInstruction)
-                        Next
+                        oTrackKitList.AddRange(oTempList)
                         oTempList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Width", CStr(dScreenWidth)))
                         oTempList.Add(New CommonLibrary.MultilevelBomInstruction("Screen Cut Height", CStr(dScreenHeight)))
                         CreatePartByLookup(oAssembly, "Screen", "BSCFD", "", strScreenProduct, 1, strScreenDefaultColor, "Screen", strProductSequenceCode, oTempList)
