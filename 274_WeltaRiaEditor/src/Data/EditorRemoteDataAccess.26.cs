@@ -29,12 +29,7 @@ namespace WeltaRiaEditor.Data
       /// when no table ID is given. All queries share pplusConn, and each reader is disposed before
       /// the next command runs.
       /// </summary>
-      private static RuleLookupList GetRuleLookupTablesByType(SqlConnection pplusConn, RuleLookupUseTypes useType, int lookupTableId, int priceBookId)
-      {
-         return GetRuleLookupTablesByType(pplusConn, useType, lookupTableId, priceBookId, true);
-      }
-
-      private static RuleLookupList GetRuleLookupTablesByType(SqlConnection pplusConn, RuleLookupUseTypes useType, int lookupTableId, int priceBookId, bool loadSubLookups)
+      private static RuleLookupList GetRuleLookupTablesByType(SqlConnection pplusConn, RuleLookupUseTypes useType, int lookupTableId, int priceBookId, bool loadSubLookups = true)
       {
          Dictionary<int, RuleLookup> tableIdToTable = GetRuleLookupTables(pplusConn, useType, lookupTableId, priceBookId);
 
