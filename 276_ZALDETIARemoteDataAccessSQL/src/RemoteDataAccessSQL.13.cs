@@ -397,6 +397,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
             SaveLineItemTouchTimes(oLI, pplusConn, trans);
             SaveLineItemWarranties(oLI, pplusConn, trans);
             SaveLineLevelInstallationCharges(oLI.LineItemID, oLI.InstallationCharges, false, Guid.Empty, "", Guid.Empty, pplusConn, trans);
+            // The line item save clears its charges here, as the inner save did before it left that to its public entry point.
+            foreach (TormeVex.Quotation.Charge oChg in oLI.InstallationCharges)
+            {
+                oChg.Dirty = false;
+            }
             SaveLineItemRetentions(oLI, pplusConn, trans);
             SaveLineItemHeldItems(oLI, pplusConn, trans);
             SaveLineItemTwoStepCompanyDiscounts(oLI, pplusConn, trans);
