@@ -1722,9 +1722,9 @@ Public MustInherit Class AADPGridManager
             ' Rows no higher than 0.001 are not placed, but Y still advances by their height.
             If dCurrentRowCalcHeight > 0.001 Then
                 For lCurrentColumnIndex As Integer = 0 To Me.ColumnCount - 1
+                    Dim dCurrentColumnCalcWidth As Double = Me.GetColumnCalculatedWidth(Me.ColumnDefinitions(lCurrentColumnIndex))
                     If Me.Cells(lCurrentRowIndex, lCurrentColumnIndex) IsNot Nothing Then
                         Dim oADPSearcher As New GeneralShapeParametric()
-                        Dim dCurrentColumnCalcWidth As Double = Me.GetColumnCalculatedWidth(Me.ColumnDefinitions(lCurrentColumnIndex))
                         ' X moves past a column only when the column is wider than 0.001,
                         ' whether or not the cell is set.
                         If dCurrentColumnCalcWidth > 0.001 Then
@@ -1760,9 +1760,8 @@ Public MustInherit Class AADPGridManager
                             If Double.IsNaN(Me.CellHeightDeltas(lCurrentRowIndex, lCurrentColumnIndex)) Then Me.CellHeightDeltas(lCurrentRowIndex, lCurrentColumnIndex) = 1
                             dCurrentX += dCurrentColumnCalcWidth
                         End If
-                    Else
-                        Dim dEmptyColumnCalcWidth As Double = Me.GetColumnCalculatedWidth(Me.ColumnDefinitions(lCurrentColumnIndex))
-                        If dEmptyColumnCalcWidth > 0.001 Then dCurrentX += dEmptyColumnCalcWidth
+                    ElseIf dCurrentColumnCalcWidth > 0.001 Then
+                        dCurrentX += dCurrentColumnCalcWidth
                     End If
                 Next lCurrentColumnIndex
             End If
