@@ -418,7 +418,6 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     Public Overridable Function AttemptSyncFromAssignedOnDimensionChanged(ByVal ChangedDimension As Dimension) As Boolean
 
         Dim Handled As Boolean = False
-        Dim KVP As KeyValuePair(Of String, Dimension) = Nothing
 
         'Find the dimension associated with the one that was changed.
         For Each dim1 In PropertyToDimension
@@ -427,8 +426,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             ' the mapped one, is what gets passed on.
             If dim1.Value.BackendName = ChangedDimension.BackendName AndAlso IsSyncRequiredForDimension(dim1.Key, ChangedDimension) Then
                 Handled = True
-                KVP = dim1
-                Me.SyncFromAssignedOnDimensionChanged(KVP.Key, ChangedDimension)
+                Me.SyncFromAssignedOnDimensionChanged(dim1.Key, ChangedDimension)
             End If
         Next
 
@@ -459,7 +457,6 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     Public Overridable Function AttemptSyncFromAssignedOnQuestionChanged(ByVal ChangedQuestion As Question) As Boolean
 
         Dim Handled As Boolean = False
-        Dim KVP As KeyValuePair(Of String, Question) = Nothing
 
         'Find the Question associated with the one that was changed.
         For Each que1 In PropertyToQuestion
@@ -467,8 +464,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             ' BackendName is synced when it needs a sync. The changed instance is passed on.
             If que1.Value.BackendName = ChangedQuestion.BackendName AndAlso IsSyncRequiredForQuestion(que1.Key, ChangedQuestion) Then
                 Handled = True
-                KVP = que1
-                Me.SyncFromAssignedOnQuestionChanged(KVP.Key, ChangedQuestion)
+                Me.SyncFromAssignedOnQuestionChanged(que1.Key, ChangedQuestion)
             End If
         Next
 
