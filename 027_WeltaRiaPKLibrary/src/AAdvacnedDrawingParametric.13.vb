@@ -346,8 +346,6 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
 
         Dim CarvedObject As AAdvacnedDrawingParametric = Me.Clone
-        CarvedObject.Components.Clear()
-        CarvedObject.Components.AddRange(CType(Me.Clone, AAdvacnedDrawingParametric).Components)
         For Each item In CompairParametrics
             ' A single shape binds to the one-shape overload rather than this ParamArray form, so
             ' this call does not recurse.
