@@ -267,11 +267,7 @@ Partial Public Class SharedLibrary
                         ' than 0.03125 either way. Such lines become Vertical whichever way they run in Y.
                         ' Other orientations stay as given.
                         If (CompSegs(i).LineSeg.StartX + 0.03125 > CompSegs(i).LineSeg.EndX) And (CompSegs(i).LineSeg.StartX - 0.03125 < CompSegs(i).LineSeg.EndX) Then
-                            If CompSegs(i).LineSeg.StartY < CompSegs(i).LineSeg.EndY Then
-                                CompSegs(i).Orientation = Orientation.Vertical
-                            Else
-                                CompSegs(i).Orientation = Orientation.Vertical
-                            End If
+                            CompSegs(i).Orientation = Orientation.Vertical
                         End If
                     End If
                 End If
