@@ -331,9 +331,9 @@ Public Class GridLayoutParametric
                     'Check if this is a previous GridItemParametric
                     If Not IsNothing(oPreviousGridItems) _
                     AndAlso (irowcount <= UBound(oPreviousGridItems, 1) And icolumncount <= UBound(oPreviousGridItems, 2)) Then
-                        ' An item inside the old bounds is reused with its hold flags, and its
-                        ' position and size are set again below. Items outside the new bounds
-                        ' are dropped from the array without being disposed.
+                        ' An item inside the old bounds is reused with its hold flags, and
+                        ' PositionGridItems below sets its position and size as for a new one.
+                        ' Items outside the new bounds are dropped without being disposed.
                         oGridItems(irowcount, icolumncount) = oPreviousGridItems(irowcount, icolumncount)
                     Else
                         'Create a new GridItemParamtric
@@ -342,22 +342,6 @@ Public Class GridLayoutParametric
                         .Column = icolumncount + 1,
                         .Shape = ExtendedShapes.Rectangle,
                         .StartX = StartX}
-
-
-                        'Set its size
-                        For iICount2 As Integer = 0 To icolumncount - 1
-                            ' Example: Width 200 and four columns give proportions of 0.25, so
-                            ' the item in column 3 starts 200 * 0.25 * 2 = 100 right of StartX
-                            ' and is 50 wide.
-                            oGIP.StartX += (Width * oColumnProportions(iICount2))
-                        Next
-                        oGIP.StartY = StartY
-                        For iICount2 As Integer = 0 To irowcount - 1
-                            oGIP.StartY += (Height * oRowProportions(iICount2))
-                        Next
-
-                        oGIP.Width = Width * oColumnProportions(icolumncount)
-                        oGIP.Height = Height * oRowProportions(irowcount)
 
                         oGridItems(irowcount, icolumncount) = oGIP
                     End If
@@ -371,19 +355,24 @@ Public Class GridLayoutParametric
     ''' Sets the position and size of each GridItem from the current proportions
     ''' </summary>
     Private Sub PositionGridItems()
-        For iRow As Integer = 0 To UBound(oGridItems, 1)
-            For iColumn As Integer = 0 To UBound(oGridItems, 2)
-                Dim oGIP As GridItemParametric = oGridItems(iRow, iColumn)
+        For irowcount As Integer = 0 To UBound(oGridItems, 1)
+            For icolumncount As Integer = 0 To UBound(oGridItems, 2)
+                Dim oGIP As GridItemParametric = oGridItems(irowcount, icolumncount)
                 oGIP.StartX = StartX
-                For iICount As Integer = 0 To iColumn - 1
-                    oGIP.StartX += (Width * oColumnProportions(iICount))
+                'Set its size
+                For iICount2 As Integer = 0 To icolumncount - 1
+                    ' Example: Width 200 and four columns give proportions of 0.25, so
+                    ' the item in column 3 starts 200 * 0.25 * 2 = 100 right of StartX
+                    ' and is 50 wide.
+                    oGIP.StartX += (Width * oColumnProportions(iICount2))
                 Next
                 oGIP.StartY = StartY
-                For iICount As Integer = 0 To iRow - 1
-                    oGIP.StartY += (Height * oRowProportions(iICount))
+                For iICount2 As Integer = 0 To irowcount - 1
+                    oGIP.StartY += (Height * oRowProportions(iICount2))
                 Next
-                oGIP.Width = Width * oColumnProportions(iColumn)
-                oGIP.Height = Height * oRowProportions(iRow)
+
+                oGIP.Width = Width * oColumnProportions(icolumncount)
+                oGIP.Height = Height * oRowProportions(irowcount)
             Next
         Next
     End Sub
