@@ -4235,9 +4235,6 @@ namespace ZALDETIA.SchedulerNET
             #region IxraRa
             int i;
             IViewTag oTag;
-                        
-            //Reserve lock
-            LockInfo oLock;
             
             #endregion IxraRa
 
@@ -4249,19 +4246,7 @@ namespace ZALDETIA.SchedulerNET
                 {
                     oTag = (IViewTag)alItemsToRemoveSourceList[i];
 
-                    //requests a lock in order to open a master record for editting 
-                    oLock = IxraRa.RequestLock(this.m_oConfig,
-                        m_clsAppObject.User.UserID.ToString(), "CalnoVio",
-                        MasterTables.AssemblySequences, oTag.SequenceID,
-                        false, true, m_oConfig.UseFENMEROSchema);
-
-                    if (oLock != null
-                        && oLock.LockID != Guid.Empty.ToString()
-                        && oLock.LockID != "0")
-                    {
-                        alAllLock.Add(oLock);
-                    }
-                    else
+                    if (!RequestSequenceLock(oTag, alAllLock))
                     {
                         //Remove item from current selection and ignore it
                         items.Remove(alItemsToRemoveSourceList[i]);
@@ -4293,21 +4278,7 @@ namespace ZALDETIA.SchedulerNET
                                 break;
                             }
                         }
-                        if (bLocked)
-                            continue;
-
-                        oLock = IxraRa.RequestLock(this.m_oConfig,
-                            m_clsAppObject.User.UserID.ToString(), "CalnoVio",
-                            MasterTables.AssemblySequences, oTag.SequenceID,
-                            false, true, m_oConfig.UseFENMEROSchema);
-
-                        if (oLock != null
-                            && oLock.LockID != Guid.Empty.ToString()
-                            && oLock.LockID != "0")
-                        {
-                            alAllLock.Add(oLock);
-                        }
-                        else
+                        if (!bLocked && !RequestSequenceLock(oTag, alAllLock))
                         {
                             items.RemoveAt(i);
                         }
@@ -4381,6 +4352,27 @@ namespace ZALDETIA.SchedulerNET
                 Cursor = Cursors.Default;
             }
         }		
+
+        /// <summary>
+        /// Reserves the tag's assembly sequence; a granted lock is added to alAllLock.
+        /// </summary>
+        private bool RequestSequenceLock(IViewTag oTag, ArrayList alAllLock)
+        {
+            //requests a lock in order to open a master record for editting 
+            LockInfo oLock = IxraRa.RequestLock(this.m_oConfig,
+                m_clsAppObject.User.UserID.ToString(), "CalnoVio",
+                MasterTables.AssemblySequences, oTag.SequenceID,
+                false, true, m_oConfig.UseFENMEROSchema);
+
+            if (oLock != null
+                && oLock.LockID != Guid.Empty.ToString()
+                && oLock.LockID != "0")
+            {
+                alAllLock.Add(oLock);
+                return true;
+            }
+            return false;
+        }
         
         #endregion Release
 
