@@ -557,11 +557,6 @@ namespace ZALDETIA.SchedulerNET
 			return defaultRawKind;
 		}
 		#region Thread Functions
-		private void PrintReportWithoutCreatingDataThread()
-		{
-			PrintReportWithoutCreatingDataThread(m_oCurrentReport, m_oPrinterSettings);
-		}
-
 		private void PrintReportWithoutCreatingDataThread(IActiveReport oReport, PrinterSettings oPrinterSettings)
 		{
 			// In the foreground an empty file name shows a warning, but printing is still
@@ -573,11 +568,6 @@ namespace ZALDETIA.SchedulerNET
 
 			ReportingShared.PrintReport(oReport.DataSourceFileName, oReport.Name, oReport.Definition, oReport.RecordSetPattern, new System.Collections.ArrayList(), oPrinterSettings, RunPrintInBackground, oReport.ReportPrinterSettings, oReport.ReportPageSettings, oReport.LayoutType, oReport.ScriptReferences, m_oDataAccess);
 
-		}
-
-		private void PrintReportWithoutCreatingDataThreadWithDataSourcePath()
-		{
-			PrintReportWithoutCreatingDataThreadWithDataSourcePath(m_oCurrentReport, m_oPrinterSettings);
 		}
 
 		private void PrintReportWithoutCreatingDataThreadWithDataSourcePath(IActiveReport oReport, PrinterSettings oPrinterSettings)
