@@ -316,13 +316,6 @@ namespace ZALDETIA.WinControls.Component
 		{
 			base.OnDragDrop (e);
 
-			Point clientLocation = new Point();
-			clientLocation.X = (TopLevelControl.Bounds.Width-TopLevelControl.ClientRectangle.Width)/2
-					   + TopLevelControl.Bounds.X;
-
-			clientLocation.Y = TopLevelControl.Bounds.Height
-				- TopLevelControl.ClientRectangle.Height + TopLevelControl.Bounds.Y;
-
 			// e.X and e.Y arrive in screen coordinates. PointToClient converts them to a Y
 			// relative to the cell.
 			int y = this.PointToClient(new Point(e.X, e.Y)).Y;
