@@ -205,7 +205,7 @@ namespace ZALDETIA.SchedulerNET
             return null;
         }
 
-        private static string AddSuffixBeforeExtension(string sPath, string sExtension, string sSuffix)
+        internal static string AddSuffixBeforeExtension(string sPath, string sExtension, string sSuffix)
         {
             if (sExtension.Length == 0)
             {

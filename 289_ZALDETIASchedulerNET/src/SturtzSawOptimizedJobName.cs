@@ -198,15 +198,6 @@ namespace ZALDETIA.SchedulerNET
             return null;
         }
 
-        private static string AddSuffixBeforeExtension(string sPath, string sExtension, string sSuffix)
-        {
-            if (sExtension.Length == 0)
-            {
-                return sPath + sSuffix;
-            }
-            return sPath.Replace(sExtension, sSuffix + sExtension);
-        }
-
         public bool CreateOutputFile(int WorkOrderID, string AssemblySequenceIDs)
         {
             throw new NotImplementedException("CreateOutputFile(int WorkOrderID, string AssemblySequenceIDs) is not implemented by this integration.");
@@ -256,18 +247,18 @@ namespace ZALDETIA.SchedulerNET
                         string sOutputPath2 = string.Empty;
                         if (makeNode != null && makeNode.InnerText != string.Empty)
                         {
-                            sOutputPath1 = AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + makeNode.InnerText);
+                            sOutputPath1 = SturtzSawOptimized.AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + makeNode.InnerText);
                             if (sDefaultPath2.Length > 0)
                             {
-                                sOutputPath2 = AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + makeNode.InnerText);
+                                sOutputPath2 = SturtzSawOptimized.AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + makeNode.InnerText);
                             }
                         }
                         else
                         {
-                            sOutputPath1 = AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + i);
+                            sOutputPath1 = SturtzSawOptimized.AddSuffixBeforeExtension(sDefaultPath1, path.Extension, "_" + i);
                             if (sDefaultPath2.Length > 0)
                             {
-                                sOutputPath2 = AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + i);
+                                sOutputPath2 = SturtzSawOptimized.AddSuffixBeforeExtension(sDefaultPath2, path.Extension, "_" + i);
                             }
                         }
                         CreateMaterialCutListFile(sOutputPath1, node.SelectNodes("MaterialCutList"));
