@@ -11,21 +11,23 @@ namespace TrackPointMaintenance
         /// <param name="w">The calling XML container</param>
         public string GetXml(XmlWriter w)
         {
-            w.WriteStartElement("ChangeRecord");
-            w.WriteElementString("OldValue", OldValue);
-            w.WriteElementString("NewValue", NewValue);
-            w.WriteEndElement();
+            WriteRecord(w);
 
             var sb = new StringBuilder();
             using (XmlWriter xw = XmlWriter.Create(sb, new XmlWriterSettings { OmitXmlDeclaration = true, ConformanceLevel = ConformanceLevel.Fragment }))
             {
-                xw.WriteStartElement("ChangeRecord");
-                xw.WriteElementString("OldValue", OldValue);
-                xw.WriteElementString("NewValue", NewValue);
-                xw.WriteEndElement();
+                WriteRecord(xw);
             }
 
             return sb.ToString();
+        }
+
+        private void WriteRecord(XmlWriter w)
+        {
+            w.WriteStartElement("ChangeRecord");
+            w.WriteElementString("OldValue", OldValue);
+            w.WriteElementString("NewValue", NewValue);
+            w.WriteEndElement();
         }
 
         public ChangeRecord()
