@@ -158,7 +158,7 @@ Public Class GP1311
         If Is4500Fixed And Grilleapp.GAI = 15 Then
             SourceGlass.Questions("Number of Radius Bars").HideAllAnswers()
             SourceGlass.Questions("Number of Radius Bars").Answers("0").Visible = True
-            GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Grille Division Type"))
+            GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Number of Radius Bars"))
         End If
         Call MyBase.GrillePatternQuestionFiltering(SourceGlass)
 
@@ -174,7 +174,7 @@ Public Class GP1311
         If Is4500Fixed And Grilleapp.GAI = 15 Then
             SourceGlass.Questions("Number of Radius Bars").HideAllAnswers()
             SourceGlass.Questions("Number of Radius Bars").Answers("0").Visible = True
-            GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Grille Division Type"))
+            GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Number of Radius Bars"))
         End If
         
         'Hub Type
