@@ -43,8 +43,10 @@ Public MustInherit Class PatternLibrary
             End If
         End If
 
-        oG.Questions("Bring Horizontal Bars Through").DisplayName = "Align Horizontal Bars"
-        oG.Questions("Bring Vertical Bars Through").DisplayName = "Align Vertical Bars"
+        oQuestion = oG.Questions("Bring Horizontal Bars Through")
+        If Not oQuestion Is Nothing Then oQuestion.DisplayName = "Align Horizontal Bars"
+        oQuestion = oG.Questions("Bring Vertical Bars Through")
+        If Not oQuestion Is Nothing Then oQuestion.DisplayName = "Align Vertical Bars"
 
         oQuestion = oG.Questions("Number of Lites") ' it is a hidden question
         If Not oQuestion Is Nothing Then
