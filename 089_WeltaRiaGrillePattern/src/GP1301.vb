@@ -564,7 +564,7 @@ Public Class GP1301
           Second(1) = Replace(Second(1), "H", "")
         End If
         If IsNumeric(Second(0)) Then iStdNumWide = CType(Second(0), Single)
-        If IsNumeric(Second(1)) Then iStdNumHigh = CType(Second(1), Single)
+        If UBound(Second) > 0 AndAlso IsNumeric(Second(1)) Then iStdNumHigh = CType(Second(1), Single)
       End If
     Else
       ' Each Select Case takes the first Case Is <= that matches, so a size exactly on a bound
@@ -1210,7 +1210,7 @@ Public Class GP1301
           Second(1) = Replace(Second(1), "H", "")
         End If
         If IsNumeric(Second(0)) Then iStdNumWide = CType(Second(0), Single)
-        If IsNumeric(Second(1)) Then iStdNumHigh = CType(Second(1), Single)
+        If UBound(Second) > 0 AndAlso IsNumeric(Second(1)) Then iStdNumHigh = CType(Second(1), Single)
       End If
     ElseIf SourceGlass.GlassShape = WindowTypes.Circle Then
       iStdNumWide = 3
