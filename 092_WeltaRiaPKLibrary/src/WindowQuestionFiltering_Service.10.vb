@@ -352,7 +352,7 @@ Partial Public Class WindowQuestionFiltering_Service
             If (sUnitType <> "Glass Only") And (sUnitType <> "Screen Only") And (sUnitType <> "Component Part Kit") And (sUnitType <> "Parts") And (sUnitType <> "Parts Only") Then
                 ' GROUP5 is only ever added together with GROUP4. A Performance Divided Lites
                 ' unit that reaches it also gets GROUP13 below.
-                If ((sExteriorCoating = "Yes") Or (sInteriorFinish = "Yes")) And (Not sExteriorCasingAccessoriess.Contains("Custom")) Then
+                If ((sExteriorCoating = "Yes") Or (sInteriorFinish = "Interior Laminate")) And (Not sExteriorCasingAccessoriess.Contains("Custom")) Then
                     sFinalGrouping = sFinalGrouping & "GROUP4,"
                     If sGrilleAppType = "Performance Divided Lites" Then sFinalGrouping = sFinalGrouping & "GROUP5,"
                 End If
