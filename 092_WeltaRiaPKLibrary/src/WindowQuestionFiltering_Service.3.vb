@@ -266,6 +266,8 @@ Partial Public Class WindowQuestionFiltering_Service
                                If bPartsDoorHinges = False Then oAnswer.Visible = False
                            Case "Door Strikes"
                                If bPartsDoorStrikes = False Then oAnswer.Visible = False
+                           Case "Door Locking Hardware"
+                               If bPartsDoorLockingHardware = False Then oAnswer.Visible = False
                            Case "Window Operating Hardware"
                                If bPartsWindowOperatingHardware = False Then oAnswer.Visible = False
                            Case "Door Weatherstrip"
