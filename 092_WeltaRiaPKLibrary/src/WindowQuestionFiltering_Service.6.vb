@@ -91,6 +91,7 @@ Partial Public Class WindowQuestionFiltering_Service
         ValidateCurrentQuestion(oWoodPartsNotesQuestion, Nothing)
         ValidateCurrentQuestion(oAccessoriesNotesQuestion, Nothing)
         ValidateCurrentQuestion(oPaintNotesQuestion, Nothing)
+        ValidateCurrentQuestion(oHardwareNotesQuestion, Nothing)
         ValidateCurrentQuestion(oSpecialsNotesQuestion, Nothing)
         ValidateCurrentQuestion(oShippingNotesQuestion, Nothing)
         ValidateCurrentQuestion(oNoteToPurchasingQuestion, Nothing)
