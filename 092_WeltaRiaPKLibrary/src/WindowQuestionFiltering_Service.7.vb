@@ -61,7 +61,7 @@ Partial Public Class WindowQuestionFiltering_Service
 
                 If Not bHasPrevious Then
                     intWIDs += 1
-                    replacementWIDs.AddRange(smgReplacement.WIDs)
+                    replacementWIDs.AddRange(smgRoot.WIDs)
                 End If
 
                 ' For Which Mull Group must hold whole-number text here, since CInt raises an
