@@ -120,8 +120,8 @@ Partial Public Class WindowQuestionFiltering_Service
                     WList.AddRange(SMG.WIDs)
                 End If
 
-                ' After the match, later groups that were already counted keep the same count and
-                ' are checked again. Each pass only hides answers and never shows them.
+                ' The loop stops after the first match, so later groups that were already counted
+                ' are not checked again. Each pass only hides answers and never shows them.
                 If UnitCount = CInt(strUnitType) Then
                     ' An answer stays visible if at least one window of the sub mull group accepts
                     ' it.
@@ -137,6 +137,7 @@ Partial Public Class WindowQuestionFiltering_Service
                             oA.Visible = False
                         End If
                     Next
+                    bDone = True
                 End If
                 If bDone Then Exit For
 
