@@ -158,12 +158,12 @@ Partial Public Class WindowQuestionFiltering_Service
 		If oPanelAutomationDelivery Is Nothing Then Return
 
 
-		' Every question in the group is hidden on each pass whatever the answer. Below, this
-		' method only sets values.
+		' Every question in the group is hidden first on each pass. On "Yes" they are shown
+		' again below.
 		oPanelAutomationDelivery.HideAllQuestions()
 		Dim sAsk_Delivery As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Panel Automation", True, "")
 		If sAsk_Delivery = "Yes" Then 'Default case
-			oPanelAutomationDelivery.HideAllQuestions()
+			oPanelAutomationDelivery.Questions.ShowAllQuestions()
 			Dim OkToUseQuoteAddress As Boolean = True
 			' 1. When the user select "YES" that indicates the user wants to change the default address to whatever address he provides.
 			' 2. The default address is the one from the quote
