@@ -8,6 +8,8 @@ Imports WeltaRia.Drawing
 Partial Public Class PkTransformLogic
     Inherits GeneratedScript_TransformLogic
 
+    Private m_LinkedSelections As New System.Collections.Generic.HashSet(Of String)
+
 
     Public Overrides Sub BeforeWindowQuestionChangeLogic(ByVal NewQuestion As WeltaRia.Question, ByVal OldQuestion As WeltaRia.Question, ByVal window As WeltaRia.AWindow)
         MyBase.BeforeWindowQuestionChangeLogic(NewQuestion, OldQuestion, window)
@@ -39,11 +41,19 @@ Partial Public Class PkTransformLogic
                 If Not window.QuestionGroups.Item(CompName).Questions.Item(QuestionName).Answers.Item(AnswerFullPath) Is Nothing Then
                     ' A linked answer is applied only while it is visible.
                     If True = window.QuestionGroups.Item(CompName).Questions.Item(QuestionName).Answers.Item(AnswerFullPath).Visible Then
-                        window.QuestionGroups.Item(CompName).Questions.Item(QuestionName).CurrentAnswer = window.QuestionGroups.Item(CompName).Questions.Item(QuestionName).Answers.Item(AnswerFullPath)
-                        ' The target question is passed as both new and old, so its own linked
-                        ' selection is followed in turn; each hop recurses.
-                        Call Me.BeforeWindowQuestionChangeLogic(window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window)
-                        Call Me.AfterWindowQuestionChangeLogic(window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window)
+                        Dim strLinkKey As String = CompName & "::" & QuestionName & "::" & AnswerFullPath
+                        If m_LinkedSelections.Contains(strLinkKey) Then Exit Sub
+                        Dim blnOuterLink As Boolean = (m_LinkedSelections.Count = 0)
+                        m_LinkedSelections.Add(strLinkKey)
+                        Try
+                            window.QuestionGroups.Item(CompName).Questions.Item(QuestionName).CurrentAnswer = window.QuestionGroups.Item(CompName).Questions.Item(QuestionName).Answers.Item(AnswerFullPath)
+                            ' The target question is passed as both new and old, so its own linked
+                            ' selection is followed in turn; each hop recurses.
+                            Call Me.BeforeWindowQuestionChangeLogic(window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window)
+                            Call Me.AfterWindowQuestionChangeLogic(window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window.QuestionGroups.Item(CompName).Questions.Item(QuestionName), window)
+                        Finally
+                            If blnOuterLink Then m_LinkedSelections.Clear()
+                        End Try
                     End If
                 End If
             End If
