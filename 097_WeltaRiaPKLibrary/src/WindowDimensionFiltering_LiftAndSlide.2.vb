@@ -57,7 +57,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
                     Case "MTG_STAT_END", "SGLWD_STAT"
                         returnValue = CSConnectorTypes.FemaleCentermeet
                 End Select
-            ElseIf ((strHand = "AAAA" Or strHand = "RAAL") Or strPanelHand = "A") Or ((strPanelHand = "A") And fPanelCount = 4) Then
+            ElseIf (strHand = "AAAA" Or strHand = "RAAL") Or ((strPanelHand = "A") And fPanelCount = 4) Then
                 Select Case strPanelName
                     Case "Panel 1"
                         returnValue = CSConnectorTypes.SideBySide
@@ -143,7 +143,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
                     Case "PKT"
                         returnValue = CSConnectorTypes.SideBySide
                 End Select
-            ElseIf Not (strHand = "AAAA" Or strHand = "AA" Or strHand = "RAAL" Or strHand = "RL" Or strPanelHand = "A" Or strHand = "RL-PL") Or strHand = "RL-PR" Then
+            ElseIf Not (strHand = "AAAA" Or strHand = "AA" Or strHand = "RAAL" Or strHand = "RL" Or strPanelHand = "A" Or strHand = "RL-PL" Or strHand = "RL-PR") Then
                 Select Case strPanelType
                     Case "INTRLK_STAT", "CTR_STAT", "MTG_STAT"
                         returnValue = CSConnectorTypes.SideBySide
