@@ -84,7 +84,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
                 ResetStickyDimensionProperty(window.SubUnits.GetByType(SubUnitTypes.Slab), _
                                              "Glass Width")
 
-                Dim SetFinishOpening As Boolean = True
+                Dim SetFinishOpening As Boolean = False
                 Dim SetPocketWidthsFromOffset As Boolean = True
 
                 'Check the Custom Pocket Width Question
@@ -602,7 +602,9 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
                             FrameWidth = FrameWidth - CSGetTrackEndWidth(ParentWindow)
                     End Select
 
-                ElseIf Not HasRightPocket(ParentWindow) Then
+                End If
+
+                If Not HasRightPocket(ParentWindow) Then
                     Select Case CSGetDoorType(ParentWindow)
                         Case "Bypass 90", "Pocket 90", "Bypass 135", "Pocket 135"
                             FrameWidth = FrameWidth - CSGetRightCornerWidth(ParentWindow, True)
