@@ -15,7 +15,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
         Dim ReturnValue As Boolean = False
         Dim Temp As String
         Try
-            Dim oledbConn As New OleDbConnection(DBConnStr)
+            Using oledbConn As New OleDbConnection(DBConnStr)
             oledbConn.Open()
             If Not DS Is Nothing Then
                 ' Clearing first stops Fill from appending to rows left by an earlier query.
@@ -25,6 +25,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
             DBDataAdapter.Fill(DS)
             If DS.Tables(0).Rows.Count > 0 Then ReturnValue = True
             oledbConn.Close()
+            End Using
         Catch ex As OleDbException
             Temp = ex.Message
         End Try
@@ -40,7 +41,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
         Dim Temp As String
         Try
 
-            Dim sqlConn As New SqlClient.SqlConnection(DBConnStr)
+            Using sqlConn As New SqlClient.SqlConnection(DBConnStr)
             sqlConn.Open()
             ' Clearing first stops Fill from appending to rows left by an earlier query.
             If Not DS Is Nothing Then DS.Clear()
@@ -48,6 +49,7 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
             DBDataAdapter.Fill(DS)
             If DS.Tables(0).Rows.Count > 0 Then ReturnValue = True
             sqlConn.Close()
+            End Using
         Catch ex As SqlClient.SqlException
             Temp = ex.Message
         End Try
