@@ -504,7 +504,6 @@ Public Class GothicEyebrow
         If x(0) > 0 Then
             oLayer = New ZALDETIA.Controls.RenderControl.Primes.LayerContainer("Operation")
             oLayer.AddPrime(New ZALDETIA.Controls.RenderControl.Primes.DrawLine(x(0), y(0), x(1), y(1), 0, Color.White, 1))
-            oALLayers.Add(oLayer)
 
             oLayer.AddPrime(New ZALDETIA.Controls.RenderControl.Primes.DrawLine(x(1), y(1), x(2), y(2), 0, Color.White, 1))
             oALLayers.Add(oLayer)
