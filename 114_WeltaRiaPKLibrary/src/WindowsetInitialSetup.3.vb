@@ -183,6 +183,7 @@ Partial Public Class WindowsetInitialSetup
                 For Each clientGroup As ClientGrouping In clientInfo.Groupings
                     Select Case clientGroup.IntegrationID
                         Case "VIVANTE"
+                            bShowWoodVivanteSeries = False
                     End Select
                 Next
             End If
