@@ -360,9 +360,11 @@ Partial Public Class WindowsetInitialSetup
                             ' 30, 60, so Slab 1 is the leftmost.
                             If slabList.Count >= 2 And slabList.Count <= 4 Then
                                 If slabList.Item(0).StartX > slabList.Item((slabList.Count - 1)).StartX Then
-                                    ' SubUnits is rebuilt from slabList alone, so after a reversal
-                                    ' it holds only the panel sub units.
-                                    window.SubUnits.Clear()
+                                    ' The panel sub units are taken out of SubUnits and added back
+                                    ' in reversed order; other sub units stay in place.
+                                    For Each w As AWindow In slabList
+                                        window.SubUnits.Remove(w)
+                                    Next
                                     slabList.Reverse()
                                     window.SubUnits.AddRange(slabList)
                                 End If
