@@ -418,12 +418,12 @@ Partial Public Class WindowsetInitialSetup
         End If
 
         ' Any difference in series, name, number wide, number high or panel count resets the
-        ' size and mull approvals to "No". The answers are set on the source set's windows and
+        ' size and mull approvals to "No". The answers are set on the target set's windows and
         ' their parent wrappings.
         If Not (SourceWindowset.SeriesName = TargetWindowset.SeriesName AndAlso SourceWindowset.Name = TargetWindowset.Name _
             AndAlso SourceWindowset.NumberWide = TargetWindowset.NumberWide AndAlso SourceWindowset.NumberHigh = TargetWindowset.NumberHigh _
             AndAlso iSrcPanels = iTgtPanels) Then
-            For Each wndw As WeltaRia.AWindow In SourceWindowset.Windows
+            For Each wndw As WeltaRia.AWindow In TargetWindowset.Windows
                 Dim qgroup As QuestionGroup = wndw.QuestionGroups.Item("Internal Use")
                 If Not qgroup Is Nothing Then
                     Dim qApproveSizeLimitation As Question = qgroup.Questions("Approve Size Limitations")
