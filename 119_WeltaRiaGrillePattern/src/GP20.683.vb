@@ -128,11 +128,13 @@ Public Class GP20
         SetVisibility()
 
         ' This must run after SetVisibility, whose last loop unlocks every question of a pane not
-        ' set to "None". Only the first pane's copy is locked here.
-        For Each q In Glass(0).Questions
-            If q.BackendName = "Special Grid Pattern Approved By" Then
-                q.Locked = True
-            End If
+        ' set to "None". Each pane's copy is locked here.
+        For Each oGl As Glass In Glass
+            For Each q In oGl.Questions
+                If q.BackendName = "Special Grid Pattern Approved By" Then
+                    q.Locked = True
+                End If
+            Next
         Next
     End Sub
 #Region "Private Methods"
@@ -324,7 +326,7 @@ Public Class GP20
                     Next
 
                 ' Unlocks every question, "Special Grid Pattern Approved By" included, which
-                ' ApplyLayout then locks again on the first pane.
+                ' ApplyLayout then locks again on every pane.
                 Case Else
                     For Each oQuestion In Gl.Questions
                         oQuestion.Locked = False
