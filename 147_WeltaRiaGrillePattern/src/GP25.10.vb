@@ -327,6 +327,7 @@ Partial Public Class GP25
             oQTS.alQTS.Add(oQtsQs)
 
             oQtsQs = CreateQuestionStructure("X Pattern Division Height", QuestionTypes.floatingnumber, True)
+            oQTS.alQTS.Add(oQtsQs)
 
             oQtsQs = CreateQuestionStructure("Checkrail Orientation", QuestionTypes.radiobutton, True)
             AddAnswerToQuestionStructure(oQtsQs, "Vertical", True)
