@@ -242,6 +242,9 @@ Partial Public Class GP25
                     Dim Temp As Single = oGB.DrawStartY
                     oGB.DrawStartY = oGB.DrawEndY
                     oGB.DrawEndY = Temp
+                    Temp = oGB.DrawStartX
+                    oGB.DrawStartX = oGB.DrawEndX
+                    oGB.DrawEndX = Temp
                 End If
             End If
 
