@@ -73,7 +73,7 @@ Partial Public Class GP25
                    ' against the touching bar's internal segments instead of its main segments.
                    ' The first result stands only when the touch object cannot be cloned.
                    returnGB = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, _
-                                                                           startTouch, spacerTouchObj, JoineryType.InternalBarThickness)
+                                                                           startTouch, spacerTouchObj, internalBarWidth)
                End If
            Else
                returnGB = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, _
