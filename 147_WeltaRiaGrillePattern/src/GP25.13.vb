@@ -649,7 +649,7 @@ Partial Public Class GP25
             End If
         End If
         ' When the arc contains angle π, the full radius sets the left edge.
-        If StartAngle <= Math.PI And dEndAngle >= Math.PI Then
+        If (StartAngle <= Math.PI Or StartAngle > dEndAngle) And dEndAngle >= Math.PI Then
             'CCW through the Left to the Bottom
             X1 = CenterX - Radius
         Else
@@ -664,8 +664,8 @@ Partial Public Class GP25
             End If
             X1 = CenterX - (Radius * Math.Cos(dAngle))
         End If
-        ' An end at or before π/2 that wraps below the start means the arc passes angle 0.
-        If StartAngle >= dEndAngle And dEndAngle <= (0.5 * Math.PI) Then
+        ' An end that wraps below the start means the arc passes angle 0.
+        If StartAngle >= dEndAngle Then
             'CCW through the Top, Right and Bottom
             X2 = CenterX + Radius
         Else
@@ -714,7 +714,7 @@ Partial Public Class GP25
             Y1 = CenterY - (Radius * Math.Cos(dAngle))
         End If
         ' Checks whether the arc contains π/2, which gives the maximum Y.
-        If (StartAngle <= (0.5 * Math.PI) Or (StartAngle > dEndAngle And dEndAngle <= (0.5 * Math.PI))) And dEndAngle >= (0.5 * Math.PI) Then
+        If (StartAngle <= (0.5 * Math.PI) Or StartAngle > dEndAngle) And dEndAngle >= (0.5 * Math.PI) Then
             'CCW through stuff
             Y2 = CenterY + Radius
         Else
