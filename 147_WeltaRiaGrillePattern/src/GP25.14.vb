@@ -538,6 +538,7 @@ Partial Public Class GP25
 
                 Angle = GetAngle(LineSeg)
 
+                oPoint = New Point(1) {}
                 GetLineRadiusConnectionPoints(LineSeg, RadSeg, oPoint(0), oPoint(1))
                 Dim IsOnLineseg(1) As Boolean
                 Dim IsOnArcSeg(1) As Boolean
@@ -573,6 +574,7 @@ Partial Public Class GP25
                     ' If the line comes first, the arc's start moves to the point; otherwise
                     ' the arc's end moves.
                     TrimRadiusSegment(RadSeg, oEndPoint, IsFirstSegALineSeg)
+                    TrimLineSegment(LineSeg, oEndPoint, Not IsFirstSegALineSeg)
                     NewAngle = GetAngle(LineSeg)
 
                     If (oSegs(n).Seg.SegmentType = SegmentTypes.kLineSegmentType) Then
@@ -632,7 +634,7 @@ Partial Public Class GP25
         Dim Angle As Double = GetAngle(oRad.CenterX, oRad.CenterY, oPoint.X, oPoint.Y)
 
         Dim NewRad As RadiusSegment
-        If (StartPoint = False) Then
+        If (StartPoint = True) Then
             ' Trimming the start keeps the end (start + sweep) fixed. A point angle past the
             ' end of a positive sweep is taken one turn lower. Example: start 0 and sweep pi/2
             ' trimmed at pi/4 give start pi/4 and sweep pi/4.
