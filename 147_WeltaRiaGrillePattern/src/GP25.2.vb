@@ -218,6 +218,8 @@ Partial Public Class GP25
                 ' Surrounds must be built before any bar, because the substitute glass they
                 ' produce limits where the bars are cut.
                 ApplySegmentSurround = UnitHasSurround(Me.JoineryI)
+                redraw = Nothing
+                tempDOGlass2 = Nothing
                 If ApplySegmentSurround Then
                     OfficialCoperataionary = New SegmentList
                     ' 3a. Calculating the exterior surround coperationary
@@ -582,9 +584,8 @@ Partial Public Class GP25
                             tempFloat = Me.JoineryI.RoundBarLocationsTolerance
                             ' This block runs only when the tolerance rounds to 0 under CInt,
                             ' which means magnitudes below 0.5 plus exactly 0.5. Gaps are
-                            ' divided by the tolerance, so a tolerance of exactly 0 cannot be
-                            ' handled here.
-                            If CInt(tempFloat) = 0 Then
+                            ' divided by the tolerance, so a tolerance of exactly 0 skips it.
+                            If CInt(tempFloat) = 0 AndAlso tempFloat <> 0 Then
                                 'Resize the array to hold proper size
                                 ReDim aryHorizontalGaps(UBound(aryHorizontalYValues) + 1)
                                 'Loop through and find the distance between all the grillebars
@@ -875,7 +876,7 @@ Partial Public Class GP25
                                 SpaceBetweenLines = (nWidth - nBarWidth) / NumVerticals
                                 HeadValue = aryVerticalBars(0)
                                 'checking to see if the rail
-                                If Me.JoineryI.CheckRailThickness_ForDivision <> Me.JoineryI.CheckrailThickness Then
+                                If Me.JoineryI.CheckRailThickness_ForDivision > 0 AndAlso Me.JoineryI.CheckRailThickness_ForDivision <> Me.JoineryI.CheckrailThickness Then
                                     ' we'll likely use the checkrail value for the side that sets the length
                                     If Me.JoineryI.CheckrailThickness = HeadValue Then
                                         HeadValue = Me.JoineryI.CheckRailThickness_ForDivision
@@ -887,13 +888,13 @@ Partial Public Class GP25
                                     ' Potentially different left and right
                                     HeadValue = aryVerticalBars(i)
                                     ' we'll likely use the checkrail value for the side that sets the length
-                                    If Me.JoineryI.CheckRailThickness_ForDivision <> Me.JoineryI.CheckrailThickness Then
+                                    If Me.JoineryI.CheckRailThickness_ForDivision > 0 AndAlso Me.JoineryI.CheckRailThickness_ForDivision <> Me.JoineryI.CheckrailThickness Then
                                         If Me.JoineryI.CheckrailThickness = HeadValue Then
                                             HeadValue = Me.JoineryI.CheckRailThickness_ForDivision
                                         End If
                                     End If
                                     LeftValue = aryVerticalBars(i - 1)
-                                    If Me.JoineryI.CheckRailThickness_ForDivision <> Me.JoineryI.CheckrailThickness Then
+                                    If Me.JoineryI.CheckRailThickness_ForDivision > 0 AndAlso Me.JoineryI.CheckRailThickness_ForDivision <> Me.JoineryI.CheckrailThickness Then
                                         If Me.JoineryI.CheckrailThickness = LeftValue Then
                                             LeftValue = Me.JoineryI.CheckRailThickness_ForDivision
                                         End If
@@ -924,7 +925,7 @@ Partial Public Class GP25
                             ' We want to move the vertical bar a bit.
                             ' Find out what the tolerance is for sticking to the glass.
                             tempFloat = Me.JoineryI.RoundBarLocationsTolerance
-                            If CInt(tempFloat) = 0 Then
+                            If CInt(tempFloat) = 0 AndAlso tempFloat <> 0 Then
                                 'Resize the array to hold proper size
                                 ReDim aryVerticalGaps(UBound(aryVerticalXValues) + 1)
                                 'Loop through and find the distance between all the grillebars
