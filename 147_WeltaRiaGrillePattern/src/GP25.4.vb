@@ -157,7 +157,7 @@ Partial Public Class GP25
                                 ' Outside to Outside spans outer edges, so half of each bar in the
                                 ' pair is removed to get the centre-to-centre distance. Hub width
                                 ' has a zero offset.
-                                Offset = BarThicknesses(CntBarInx + II) / 2 + BarThicknesses(CntBarInx - II) / 2
+                                Offset = BarThicknesses(II - 1) / 2 + BarThicknesses(UBound(BarThicknesses) - (II - 1)) / 2
                             End If
                             ' Each pair sits evenly about the window centre. Example: Height 40
                             ' and a 20 span give 10 and 30 from the window bottom.
