@@ -360,7 +360,7 @@ Partial Public Class GP25
                     ' because both question arguments are then Nothing. This call then clears the
                     ' flag and returns, so the horizontal pass below is done by the nested call.
                     If RecallValidateSpecifyOptions Then
-                        If Not oChangedQ Is Nothing And Not oPrevChangedQ Is Nothing Then ValidateSpecifyOptions(oGlass, Nothing, Nothing)
+                        If Not oChangedQ Is Nothing OrElse Not oPrevChangedQ Is Nothing Then ValidateSpecifyOptions(oGlass, Nothing, Nothing)
                     Else
                         RecallValidateSpecifyOptions = True
                         ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
@@ -511,7 +511,7 @@ Partial Public Class GP25
                         oGlass.Questions.Item("Horizontal Changed " & iCurrentBar + 1).CurrentStringValue = "False"
                     Next
                     If RecallValidateSpecifyOptions Then
-                        If Not oChangedQ Is Nothing And Not oPrevChangedQ Is Nothing Then ValidateSpecifyOptions(oGlass, Nothing, Nothing)
+                        If Not oChangedQ Is Nothing OrElse Not oPrevChangedQ Is Nothing Then ValidateSpecifyOptions(oGlass, Nothing, Nothing)
                     Else
                         RecallValidateSpecifyOptions = True
                         ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
