@@ -44,7 +44,7 @@ Partial Public Class GP25
                     For Each OGlass_Two In glass
                         If OGlass_One IsNot Nothing AndAlso OGlass_Two.Width < OGlass_One.Width Then
                             OGlass_One = OGlass_Two
-                        Else
+                        ElseIf OGlass_One Is Nothing Then
                             OGlass_One = OGlass_Two
                         End If
                     Next
@@ -68,9 +68,9 @@ Partial Public Class GP25
                 If JoineryI.AllDOsSame = True Then
                     OGlass_Two = Nothing
                     For Each OGlass_One In glass
-                        If OGlass_Two IsNot Nothing AndAlso OGlass_One.Width < OGlass_Two.Width Then
+                        If OGlass_Two IsNot Nothing AndAlso OGlass_One.Height < OGlass_Two.Height Then
                             OGlass_Two = OGlass_One
-                        Else
+                        ElseIf OGlass_Two Is Nothing Then
                             OGlass_Two = OGlass_One
                         End If
                     Next
@@ -152,6 +152,9 @@ Partial Public Class GP25
                     ' and the cap both drop by one. An X pattern cap of 2 then allows only 0 bars.
                     NumWide = NumWide - 1
                     intMaxBars = intMaxBars - 1
+                    If intMinBars > Integer.MinValue Then
+                        intMinBars = intMinBars - 1
+                    End If
 
                     'This goes through the answer list of "Number Wide" Answers.
                     'If the value is less than the Smallest value of preferences chart,
@@ -711,7 +714,7 @@ Partial Public Class GP25
                 BringBarsThroughQuestion.Visible = False
             End If
             If VerticalPointsAreOK = True Then
-                If BringBarsThroughQuestion.Answers("Yes").Visible = False And BringBarsThroughQuestion.CurrentStringValue = "No" Then
+                If BringBarsThroughQuestion.Visible = True And BringBarsThroughQuestion.Answers("Yes").Visible = False And BringBarsThroughQuestion.CurrentStringValue = "No" Then
                     BringBarsThroughQuestion.CurrentAnswer = BringBarsThroughQuestion.Answers("Yes")
 
                 End If
