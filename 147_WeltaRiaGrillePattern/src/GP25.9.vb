@@ -162,6 +162,7 @@ Partial Public Class GP25
                         ' ends first becomes lowerglass.
                         For x = i + 1 To SOEWindow.glass.Count - 1
 
+                            validation = False
                             ' Bug 127264/127340
 
                             If SOEWindow.glass(i).DOStartY + SOEWindow.glass(i).DOHeight < SOEWindow.glass(x).DOStartY Then
@@ -671,6 +672,7 @@ Partial Public Class GP25
                         validation = False
                         For x = i + 1 To SOEWindow.glass.Count - 1
 
+                            validation = False
                             If SOEWindow.glass(i).DOStartX + SOEWindow.glass(i).DOWidth < SOEWindow.glass(x).DOStartX Then
                                 lowerglass = SOEWindow.glass(i)
                                 nextglass = SOEWindow.glass(x)
