@@ -512,7 +512,7 @@ Public Class GP1315
                                                     ' For these bar thicknesses with 3 spokes, the
                                                     ' mitered closed-hub joinery is dropped in favour of
                                                     ' NONE with the plain height-based SPO.
-                                                    Case 0.709, 0.984
+                                                    Case 0.709!, 0.984!
                                                         TempJI.SpokeJoinery = SpokeJoinery.NONE
 
                                                         TempJI.SPO = dDividedHeight - Me.window.StartY - dRPO_Height
@@ -601,7 +601,7 @@ Public Class GP1315
                                 Select Case NumberOfSpokes
                                     Case 3
                                         Select Case BarThickness
-                                            Case 0.709, 0.984
+                                            Case 0.709!, 0.984!
                                                 Dim bMeasureCutback As Boolean = False
                                                 ' SpokeAngleType was set before this call. The
                                                 ' static angle list only replaces it afterwards, so
