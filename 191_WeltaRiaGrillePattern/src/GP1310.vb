@@ -279,10 +279,11 @@ Public Class GP1310
             'Hide and Lock Through Question
             SourceGlass.Questions("Bring Vertical Bars Through").Answers("Yes").Visible = False
             SourceGlass.Questions("Bring Vertical Bars Through").Locked = True
-            ' Only the first branch validates here, and only Division Type. Number of Spokes is
-            ' not validated in either branch.
+            ' The first branch validates only Division Type here. Number of Spokes is validated
+            ' only in this branch.
             GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Grille Division Type"))
             GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Number of Radius Bars"))
+            GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Number of Spokes"))
             GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Hub Type"))
             GrillePatternHelperFunctions.ValidateCurrentAnswer(SourceGlass.Questions("Bring Vertical Bars Through"))
         End If
@@ -1216,9 +1217,17 @@ Public Class GP1310
                                     End Select
                                 Else
 
-                                    ' Without spacers this branch applies no facing adjustment.
+                                    ' Without spacers the facing adjustment has no spacer offset.
                                     TempJI.SPO = DO_Height - window.StartY - RPO
                                     TempJI.SPOx = TempJI.SPO
+                                    Select Case oGlass.GlassFacing
+                                        Case FacingTypes.Left
+                                            TempJI.SPO = window.Width - (DO_Width + Frame_Width)
+                                            TempJI.SPOx = TempJI.SPO
+                                        Case FacingTypes.Right
+                                            TempJI.SPO = DO_Width - window.StartX
+                                            TempJI.SPOx = TempJI.SPO
+                                    End Select
                                     Select Case oGlass.GlassShape
                                         Case WindowTypes.Forgent_stQuarter_Eyebrow
                                             TempJI.SPO = 0 ' conform to drawing specs for this specific glass shape
@@ -1457,10 +1466,9 @@ Public Class GP1310
                     BarSize = GetQuestionCurrentBackEndValue(BarSizeQ, SpecifiedOnly, PreviousAPOAnswer)
 
                     If Grilleapp.GAI = 10 Then
-                        ' This series test lists only two series names, while the question
-                        ' filtering also accepts an exact series name. The two tests decide
-                        ' separately whether a solid hub is shown.
-                        If Not ((window.SeriesName.Contains("Latitude") Or window.SeriesName.Contains("Windquest")) _
+                        ' This series test matches the one in the question filtering, which
+                        ' also accepts an exact series name.
+                        If Not ((window.SeriesName.Contains("Latitude") Or window.SeriesName.Contains("Windquest") Or window.SeriesName = "Forgent Series") _
                             And (BarSize = "5/8"" Flat" Or BarSize = "3/4"" Profile")) Then
                             .SolidHubValid = False 'remove solid hub radio button from composition
                         End If
