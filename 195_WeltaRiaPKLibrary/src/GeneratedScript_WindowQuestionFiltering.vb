@@ -1683,42 +1683,42 @@ Public Overrides Function WindowQuestionSetting(ByVal SourceWindow As AWindow) A
 			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79698, "Backend Questions", "Casing Distance 8", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "4", Window)
 		End If
 
-		' These eight writes run after the stepped writes of 0.5 to 4 above. Every casing
-		' distance question that exists therefore ends this function at 3. With debugging on,
+		' These eight checks repeat the stepped values of 0.5 to 4 above, so after that block
+		' they find each value already set and write nothing. With debugging on,
 		' each question gets two history entries, one from each block.
 		If winProps.Q6_BackendQuestions_CasingDistance1FreeNumeric IsNot Nothing Then
-			If winProps.Q6_BackendQuestions_CasingDistance1FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q6_BackendQuestions_CasingDistance1FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q6_BackendQuestions_CasingDistance1FreeNumeric.CurrentFloatValue <> 0.5 Then
+				winProps.Q6_BackendQuestions_CasingDistance1FreeNumeric.SetCurrentFloatValueAndAnsweredBy(0.5F, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79664, "Backend Questions", "Casing Distance 1", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79664, "Backend Questions", "Casing Distance 1", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "0.5", Window)
 		End If
 
 		If winProps.Q7_BackendQuestions_CasingDistance2FreeNumeric IsNot Nothing Then
-			If winProps.Q7_BackendQuestions_CasingDistance2FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q7_BackendQuestions_CasingDistance2FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q7_BackendQuestions_CasingDistance2FreeNumeric.CurrentFloatValue <> 1 Then
+				winProps.Q7_BackendQuestions_CasingDistance2FreeNumeric.SetCurrentFloatValueAndAnsweredBy(1, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79666, "Backend Questions", "Casing Distance 2", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79666, "Backend Questions", "Casing Distance 2", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "1", Window)
 		End If
 
 		If winProps.Q8_BackendQuestions_CasingDistance3FreeNumeric IsNot Nothing Then
-			If winProps.Q8_BackendQuestions_CasingDistance3FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q8_BackendQuestions_CasingDistance3FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q8_BackendQuestions_CasingDistance3FreeNumeric.CurrentFloatValue <> 1.5 Then
+				winProps.Q8_BackendQuestions_CasingDistance3FreeNumeric.SetCurrentFloatValueAndAnsweredBy(1.5F, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79667, "Backend Questions", "Casing Distance 3", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79667, "Backend Questions", "Casing Distance 3", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "1.5", Window)
 		End If
 
 		If winProps.Q9_BackendQuestions_CasingDistance4FreeNumeric IsNot Nothing Then
-			If winProps.Q9_BackendQuestions_CasingDistance4FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q9_BackendQuestions_CasingDistance4FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q9_BackendQuestions_CasingDistance4FreeNumeric.CurrentFloatValue <> 2 Then
+				winProps.Q9_BackendQuestions_CasingDistance4FreeNumeric.SetCurrentFloatValueAndAnsweredBy(2, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79668, "Backend Questions", "Casing Distance 4", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79668, "Backend Questions", "Casing Distance 4", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "2", Window)
 		End If
 
 		If winProps.Q10_BackendQuestions_CasingDistance5FreeNumeric IsNot Nothing Then
-			If winProps.Q10_BackendQuestions_CasingDistance5FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q10_BackendQuestions_CasingDistance5FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q10_BackendQuestions_CasingDistance5FreeNumeric.CurrentFloatValue <> 2.5 Then
+				winProps.Q10_BackendQuestions_CasingDistance5FreeNumeric.SetCurrentFloatValueAndAnsweredBy(2.5F, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79669, "Backend Questions", "Casing Distance 5", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79669, "Backend Questions", "Casing Distance 5", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "2.5", Window)
 		End If
 
 		If winProps.Q11_BackendQuestions_CasingDistance6FreeNumeric IsNot Nothing Then
@@ -1729,17 +1729,17 @@ Public Overrides Function WindowQuestionSetting(ByVal SourceWindow As AWindow) A
 		End If
 
 		If winProps.Q12_BackendQuestions_CasingDistance7FreeNumeric IsNot Nothing Then
-			If winProps.Q12_BackendQuestions_CasingDistance7FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q12_BackendQuestions_CasingDistance7FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q12_BackendQuestions_CasingDistance7FreeNumeric.CurrentFloatValue <> 3.5 Then
+				winProps.Q12_BackendQuestions_CasingDistance7FreeNumeric.SetCurrentFloatValueAndAnsweredBy(3.5F, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79671, "Backend Questions", "Casing Distance 7", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79671, "Backend Questions", "Casing Distance 7", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.5", Window)
 		End If
 
 		If winProps.Q13_BackendQuestions_CasingDistance8FreeNumeric IsNot Nothing Then
-			If winProps.Q13_BackendQuestions_CasingDistance8FreeNumeric.CurrentFloatValue <> 3.0 Then
-				winProps.Q13_BackendQuestions_CasingDistance8FreeNumeric.SetCurrentFloatValueAndAnsweredBy(CSng(3), AnsweredBy.ProgramLogic)
+			If winProps.Q13_BackendQuestions_CasingDistance8FreeNumeric.CurrentFloatValue <> 4 Then
+				winProps.Q13_BackendQuestions_CasingDistance8FreeNumeric.SetCurrentFloatValueAndAnsweredBy(4, AnsweredBy.ProgramLogic)
 			End If
-			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79672, "Backend Questions", "Casing Distance 8", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "3.0", Window)
+			If ShowQAScriptDebug Then SharedLibrary.AddQAScriptHistory(79672, "Backend Questions", "Casing Distance 8", "", SharedLibrary.QAHistoryActions.ModifyQuestionAnswer, "4", Window)
 		End If
 	End If
 
