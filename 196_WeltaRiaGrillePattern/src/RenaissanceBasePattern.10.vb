@@ -222,6 +222,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
                     For i = 0 To oWindow.glass.Count - 1
                         Dim calculateMid As Boolean = False
                         For x = i + 1 To oWindow.glass.Count - 1
+                            calculateMid = False
                             If oWindow.glass(i).DOStartY + oWindow.glass(i).DOHeight < oWindow.glass(x).DOStartY Then
                                 midGlass = oWindow.glass(i)
                                 prevGlass = oWindow.glass(x)
