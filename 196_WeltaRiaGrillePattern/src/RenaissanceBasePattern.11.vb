@@ -106,8 +106,8 @@ GetExteriorWall:
                 If oG Is oGlass Then Exit For
                 If oWall.glass.Count > 1 Then
                     For k = 0 To oWall.glass.Count - 1
-                        bValid = False
                         For j = k + 1 To oWall.glass.Count - 1
+                            bValid = False
                             ' Two glasses form a pair only when one ends before the other
                             ' starts, and oGNW is the left one. Overlapping glasses set
                             ' bValid, which here means the pair is rejected.
@@ -347,9 +347,9 @@ GetExteriorWall:
                         'Validate that the grille bars needed to meet the window type criteria
                         'Check to see if the grille bars are one the same side as each other
                         CurrI = 0
+                        bCloseToStile = False
 
                         For Each oBar In oGBs
-                            bCloseToStile = False
                             Select Case window.WindowType
                                 Case WindowTypes.RobertE, WindowTypes.EllipseHigh8, WindowTypes.EllipseLow8, WindowTypes.EllipseHigh3_8, WindowTypes.EllipseLow3_8
                                     'Check to see if there is a half height glass to half of the window
