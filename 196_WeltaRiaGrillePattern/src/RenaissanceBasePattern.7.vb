@@ -542,7 +542,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
                    If zVDivCtr > 1 And zVDivCtr = iNumVD Then
                        ReDim vDivision(iNumVD)
 
-                       For i = 0 To UBound(vDivision)
+                       For i = 0 To UBound(vDivision) - 1
                            oGlass.Questions("Vertical Changed " & CStr(i + 1)).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.Code)
                        Next
 
@@ -852,7 +852,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
                    If zVDivCtr > 1 And zVDivCtr = iNumVD Then
                        ReDim hDivision(iNumVD)
 
-                       For i = 0 To UBound(hDivision)
+                       For i = 0 To UBound(hDivision) - 1
                            oGlass.Questions("Horizontal Changed " & CStr(i + 1)).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.Code)
                        Next
 
