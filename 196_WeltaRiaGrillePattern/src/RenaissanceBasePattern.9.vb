@@ -105,7 +105,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
         If i_question.CurrentStringValue = "Yes" Then
             If highFlag Then
                 oQuestion = oGlass.Questions("Number High")
-                Select Case oGlass.GlassShape
+                Select Case wndType
                     Case WindowTypes.Rectangle
                         Select Case joinery.HorizontalDivisionReference
                             ' Rectangular glass counts only Arc_or_Straight_Section bars and
