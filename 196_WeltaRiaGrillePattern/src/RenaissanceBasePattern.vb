@@ -648,7 +648,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
             ' No need to evaluate locked questions
             Exit Sub
         End If
-        Dim patternConfig As String = oQuestion.CurrentStringValue.Trim
+        Dim patternConfig As String = oGlass.Questions("Pattern Configuration").CurrentStringValue.Trim
 
         Dim CurrentGrilleTypeAnswer As WeltaRia.Answer
         CurrentGrilleTypeAnswer = oGlass.Questions("Grille Division Type").CurrentAnswer
