@@ -914,7 +914,9 @@ Public MustInherit Class BasePatternLibrary
 
         'Now Call the ApplyLayout for each pattern
         GrilleBars.Clear()
-        thisGlass.TDLGlass.Clear()
+        For Each thisGlass In glass
+            thisGlass.TDLGlass.Clear()
+        Next
 
         ' The pattern layout runs on the reordered list, and the order is restored afterwards.
         ApplyLayoutForPattern()
