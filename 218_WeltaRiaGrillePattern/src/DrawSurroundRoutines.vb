@@ -2841,9 +2841,9 @@ Public Class DrawSurroundRoutines
                 If Not IsNothing(SurTemp) Then
                     For LoopCount1 = 0 To UBound(SurTemp)
                         If SurTemp(LoopCount1).OSRadius > 0 Then
-                            CutAngle1 = SurroundSegmentsInside(LoopCount1).RadiusEndAngle
-                            CutAngle2 = SurroundSegmentsInside(LoopCount1).RadiusStartAngle
-                            SweepAngle = SurroundSegmentsInside(LoopCount1).RadiusSweepAngle
+                            CutAngle1 = SurTemp(LoopCount1).RadiusEndAngle
+                            CutAngle2 = SurTemp(LoopCount1).RadiusStartAngle
+                            SweepAngle = SurTemp(LoopCount1).RadiusSweepAngle
                             ' The arc starts at RadiusEndAngle minus the sweep. Example:
                             ' RadiusEndAngle 2.0 and sweep 1.2 give a start of 0.8.
                             Dim rs As New RadiusSegment(SurTemp(LoopCount1).OSRadius, _
