@@ -454,7 +454,7 @@ Partial Public Class GetGrilleBarRoutines
                     Continue For
                 End If
                 alIntersections.RemoveAt(j)
-                j = j - 1
+                i = i - 1
             Next
         Next
 
