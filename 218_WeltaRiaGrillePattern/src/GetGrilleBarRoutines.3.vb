@@ -303,9 +303,9 @@ Partial Public Class GetGrilleBarRoutines
                 End If
 
                 'Set the grille pattern type to be used in the brick pattern
-                If angle = 0 OrElse angle = 3.1415927F Then
-                    ' angle is the rounded value here, so this branch needs an exact match with
-                    ' the constant.
+                If angle = 0 OrElse angle = CSng(Math.Round(Math.PI, 3)) Then
+                    ' angle is the rounded value here, so it is compared with PI rounded the
+                    ' same way.
                     grilleBar.GrilleBarType = GrilleBarTypes.Horizontal
                 ElseIf Math.Round(Math.Abs(angle Mod (Math.PI / 2)), 2) = 0 Then
                     ' This is reached when the remainder after Mod PI/2, rounded to two decimals,
@@ -690,7 +690,7 @@ Partial Public Class GetGrilleBarRoutines
                 End If
 
                 'Set the grille pattern type to be used in the brick pattern
-                If angle = 0 OrElse angle = 3.1415927F Then
+                If angle = 0 OrElse angle = CSng(Math.Round(Math.PI, 3)) Then
                     grilleBar.GrilleBarType = GrilleBarTypes.Horizontal
                 ElseIf Math.Round(Math.Abs(angle Mod (Math.PI / 2)), 2) = 0 Then
                     grilleBar.GrilleBarType = GrilleBarTypes.Vertical
