@@ -297,7 +297,7 @@ Partial Public Class GetGrilleBarRoutines
             ' the current ones. Both index orders below cover that same quad, with opposite
             ' winding.
             Dim currPointCount As Integer = grilleBar.Positions.Count
-            If currLargerAngle > 0 Then
+            If segLengthLarger > 0 Then
                 grilleBar.TriangleIndices.AddRange(New Integer() {currPointCount - 4, _
                          currPointCount - 3, _
                          currPointCount - 1, _
@@ -563,9 +563,10 @@ Partial Public Class GetGrilleBarRoutines
             points.Add(connectionPointStart)
         End If
 
+        Dim reverseWinding As Boolean = False
         If Geometry.PointsAreClockwise(points) Then
             ' Convert to counter clockwise.
-            points.Reverse()
+            reverseWinding = True
         End If
 
 
@@ -635,6 +636,9 @@ Partial Public Class GetGrilleBarRoutines
             grilleBar.RelativeTextureCoordinates.Add(grilleTextureCoordinate)
         End If
 
+        If reverseWinding Then
+            tempIndices.Reverse()
+        End If
         grilleBar.TriangleIndices.AddRange(tempIndices)
     End Sub
 
