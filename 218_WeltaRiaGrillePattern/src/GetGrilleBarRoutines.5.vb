@@ -181,6 +181,7 @@ Partial Public Class GetGrilleBarRoutines
             Dim cursorAngle As Boolean = False
             For j As Integer = 0 To touchLines2.Count - 1
                 Dim trace2 As SegPair = touchLines2(j)
+                x2 = Single.NaN : y2 = Single.NaN
                 If trace2.p1c.IsEmpty AndAlso trace2.p2c.IsEmpty Then
                     Continue For
                 End If
@@ -195,6 +196,7 @@ Partial Public Class GetGrilleBarRoutines
                 End If
                 y2 = Math.Round(y2, 4)
                 'Find out the minimum sweep angle
+                cursorAngle = False
                 If x1 <= x2 Then
                     sweep = x2 - x1
                     If CompareFloat1(x1, middleAngle, minSweeps) <= 0 AndAlso middleAngle <= x2 Then
@@ -227,6 +229,7 @@ Partial Public Class GetGrilleBarRoutines
                         End If
                     End If
                 End If
+                cursorAngle = False
                 If x1 <= y2 Then
                     sweep = y2 - x1
                     If CompareFloat1(x1, middleAngle, minSweeps) <= 0 AndAlso middleAngle <= y2 Then
@@ -251,6 +254,7 @@ Partial Public Class GetGrilleBarRoutines
                     End If
                 End If
 
+                cursorAngle = False
                 If y1 <= x2 Then
                     sweep = x2 - y1
                     If CompareFloat1(y1, middleAngle, minSweeps) <= 0 AndAlso middleAngle <= x2 Then
@@ -274,6 +278,7 @@ Partial Public Class GetGrilleBarRoutines
                         End If
                     End If
                 End If
+                cursorAngle = False
                 If y1 <= y2 Then
                     sweep = y2 - y1
                     If CompareFloat1(y1, middleAngle, minSweeps) <= 0 AndAlso middleAngle <= y2 Then
@@ -345,7 +350,7 @@ Partial Public Class GetGrilleBarRoutines
                 ' The upper edge lies on the touch arc's circle and runs between the two touch-arc
                 ' hits, endBarStart and startBarStart.
                 start = (Atan2(endBarStart.Y - center.Y, endBarStart.X - center.X) + 2 * PI) Mod (2 * PI)
-                newEnd = Atan2(startBarStart.Y - center.Y, startBarStart.X - center.X)
+                newEnd = (Atan2(startBarStart.Y - center.Y, startBarStart.X - center.X) + 2 * PI) Mod (2 * PI)
                 diff = (newEnd - start + 2 * PI) Mod (2 * PI)
                 Dim reversed As Boolean = False
                 ' diff is in [0, 2π). If the counterclockwise run from the end side's touch-arc
@@ -354,7 +359,7 @@ Partial Public Class GetGrilleBarRoutines
                 If diff > Math.PI OrElse start > newEnd Then
                     reversed = True
                     start = (Atan2(startBarStart.Y - center.Y, startBarStart.X - center.X) + 2 * PI) Mod (2 * PI)
-                    newEnd = Atan2(endBarStart.Y - center.Y, endBarStart.X - center.X)
+                    newEnd = (Atan2(endBarStart.Y - center.Y, endBarStart.X - center.X) + 2 * PI) Mod (2 * PI)
                     diff = (newEnd - start + 2 * PI) Mod (2 * PI)
                 End If
                 startSegment = New RadiusSegment(endTouchSegment.Radius, endTouchSegment.CenterX, endTouchSegment.CenterY, start, diff)
@@ -637,7 +642,7 @@ Partial Public Class GetGrilleBarRoutines
                 ' The upper edge lies on the touch arc's circle, from the end side's hit
                 ' (startBarEnd) to the start side's hit (startBarStart).
                 start = (Atan2(startTouchPointY, startTouchPointX) + 2 * PI) Mod (2 * PI)
-                newEnd = Atan2(aboveTouchPointY, aboveTouchPointX)
+                newEnd = (Atan2(aboveTouchPointY, aboveTouchPointX) + 2 * PI) Mod (2 * PI)
                 diff = (newEnd - start + 2 * PI) Mod (2 * PI)
                 Dim reversed As Boolean = False
                 ' This is the same reversal rule as in GetRadiusGrilleBar2, and the lower edge
@@ -645,7 +650,7 @@ Partial Public Class GetGrilleBarRoutines
                 If diff > Math.PI OrElse start > newEnd Then
                     reversed = True
                     start = (Atan2(aboveTouchPointY, aboveTouchPointX) + 2 * PI) Mod (2 * PI)
-                    newEnd = Atan2(startTouchPointY, startTouchPointX)
+                    newEnd = (Atan2(startTouchPointY, startTouchPointX) + 2 * PI) Mod (2 * PI)
                     diff = (newEnd - start + 2 * PI) Mod (2 * PI)
                 End If
                 startSegment = New RadiusSegment(endTouchSegment.Radius, endTouchSegment.CenterX, endTouchSegment.CenterY, start, diff)
