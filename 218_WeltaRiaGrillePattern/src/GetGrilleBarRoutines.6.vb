@@ -271,7 +271,7 @@ Partial Public Class GetGrilleBarRoutines
                 secondIntersectionDist2 = CType(Math.Round(CommonLibrary.Geometry.Distance(endPoint, lineIntersectionPoint2), 4), Single)
                 ' On a tie in rounded distance from the start point, point 2 wins when it is
                 ' nearer the end point. The outer-circle pass below has no such tie-break.
-                If (firstIntersectionDist2 < firstTouchEndsFromCenterMin) OrElse ((firstIntersectionDist = firstIntersectionDist2) AndAlso (secondIntersectionDist2 < secondIntersectionDist)) Then
+                If (firstIntersectionDist2 < firstTouchEndsFromCenterMin) OrElse ((firstTouchIndex = i) AndAlso (firstIntersectionDist = firstIntersectionDist2) AndAlso (secondIntersectionDist2 < secondIntersectionDist)) Then
                     firstIntersectionPoint = lineIntersectionPoint2
 
                     firstTouchIndex = i
@@ -513,6 +513,7 @@ Partial Public Class GetGrilleBarRoutines
         Dim endCircleArcTouchPoint As PointF
         Dim startCircleArcTouchPointEx As PointF
         Dim endCircleArcTouchPointEx As PointF
+        Dim addedStartTouchPoint, addedStartTouchPointEx, addedEndTouchPoint, addedEndTouchPointEx As PointF
 
         Dim newGrilleBar As New GrilleBar
         newGrilleBar.GrilleBarType = GrilleBarTypes.Radius
@@ -724,6 +725,7 @@ Partial Public Class GetGrilleBarRoutines
                     middleAngle = CommonLibrary.Geometry.GetAngle(circlePoint.X, circlePoint.Y, endX, endY)
 
                     AddAllScallopSegments(glass, segments, middleAngle, firstTouchIndex, startCircleArcTouchPoint, firstTouchIndexBarExternalDimension, startCircleArcTouchPointEx)
+                    addedStartTouchPoint = startCircleArcTouchPoint : addedStartTouchPointEx = startCircleArcTouchPointEx
                 End If
             End If
 
@@ -732,11 +734,14 @@ Partial Public Class GetGrilleBarRoutines
                     secondTouched = True
                     middleAngle = CommonLibrary.Geometry.GetAngle(circlePoint.X, circlePoint.Y, endX, endY)
                     AddAllScallopSegments(glass, segments, middleAngle, secondTouchIndex, endCircleArcTouchPoint, secondTouchIndexBarExternalDimension, endCircleArcTouchPointEx)
+                    addedEndTouchPoint = endCircleArcTouchPoint : addedEndTouchPointEx = endCircleArcTouchPointEx
                 End If
             End If
 
             ' Once both ends are added, the remaining edges are not examined.
             If firstTouched AndAlso secondTouched Then
+                startCircleArcTouchPoint = addedStartTouchPoint : startCircleArcTouchPointEx = addedStartTouchPointEx
+                endCircleArcTouchPoint = addedEndTouchPoint : endCircleArcTouchPointEx = addedEndTouchPointEx
                 Exit For
             End If
         Next i
