@@ -120,7 +120,7 @@ Partial Public Class GetGrilleBarRoutines
       Else
         ' When the bar clears the edge, its angle is a fixed offset plus the rise angle of the
         ' point on the arc.
-        angle = 0.12217304763960307 + Atan2(Abs(centerY - pointY), radius)
+        angle = 0.12217304763960307 + Atan2(Abs(centerY - pointY), b)
         sprGrilleBarRight = GetRadiusGrilleBar(glass, pointX - b, centerY, radius, CSng(angle), 0, barThickness, False, baseBar)
       End If
       If Not sprGrilleBarRight Is Nothing Then
@@ -191,7 +191,7 @@ Partial Public Class GetGrilleBarRoutines
         End If
       Else
         ' Mirror of the right-hand angle: the two constants add up to pi.
-        angle = 3.01941960595019 - Atan2(Abs(centerY - pointY), radius)
+        angle = 3.01941960595019 - Atan2(Abs(centerY - pointY), b)
         sprGrilleBarLeft = GetRadiusGrilleBar(glass, pointX + b, centerY, radius, CSng(angle), 0, barThickness, True, baseBar)
       End If
       If Not sprGrilleBarLeft Is Nothing Then
@@ -282,6 +282,10 @@ Partial Public Class GetGrilleBarRoutines
     Else
       dAngleAbove = Math.Round(Math.Asin(dY / dAboveRadius), 4)
       dAngleBelow = Math.Round(Math.Asin(dY / dBelowRadius), 4)
+      If dX < 0 Then
+        dAngleAbove = Math.Round(Math.PI - Math.Asin(dY / dAboveRadius), 4)
+        dAngleBelow = Math.Round(Math.PI - Math.Asin(dY / dBelowRadius), 4)
+      End If
     End If
 
     center = New RadiusSegment(radius, centerX, centerY, startAngle, 6.283185F)
