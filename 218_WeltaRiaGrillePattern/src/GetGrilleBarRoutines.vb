@@ -270,7 +270,7 @@ Partial Public Class GetGrilleBarRoutines
                     oTempBar = GetLineGrilleBar(JoineryType.ExteriorGrilles.Glass, xPoint, yPoint, angle, ExteriorThickness, startTouch, oTempVO)
                 End If
             Else
-                oTempBar = GetLineGrilleBar(oGlass, xPoint, yPoint, angle, JoineryType.ExteriorGrilles.BarThickness, startTouch, TouchObj)
+                oTempBar = GetLineGrilleBar(oGlass, xPoint, yPoint, angle, ExteriorThickness, startTouch, TouchObj)
             End If
             If oTempBar.GrilleBarSegments.Count > 0 Then
                 oGrilleBar.GrilleBarSegmentsAirSpace = oTempBar.GrilleBarSegments
@@ -701,7 +701,7 @@ Partial Public Class GetGrilleBarRoutines
         'this is the last point we can check for .. for GP1010.683
         If Not oGrilleBar.GrilleBarSegments Is Nothing Then
             ' x picks each segment list in turn. A list that is Nothing is skipped.
-            For x As Integer = 0 To 2
+            For x As Integer = 0 To 3
                 Dim oSegList As SegmentList = Nothing
                 Select Case x
                     Case 0 : oSegList = oGrilleBar.GrilleBarSegments
