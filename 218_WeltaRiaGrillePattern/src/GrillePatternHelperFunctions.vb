@@ -506,10 +506,10 @@ Public Class GrillePatternHelperFunctions
         For Each oSubUnit As AWindow In BaseWindow.SubUnits
 
             ' The search stops at the first subunit that returns a window.
-            FoundSubWindow = FindGlassSubunit(oGlassToFind, oSubUnit, oDefaultSubunit)
+            Dim oChildFound As AWindow = FindGlassSubunit(oGlassToFind, oSubUnit, oDefaultSubunit)
 
             ' Found the calling sub unit
-            If (FoundSubWindow Is Nothing = False) Then Return FoundSubWindow
+            If (oChildFound Is Nothing = False) Then Return oChildFound
 
         Next
 
@@ -573,14 +573,14 @@ Public Class GrillePatternHelperFunctions
                 ' Test the current answer
                 If (oQuestion.CurrentAnswer Is Nothing = False) Then
 
-                    ' Single.TryParse sets the result to 0 when parsing fails, so bad text returns
-                    ' 0, not Single.MinValue. Parsing follows the current culture.
+                    ' When parsing fails, Single.MinValue is returned. Parsing follows the current
+                    ' culture.
                     sDummy = oQuestion.CurrentAnswer.BackendName
 
                 End If
 
                 ' Attempt to convert the answer to a Float
-                Single.TryParse(sDummy, GetQuestionNumericValue)
+                If Not Single.TryParse(sDummy, GetQuestionNumericValue) Then GetQuestionNumericValue = Single.MinValue
 
                 ' Test for Boolean Type
             Case QuestionTypes.Boolean
