@@ -352,6 +352,9 @@ Partial Public MustInherit Class RectangleBasePattern
                 ' below. The edited entry takes its previous answer so that a rejected edit can be
                 ' rolled back.
                 Dim VertSpecifyOrig() As Single = VertSpecify.Clone
+                For i = 1 To UBound(VertSpecifyOrig)
+                    VertSpecifyOrig(i) = oGlass.Questions("Vertical Specify " & CType(i, String)).CurrentFloatValue
+                Next
                 If Not oChangedQ Is Nothing AndAlso oChangedQ.DisplayName.Contains("Vertical Specify") AndAlso oPrevChangedQ IsNot Nothing Then
                     ' Assumes the backend name is "Vertical Specify " followed by an integer no
                     ' larger than NumBars. Anything else makes Parse or the array index throw.
@@ -424,8 +427,7 @@ Partial Public MustInherit Class RectangleBasePattern
                             ' Turns widths back into the stored form, reversing the conversion
                             ' above. For TrueDLO Daylight, only free divisions lose their bar
                             ' share, so 18 becomes 17 for a middle division with a 1 wide bar.
-                            ' Glass types and vinyl Unit types convert every entry; other Unit
-                            ' types shift only the first and last entry.
+                            ' Glass and Unit types convert every entry.
                             If InStr(ct, "Daylight") > 0 Then
                                 If JoineryInfo.DivisionType = DivisionType.TrueDLO And VertChanged(i) = False Then
                                     If i = 1 Then
@@ -455,9 +457,11 @@ Partial Public MustInherit Class RectangleBasePattern
                                     End If
                                 Else
                                     If i = 1 Then
-                                        VertSpecify(i) = VertSpecify(i) - window.StartX + jd
+                                        VertSpecify(i) = VertSpecify(i) - window.StartX + jd + VerticalPosts(i - 1) / 2
                                     ElseIf i = UBound(VertChanged) Then
-                                        VertSpecify(i) = VertSpecify(i) - (jd + jw) + window.StartX + window.Width
+                                        VertSpecify(i) = VertSpecify(i) - (jd + jw) + window.StartX + window.Width + VerticalPosts(UBound(VerticalPosts)) / 2
+                                    Else
+                                        VertSpecify(i) = VertSpecify(i) + (VerticalPosts(i - 1) / 2 + VerticalPosts(i - 2) / 2)
                                     End If
                                 End If
                             End If
@@ -526,6 +530,9 @@ Partial Public MustInherit Class RectangleBasePattern
                 Next
 
                 Dim VertSpecifyOrig2() As Single = VertSpecify.Clone
+                For i = 1 To UBound(VertSpecifyOrig2)
+                    VertSpecifyOrig2(i) = oGlass.Questions("Horizontal Specify " & CType(i, String)).CurrentFloatValue
+                Next
                 If Not oChangedQ Is Nothing AndAlso oChangedQ.DisplayName.Contains("Horizontal Specify") AndAlso oPrevChangedQ IsNot Nothing Then
                     Dim index As Integer = Integer.Parse(oChangedQ.BackendName.Remove(0, "Horizontal Specify ".Length))
                     VertSpecifyOrig2(index) = oPrevChangedQ.CurrentFloatValue
@@ -615,9 +622,11 @@ Partial Public MustInherit Class RectangleBasePattern
                                     End If
                                 Else
                                     If i = 1 Then
-                                        VertSpecify(nemp) = VertSpecify(nemp) - window.StartY + jt
+                                        VertSpecify(nemp) = VertSpecify(nemp) - window.StartY + jt + HorizontalPosts(i - 1) / 2
                                     ElseIf i = UBound(HorzChanged) Then
-                                        VertSpecify(nemp) = VertSpecify(nemp) - (jt + jh) + window.StartY + window.Height
+                                        VertSpecify(nemp) = VertSpecify(nemp) - (jt + jh) + window.StartY + window.Height + HorizontalPosts(UBound(HorizontalPosts)) / 2
+                                    Else
+                                        VertSpecify(nemp) = VertSpecify(nemp) + (HorizontalPosts(i - 1) / 2 + HorizontalPosts(i - 2) / 2)
                                     End If
                                 End If
                             End If
