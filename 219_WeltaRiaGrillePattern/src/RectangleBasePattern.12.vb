@@ -335,8 +335,10 @@ Partial Public MustInherit Class RectangleBasePattern
                                         End Select
                                     Next
                             End Select
-                            DivHeight = HighestHighestYValue - LowestLowestYValue
-                            DivStartY = LowestLowestYValue
+                            If Not (LowestLowestYValue = -999 AndAlso HighestHighestYValue = -999) Then
+                                DivHeight = HighestHighestYValue - LowestLowestYValue
+                                DivStartY = LowestLowestYValue
+                            End If
                     End Select
                 End If
             End If
@@ -398,11 +400,12 @@ Partial Public MustInherit Class RectangleBasePattern
                                 End Select
                             Next
                         End If
-                        ' Unlike in GetDOHeight, these lines run in every Match Side case,
-                        ' even when no comp lengths were built or no horizontal segment was
-                        ' found. The base start and width are therefore always replaced.
-                        DivStartX = LowestLowestXValue
-                        DivWidth = HighestHighestXValue - LowestLowestXValue
+                        ' The base start and width are replaced only when a horizontal
+                        ' segment was found in the comp lengths.
+                        If LowestLowestXValue <= HighestHighestXValue Then
+                            DivStartX = LowestLowestXValue
+                            DivWidth = HighestHighestXValue - LowestLowestXValue
+                        End If
                 End Select
             End If
         End If
