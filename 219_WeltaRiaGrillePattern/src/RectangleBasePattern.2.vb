@@ -346,6 +346,7 @@ Partial Public MustInherit Class RectangleBasePattern
                 '    'always include checkrail bars
                 If bar.GrilleBarType = GrilleBarTypes.Checkrail Then
                     RectVerticalGrilleBars.Add(bar)
+                    RadialVerticalGrilleBars.Add(bar)
                 Else
                     RadialVerticalGrilleBars.Add(bar)
                 End If
@@ -500,17 +501,17 @@ Partial Public MustInherit Class RectangleBasePattern
         GetDOWidth(SourceGlass, window, DOWidth, DOStartingX, oRectJoinery)
         GetDOHeight(SourceGlass, window, DOHeight, DOStartingY, oRectJoinery)
 
-        If oStandardsRect.NumberWide = LiteNumbWide Then
+        If oStandardsRect IsNot Nothing AndAlso oStandardsRect.NumberWide = LiteNumbWide Then
             bStandardNumWide = True
         End If
-        If oStandardsRect.NumberHigh = LiteNumbHigh Then
+        If oStandardsRect IsNot Nothing AndAlso oStandardsRect.NumberHigh = LiteNumbHigh Then
             bStandardNumHigh = True
         End If
 
         Select Case oRectJoinery.PatternType
             Case PatternTypes.Cross
                 Answer = SourceGlass.Questions("Grille Bar Spacing")
-                If Not IsNothing(Answer) Then
+                If Not IsNothing(Answer) AndAlso oStandardsRect IsNot Nothing Then
                     ' The spacing may differ from the standard by at most 1/128.
                     If Math.Abs(oStandardsRect.Standard_Cross_Size - Answer.CurrentFloatValue) > 0.0078125 Then
                         'cross dimensions don't match standard
@@ -674,7 +675,7 @@ Partial Public MustInherit Class RectangleBasePattern
 
         Dim bCompareValue As Single = 0
         '    If configuation is standard answer the question
-        If bStandardNumWide Then
+        If bIsStandard Then
             If oRectJoinery.WideHighReference = WideHighReference.Inner Then
                 SourceGlass.Questions("Standard Number Wide").SetCurrentFloatValueAndAnsweredBy(oStandardsRect.NumberWide, AnsweredBy.PatternCode)
                 SourceGlass.Questions("Standard Number High").SetCurrentFloatValueAndAnsweredBy(oStandardsRect.NumberHigh, AnsweredBy.PatternCode)
@@ -688,7 +689,7 @@ Partial Public MustInherit Class RectangleBasePattern
                 SourceGlass.Questions("Standard Number of Lites").SetCurrentFloatValueAndAnsweredBy((oStandardsRect.NumberWide + 1) * (oStandardsRect.NumberHigh + 1), AnsweredBy.PatternCode)
             End If
         Else
-            ' When the wide count is not standard, all three standard answers are zeroed.
+            ' When the configuration is not standard, all three standard answers are zeroed.
             SourceGlass.Questions("Standard Number Wide").SetCurrentFloatValueAndAnsweredBy(0, AnsweredBy.PatternCode)
             SourceGlass.Questions("Standard Number High").SetCurrentFloatValueAndAnsweredBy(0, AnsweredBy.PatternCode)
             SourceGlass.Questions("Standard Number of Lites").SetCurrentFloatValueAndAnsweredBy(0, AnsweredBy.PatternCode)
