@@ -22,7 +22,7 @@ Partial Public MustInherit Class RectangleBasePattern
         Dim oTempVertBars As New GrilleBarList
         Dim aHorizBarPositions() As Double = {0}
         Dim aVertBarPositions() As Double = {0}
-        Dim oBaseGlass As New Glass
+        Dim oBaseGlass As Glass = Nothing
         Dim oInternalGlass As New Glass
 
         Dim dStartX As Single, dStartY As Single, dWidth As Single, dHeight As Single
@@ -740,7 +740,7 @@ Partial Public MustInherit Class RectangleBasePattern
                             ' combined bar widths are taken off.
                             spacing = (dWidth - dTotalBarWidths) / iNumWide
                             dBarWidth = dThicknesses(0)
-                            If oJoineryInfo.CheckRailThickness_ForDivision <> oJoineryInfo.CheckrailThickness Then
+                            If oJoineryInfo.CheckRailThickness_ForDivision > 0 AndAlso oJoineryInfo.CheckRailThickness_ForDivision <> oJoineryInfo.CheckrailThickness Then
                                 If oJoineryInfo.CheckrailThickness = dBarWidth Then
 
                                     dBarWidth = oJoineryInfo.CheckRailThickness_ForDivision
@@ -751,7 +751,7 @@ Partial Public MustInherit Class RectangleBasePattern
 
                             For i = 1 To iNumWide - 2
                                 dPreviousStandardBarWidth = dThicknesses(i)
-                                If oJoineryInfo.CheckRailThickness_ForDivision <> oJoineryInfo.CheckrailThickness Then
+                                If oJoineryInfo.CheckRailThickness_ForDivision > 0 AndAlso oJoineryInfo.CheckRailThickness_ForDivision <> oJoineryInfo.CheckrailThickness Then
                                     If oJoineryInfo.CheckrailThickness = dPreviousStandardBarWidth Then
 
                                         dPreviousStandardBarWidth = oJoineryInfo.CheckRailThickness_ForDivision
@@ -760,7 +760,7 @@ Partial Public MustInherit Class RectangleBasePattern
                                 End If
 
                                 dBarWidth = dThicknesses(i - 1)
-                                If oJoineryInfo.CheckRailThickness_ForDivision <> oJoineryInfo.CheckrailThickness Then
+                                If oJoineryInfo.CheckRailThickness_ForDivision > 0 AndAlso oJoineryInfo.CheckRailThickness_ForDivision <> oJoineryInfo.CheckrailThickness Then
                                     If oJoineryInfo.CheckrailThickness = dBarWidth Then
 
                                         dBarWidth = oJoineryInfo.CheckRailThickness_ForDivision
