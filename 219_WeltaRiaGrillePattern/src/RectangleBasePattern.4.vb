@@ -204,6 +204,7 @@ Partial Public MustInherit Class RectangleBasePattern
           For j As Integer = 0 To tWindow.glass.Count - 1
             bGlassBetween = False
             For j2 As Integer = j + 1 To tWindow.glass.Count - 1
+              bGlassBetween = False
               If tWindow.glass(j).DOStartY + tWindow.glass(j).DOHeight < tWindow.glass(j2).DOStartY Then
                 tlite1 = tWindow.glass(j)
                 tlite2 = tWindow.glass(j2)
@@ -307,7 +308,7 @@ Partial Public MustInherit Class RectangleBasePattern
               End If
 
               If Not bNoRoomForHorzMull Then
-                For Each tLite In tWindow.glass
+                For Each tDLOLite As Glass In tWindow.glass
                   tJoinery = joinery
                   'Set the Lightspeedoffset
                   tJoinery.LightSpeedHeightOffset = tWindow.Grilleapp.LightSpeedOffsetHead
@@ -316,7 +317,7 @@ Partial Public MustInherit Class RectangleBasePattern
 
                   tJoinery.LightSpeedWidthOffset = tWindow.Grilleapp.LightSpeedOffsetSide
 
-                  GetDOHeight(tLite, tWindow, d, ht, tJoinery)
+                  GetDOHeight(tDLOLite, tWindow, d, ht, tJoinery)
 
                   ' Keeps the largest lite bottom edge in this window that ends before oGlass's
                   ' design opening does and stays at least one bar thickness plus MinDLODistance
@@ -425,19 +426,21 @@ Partial Public MustInherit Class RectangleBasePattern
 
           End Select
           If low_found Then
-            ' Each new bar is placed one step past the last entry in the list, which is the bar
-            ' added on the previous pass, so the bars advance cumulatively from the matched DLO
+            ' Each new bar is placed one step past the previous fill position, which starts at the
+            ' last entry in the list, so the bars advance cumulatively from the matched DLO
             ' bar.
+            Dim fillY As Single = GrilleBar_list(GrilleBar_list.Count - 1).DrawStartY
             For i = 1 To LitesperLight - 1
               tempMull = New GrilleBar
               Select Case joinery.DivisionType
                 Case DivisionType.FractionalLites
-                  tempMull.DrawStartY = GrilleBar_list(GrilleBar_list.Count - 1).DrawStartY + avg_dw
+                  tempMull.DrawStartY = fillY + avg_dw
                 Case DivisionType.SDL
-                  tempMull.DrawStartY = GrilleBar_list(GrilleBar_list.Count - 1).DrawStartY + avg_dw + Grilleapp.BarThickness
+                  tempMull.DrawStartY = fillY + avg_dw + Grilleapp.BarThickness
               End Select
 
               tempMull.DrawEndY = tempMull.DrawStartY
+              fillY = tempMull.DrawStartY
               FoundGlass = False
               For Each tmull In GrilleBar_list
                 ' Unlike the 3/4 bar thickness tolerance used elsewhere, this duplicate test
