@@ -124,6 +124,7 @@ Partial Public MustInherit Class RectangleBasePattern
                         bValidSpace = False
 
                         For PrevGBBarIndex = VerticalBarIndex + 1 To oCurrentWindow.glass.Count - 1
+                            bValidSpace = False
                             ' Pairs that overlap horizontally are skipped. Otherwise the pane
                             ' further left becomes oLeftGlass, whichever index it has.
                             If (oCurrentWindow.glass.Item(VerticalBarIndex).DOStartX + oCurrentWindow.glass.Item(VerticalBarIndex).DOWidth) < oCurrentWindow.glass.Item(PrevGBBarIndex).DOStartX Then
