@@ -84,7 +84,7 @@ Partial Public MustInherit Class RectangleBasePattern
                     Dim TestGlass As Glass
                     For Each TestGlass In glass
                         If Not SmallestGlass Is Nothing Then
-                            If TestGlass.Width < SmallestGlass.Width Then
+                            If TestGlass.Height < SmallestGlass.Height Then
                                 SmallestGlass = TestGlass
                             End If
                         Else
