@@ -537,7 +537,7 @@ Partial Public MustInherit Class RectangleBasePattern
                                 lastPos = oGlass.Questions("Number Wide").CurrentFloatValue
                             End If
                             '10/14/10 - Bug #7239 - don't change the already customized questions when in RoundEndPos mode
-                            If (oGlass.Questions("Vertical Changed 1").CurrentStringValue = "True" And oGlass.Questions("Vertical Changed " & lastPos).CurrentStringValue <> "True" And Not JoineryInfo.CustomSpecifyRounding = BasePatternLibrary.RoundEnum.ToEvenHoles) Then
+                            If (oGlass.Questions("Vertical Changed 1").CurrentStringValue = "True" And oGlass.Questions("Vertical Changed " & lastPos).CurrentStringValue = "True" And Not JoineryInfo.CustomSpecifyRounding = BasePatternLibrary.RoundEnum.ToEvenHoles) Then
                                 Dim NonCustomSpecifiedBars As Integer = 0
                                 ' The leftover is shared equally among the questions from 1 to
                                 ' lastPos that were not changed by hand. With 0.125 left and
@@ -649,7 +649,7 @@ Partial Public MustInherit Class RectangleBasePattern
                                 lastPos = oGlass.Questions("Number High").CurrentFloatValue
                             End If
                             '10/14/10 - Bug #7239 - don't change the already customized questions when in RoundEndPos mode
-                            If oGlass.Questions("Horizontal Changed 1").CurrentStringValue = "True" And oGlass.Questions("Horizontal Changed " & lastPos).CurrentStringValue <> "True" And Not JoineryInfo.CustomSpecifyRounding = BasePatternLibrary.RoundEnum.ToEvenHoles Then
+                            If oGlass.Questions("Horizontal Changed 1").CurrentStringValue = "True" And oGlass.Questions("Horizontal Changed " & lastPos).CurrentStringValue = "True" And Not JoineryInfo.CustomSpecifyRounding = BasePatternLibrary.RoundEnum.ToEvenHoles Then
                                 Dim NonCustomSpecifiedBars As Integer = 0
                                 For LoopVar As Integer = 1 To lastPos
                                     If oGlass.Questions("Horizontal Changed " & LoopVar).CurrentStringValue <> "True" Then
