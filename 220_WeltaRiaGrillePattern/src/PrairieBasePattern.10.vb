@@ -60,9 +60,7 @@ Partial Public MustInherit Class PrairieBasePattern
                     ' An empty Glass collection leaves GlassToUse as Nothing, so the lookup is
                     ' skipped and this pane's own size stands.
                     For Each og As Glass In Glass
-                        If Not GlassToUse Is Nothing AndAlso og.Width < GlassToUse.Width Then
-                            GlassToUse = og
-                        Else
+                        If GlassToUse Is Nothing OrElse og.Width < GlassToUse.Width Then
                             GlassToUse = og
                         End If
                     Next
@@ -85,9 +83,7 @@ Partial Public MustInherit Class PrairieBasePattern
                     dSize = 0
                     GlassToUse = Nothing
                     For Each og As Glass In Glass
-                        If Not GlassToUse Is Nothing AndAlso og.Width < GlassToUse.Width Then
-                            GlassToUse = og
-                        Else
+                        If GlassToUse Is Nothing OrElse og.Height < GlassToUse.Height Then
                             GlassToUse = og
                         End If
                     Next
@@ -252,6 +248,7 @@ Partial Public MustInherit Class PrairieBasePattern
                         ZeroLengthHorizQuestion = SourceGlass.Questions("Ladder Count Sill")
                     End If
                     If IsNothing(ZeroLengthHorizQuestion) = False Then
+                        ZeroLengthHorizQuestion.Answers.HideAllAnswers()
                         For Each objAnswer In ZeroLengthHorizQuestion.Answers
                             If objAnswer.FloatValue <= MostToBeasAnsHoriz Then
                                 objAnswer.Visible = True
