@@ -208,7 +208,6 @@ Partial Public MustInherit Class PrairieBasePattern
                             xDouble = (oWin.StartX + oWin.Width + Me.window.StartX) / 2
                             oGB2.CenterX = xDouble + (xDouble - oGB.CenterX)
                             oGB2.CenterX = (2 * xDouble) - oGB.CenterX
-                            oGB2.CenterX = oGB.CenterX
                             oGB2.CenterY = oGB.CenterY
                             oGB2.DrawStartX = (2 * xDouble) - oGB.DrawEndX
                             oGB2.DrawStartY = oGB.DrawEndY
