@@ -187,7 +187,7 @@ Partial Public MustInherit Class PrairieBasePattern
             ' A DO check runs only when StandardDOSize is above zero. Each opening may differ
             ' from it by up to 0.25. For example, with a standard of 4.0, an opening of 4.2
             ' passes and 4.3 fails.
-            If StdPatternInfo.StandardDOSize > 0 And (Math.Abs(StdPatternInfo.StandardDOSize - Me.glass(0).Questions("Horizontal Bar Daylight Opening").CurrentFloatValue) > 0.25 Or Math.Abs(StdPatternInfo.StandardDOSize - Me.glass(0).Questions("Vertical Bar Daylight Opening").CurrentFloatValue) > 0.25) Then
+            If StdPatternInfo.StandardDOSize > 0 And (Math.Abs(StdPatternInfo.StandardDOSize - SourceGlass.Questions("Horizontal Bar Daylight Opening").CurrentFloatValue) > 0.25 Or Math.Abs(StdPatternInfo.StandardDOSize - SourceGlass.Questions("Vertical Bar Daylight Opening").CurrentFloatValue) > 0.25) Then
                 GrillesOK = False
             End If
         End If
