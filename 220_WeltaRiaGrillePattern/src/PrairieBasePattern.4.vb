@@ -60,7 +60,7 @@ Partial Public MustInherit Class PrairieBasePattern
         Dim objLineSegment As LineSegment
         Dim sizeofarch As Integer
 
-        For x As Integer = 0 To UBound(compSegs)
+        For x As Integer = 0 To If(compSegs Is Nothing, -1, UBound(compSegs))
             blnEndPatternSeg = False
             blnStartPatternSeg = False
             startsegment = compSegs(x)
@@ -305,7 +305,7 @@ Partial Public MustInherit Class PrairieBasePattern
             Select Case Glass.GlassShape
                 Case WindowTypes.Keyhole, WindowTypes.ShapeDraw
                 Case Else
-                    If TradBars = SupportBarsValid.FullSupports Or ((TradBars = SupportBarsValid.OptionalSupports) And (Glass.Questions("Support Bars").CurrentAnswer.BackendName = "Full Support")) Then
+                    If TradBars = SupportBarsValid.FullSupports OrElse ((TradBars = SupportBarsValid.OptionalSupports) AndAlso (Glass.Questions("Support Bars").CurrentAnswer.BackendName = "Full Support")) Then
                         radiusbars = radiusbars + CInt((Glass.Questions("Number High").CurrentFloatValue + 1) * (Glass.Questions("Number Wide").CurrentFloatValue + 1))
                     Else
                         radiusbars = radiusbars + 1
