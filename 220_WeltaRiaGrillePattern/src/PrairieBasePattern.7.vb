@@ -232,7 +232,7 @@ Partial Public MustInherit Class PrairieBasePattern
             ' which is what the sill and head spacings below use.
             Array.Sort(acs)
 
-            If numbartophalf > 0 Then
+            If numbartophalf > 0 AndAlso count > 0 Then
 
                 ' Example: acs(0) = 5.0 and YOffset = 1.5 give a sill spacing of 3.5.
                 templaddersilldol = CSng(acs(0) - YOffset)
@@ -241,7 +241,7 @@ Partial Public MustInherit Class PrairieBasePattern
 
             'need to find the one bar in the half with a head and subtract from the head spacing
 
-            If numbartophpalfHBIG > 0 Then
+            If numbartophpalfHBIG > 0 AndAlso count > 0 Then
 
                 ' Example: YOffset = 1.5, tempDOHeight = 30 and a largest Y of 24 give a head
                 ' spacing of 7.5. If that topmost bar is arched and an arch exists, the radial gap
@@ -268,13 +268,13 @@ Partial Public MustInherit Class PrairieBasePattern
                 Case BasePatternLibrary.DivisionType.Reference_Based_Division
                 Case BasePatternLibrary.DivisionType.BrabeRen_Based_Division
 
-                    If numbartophalf > 0 Then
+                    If numbartophalf > 0 AndAlso count > 0 Then
                         ' Center-point division measures to the bar centre, so half the bar
                         ' thickness comes off. Example: 3.5 - 0.375 / 2 = 3.3125.
                         templaddersilldol = CSng(templaddersilldol - (BarThick / 2))
                     End If
 
-                    If numbartophpalfHBIG > 0 Then
+                    If numbartophpalfHBIG > 0 AndAlso count > 0 Then
                         tempOffsetSpacingY = CSng(tempOffsetSpacingY - (BarThick / 2))
                     End If
 
@@ -484,7 +484,7 @@ Partial Public MustInherit Class PrairieBasePattern
 
                                     '9/24/2010 Force end index to 1 less to match the following index, so top (down variable) is blank
                                     '         Check LSMM A- Toprail Throughbar Tab OBS
-                                    ReDim SupportBarLoc(UBound(acs) - 2)
+                                    ReDim SupportBarLoc(Math.Max(UBound(acs) - 2, -1))
 
 
                                 End If
@@ -662,7 +662,7 @@ Partial Public MustInherit Class PrairieBasePattern
 
                     Select Case grilletype
 
-                        Case WindowTypes.LightSpeed_ArchTop_FullFrame, WindowTypes.ArchTop_FullFrame
+                        Case WindowTypes.LightSpeed_ArchTop_FullFrame, WindowTypes.ArchTop_FullFrame, WindowTypes.Prairie_LightSpeed_ArchTop_FullFrame
 
                             templaddersilldol = tempOffsetSpacingY
 
