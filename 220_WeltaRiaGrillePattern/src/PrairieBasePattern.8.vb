@@ -662,7 +662,7 @@ Partial Public MustInherit Class PrairieBasePattern
                             For GBCount = 1 To UBound(TempSupportBars)
                                 TempSupportBars(GBCount) = TempSupportBars(GBCount - 1) + Increment
                             Next
-                        ElseIf (SupportBarVal = PrairieBasePattern.SupportBarsValid.StubSupports Or SupportBarVal = PrairieBasePattern.SupportBarsValid.FullSupports _
+                        ElseIf (SupportBarVal = PrairieBasePattern.SupportBarsValid.MidBarSupport Or SupportBarVal = PrairieBasePattern.SupportBarsValid.StubSupports Or SupportBarVal = PrairieBasePattern.SupportBarsValid.FullSupports _
                                 Or SupportBarVal = PrairieBasePattern.SupportBarsValid.OptionalSupports) And bPrevHorzT Then
 
                             'Redim SupportBars so we can add to it(the offset support points)
