@@ -39,7 +39,6 @@ Partial Public MustInherit Class PrairieBasePattern
                                         Case Else
                                             oGBList.Add(oGB)
                                     End Select
-                                    oGBList.Add(oGB)
                                 Case WeltaRia.SegmentTypes.eRake
                                     Select Case oGB.GrilleBarType
                                         Case WeltaRia.GrilleBarTypes.eBoundary
@@ -89,7 +88,6 @@ Partial Public MustInherit Class PrairieBasePattern
                                             Case Else
                                                 oGBList.Add(oGB)
                                         End Select
-                                        oGBList.Add(oGB)
                                     Case WeltaRia.SegmentTypes.eRake
                                         Select Case oGB.GrilleBarType
                                             Case WeltaRia.GrilleBarTypes.eBoundary
@@ -475,14 +473,14 @@ ByVal SillOffset As Single, ByVal SideOffset As Single, ByVal HeadOffset As Sing
                                         If oGlass.GlassShape = WeltaRia.WindowTypes.eStraight_Rake_Top Or oGlass.GlassShape = WeltaRia.WindowTypes.eStraight_Rake_Bottom Then
                                         Else
                                             oGBList.Add(GetGrilleBarRoutines.GetRadiusGrilleBar(oGlass, arCompSeg2(i).RadSeg.CenterX, arCompSeg2(i).RadSeg.CenterY, arCompSeg2(i).OSRadius, dEndAng, Grilleapp.BarThickness))
-                                        End If
 
-                                        ' The draw ends come from the offset opening segment, with
-                                        ' start and end swapped.
-                                        oGBList(oGBList.Count - 1).DrawStartX = arCompSeg2(i).EndPoint.X
-                                        oGBList(oGBList.Count - 1).DrawStartY = arCompSeg2(i).EndPoint.Y
-                                        oGBList(oGBList.Count - 1).DrawEndX = arCompSeg2(i).StartPoint.X
-                                        oGBList(oGBList.Count - 1).DrawEndY = arCompSeg2(i).StartPoint.Y
+                                            ' The draw ends come from the offset opening segment, with
+                                            ' start and end swapped.
+                                            oGBList(oGBList.Count - 1).DrawStartX = arCompSeg2(i).EndPoint.X
+                                            oGBList(oGBList.Count - 1).DrawStartY = arCompSeg2(i).EndPoint.Y
+                                            oGBList(oGBList.Count - 1).DrawEndX = arCompSeg2(i).StartPoint.X
+                                            oGBList(oGBList.Count - 1).DrawEndY = arCompSeg2(i).StartPoint.Y
+                                        End If
 
                                     Catch ex As Exception
 
