@@ -137,9 +137,9 @@ Partial Public MustInherit Class PrairieBasePattern
 
                 ' The flag now marks the first pass. The first pane is skipped because it
                 ' holds the changed question, and every later pane receives the copy.
-                For Each g In glass
+                For Each gl As Glass In glass
                     If bAllQuestionsAreTheSame = False Then
-                        Q = g.Questions(ChangedQuestion.BackendName)
+                        Q = gl.Questions(ChangedQuestion.BackendName)
                         Select Case Q.QuestionType
                             Case QuestionTypes.Integer, QuestionTypes.IntegerDropDown
                                 Q.SetCurrentAnswerAndAnsweredBy(Q.Answers(ChangedQuestion.CurrentAnswer.BackendName), AnsweredBy.PatternLibrary)
