@@ -270,13 +270,15 @@ Partial Public MustInherit Class LadderBasePattern
 
                 ' 12/24/02 - Lock all of the horizontal specify answers because we are bringing horizontal bars through and
                 ' no specify answers should be required.
-                For BarIndex = 1 To HorizontalQuestion.Answers.Count
-                    ' Specify questions that do not exist are skipped. The loop bound is the
-                    ' answer count of the question HorizontalQuestion last referred to.
-                    If Not IsNothing(oGlass.Questions("Horizontal Specify " & BarIndex)) Then
-                        oGlass.Questions("Horizontal Specify " & BarIndex).Locked = True
-                    End If
-                Next
+                If Not IsNothing(HorizontalQuestion) Then
+                    For BarIndex = 1 To HorizontalQuestion.Answers.Count
+                        ' Specify questions that do not exist are skipped. The loop bound is the
+                        ' answer count of the question HorizontalQuestion last referred to.
+                        If Not IsNothing(oGlass.Questions("Horizontal Specify " & BarIndex)) Then
+                            oGlass.Questions("Horizontal Specify " & BarIndex).Locked = True
+                        End If
+                    Next
+                End If
 
                 ' Don't handle the ladder branch if we are dealing with an Empress joinery, it is taken care of seperately.
                 Select Case JoineryInfoLadder.LadderType
@@ -439,11 +441,11 @@ Partial Public MustInherit Class LadderBasePattern
                     'Force vertical answers to be Left & Right
                     oGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Vertical Bars").Answers("Left & Right"), AnsweredBy.Program)
 
-                    ' The pane is split at half its width. Offsets from DOStartX below it
+                    ' The pane is split at half its daylight width. Offsets from DOStartX below it
                     ' count as Left only when the Vertical Bars answer mentions Left, and the
                     ' rest count as Right only when it mentions Right. After the forced "Left
                     ' & Right", the first half goes to Left and the second half to Right.
-                    LowestPointsY = oGlass.Width / 2
+                    LowestPointsY = oGlass.DOWidth / 2
 
 
                     For Each GrilleBar In PreviousVerticalGrilleBars
@@ -513,7 +515,7 @@ Partial Public MustInherit Class LadderBasePattern
                 Next
 
                 ' 01/06/03 - Make sure all tops and bottoms get locked
-                If oGlass.Questions("Lower Number Wide").Locked = True Then
+                If Not oGlass.Questions("Lower Number Wide") Is Nothing AndAlso oGlass.Questions("Lower Number Wide").Locked = True Then
                     ' Runs only once Lower Number Wide is locked, for example by the
                     ' NewEngland step above. The bound reuses VerticalQuestion's answer count.
                     For BarIndex = 1 To VerticalQuestion.Answers.Count
@@ -646,6 +648,7 @@ Partial Public MustInherit Class LadderBasePattern
                     For GlassOneCounter = 0 To CurrentWindow.glass.Count - 1
                         Dim goingContinue As Boolean = False
                         For GlassCompareCounter = GlassOneCounter + 1 To CurrentWindow.glass.Count - 1
+                            goingContinue = False
                             ' Orders each pair of panes so that GlassOneCopy has the smaller Y
                             ' and GlassTwoCopy starts past its bottom edge. Panes that overlap
                             ' or touch vertically have no gap and are skipped.
