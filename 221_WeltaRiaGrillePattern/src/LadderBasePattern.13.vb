@@ -136,6 +136,7 @@ Partial Public MustInherit Class LadderBasePattern
                     For i As Integer = 0 To oWindow.glass.Count - 1
                         Dim bFailed As Boolean = False
                         For j As Integer = i + 1 To oWindow.glass.Count - 1
+                            bFailed = False
                             If oWindow.glass(i).DOStartX + oWindow.glass(i).DOWidth < oWindow.glass(j).DOStartX Then
                                 PrevGlass1 = oWindow.glass(i)
                                 PrevGlass2 = oWindow.glass(j)
@@ -465,6 +466,7 @@ Partial Public MustInherit Class LadderBasePattern
                 JoineryI.Prairie_Craftsman_Size = oglass.Questions("Corner DLO").CurrentFloatValue
             Else
                 oglass.Questions("Corner DLO").SetCurrentFloatValueAndAnsweredBy(JoineryI.MinPrairieCraftsmanSize, AnsweredBy.System)
+                JoineryI.Prairie_Craftsman_Size = JoineryI.MinPrairieCraftsmanSize
             End If
         Else
             JoineryI.Prairie_Craftsman_Size = oglass.Questions("Corner DLO").CurrentFloatValue
