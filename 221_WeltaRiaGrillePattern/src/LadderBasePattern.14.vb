@@ -462,7 +462,7 @@ Partial Public MustInherit Class LadderBasePattern
                                 'FL23013
                                 ActualStartBar = (StartTobeChangedBars) + (ActualBar - EndIncrement - EndTobeChangedBars)
                                 '4/18/2014 33422, need the same case to check that the first bar lines up with the actual bar
-                                If ((ActualNumDivisions - 1) <> UBound(alBarLocations)) OrElse (ActualStartBar < 0) OrElse (ActualUnit.Sill <= 0 AndAlso strCenterBarsToChange = "None") Then
+                                If ((ActualNumDivisions - 1) <> UBound(alBarLocations)) OrElse (ActualStartBar < 0) OrElse (If(BarOrientation = "Vertical", ActualUnit.LeftSide, ActualUnit.Sill) <= 0 AndAlso strCenterBarsToChange = "None") Then
                                     ActualStartBar = ActualNumDivisions - (StartTobeChangedBars) - (ActualNumDivisions - ActualBar) + 1
                                 End If
                                 If ActualStartBar <= UBound(alBarLocations) Then
