@@ -496,7 +496,7 @@ Partial Public MustInherit Class LadderBasePattern
 
                 Else
                     'Use bars
-                    If BarSetup.CenterValid = CenterValidTypes.Only_When_Both_are_Not Then oCentered.Visible = False
+                    If BarSetup.CenterValid = CenterValidTypes.Only_When_Both_are_Not AndAlso Not IsNothing(oCentered) Then oCentered.Visible = False
                     oAnswer.Visible = True
 
                     ' Once bars fit, a hidden Centered that is still current is replaced by the
