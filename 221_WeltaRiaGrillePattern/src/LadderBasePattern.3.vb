@@ -454,7 +454,7 @@ Partial Public MustInherit Class LadderBasePattern
           oQ = SourceGlass.Questions("Vertical Bars")
           If Not oQ Is Nothing Then
             If oQ.Visible Then
-              If stdPatternProp.strVerticalBars = oQ.CurrentStringValue Then
+              If stdPatternProp.strVerticalBars <> oQ.CurrentStringValue Then
                 bIsStandard = False
               End If
             End If
@@ -462,7 +462,7 @@ Partial Public MustInherit Class LadderBasePattern
           oQ = SourceGlass.Questions("Horizontal Bars")
           If Not oQ Is Nothing Then
             If (oQ.Visible) Then
-              If stdPatternProp.strHorizontalBars = oQ.CurrentStringValue Then
+              If stdPatternProp.strHorizontalBars <> oQ.CurrentStringValue Then
                 bIsStandard = False
               End If
             End If
