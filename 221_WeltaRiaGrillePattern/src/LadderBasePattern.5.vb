@@ -133,7 +133,7 @@ Partial Public MustInherit Class LadderBasePattern
         End If
 
         ' With no vertical bars, the horizontal count is 1 plus the head and sill ladder
-        ' counts. Otherwise it comes from Number High, less one when the reference is not
+        ' counts. Otherwise it comes from Number High, plus one when the reference is not
         ' Lite. Any "Horizontal Changed" flag forces the custom specify layout.
         If InStr(oGlass.Questions("Grille Division Type").CurrentStringValue, "Specify") > 0 Or joineryT.IsDivisionTypePrairie Or joineryT.LadderType = LadderType.BottomOnly Then
             If oGlass.Questions("Vertical Bars").CurrentStringValue = "None" Then
@@ -148,7 +148,7 @@ Partial Public MustInherit Class LadderBasePattern
                 If joineryT.NumberHighReference = WideHighReference.Lite Then
                     iHorizontalDivs = CInt(oGlass.Questions("Number High").CurrentFloatValue)
                 Else
-                    iHorizontalDivs = CInt(oGlass.Questions("Number High").CurrentFloatValue) - 1
+                    iHorizontalDivs = CInt(oGlass.Questions("Number High").CurrentFloatValue) + 1
                 End If
             End If
             For k As Integer = 1 To CInt(iHorizontalDivs)
@@ -553,9 +553,9 @@ Partial Public MustInherit Class LadderBasePattern
                 If joineryT.RoundBarYLocationsfromGlass Then
                     Dim gravityTolerance As Single = CSng(joineryT.RoundBarLocationsTolerance)
                     ' Rounding runs only when the tolerance converts to integer 0, as 0.125 or
-                    ' 0.25 do. A tolerance that rounds to 1 or more leaves every bar position
-                    ' unrounded.
-                    If CInt(gravityTolerance) = 0 Then
+                    ' 0.25 do, and is not 0 itself, which each gap is divided by. A tolerance
+                    ' that rounds to 1 or more leaves every bar position unrounded.
+                    If CInt(gravityTolerance) = 0 AndAlso gravityTolerance <> CSng(0) Then
                         Dim aryGravityYBarLength() As Single = New Single(UBound(oHBars) + 1) {}
                         For gca As Integer = 0 To UBound(oHBars)
                             If gca = 0 Then
@@ -799,7 +799,7 @@ Partial Public MustInherit Class LadderBasePattern
                     ' This is the same tolerance rule as the horizontal rounding. It runs only
                     ' when the tolerance converts to integer 0; remainders from the inner gaps
                     ' are split between the two outer gaps.
-                    If CInt(gravityTolerance) = 0 Then
+                    If CInt(gravityTolerance) = 0 AndAlso gravityTolerance <> CSng(0) Then
                         Dim aryGravityXBarLength() As Single = New Single(UBound(oVbars) + 1) {}
                         For gca As Integer = 0 To UBound(oVbars)
                             If gca = 0 Then
