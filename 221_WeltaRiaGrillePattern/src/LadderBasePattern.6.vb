@@ -57,7 +57,7 @@ Partial Public MustInherit Class LadderBasePattern
                 If Not IsNothing(TopLadder) Then
                     Select Case JoineryI.Prairie_Craftsman_StartEndPoint
                         Case Prairie_Craftsman_StartEndPoints.OutsideUnit_CenterOfBar
-                            If JoineryI.LadderType <> LadderBasePattern.LadderType.UpperSashPrairie Or JoineryI.LadderType <> LadderBasePattern.LadderType.LowerSashPrairie Then
+                            If JoineryI.LadderType <> LadderBasePattern.LadderType.UpperSashPrairie And JoineryI.LadderType <> LadderBasePattern.LadderType.LowerSashPrairie Then
                                 ' When the division type display name contains "Lower", the
                                 ' bottom edge is the glass's daylight opening rather than the
                                 ' unit. For example, window StartY 0, Height 60 and bar
