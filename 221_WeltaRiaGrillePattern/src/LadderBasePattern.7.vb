@@ -778,9 +778,7 @@ Partial Public MustInherit Class LadderBasePattern
                                 Else
                                     dblBarThickness1 = vBarArray(q - 1)
 
-                                    If q > 1 Then
-                                        dblBarThickness2 = vBarArray(q - 2)
-                                    End If
+                                    dblBarThickness2 = vBarArray(UBound(arrVertical) - q)
 
                                 End If
 
@@ -834,9 +832,7 @@ Partial Public MustInherit Class LadderBasePattern
                                 Else
                                     dblBarThickness1 = hBarArray(q - 1)
 
-                                    If q > 1 Then
-                                        dblBarThickness2 = hBarArray(q - 2)
-                                    End If
+                                    dblBarThickness2 = hBarArray(UBound(arrHorizontal) - q)
 
                                 End If
 
