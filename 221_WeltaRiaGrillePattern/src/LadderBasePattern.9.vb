@@ -578,7 +578,7 @@ WriteBarHigh:
                     End If
 
                 Next
-            ElseIf JoineryType.IsDivisionTypePrairie And (Not (JoineryType.LadderType = LadderType.TopOnly) Or Not (JoineryType.LadderType = LadderType.NewEngland)) And Not (SourceGlass.Questions.Item("Grille Division Type").CurrentStringValue = "Custom Specify") Then
+            ElseIf JoineryType.IsDivisionTypePrairie And (Not (JoineryType.LadderType = LadderType.TopOnly) And Not (JoineryType.LadderType = LadderType.NewEngland)) And Not (SourceGlass.Questions.Item("Grille Division Type").CurrentStringValue = "Custom Specify") Then
                 For LI = 1 To NumberVBars
                     If InStr(SourceGlass.Questions.Item("Vertical Bars").CurrentStringValue, "Left") > 0 And LI = 1 Then
                         SourceGlass.Questions.Item("Vertical Specify " & CStr(LI)).SetCurrentFloatValueAndAnsweredBy(JoineryType.Prairie_Craftsman_Size, AnsweredBy.ValidateSpecifyPattern)
@@ -861,8 +861,8 @@ WriteBarHigh:
                     OrigSpecifyLocations = SpecifyLocations.Clone
 
                     'Verticals
-                    If Not (ChangedQuestion Is Nothing) AndAlso ChangedQuestion.DisplayName.Contains("Vertical Specify") AndAlso Not OrigQuestion Is Nothing AndAlso OrigSpecifyLocations.Length > 1 Then
-                        VSIndex = Integer.Parse(ChangedQuestion.BackendName.Remove(0, "Vertical Specify ".Length))
+                    If Not (ChangedQuestion Is Nothing) AndAlso ChangedQuestion.DisplayName.Contains("Vertical Specify") AndAlso ChangedQuestion.BackendName.StartsWith(HorizontalDirection & "Vertical Specify ") AndAlso Not OrigQuestion Is Nothing AndAlso OrigSpecifyLocations.Length > 1 Then
+                        VSIndex = Integer.Parse(ChangedQuestion.BackendName.Remove(0, (HorizontalDirection & "Vertical Specify ").Length))
                         ' The index comes from the backend name with the prefix removed, so
                         ' "Vertical Specify 3" gives 3. The value stored here is the
                         ' question's raw value from before the edit.
@@ -964,6 +964,14 @@ WriteBarHigh:
                         For LI = 0 To UBound(BarChanged)
                             SourceGlass.Questions.Item(HorizontalDirection & "Vertical Changed " & CStr(LI + 1)).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.ValidateSpecifyPattern)
                         Next
+
+                        If CustomSpecifyDLOTypesUseTrueDLO Then
+                            JoineryType.DivisionStartPoint = DivStartPoint
+                            JoineryType.LightSpeed_HeadOffset = OrigLightSpeed_HeadOffset
+                            JoineryType.LightSpeed_LeftOffset = OrigLightSpeed_LeftOffset
+                            JoineryType.LightSpeed_SillOffset = OrigLightSpeed_SillOffset
+                            JoineryType.LightSpeed_RightOffset = OrigLightSpeed_RightOffset
+                        End If
 
                         If RecallValidateSpecifyOptions = True Then
                             If Not ChangedQuestion Is Nothing AndAlso Not OrigQuestion Is Nothing Then
@@ -1332,6 +1340,14 @@ WriteBarHigh:
                         SourceGlass.Questions.Item("Horizontal Changed " & CStr(LI + 1)).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.ValidateSpecifyPattern)
                     Next
 
+                    If CustomSpecifyDLOTypesUseTrueDLO Then
+                        JoineryType.DivisionStartPoint = DivStartPoint
+                        JoineryType.LightSpeed_HeadOffset = OrigLightSpeed_HeadOffset
+                        JoineryType.LightSpeed_LeftOffset = OrigLightSpeed_LeftOffset
+                        JoineryType.LightSpeed_SillOffset = OrigLightSpeed_SillOffset
+                        JoineryType.LightSpeed_RightOffset = OrigLightSpeed_RightOffset
+                    End If
+
                     If RecallValidateSpecifyOptions = True Then
                         If Not ChangedQuestion Is Nothing AndAlso Not OrigQuestion Is Nothing Then
 
@@ -1615,9 +1631,9 @@ WriteBarHigh:
                     End If
 
                     ' The horizontal unit position is LadderHeight plus one spacing plus half
-                    ' the first bar. Unlike the vertical unit position, no StartY is
+                    ' the first bar. Like the vertical unit position, the window StartY is
                     ' subtracted.
-                    SourceGlass.Questions.Item("Horizontal Specify 1").SetCurrentFloatValueAndAnsweredBy(LadderHeight + EqualSpacing + VLV(0) / 2, AnsweredBy.ValidateSpecifyPattern)
+                    SourceGlass.Questions.Item("Horizontal Specify 1").SetCurrentFloatValueAndAnsweredBy(LadderHeight + EqualSpacing + VLV(0) / 2 - Me.window.StartY, AnsweredBy.ValidateSpecifyPattern)
 
                     For LI = 2 To UBound(BFH) - 1
                         SourceGlass.Questions.Item("Horizontal Specify " & CStr(LI)).SetCurrentFloatValueAndAnsweredBy(SourceGlass.Questions.Item("Horizontal Specify " & CStr(LI - 1)).CurrentFloatValue + EqualSpacing + VLV(LI - 2) / 2 + VLV(LI - 1) / 2, AnsweredBy.ValidateSpecifyPattern)
