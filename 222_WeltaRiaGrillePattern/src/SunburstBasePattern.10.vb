@@ -77,18 +77,18 @@ Partial Public MustInherit Class SunburstBasePattern
                             applylayoutProperties.ScallopEndX(applylayoutProperties.NumSpokes + 1) = divisionStartX + MyBase.window.StartX
                             applylayoutProperties.ScallopEndY(applylayoutProperties.NumSpokes + 1) = divisionStartY + MyBase.window.StartY
                         Case ScallopJoinery.LappedToSpoke
-                            applylayoutProperties.ScallopEndX(0) = DOEndX
+                            applylayoutProperties.ScallopEndX(0) = MyBase.window.StartX + DOEndX
                             ' LappedToSpoke moves both ends by half a bar thickness in Y,
                             ' while LappedToSill moves them inward by half in X. Example:
                             ' thickness 1 gives an offset of 0.5.
-                            applylayoutProperties.ScallopEndY(0) = DOStartY + applylayoutProperties.BarThickness / 2
-                            applylayoutProperties.ScallopEndX(applylayoutProperties.NumSpokes + 1) = DOStartX
-                            applylayoutProperties.ScallopEndY(applylayoutProperties.NumSpokes + 1) = DOStartY + applylayoutProperties.BarThickness / 2
+                            applylayoutProperties.ScallopEndY(0) = MyBase.window.StartY + DOStartY + applylayoutProperties.BarThickness / 2
+                            applylayoutProperties.ScallopEndX(applylayoutProperties.NumSpokes + 1) = MyBase.window.StartX + DOStartX
+                            applylayoutProperties.ScallopEndY(applylayoutProperties.NumSpokes + 1) = MyBase.window.StartY + DOStartY + applylayoutProperties.BarThickness / 2
                         Case ScallopJoinery.LappedToSill
-                            applylayoutProperties.ScallopEndX(0) = DOEndX - applylayoutProperties.BarThickness / 2
-                            applylayoutProperties.ScallopEndY(0) = DOStartY
-                            applylayoutProperties.ScallopEndX(applylayoutProperties.NumSpokes + 1) = DOStartX + applylayoutProperties.BarThickness / 2
-                            applylayoutProperties.ScallopEndY(applylayoutProperties.NumSpokes + 1) = DOStartY
+                            applylayoutProperties.ScallopEndX(0) = MyBase.window.StartX + DOEndX - applylayoutProperties.BarThickness / 2
+                            applylayoutProperties.ScallopEndY(0) = MyBase.window.StartY + DOStartY
+                            applylayoutProperties.ScallopEndX(applylayoutProperties.NumSpokes + 1) = MyBase.window.StartX + DOStartX + applylayoutProperties.BarThickness / 2
+                            applylayoutProperties.ScallopEndY(applylayoutProperties.NumSpokes + 1) = MyBase.window.StartY + DOStartY
                         Case ScallopJoinery.LowerRectangleCentered, ScallopJoinery.LowerRectangleLappedToSpoke
                     End Select
                 Case WeltaRia.WindowTypes.Eyebrow, WeltaRia.WindowTypes.Half_Round_Eyebrow, WeltaRia.WindowTypes.Frieze_Circle_Eyebrow,
@@ -296,7 +296,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                     ' default set here when every chord is positive means the
                                     ' general default below is not applied.
                                     If minDistance > 0 AndAlso distanceToScallop = 0 Then
-                                        distanceToScallop = distance / 7
+                                        distanceToScallop = minDistance / 7
                                     End If
                             End Select
                     End Select
