@@ -524,8 +524,8 @@ Partial Public MustInherit Class SunburstBasePattern
             .CenterX = DrawCenterX
             .CenterY = DrawCenterY
             ' The bar spans the whole width at the centre height.
-            .DrawEndX = 0
-            .DrawStartX = Width
+            .DrawEndX = DrawCenterX - Width / 2
+            .DrawStartX = DrawCenterX + Width / 2
             .DrawStartY = GrilleStartY
             .DrawEndY = GrilleStartY
             .StartTouch = True
