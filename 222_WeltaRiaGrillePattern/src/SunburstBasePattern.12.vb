@@ -98,8 +98,7 @@ Partial Public MustInherit Class SunburstBasePattern
                             nCenterPtY = oGlass.DOStartY - window.StartY - nRPO - JoineryType.Radius_Center_Point_Offset
                             nCenterPtY = oGlass.DOStartY - nCenterPtY
                         Case FacingTypes.Interior
-                            nCenterPtX = nRPO + JoineryType.Radius_Center_Point_Offset + _
-                                                                Sqrt(CDbl(JoineryType.SmallOpenHubSettings.HubRadius))
+                            nCenterPtX = nRPO + JoineryType.Radius_Center_Point_Offset
                             nCenterPtY = oGlass.DOStartY - window.StartY - nRPO - JoineryType.Radius_Center_Point_Offset
                             nCenterPtY = oGlass.DOStartY - nCenterPtY
                     End Select
@@ -188,6 +187,7 @@ Partial Public MustInherit Class SunburstBasePattern
                 Exit While
             End If
             ReCountBars = True
+            EndPtr = 0
             'for usability - we are now using direct access to
             'radius bar alignment questions rather than bar
             'count.
