@@ -45,12 +45,11 @@ Partial Public MustInherit Class SunburstBasePattern
                         ' end respectively.
                         If oGB.StartTouch And oGB.EndTouch Then
                             DrawnBar = New GrilleBar(oGB.GrilleBarType)
-                            ' Each axis starts at half the absolute span of the bar. For a bar
-                            ' from (10,4) to (50,4), the halves are (20,0); Y is then restored to
-                            ' 4 because the bar is horizontal. The pieces run (20,4)-(10,4) and
-                            ' (20,4)-(50,4).
-                            DrawnBar.DrawStartX = (Abs(oGB.DrawStartX - oGB.DrawEndX)) / 2
-                            DrawnBar.DrawStartY = (Abs(oGB.DrawStartY - oGB.DrawEndY)) / 2
+                            ' Each axis starts at the midpoint of the bar. For a bar from (10,4)
+                            ' to (50,4), the midpoint is (30,4). The pieces run (30,4)-(10,4) and
+                            ' (30,4)-(50,4).
+                            DrawnBar.DrawStartX = (oGB.DrawStartX + oGB.DrawEndX) / 2
+                            DrawnBar.DrawStartY = (oGB.DrawStartY + oGB.DrawEndY) / 2
                             DrawnBar.DrawEndX = oGB.DrawStartX
                             DrawnBar.DrawEndY = oGB.DrawStartY
                             Select Case DrawnBar.GrilleBarType
@@ -70,8 +69,8 @@ Partial Public MustInherit Class SunburstBasePattern
                             End Select
                             DrawnBars.Add(DrawnBar)
                             DrawnBar = New GrilleBar(oGB.GrilleBarType)
-                            DrawnBar.DrawStartX = (Abs(oGB.DrawStartX - oGB.DrawEndX)) / 2
-                            DrawnBar.DrawStartY = (Abs(oGB.DrawStartY - oGB.DrawEndY)) / 2
+                            DrawnBar.DrawStartX = (oGB.DrawStartX + oGB.DrawEndX) / 2
+                            DrawnBar.DrawStartY = (oGB.DrawStartY + oGB.DrawEndY) / 2
                             DrawnBar.DrawEndX = oGB.DrawEndX
                             DrawnBar.DrawEndY = oGB.DrawEndY
                             Select Case DrawnBar.GrilleBarType
