@@ -211,6 +211,12 @@ Partial Public MustInherit Class SunburstBasePattern
                                                             oGrilleBar.DrawStartY = ylocFound
                                                             oGrilleBar.DrawEndY = ylocFound
                                                             oGrilleBar.GrilleBarType = GrilleBarTypes.lsoHORIZONTAL
+                                                            For Each oExistingGrilleBar In oGrilleBarList
+                                                                If oExistingGrilleBar.GrilleBarType = GrilleBarTypes.lsoHORIZONTAL AndAlso Math.Round(oExistingGrilleBar.DrawStartY, 2) = Math.Round(ylocFound, 2) Then
+                                                                    alreadExists = True
+                                                                    Exit For
+                                                                End If
+                                                            Next
                                                         Else
                                                             ' The mirror axis is midway between the window's
                                                             ' start X and the step pane's right edge, and each X
@@ -232,7 +238,9 @@ Partial Public MustInherit Class SunburstBasePattern
                                                             oGrilleBar.Radius = otherGrilleBar.Radius
                                                             oGrilleBar.GrilleBarType = GrilleBarTypes.lsoMULLION
                                                         End If
-                                                        oGrilleBarList.Add(oGrilleBar)
+                                                        If alreadExists = False Then
+                                                            oGrilleBarList.Add(oGrilleBar)
+                                                        End If
 
                                                     End If
                                             End Select
@@ -387,14 +395,14 @@ Partial Public MustInherit Class SunburstBasePattern
                             End If
                             If addLowerHoriz Then
 
-                                For Each otherGrade In paneOfGlassData.glass
+                                For Each matchGrade As WeltaRia.Glass In paneOfGlassData.glass
 
                                     JoineryiPart = Joineryi
                                     ' The light speed offsets come from that step's own grille
                                     ' app before its pane heights are read.
                                     JoineryiPart.LightSpeedHeightOffset = paneOfGlassData.Grilleapp.LightSpeedOffsetHead
                                     JoineryiPart.LightSpeedWidthOffset = paneOfGlassData.Grilleapp.LightSpeedOffsetSide
-                                    GetDOHeight(otherGrade, paneOfGlassData, otherDOHeight, otherGapAcross, JoineryiPart)
+                                    GetDOHeight(matchGrade, paneOfGlassData, otherDOHeight, otherGapAcross, JoineryiPart)
 
                                     If otherDOHeight + otherGapAcross < doHeight + gapAcross Then
                                         ' The largest pane height still below the current one
@@ -414,8 +422,8 @@ Partial Public MustInherit Class SunburstBasePattern
 
                 End If
                 ' otherGrade still holds the pane the loop at 98 stopped on, so when it is the
-                ' current glass no later steps are read. The loop at 332 reuses the same
-                ' variable, so that loop can change what this test sees.
+                ' current glass no later steps are read. The later pane loop uses its own
+                ' variable, so it does not change what this test sees.
                 If otherGrade Is oGlass Then Exit For
             Next
         End If
