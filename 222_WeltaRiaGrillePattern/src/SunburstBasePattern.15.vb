@@ -132,8 +132,8 @@ Partial Public MustInherit Class SunburstBasePattern
 
                 If ewindow.glass.Count > 1 Then
                     For i = 0 To ewindow.glass.Count - 1
-                        bSkip = False
                         For j = i + 1 To ewindow.glass.Count - 1
+                            bSkip = False
                             ' For each pair of glass that do not overlap in X, xGlass is the
                             ' left one and xjGlass the right. Overlapping or exactly touching
                             ' pairs are skipped.
@@ -244,7 +244,7 @@ lbCheckVertical:
                                 For Each xGB In arColumnBreaks
                                     ' Removes every break from MinDistance left of the left
                                     ' hub to MinDistance right of the right hub.
-                                    If xGB.DrawStartX > SmallOpenHubLocations(0) - grilleApp.MinDistance And xGB.DrawStartX < SmallOpenHubLocations(1) + grilleApp.MinDistance Then
+                                    If xGB.DrawStartX > SmallOpenHubLocations(0) + window.StartX - grilleApp.MinDistance And xGB.DrawStartX < SmallOpenHubLocations(1) + window.StartX + grilleApp.MinDistance Then
                                         ArTooCloseToHub.Add(xGB)
                                     End If
                                 Next
