@@ -451,13 +451,6 @@ NotRemovedYes:
                 If iMaxRadLast = 0 Then
                     iMaxPossibleRadBars = 0
                 Else
-                    Select Case oGlass.Questions("Hub Type").CurrentStringValue
-                        Case "Open Hub"
-                            If (iMaxPossibleRadBars / 2) = CInt(iMaxPossibleRadBars / 2) Then iMaxPossibleRadBars = iMaxPossibleRadBars - 1
-                        Case Else
-                            If (iMaxPossibleRadBars / 2) <> CInt(iMaxPossibleRadBars / 2) Then iMaxPossibleRadBars = iMaxPossibleRadBars - 1
-                    End Select
-
                     ' This recomputes the count from the number wide by the same even or odd
                     ' rule. For example, 7 or 8 wide gives 3. The next lines then cap it at
                     ' fMaxHigh.
@@ -470,6 +463,13 @@ NotRemovedYes:
                     If iMaxPossibleRadBars > fMaxHigh Then
                         iMaxPossibleRadBars = fMaxHigh
                     End If
+
+                    Select Case oGlass.Questions("Hub Type").CurrentStringValue
+                        Case "Open Hub"
+                            If (iMaxPossibleRadBars / 2) = CInt(iMaxPossibleRadBars / 2) Then iMaxPossibleRadBars = iMaxPossibleRadBars - 1
+                        Case Else
+                            If (iMaxPossibleRadBars / 2) <> CInt(iMaxPossibleRadBars / 2) Then iMaxPossibleRadBars = iMaxPossibleRadBars - 1
+                    End Select
                 End If
             Case Else
                 ' Shapes that are not pies get one radius bar fewer than the number wide. For
