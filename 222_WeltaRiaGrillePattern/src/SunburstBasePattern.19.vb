@@ -578,7 +578,7 @@ skipAnother2:
                       idealradius = SS2.Radius + Grilleapp.BarThickness / 2
                       ReDim Preserve GrillHorizPosArray(FirstTurnAround + 1)
                       GrillHorizPosArray(FirstTurnAround) = SS2.CenterX - idealradius
-                      GrillHorizPosArray(FirstTurnAround + 1) = Window.Width - GrillHorizPosArray(FirstTurnAround)
+                      GrillHorizPosArray(FirstTurnAround + 1) = Window.StartX + Window.Width - (GrillHorizPosArray(FirstTurnAround) - Window.StartX)
                       FirstTurnAround = FirstTurnAround + 2
                       AdditionalRecBarsVOffsetOS = AdditionalRecBarsVOffsetOS + 1
                     End If
@@ -587,7 +587,7 @@ skipAnother2:
                       idealradius = SS3.Radius - Grilleapp.BarThickness / 2
                       ReDim Preserve GrillVertPosArray(HorizontalLine + 1)
                       GrillVertPosArray(HorizontalLine) = SS3.CenterY + idealradius
-                      GrillVertPosArray(HorizontalLine + 1) = Window.Height - GrillVertPosArray(HorizontalLine)
+                      GrillVertPosArray(HorizontalLine + 1) = Window.StartY + Window.Height - (GrillVertPosArray(HorizontalLine) - Window.StartY)
                       HorizontalLine = HorizontalLine + 2
                     End If
                   Else
@@ -971,7 +971,7 @@ skipAnother2:
             RoundOff = Grilleapp.BarThickness
           End If
           If UBound(GrillVertPosArray) >= 1 Then
-            c = UBound(GrillVertPosArray)
+            c = UBound(GrillVertPosArray) \ 2
             ' Enter the mull to mull distances into the questions mull print location
             For VerticalLine = 1 To c
               SourceGlass.Questions("Horizontal Specify " & c - (VerticalLine - 1)).SetCurrentFloatValueAndAnsweredBy((GrillVertPosArray(UBound(GrillVertPosArray) - (VerticalLine - 1))) - GrillVertPosArray(VerticalLine) + RoundOff, AnsweredBy.PatternSolver)
@@ -984,8 +984,8 @@ skipAnother2:
       If jt.RoundBarYLocationsfromGlass Then
         LoopIndex = 1
         While Not SourceGlass.Questions.Item("Horizontal Changed " & LoopIndex) Is Nothing
-          If SourceGlass.Questions.Item("Horizontal Changed " & LoopIndex).CurrentStringValue = "False" Then
-            jt.RoundBarYLocationsfromGlass = True
+          If SourceGlass.Questions.Item("Horizontal Changed " & LoopIndex).CurrentStringValue = "True" Then
+            jt.RoundBarYLocationsfromGlass = False
             Exit While
           End If
           LoopIndex = LoopIndex + 1
