@@ -135,7 +135,7 @@ Partial Public MustInherit Class SunburstBasePattern
 
         ' A "Typical" division locks every other question. The division type itself is locked only
         ' on a non-main pane, and only when Info.LockMultiDLODivisionType is set. Any other
-        ' division unlocks everything.
+        ' division unlocks everything, except a division type locked to None for an unsupported shape.
         If InStr(SourceGlass.Questions.ItemByName("Grille Division Type").CurrentStringValue, "Typical") > 0 Then
             For Each Que As Question In SourceGlass.Questions
                 If UCase(Que.BackendName) <> UCase("Grille Division Type") Then
@@ -152,6 +152,9 @@ Partial Public MustInherit Class SunburstBasePattern
             For Each Que As Question In SourceGlass.Questions
                 Que.Locked = False
             Next
+            If ClearQues = False Then
+                SourceGlass.Questions.ItemByName("Grille Division Type").Locked = True
+            End If
         End If
 
         If UCase(SourceGlass.Questions.ItemByName("Grille Division Type").CurrentStringValue) <> "NONE" Then 'this Q is filtered
@@ -450,7 +453,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         Q.HideAllAnswers()
                         Q.Answers.ItemByName("Unanswered").Visible = Info.AllowUnansweredWorkflow
                         Answer.Visible = True
-                        If SourceGlass.Questions.ItemByName("Springline Type").Visible Then
+                        If Not IsNothing(SourceGlass.Questions.ItemByName("Springline Type")) AndAlso SourceGlass.Questions.ItemByName("Springline Type").Visible Then
                             If SourceGlass.Questions.ItemByName("Springline Type").CurrentStringValue = "Ladder Bar" Then
                                 Answer.Visible = False
                             End If
@@ -460,7 +463,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         If Info.SolidhubSettings.SolidHubValid Then
                             Q.Answers.ItemByName("Solid Hub").Visible = True
                         End If
-                        If SourceGlass.Questions.ItemByName("Springline Type").Visible Then
+                        If Not IsNothing(SourceGlass.Questions.ItemByName("Springline Type")) AndAlso SourceGlass.Questions.ItemByName("Springline Type").Visible Then
                             If SourceGlass.Questions.ItemByName("Springline Type").CurrentStringValue = "Ladder Bar" Then
                                 Q.Answers.ItemByName("Solid Hub").Visible = False
                             End If
@@ -778,7 +781,7 @@ Partial Public MustInherit Class SunburstBasePattern
 
             ' A window type containing "Quarter" uses WideVal - 1 bars. Other types use the
             ' even/odd halving rule above.
-            If InStr(window.WindowType, "Quarter") > 0 Then
+            If InStr(window.WindowType.ToString(), "Quarter") > 0 Then
                 HighVal = WideVal - 1
             Else
                 If WideVal / 2 = CInt(WideVal / 2) Then
@@ -798,10 +801,6 @@ Partial Public MustInherit Class SunburstBasePattern
                     Q.SetCurrentAnswerAndAnsweredBy(Q.Answers.ItemByName("Yes"), AnsweredBy.System)
                 End If
                 Q.Visible = True
-
-                Q = SourceGlass.Questions.ItemByName("Align Radius Bars with All Verticals")
-                Q.Visible = False
-                Q.SetCurrentAnswerAndAnsweredBy(Q.Answers.ItemByName("Yes"), AnsweredBy.System)
 
                 If Q.CurrentStringValue = "No" Then
                     Dim AlignRadiusBarVariable As Int32 = 1
