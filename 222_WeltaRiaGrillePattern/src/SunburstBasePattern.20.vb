@@ -179,7 +179,7 @@ Partial Public MustInherit Class SunburstBasePattern
                     DivisionType = sSpecify
                     ' Relies on the Lower Rectangle Specify Type visibility set just above, so
                     ' that block must run first.
-                    If ((DivisionType = "Hub(s) Width") Or (DivisionType = "Outside to Outside")) And (SourceGlass.Questions("Lower Rectangle Specify Type").Visible) Then
+                    If ((DivisionType = "Hub(s) Width") Or (DivisionType = "Outside to Outside")) AndAlso Not SourceGlass.Questions("Lower Rectangle Specify Type") Is Nothing AndAlso (SourceGlass.Questions("Lower Rectangle Specify Type").Visible) Then
                         DivisionType = SourceGlass.Questions("Lower Rectangle Specify Type").CurrentStringValue
                     End If
                     'Show the question if custom visible and
@@ -327,7 +327,7 @@ Partial Public MustInherit Class SunburstBasePattern
 
             lrSpecifyTypeQuestion = SourceGlass.Questions("Lower Rectangle Specify Type")
             If Not IsNothing(lrSpecifyTypeQuestion) Then
-                If lrSpecifyTypeQuestion.Visible Then
+                If lrSpecifyTypeQuestion.Visible AndAlso Not lrSpecifyTypeQuestion.CurrentAnswer Is Nothing Then
                     sSpecify = lrSpecifyTypeQuestion.CurrentAnswer.StringValue
                 End If
             End If
