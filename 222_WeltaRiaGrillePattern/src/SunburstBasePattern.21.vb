@@ -714,7 +714,7 @@ Partial Public MustInherit Class SunburstBasePattern
                 ' than one lite and every lite is flagged.
                 If DOMullionLite > 1 And DOMullionLite = np Then
                     ReDim VertChangedArray(np)
-                    For king = 0 To UBound(VertChangedArray)
+                    For king = 0 To UBound(VertChangedArray) - 1
                         SourceGlass.Questions("Vertical Changed " & (king + 1)).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.FormulaCalculated)
                     Next
 
@@ -732,6 +732,13 @@ Partial Public MustInherit Class SunburstBasePattern
                         ValidateSpecifyOptions(SourceGlass, ChangedQuestion, OrigQuestion)
                     End If
                     RecallValidateSpecifyOptions = False
+                    If doneResettingGlobals Then
+                        jii.DivisionStartPoint = OrigDivStartPoint
+                        jii.LightSpeed_HeadOffset = OrigHeadOffset
+                        jii.LightSpeed_LeftOffset = OrigLeftOffset
+                        jii.LightSpeed_SillOffset = OrigBottomOffset
+                        jii.LightSpeed_RightOffset = OrigRightOffset
+                    End If
                     Exit Sub
                 End If
 
@@ -988,6 +995,13 @@ Partial Public MustInherit Class SunburstBasePattern
                             ValidateSpecifyOptions(SourceGlass, ChangedQuestion, OrigQuestion)
                         End If
                         RecallValidateSpecifyOptions = False
+                        If doneResettingGlobals Then
+                            jii.DivisionStartPoint = OrigDivStartPoint
+                            jii.LightSpeed_HeadOffset = OrigHeadOffset
+                            jii.LightSpeed_LeftOffset = OrigLeftOffset
+                            jii.LightSpeed_SillOffset = OrigBottomOffset
+                            jii.LightSpeed_RightOffset = OrigRightOffset
+                        End If
                         Exit Sub
                     End If
                 End If
@@ -1126,7 +1140,7 @@ Partial Public MustInherit Class SunburstBasePattern
                     Next
                     ' if all changed then recalculate
                     If DOMullionLite > 1 And DOMullionLite = TotalRadiusAndHorizingBars Then
-                        For king = UBound(HorizChangedArray) To 1 Step -1
+                        For king = wing To wave Step -1
                             ' Only entries that are exactly "Soft True" are dropped, highest index
                             ' first. Hard "True" entries stay, so a section whose lites are all
                             ' still hard-flagged after this pass goes on to the reset below.
@@ -1169,6 +1183,13 @@ Partial Public MustInherit Class SunburstBasePattern
                             ValidateSpecifyOptions(SourceGlass, ChangedQuestion, OrigQuestion)
                         End If
                         RecallValidateSpecifyOptions = False
+                        If doneResettingGlobals Then
+                            jii.DivisionStartPoint = OrigDivStartPoint
+                            jii.LightSpeed_HeadOffset = OrigHeadOffset
+                            jii.LightSpeed_LeftOffset = OrigLeftOffset
+                            jii.LightSpeed_SillOffset = OrigBottomOffset
+                            jii.LightSpeed_RightOffset = OrigRightOffset
+                        End If
                         Exit Sub
                     End If
 
@@ -1181,8 +1202,8 @@ Partial Public MustInherit Class SunburstBasePattern
 
                         For king = wave To wing
                             StartX_Direction = king
-                            ' Only entries that are exactly "False" take the fill.
-                            If HorizChangedArray(StartX_Direction) = "False" And UBound(VertChanged) >= StartX_Direction Then
+                            ' Only entries not flagged as changed take the fill.
+                            If InStr(HorizChangedArray(StartX_Direction), "True") = 0 And UBound(VertChanged) >= StartX_Direction Then
                                 VertChanged(StartX_Direction) = FakeMullionLite
                             End If
                             ' This running position is taken while VertChanged still holds lite
