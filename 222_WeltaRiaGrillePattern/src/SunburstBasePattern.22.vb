@@ -127,15 +127,15 @@ Partial Public MustInherit Class SunburstBasePattern : Inherits PatternLibrary
         End If
 
         ' Upper bars get one slot fewer than intNumberVertical, so 3 radius bars give
-        ' intNumberVertical 4 and indices 0 to 2. Below 2, Full_Arch and Sector keep -1, because
-        ' only Quarter_Circle and Segmental set the value, and that -1 enters every top-to-bottom
-        ' question index below. All other shapes are reset to 0.
+        ' intNumberVertical 4 and indices 0 to 2. Below 2, every shape is reset to 0, so no -1
+        ' enters the top-to-bottom question indices below.
         If (intNumberVertical >= 2) Then
             ReDim BarUpperYCoords(intNumberVertical - 2)
         Else
 
             Select Case JoineryWindowType
                 Case ParadigmPlus.WindowTypes.Full_Arch, ParadigmPlus.WindowTypes.Sector
+                    intNumberVertical = 0
                 Case Else
                     intNumberVertical = 0
             End Select
