@@ -410,6 +410,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                         dblDivHeight = (dblHeightAvailable - (intTotalDivisions - 1) * oCalcVals.BarThickness) / intTotalDivisions
                                         dblDivHeight += oCalcVals.BarThickness
                                 End Select
+                                intIndex = 0
                                 Dim dblPrevHeight As Single = ptSmallOpenHubTopQuad.Y
                                 For c As Integer = 0 To oCalcVals.NumRadius - 1
                                     Dim dblNextHeight As Single = dblPrevHeight + dblDivHeight
@@ -420,7 +421,6 @@ Partial Public MustInherit Class SunburstBasePattern
                                     Dim sngArrX() As Single = GetRadiusXLocs(oGlass, oJoineryInfo, dblRequiredRadius)
 
                                     If Not IsNothing(sngArrX) AndAlso sngArrX.Length > 0 Then
-                                        intIndex = UBound(oCalcVals.BarXLoc)
                                         For j As Integer = 0 To sngArrX.Length - 1
                                             If oCalcVals.BarXLoc.Length <= intIndex Then ResetArray(oCalcVals.BarXLoc, intIndex)
                                             oCalcVals.BarXLoc(intIndex) = sngArrX(j)
