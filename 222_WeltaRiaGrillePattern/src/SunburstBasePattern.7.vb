@@ -314,7 +314,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                     ' A springline bar adds one more gap: last bar to
                                     ' springline, then springline to glass bottom.
                                     ReDim Preserve dRoundRemainDimensions(UBound(dRoundRemainDimensions) + 1)
-                                    dRoundRemainDimensions(i + 1) = applylayoutProperties.SprLineBar.DrawStartY - applylayoutProperties.BarYLoc(i)
+                                    dRoundRemainDimensions(i + 1) = applylayoutProperties.SprLineBar.DrawStartY - window.StartY - applylayoutProperties.BarYLoc(i)
                                     dRoundRemainDimensions(i + 2) = oglass.StartY + oglass.Height - applylayoutProperties.SprLineBar.DrawStartY
                                 Else
                                     dRoundRemainDimensions(i + 1) = oglass.StartY + oglass.Height - applylayoutProperties.BarYLoc(i)
@@ -413,11 +413,11 @@ Partial Public MustInherit Class SunburstBasePattern
                         Select Case applylayoutProperties.GlassShape
                             Case WindowTypes.BayGlass, WindowTypes.BowGlass, WindowTypes.GableGlass, WindowTypes.DiamondShape
                                 If applylayoutProperties.BHorzThrough Then
-                                    ' The search starts from a new GrilleBar, which stays the
-                                    ' result if no listed bar has a greater DrawStartY.
-                                    Dim lowestbar As New GrilleBar
+                                    ' The search starts from no bar, which stays the result
+                                    ' if no bar is listed.
+                                    Dim lowestbar As GrilleBar = Nothing
                                     For Each oHorizGrilleBar In HorizbarList
-                                        If oHorizGrilleBar.DrawStartY > lowestbar.DrawStartY Then
+                                        If lowestbar Is Nothing OrElse oHorizGrilleBar.DrawStartY > lowestbar.DrawStartY Then
                                             lowestbar = oHorizGrilleBar
                                         End If
                                     Next
