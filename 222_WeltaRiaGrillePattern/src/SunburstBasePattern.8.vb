@@ -1749,6 +1749,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                                 End Select
                                             Next
                                     End Select
+                                    If IsNothing(aGrilleBar) Then foundImposs = True
                                     If Not foundImposs Then
                                         applylayoutProperties.oGBList.Add(aGrilleBar)
                                         applylayoutProperties.RadiusBarList.Add(applylayoutProperties.oGBList(applylayoutProperties.oGBList.Count - 1))
@@ -1937,8 +1938,8 @@ Partial Public MustInherit Class SunburstBasePattern
                                 applylayoutProperties.iRad = aGrilleBar.Radius
                                 applylayoutProperties.ISRadiusBar = applylayoutProperties.oGBList((applylayoutProperties.oGBList.Count - 1))
                             Case Else
-                                If BarRadius < applylayoutProperties.iRad Or applylayoutProperties.iRad = 0 Then
-                                    applylayoutProperties.iRad = BarRadius 'GP895
+                                If aGrilleBar.Radius < applylayoutProperties.iRad Or applylayoutProperties.iRad = 0 Then
+                                    applylayoutProperties.iRad = aGrilleBar.Radius 'GP895
                                     applylayoutProperties.ISRadiusBar = applylayoutProperties.oGBList((applylayoutProperties.oGBList.Count - 1))
                                 End If
                         End Select
