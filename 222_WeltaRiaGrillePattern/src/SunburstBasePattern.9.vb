@@ -219,10 +219,9 @@ Partial Public MustInherit Class SunburstBasePattern
             If joineryProperties.SolidhubSettings.SolidHubMjrRadius > 0 Then
                 EllipseOverride.StaticMajorRadius = joineryProperties.SolidhubSettings.SolidHubMjrRadius
             End If
-            ' AndAlso binds tighter than Or, so the ContainsKey test guards only the
-            ' minor-radius case. A positive major radius adds the entry for RadCount without
-            ' that test.
-            If (EllipseOverride.StaticMajorRadius > 0) Or (EllipseOverride.StaticMinorRadius > 0 AndAlso joineryProperties.EllipseBarOverrideSettings.ContainsKey(applylayoutProperties.RadCount) = False) Then
+            ' The ContainsKey test guards both the major-radius and minor-radius cases, so an
+            ' entry already present for RadCount is kept.
+            If (EllipseOverride.StaticMajorRadius > 0 Or EllipseOverride.StaticMinorRadius > 0) AndAlso joineryProperties.EllipseBarOverrideSettings.ContainsKey(applylayoutProperties.RadCount) = False Then
                 joineryProperties.EllipseBarOverrideSettings.Add(applylayoutProperties.RadCount, EllipseOverride)
             End If
             Select Case applylayoutProperties.GlassShape
@@ -450,7 +449,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                 topSeg = New LineSegment
                                 topSeg.StartX = CurrentGlass.DOStartX + CurrentGlass.DOWidth
                                 topSeg.StartY = CurrentGlass.DOStartY
-                                topSeg.EndX = (oGlass.DOStartX + oGlass.DOWidth + joineryProperties.SolidhubSettings.SolidHubXOffsetFromDO) - Math.Sqrt((radSeg.Radius ^ 2) - ((joineryProperties.SolidhubSettings.SolidHubOffsetFromDO + ((oGlass.DOStartX + oGlass.DOWidth) - (CurrentGlass.DOStartX + CurrentGlass.DOWidth))) ^ 2))
+                                topSeg.EndX = (oGlass.DOStartX + oGlass.DOWidth + joineryProperties.SolidhubSettings.SolidHubXOffsetFromDO) - Math.Sqrt((radSeg.Radius ^ 2) - ((joineryProperties.SolidhubSettings.SolidHubOffsetFromDO - (oGlass.DOStartY - CurrentGlass.DOStartY)) ^ 2))
                                 topSeg.EndY = CurrentGlass.DOStartY
 
                                 SegList.Add(topSeg)
@@ -739,7 +738,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                     SegList.Add(radSeg)
 
                                     topSeg = New LineSegment
-                                    topSeg.StartX = radSeg.CenterX + Math.Sqrt((radSeg.Radius ^ 2) - ((joineryProperties.SolidhubSettings.SolidHubOffsetFromDO - (CurrentGlass.DOStartY - oGlass.DOStartY)) ^ 2))
+                                    topSeg.StartX = radSeg.CenterX + Math.Sqrt((radSeg.Radius ^ 2) - ((joineryProperties.SolidhubSettings.SolidHubOffsetFromDO - (oGlass.DOStartY - CurrentGlass.DOStartY)) ^ 2))
                                     topSeg.StartY = CurrentGlass.DOStartY
                                     topSeg.EndX = CurrentGlass.DOStartX
                                     topSeg.EndY = CurrentGlass.DOStartY
@@ -821,7 +820,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                     topSeg.StartX = CurrentGlass.DOStartX
                                     topSeg.StartY = gb.DrawStartY
                                     topSeg.EndX = topSeg.StartX
-                                    topSeg.EndY = radSeg.CenterY + Math.Sqrt((radSeg.Radius ^ 2) - ((joineryProperties.SolidhubSettings.SolidHubOffsetFromDO - (oGlass.DOStartX - CurrentGlass.DOStartX)) ^ 2))
+                                    topSeg.EndY = radSeg.CenterY + Math.Sqrt((radSeg.Radius ^ 2) - ((joineryProperties.SolidhubSettings.SolidHubXOffsetFromDO - (oGlass.DOStartX - CurrentGlass.DOStartX)) ^ 2))
 
                                     SegList.Add(topSeg)
 
@@ -885,7 +884,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         ' X is passed as the absolute DO centre, while Y is the DO centre
                         ' relative to window.StartY.
                         gb = DrawOval(oGlass, CSng(tempOffsetX + Me.window.StartX), tempOffsetY, WindowOvalMinorRadius, WindowOvalMajorRadius, applylayoutProperties.BarThickness, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, joineryProperties, joineryProperties.UseStaticOvalSolidHubs, emptyOvalBars)
-                        applylayoutProperties.oGBList.Add(gb)
                         gb.GrilleBarSegments.RemoveRange(4, gb.GrilleBarSegments.Count - 4) 'Don't want the obround path and square path'
                         gb.GrilleBarType = GrilleBarTypes.CircleRadius
                         Try
