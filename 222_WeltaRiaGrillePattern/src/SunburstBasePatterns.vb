@@ -41,7 +41,7 @@ Partial Public MustInherit Class SunburstBasePattern
             End If
 
             If Not IsNothing(SpringlineGrilleBar) Then
-                If (Para.PatternTypeInfo = PatternType.Prairie Or Para.PatternTypeInfo = PatternType.Ladder Or oGlass.Questions("Springline Type").Visible) AndAlso Not IsNothing(oGlass.Questions("Springline Type")) Then
+                If Not IsNothing(oGlass.Questions("Springline Type")) AndAlso (Para.PatternTypeInfo = PatternType.Prairie Or Para.PatternTypeInfo = PatternType.Ladder OrElse oGlass.Questions("Springline Type").Visible) Then
                     'logic for Ladder Bar option
                     If oGlass.Questions("Springline Type").CurrentStringValue = "Ladder Bar" Then
                         Dim LeftBar As GrilleBar = Nothing, LeftLadderBar As GrilleBar = Nothing, RightBar As GrilleBar = Nothing, RightLadderBar As GrilleBar = Nothing
@@ -208,7 +208,7 @@ Partial Public MustInherit Class SunburstBasePattern
                             dX = ScallopEndX(iC)
                             dY = PerpSlope * dX + PerpAxis
                         ElseIf Double.IsInfinity(PerpSlope) Then
-                            dX = ScallopEndX(iTemp)
+                            dX = NextScallop.X
                             dY = SegmentSlope * dX + SegmentAxis
                         Else
                             dX = (SegmentAxis - PerpAxis) / (PerpSlope - SegmentSlope)
