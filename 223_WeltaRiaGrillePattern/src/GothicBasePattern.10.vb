@@ -297,7 +297,7 @@ Partial Public MustInherit Class GothicBasePattern
                                         'have to clean up last bar for ellipse
                                         For i = 1 To UBound(BarXCoords)
                                             If BarXCoords(i) <= 0 Then
-                                                BarXCoords(i) = window.Width / 2
+                                                BarXCoords(i) = window.StartX + window.Width / 2
                                             End If
                                         Next
                                 End Select
