@@ -245,8 +245,10 @@ Partial Public MustInherit Class GothicBasePattern
                 If Not IsNothing(SourceGlass.Questions("Vertical Specify " & i)) Then
                     SourceGlass.Questions("Vertical Specify " & i).Visible = True
                     If BringBarsThrough = True Then
-                        ' Locked is only ever set to True in this method, never back to False.
+                        ' Locked follows the Bring Vertical Bars Through answer on each call.
                         SourceGlass.Questions("Vertical Specify " & i).Locked = True
+                    Else
+                        SourceGlass.Questions("Vertical Specify " & i).Locked = False
                     End If
                 End If
             Next
@@ -264,6 +266,8 @@ Partial Public MustInherit Class GothicBasePattern
                     SourceGlass.Questions("Horizontal Specify " & i).Visible = True
                     If BringBarsThrough = True Then
                         SourceGlass.Questions("Horizontal Specify " & i).Locked = True
+                    Else
+                        SourceGlass.Questions("Horizontal Specify " & i).Locked = False
                     End If
                 End If
             Next
