@@ -333,6 +333,14 @@ Partial Public MustInherit Class GothicBasePattern
                     For i = 0 To UBound(VertSpecified)
                         SourceGlass.Questions("Vertical Changed " & i + 1).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.DefaultValue)
                     Next
+                    ' Puts back the fields overridden for a non-continuous DLO before leaving.
+                    If IsNonContinuousDLO Then
+                        JoinerInfo.DivisionStartPoint = OrigJoineryDivisionStartPoint
+                        JoinerInfo.LightSpeed_HeadOffset = OrigJoineryLSHeadOffset
+                        JoinerInfo.LightSpeed_LeftOffset = OrigJoineryLSLeftOffset
+                        JoinerInfo.LightSpeed_SillOffset = OrigJoineryLSSillOffset
+                        JoinerInfo.LightSpeed_RightOffset = OrigJoineryLSRightOffset
+                    End If
                     If RecallValidateSpecifyOptions Then 'We've been here before and no longer need to resize as all the specifics values are full
                         If Not ChangedQuestion Is Nothing And Not OrigQuestion Is Nothing Then
                             Call ValidateSpecifyOptions(SourceGlass, Nothing, Nothing)
@@ -605,6 +613,7 @@ Partial Public MustInherit Class GothicBasePattern
                     For i = UBound(HorizSpecifics) To 1 Step -1
                         If HorizSpecifics(i) = "Soft True" Then
                             HorizSpecifics(i) = "False"
+                            hPos = hPos - HorizAnswers(i)
                             If JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.TwoIG And InStr(SpecifyType, "Daylight") > 0 Then
                                 If (i = 1) Or (i = UBound(HorizSpecifics)) Then
                                     hPos = hPos - grilleApp.BarThickness / 2
@@ -618,7 +627,6 @@ Partial Public MustInherit Class GothicBasePattern
                                     HorizAnswers(i) -= grilleApp.BarThickness
                                 End If
                             End If
-                            hPos = hPos - HorizAnswers(i)
                             HorizSpanCounter = HorizSpanCounter - 1
                         End If
                     Next i
@@ -631,6 +639,14 @@ Partial Public MustInherit Class GothicBasePattern
                     For i = 0 To UBound(HorizSpecifics)
                         SourceGlass.Questions("Horizontal Changed " & i + 1).SetCurrentStringValueAndAnsweredBy("False", AnsweredBy.DefaultValue)
                     Next
+                    ' Puts back the fields overridden for a non-continuous DLO before leaving.
+                    If IsNonContinuousDLO Then
+                        JoinerInfo.DivisionStartPoint = OrigJoineryDivisionStartPoint
+                        JoinerInfo.LightSpeed_HeadOffset = OrigJoineryLSHeadOffset
+                        JoinerInfo.LightSpeed_LeftOffset = OrigJoineryLSLeftOffset
+                        JoinerInfo.LightSpeed_SillOffset = OrigJoineryLSSillOffset
+                        JoinerInfo.LightSpeed_RightOffset = OrigJoineryLSRightOffset
+                    End If
                     If ChangedQuestion.BackendName <> "Horizontal Specify " & UBound(HorizSpecifics) Then
                         Call SetSpringlineHorizontalChanged(SourceGlass)
                     End If
@@ -671,7 +687,7 @@ Partial Public MustInherit Class GothicBasePattern
                             End If
 
                             If InStr(SpecifyType, "Daylight") > 0 Then
-                                If JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.TwoIG And HorizSpecifics(i) = "False" Then
+                                If JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.TwoIG And HorizSpecifics(HorizActualPosition) = "False" Then
                                     If (i = 1) Or (i = UBound(HorizSpecifics)) Then
                                         HorizAnswers(HorizActualPosition) -= grilleApp.BarThickness / 2
                                     Else
@@ -682,15 +698,15 @@ Partial Public MustInherit Class GothicBasePattern
                                 If i = 1 Then
                                     HorizAnswers(HorizActualPosition) = HorizAnswers(HorizActualPosition) - SourceGlass.StartY + jDOHeight
                                     If JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.OneIG Then
-                                        HorizAnswers(i) += grilleApp.BarThickness / 2
+                                        HorizAnswers(HorizActualPosition) += grilleApp.BarThickness / 2
                                     End If
                                 ElseIf (i = UBound(HorizSpecifics)) Then
                                     HorizAnswers(HorizActualPosition) = HorizAnswers(HorizActualPosition) - (jDOHeight + Offset) + SourceGlass.StartY + SourceGlass.Height
                                     If JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.OneIG Then
-                                        HorizAnswers(i) += grilleApp.BarThickness / 2
+                                        HorizAnswers(HorizActualPosition) += grilleApp.BarThickness / 2
                                     End If
                                 ElseIf JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.OneIG Then
-                                    HorizAnswers(i) += grilleApp.BarThickness
+                                    HorizAnswers(HorizActualPosition) += grilleApp.BarThickness
                                 End If
                             Else
                                 If JoinerInfo.DivisionType = BasePatternLibrary.DivisionType.OneIG Then
@@ -744,10 +760,10 @@ Partial Public MustInherit Class GothicBasePattern
                     Else
                         CLOffset = (Offset - BarThickness * (SourceGlass.Questions.Item("Number High").CurrentFloatValue)) / (SourceGlass.Questions.Item("Number High").CurrentFloatValue + 1)
                     End If
-                    SourceGlass.Questions.Item("Horizontal Specify " & 1).SetCurrentFloatValueAndAnsweredBy(CLOffset - SourceGlass.StartX + jDOWidth, AnsweredBy.DefaultValue)
+                    SourceGlass.Questions.Item("Horizontal Specify " & 1).SetCurrentFloatValueAndAnsweredBy(CLOffset - SourceGlass.StartY + jDOHeight, AnsweredBy.DefaultValue)
                     For i = 2 To UBound(HorizSpecifics)
                         If i = UBound(HorizSpecifics) Then 'Set the position from the sightline of the outer array to the end of the glass
-                            SourceGlass.Questions.Item("Horizontal Specify " & i).SetCurrentFloatValueAndAnsweredBy(SourceGlass.Questions.Item("Horizontal Specify " & i - 1).CurrentFloatValue + CLOffset - (jDOWidth + jSpecify) + SourceGlass.StartX + SourceGlass.Width, AnsweredBy.DefaultValue)
+                            SourceGlass.Questions.Item("Horizontal Specify " & i).SetCurrentFloatValueAndAnsweredBy(SourceGlass.Questions.Item("Horizontal Specify " & i - 1).CurrentFloatValue + CLOffset - (jDOHeight + Offset) + SourceGlass.StartY + SourceGlass.Height, AnsweredBy.DefaultValue)
                         Else
                             SourceGlass.Questions.Item("Horizontal Specify " & i).SetCurrentFloatValueAndAnsweredBy(SourceGlass.Questions.Item("Horizontal Specify " & i - 1).CurrentFloatValue + CLOffset, AnsweredBy.DefaultValue)
                         End If
