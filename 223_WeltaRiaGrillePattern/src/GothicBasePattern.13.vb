@@ -62,13 +62,13 @@ Partial Public MustInherit Class GothicBasePattern
         End If
         Select Case SpecifyType
             Case "CL Coordinates from OS Unit", "CL Coordinates from OS Glass (Baseline)"
-                If oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue <> "Yes" And PhantomPattern = False Then
+                If (IsNothing(lrpattern) OrElse lrpattern.CurrentStringValue <> "Yes") And PhantomPattern = False Then
                     NumVisHigh2 = CType((NumVisHigh2 - 1), Integer)
                 End If
             Case "Daylight Opening", "Daylight Opening (Left to Right, Top to Bottom)", "CL Coordinates from OS Glass (Continuous)", "CL Coordinates from OS Unit (Continuous)"
-                ' And binds tighter than Or here, so a phantom lower pattern adds one row even
+                ' AndAlso binds tighter than Or here, so a phantom lower pattern adds one row even
                 ' when "Lower Rectangle Pattern" is hidden or not "Yes".
-                If oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" And oGlass.Questions("Lower Rectangle Pattern").Visible = True Or PhantomPattern = True Then
+                If Not IsNothing(lrpattern) AndAlso lrpattern.CurrentStringValue = "Yes" AndAlso lrpattern.Visible = True Or PhantomPattern = True Then
                     NumVisHigh2 = CType((NumVisHigh2 + 1), Integer)
                 End If
             Case "Hub(s) Width", "Outside to Outside"
