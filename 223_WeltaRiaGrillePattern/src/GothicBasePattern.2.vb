@@ -303,13 +303,13 @@ Partial Public MustInherit Class GothicBasePattern
 
         ' A hidden question always counts as standard for its own axis.
         If SourceGlass.Questions("Number Wide").Visible = True Then
-            If SourceGlass.Questions("Number Wide").CurrentFloatValue = StandardProperties.NumberWide Then ColStandard = True
+            If StandardProperties IsNot Nothing AndAlso SourceGlass.Questions("Number Wide").CurrentFloatValue = StandardProperties.NumberWide Then ColStandard = True
         Else
             ColStandard = True
         End If
 
         If SourceGlass.Questions("Number High").Visible = True Then
-            If SourceGlass.Questions("Number High").CurrentFloatValue = StandardProperties.NumberHigh Then RowStandard = True
+            If StandardProperties IsNot Nothing AndAlso SourceGlass.Questions("Number High").CurrentFloatValue = StandardProperties.NumberHigh Then RowStandard = True
         Else
             RowStandard = True
         End If
