@@ -197,7 +197,8 @@ Partial Public MustInherit Class GothicBasePattern
                     Next
                 End If
 
-                If UBound(applylayoutProperties.BarYLoc) >= 0 AndAlso joinery.RoundBarYLocationsfromGlass Then
+                If UBound(applylayoutProperties.BarYLoc) >= 0 AndAlso joinery.RoundBarYLocationsfromGlass _
+                    AndAlso joinery.RoundBarLocationsTolerance <> 0 Then
                     'If the bar locations from are to be rounded to nearest tolerance
                     'Get the distances from the bar location to grille pattern location
                     'if a Sprline bar is present set the distance to sprline bar location
@@ -318,9 +319,9 @@ Partial Public MustInherit Class GothicBasePattern
                                 ' is set back to window-relative so vertical bars end there.
                                 If applylayoutProperties.BHorzThrough Then
                                     'Find the last horizontal bar added 
-                                    Dim lastHorzGB As New GrilleBar
+                                    Dim lastHorzGB As GrilleBar = Nothing
                                     For Each gbElem In applylayoutProperties.HorizontalBarList
-                                        If gbElem.DrawStartY > lastHorzGB.DrawStartY Then
+                                        If lastHorzGB Is Nothing OrElse gbElem.DrawStartY > lastHorzGB.DrawStartY Then
                                             lastHorzGB = gbElem
                                         End If
                                     Next
