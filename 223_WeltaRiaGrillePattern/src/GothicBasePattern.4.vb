@@ -326,8 +326,8 @@ that_step_is_not_ok:
                             ' radius circle (centre distance plus arc radius not above
                             ' R.Radius), the arc never reaches the radius edge and the step
                             ' fails. When crossing was being tried, the same step is re-run
-                            ' once without crossing.
-                            If (Rtemp + ExtraW - Grilleapp.BarThickness / 2) <= R.Radius Then
+                            ' once without crossing. A NaN from the square root fails too.
+                            If Not ((Rtemp + ExtraW - Grilleapp.BarThickness / 2) > R.Radius) Then
                                 If tempreverse = True Then
                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Gothic Radius No Cross")
                                     tempreverse = False
@@ -420,7 +420,8 @@ that_step_is_not_ok:
             'Check the radius hasnt gone less than the minimum, this occurs for symetrical doors if there is not enough room in the first bar width it might go to far
             tempstart = CType(applylayoutProperties.DivHeight - LRStartY, Single)
             tempstart += applylayoutProperties.BarThickness / 2
-            If ExtraW < CType(tempstart, Double) Then
+            ' A NaN radius takes the minimum as well.
+            If Not (ExtraW >= CType(tempstart, Double)) Then
                 ExtraW = CType(tempstart, Single)
                 GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Override gothic radius with minimum")
 
@@ -461,6 +462,7 @@ that_step_is_not_ok:
                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                 Catch ex3 As Exception
                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
+                                    tempgbl = New GrilleBarList
                                 End Try
 
                             End Try
@@ -494,9 +496,9 @@ that_step_is_not_ok:
                 Dim startseg As Integer = 1
                 Dim templineY As Single = -99
 
-                ' For these shapes the "Lower Rectangle Pattern" question must exist, because
-                ' its value is read without a check. "Yes" gives an undivided gothic.
-                If oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" Then
+                ' For these shapes a missing "Lower Rectangle Pattern" question gives a
+                ' divided gothic. "Yes" gives an undivided gothic.
+                If Not (IsNothing(oGlass.Questions("Lower Rectangle Pattern"))) AndAlso oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" Then
                     gothbar = WeltaRia.Glass.Gothic.Undivided
                 Else
                     gothbar = WeltaRia.Glass.Gothic.Divided
@@ -599,6 +601,7 @@ that_step_is_not_ok:
 
                                         Catch ex3 As Exception
                                             GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
+                                            tempgbl = New GrilleBarList
 
                                         End Try
                                     End Try
@@ -642,6 +645,7 @@ that_step_is_not_ok:
                                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                                 Catch ex3 As Exception
                                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
+                                                    tempgbl = New GrilleBarList
                                                 End Try
 
                                             End Try
@@ -667,6 +671,7 @@ that_step_is_not_ok:
                                                 GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                             Catch ex3 As Exception
                                                 GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
+                                                tempgbl = New GrilleBarList
                                             End Try
 
                                         End Try
