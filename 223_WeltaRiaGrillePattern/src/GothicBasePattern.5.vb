@@ -237,7 +237,7 @@ LowerLegCheck:
                 If Basex <= 0 Then
                     Basex = BarXLoc(0)
                 End If
-                BaseTop.X = BarXLoc(0) + ((BarXLoc(0) - oglass.DOStartX) / 2) 'Location in or out
+                BaseTop.X = BarXLoc(0) + ((BarXLoc(0) - (oglass.DOStartX - window.StartX)) / 2) 'Location in or out
             Else
                 If Basex <= 0 Then
                     ' Picks the left bar of the middle pair. With 4 bars, Floor(4 / 2) - 1 = 1, so
@@ -507,7 +507,7 @@ SkipLowerRectangleCheck:
                 Case WindowTypes.knGothicWithBottomRadius
                     If Not IsNothing(window.Dimensions.FindByType(MeasurementTypes.knSillThickness)) Then
                         maxvalue = window.Dimensions.FindByType(MeasurementTypes.knSillThickness).Value
-                    Else : maxvalue = oglass.DOStartY + (oglass.DOHeight - oglass.Width / 2)
+                    Else : maxvalue = oglass.DOStartY + (oglass.DOHeight - oglass.Width / 2) - window.StartY
                     End If
                 Case WindowTypes.knPentagon2
                     maxvalue = window.Dimensions.FindByType(MeasurementTypes.knSillThickness).Value
