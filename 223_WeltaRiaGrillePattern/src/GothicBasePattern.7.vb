@@ -171,8 +171,8 @@ done2:              'now get middle horizontal part of stepper....find existing 
                 If oCurWindow.glass.Count > 1 Then
                     'since only one theoretical opening per step, easy to assume left glass is the part of the stepper bar....maybe later could be refined
                     For iCount1 = 0 To oCurWindow.glass.Count - 1
-                        bNotAddCalc = False
                         For iCount2 = iCount1 + 1 To oCurWindow.glass.Count - 1
+                            bNotAddCalc = False
                             ' A pair counts only when one pane's DO ends in Y before the
                             ' other's begins. oLeftGlass is the one that ends first, and
                             ' oUpGlass is the other. Panes that overlap in Y are skipped.
@@ -292,13 +292,13 @@ done2:              'now get middle horizontal part of stepper....find existing 
                             End Select
                         Next
 
-                        If fBarBottomDivLoc > 0 Then
+                        If fDivisionAmount > 0 And fBarBottomDivLoc > 0 Then
                             'get fDivision based on:
                             fGripLength = fBarTopDivLoc + fBarOffset - (fBarBottomDivLoc + Grilleapp.BarThickness / 2)
 
 
-                            ' Unlike the later pass, nothing here checks that fDivisionAmount
-                            ' is positive before dividing.
+                            ' As in the later pass, fDivisionAmount is positive here before
+                            ' dividing.
                             fMidCustomHdrCalc = GeneralMath.Round(fGripLength / fDivisionAmount, 0, GeneralMath.RoundDirection.Up)
                             Select Case oGlass.GlassShape
                                 Case WindowTypes.window_Specialty_Gothic
@@ -317,7 +317,7 @@ done2:              'now get middle horizontal part of stepper....find existing 
                             End If
                             If bPrvH Then
                                 'now cycle thru all other glass in window
-                                For Each oCurGlass In oCurWindow.glass
+                                For Each oStretcherGlass As Glass In oCurWindow.glass
                                     'check to see if the iDiv based on each glass block is
                                     'bigger than the other cases
                                     oLightSpeedOffsets = oJoinery
@@ -326,7 +326,7 @@ done2:              'now get middle horizontal part of stepper....find existing 
                                     oLightSpeedOffsets.LightSpeedHeightOffset = oCurWindow.Grilleapp.LightSpeedOffsetHead
                                     oLightSpeedOffsets.LightSpeedWidthOffset = oCurWindow.Grilleapp.LightSpeedOffsetSide
 
-                                    GetDOHeight(oCurGlass, oCurWindow, fGlassTopForStretcher, fGlassBottomForStretcher, oLightSpeedOffsets)
+                                    GetDOHeight(oStretcherGlass, oCurWindow, fGlassTopForStretcher, fGlassBottomForStretcher, oLightSpeedOffsets)
 
                                     ' The sum from GetDOHeight is kept only if it lies below
                                     ' fBarTopDivLoc + fBarOffset and above the best so far, so
@@ -474,18 +474,20 @@ done2:              'now get middle horizontal part of stepper....find existing 
                             iDim1 = CInt(fMidCustomHdrCalc)
                     End Select
                     If bMatchCustomHeaderBarTop Then
-                        ' Each new bar is placed after the last item in oHBars. If one lands
-                        ' on a duplicate and is not added, the next is computed from the same
-                        ' item, so it is a duplicate too.
+                        ' The first new bar is placed after the last item in oHBars. Each
+                        ' later one follows the previous computed position, whether or not
+                        ' that bar was added.
+                        fCalcFromStartY = oHBars.Item(oHBars.Count - 1).DrawStartY
                         For iCount = 1 To iDim1
                             oMyBar = New ParadigmPlus.GrilleBar()
                             Select Case oJoinery.DivisionType
                                 Case BasePatternLibrary.DivisionType.CLsubtract
-                                    oMyBar.DrawStartY = oHBars.Item(oHBars.Count - 1).DrawStartY + fDivisionAmount
+                                    oMyBar.DrawStartY = fCalcFromStartY + fDivisionAmount
                                 Case DivisionType.GlassLtOpening
-                                    oMyBar.DrawStartY = oHBars.Item(oHBars.Count - 1).DrawStartY + fDivisionAmount + Grilleapp.BarThickness
+                                    oMyBar.DrawStartY = fCalcFromStartY + fDivisionAmount + Grilleapp.BarThickness
                             End Select
                             oMyBar.DrawEndY = oMyBar.DrawStartY
+                            fCalcFromStartY = oMyBar.DrawStartY
                             'now check glass not already in the list
                             bGlassAdded = False
                             For Each oExistBar In oHBars
@@ -630,8 +632,8 @@ done:               If oCurGlass Is oGlass Then
                 If oCurWindow.glass.Count > 1 Then
                     'since only one theoretical opening per step, easy to assume left glass is the part of the stepper bar....maybe later could be refined
                     For iCount1 = 0 To oCurWindow.glass.Count - 1
-                        bNotAddCalc = False
                         For iCount2 = iCount1 + 1 To oCurWindow.glass.Count - 1
+                            bNotAddCalc = False
                             ' A pair counts only when one pane's DO ends in X before the
                             ' other's begins. oLeftGlass is the one that ends first. Panes
                             ' that overlap in X are skipped.
