@@ -223,9 +223,9 @@ Partial Public MustInherit Class GothicBasePattern
                 bValid = True
             Case WindowTypes.Dormer, WindowTypes.DormerRadiusTop
                 bValid = True
-            ' No assignment here, so bValid keeps its default False and these two shapes are
-            ' forced to a locked "None" like the shapes below.
+            ' These two rotated shapes are valid and keep their division options.
             Case WindowTypes.Quarter2RotUVS, WindowTypes.CornerGothicRotated
+                bValid = True
             Case WindowTypes.DormerRotated, WindowTypes.Quarter3RotUVS
                 bValid = True
             Case WindowTypes.Circle, WindowTypes.CircleArch, WindowTypes.ArchCircleRotated, WindowTypes.EyebrowArch, WindowTypes.EyebrowArchRotated, _
