@@ -51,6 +51,7 @@ Public Class BradedorSupply
         End If
 
         eResult = frmProm.ShowDialog
+        frmProm.Dispose()
         If eResult = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
         End If
@@ -86,7 +87,7 @@ Public Class BradedorSupply
 
             Try
                 Dim bDataExists As Boolean = False
-                Dim conn As New SqlClient.SqlConnection(CommonFunctions.getMilenixConnectionString)
+                Using conn As New SqlClient.SqlConnection(CommonFunctions.getMilenixConnectionString)
                 Dim comm As New SqlClient.SqlCommand
                 Dim dsData As New DataSet
                 Dim daAdapter As SqlClient.SqlDataAdapter
@@ -180,11 +181,16 @@ Public Class BradedorSupply
                 End If
 
                 conn.Close()
+                End Using
             Catch ex As Exception
                 Throw ex
             Finally
                 ' Runs on both success and failure paths.
-                client.Close()
+                If client.State = CommunicationState.Faulted Then
+                    client.Abort()
+                Else
+                    client.Close()
+                End If
 
             End Try
         End If
