@@ -171,7 +171,9 @@ Public Class CardinalManawa
         Dim SQLConn As New System.Data.SqlClient.SqlConnection(CommonFunctions.getMilenixConnectionString)
         ' The command reads only from the connection opened below.
         Dim SQLComm As New SqlClient.SqlCommand
+        Dim dr As SqlClient.SqlDataReader = Nothing
 
+        Try
         ' Open the SQL Connection
         SQLConn.Open()
 
@@ -191,7 +193,7 @@ Public Class CardinalManawa
         ' the reader is closed.
         SQLComm.Parameters("Results").Direction = ParameterDirection.ReturnValue
 
-        Dim dr As SqlClient.SqlDataReader = SQLComm.ExecuteReader
+        dr = SQLComm.ExecuteReader
 
         ' The reader is forward-only. Each row is read once and becomes one line in the file.
         Do While dr.Read
@@ -375,7 +377,7 @@ Public Class CardinalManawa
                         sOverlayBarDimension & "," &
                         sOpeningsWide & "," &
                         sOpeningsHigh & "," &
-                        sGridPattern & " ," &
+                        sGridPattern & "," &
                         sBumpOns & "," &
                         sPreserve & "," &
                         sPreserveExteriorCutback & "," &
@@ -436,11 +438,14 @@ Public Class CardinalManawa
             iPOSequence += 1
 
         Loop
+        Finally
         ' Close the SQL Connection
+        If dr IsNot Nothing Then dr.Close()
         SQLConn.Close()
 
         ' Close the Archive file
         ArchiveFile.Close()
+        End Try
 
         ' This flag is set only after a data row is written. When the procedure returns no rows,
         ' the empty archive file is still created and kept, but nothing is transferred.
