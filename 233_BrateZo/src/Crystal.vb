@@ -58,6 +58,8 @@ Public Class Crystal
         ' Cancel exits here. Any other answer except Yes, such as No, also ends without writing a
         ' file.
         eResult = frmProm.ShowDialog
+        frmProm.Dispose()
+        frmMB.Dispose()
         If eResult = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
         End If
@@ -151,8 +153,11 @@ Public Class Crystal
                 If xXML IsNot Nothing Then
                     DirectCast(xXML, IDisposable).Dispose()
                 End If
+                If dreader IsNot Nothing Then
+                    dreader.Close()
+                End If
+                conn.Close()
             End Try
-            conn.Close()
 
             ' Upload happens only when at least one row was written. The archive file is kept
             ' either way.
