@@ -46,6 +46,7 @@ Public Class EngineeredProfiles
         ' vbCancel and vbYes match DialogResult.Cancel and DialogResult.Yes by value. Any other
         ' answer writes nothing.
         Dim result = frmPop.ShowDialog()
+        frmPop.Dispose()
 
         If result = vbCancel Then
             Return
@@ -62,6 +63,7 @@ Public Class EngineeredProfiles
             Dim xmlSettings As XmlWriterSettings = New XmlWriterSettings()
             xmlSettings.Indent = True
 
+            Try
             Using writer As XmlWriter = XmlWriter.Create(Path.Combine(GetArchiveFilePath(cVendor), sArchiveFileName), xmlSettings)
 
                 writer.WriteStartDocument()
@@ -79,6 +81,12 @@ Public Class EngineeredProfiles
                 cmd.Parameters("Results").Direction = ParameterDirection.ReturnValue
                 dr = cmd.ExecuteReader()
                 While (dr.Read())
+                    ' As in FrontLine: LIM 7 with LineNumber 2 gives "007-2"; an empty LIM gives "".
+                    If dr("LIM").ToString <> Nothing Then
+                        sLineNumber = dr("LIM").ToString.PadLeft(3, "0") + "-" + dr("LineNumber").ToString
+                    Else
+                        sLineNumber = ""
+                    End If
                     writer.WriteStartElement("R1") 'Required element set for XML import template
                     writer.WriteElementString("PurchaseOrderNumber", dr("PurchaseOrderNumber").ToString)
                     writer.WriteElementString("PurchaseOrderLine", dr("PurchaseOrderLine").ToString)
@@ -105,7 +113,9 @@ Public Class EngineeredProfiles
                     hasData = True
                 End If
             End Using
-            cn.Close()
+            Finally
+                cn.Close()
+            End Try
             'FTP's to  Engineered Profiles
             If hasData Then
                 ' An empty order keeps its archive file and uploads nothing.
