@@ -25,7 +25,6 @@ Public Class FrontLine
     Private pDataAccess As BaseDataAccess
 
     Public Sub CreateFile(FileName As String) Implements ZALDETIA.SchedulerNET.IPuchaseOrderIntegrationFile.CreateFile
-        Dim frmPop As frmPopUp = New frmPopUp()
         ' Promised dates are changed before the permission check, so they are updated even for a
         ' user who may not export.
         ChangePromisedDates(sPONumber)
@@ -46,7 +45,9 @@ Public Class FrontLine
         ' The result is compared with vbCancel and vbYes, which share their values with
         ' DialogResult.Cancel (2) and DialogResult.Yes (6). Any other answer, such as No, ends the
         ' method without writing a file.
+        Dim frmPop As frmPopUp = New frmPopUp()
         Dim result = frmPop.ShowDialog()
+        frmPop.Dispose()
 
         If result = vbCancel Then
             Return
@@ -65,6 +66,7 @@ Public Class FrontLine
 
             ' The file is written whether or not the order has rows. Leaving the Using block
             ' closes it, so the upload below sees a complete file.
+            Try
             Using writer As XmlWriter = XmlWriter.Create(Path.Combine(GetArchiveFilePath(cVendor), sArchiveFileName), xmlSettings)
 
                 writer.WriteStartDocument()
@@ -195,7 +197,9 @@ Public Class FrontLine
                     hasData = True
                 End If
             End Using
-            cn.Close()
+            Finally
+                cn.Close()
+            End Try
             ' An order with no lines leaves an empty Recordset file in the archive but uploads
             ' nothing.
             If hasData Then
