@@ -59,6 +59,7 @@ Public Class Genius
 
         End If
         feedback = form.ShowDialog
+        form.Dispose()
         If feedback = DialogResult.Cancel Then Exit Sub
         ' Only Yes goes on. Any other result except Cancel also ends the method without writing a
         ' file.
@@ -75,7 +76,7 @@ Public Class Genius
 
             ' The writer is disposed at End Using, so the file is flushed and closed before
             ' FTPFile reads it.
-            Using sw As New System.IO.StreamWriter(System.IO.Path.Combine(GetArchiveFilePath(cVendor), sArchiveFileName))
+            Using cnScope As SqlConnection = cn, sw As New System.IO.StreamWriter(System.IO.Path.Combine(GetArchiveFilePath(cVendor), sArchiveFileName))
 
                 cn.Open()
                 Cmd.CommandText = "[FENMERO].[POEDI_Get-EDIData]"
@@ -90,11 +91,10 @@ Public Class Genius
 
                 ' Each row is one PO line. Header columns are read only from the first row.
                 While rdr.Read
-                    ' nIteration is raised before every segment from ISA to AMT and becomes the SE
-                    ' count. SE, GE and IEA are not counted. With two rows: 10 header + 2 × 18
-                    ' line segments + CTT + AMT = 48.
+                    ' nIteration is raised before every segment from ST to SE and becomes the SE
+                    ' count. ISA, GS, GE and IEA are not counted. With two rows: 8 header + 2 × 18
+                    ' line segments + CTT + AMT + SE = 47.
                     If bisHeader Then
-                        nIteration += 1
 
                         sw.Write("ISA")
                         sw.Write(sReference)
@@ -133,7 +133,6 @@ Public Class Genius
                             sw.Write("P")
                         End If
                         sw.Write(sPromisedDate)
-                        nIteration += 1
 
                         ' Each segment after ISA starts on a new line, so the file does not end
                         ' with a line break.
@@ -330,6 +329,8 @@ Public Class Genius
                 sw.Write(sReference)
                 sw.Write(nPreviousTotalPrice.ToString)
                 sw.Write(sPromisedDate)
+
+                nIteration += 1
 
                 sw.WriteLine()
                 sw.Write("SE")
