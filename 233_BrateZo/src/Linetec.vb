@@ -68,7 +68,7 @@ Public Class Linetec
             GetFileNames(FileName, ".xml")
 
             Dim bHasData As Boolean = False
-            Dim conn As New SqlConnection(getMilenixConnectionString)
+            Using conn As New SqlConnection(getMilenixConnectionString)
             Dim cmdRun As New SqlCommand
 
             Dim xmlWriterSettings As New System.Xml.XmlWriterSettings
@@ -138,7 +138,7 @@ Public Class Linetec
                 If rReader.HasRows = True Then bHasData = True
 
             End Using
-            conn.Close()
+            End Using
 
             If bHasData = True Then FTPFile(cVendor, CommonFunctions.sArchiveFileName, CommonFunctions.sVendorFileName, True)
         End If
