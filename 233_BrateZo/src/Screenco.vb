@@ -61,7 +61,7 @@ Public Class Screenco
 
         Dim bHasData As Boolean = False
         Dim bFirstLine As Boolean = True
-        Dim conn As New SqlConnection(getMilenixConnectionString)
+        Using conn As New SqlConnection(getMilenixConnectionString)
         Dim cmdRun As New SqlCommand
 
         Dim dPriceCTT As Double
@@ -89,7 +89,8 @@ Public Class Screenco
                 ' The envelope and header segments, from ISA through the bill-to N4, come from the
                 ' first row only; each later row adds just PO1, CTP and PID.
                 If bFirstLine Then
-                    iSegCount += 1
+                    ' ISA and GS lie outside the transaction set, so the count starts one lower.
+                    iSegCount -= 1
                     objw.Write("ISA")
                     objw.Write(sp)
                     objw.Write(rReader("ISA01").ToString)
@@ -168,6 +169,7 @@ Public Class Screenco
                     objw.Write(rReader("BEG02").ToString)
                     objw.Write(sp)
                     objw.Write(rReader("BEG03").ToString)
+                    objw.Write(sp)
                     objw.Write(sp)
                     objw.Write(rReader("BEG05").ToString)
                     objw.Write(sp)
@@ -270,6 +272,7 @@ Public Class Screenco
                 objw.Write(sp)
                 objw.Write(rReader("PO104").ToString)
                 objw.Write(sp)
+                objw.Write(sp)
                 objw.Write(rReader("PO106").ToString)
                 objw.Write(sp)
                 objw.Write(rReader("PO107").ToString)
@@ -307,6 +310,7 @@ Public Class Screenco
 
                 objw.Write("CTP")
                 objw.Write(sp)
+                objw.Write(sp)
                 objw.Write(rReader("CTP02").ToString)
                 objw.Write(sp)
                 objw.Write(rReader("CTP03").ToString)
@@ -335,17 +339,16 @@ Public Class Screenco
                 bFirstLine = False
 
             End While
-            ' iSegCount gains one per header segment on the first row, three per row, and two
-            ' here. With n rows, SE01 is 12 + 3n, which is 15 for one row; with no rows it is 2.
+            ' iSegCount gains one per header segment from ST on the first row, three per row, two
+            ' here and one for SE. With n rows, SE01 is 11 + 3n, which is 14 for one row; with no rows it is 3.
             iSegCount += 1
             objw.WriteLine()
             objw.Write("CTT")
             objw.Write(sp)
             objw.Write(iLineCTT.ToString)
             objw.Write(sp)
-            ' Double.ToString follows the current culture, so the decimal separator depends on the
-            ' machine settings.
-            objw.Write(dHashCTT.ToString)
+            ' The invariant culture keeps the decimal separator a period whatever the machine settings.
+            objw.Write(dHashCTT.ToString(System.Globalization.CultureInfo.InvariantCulture))
             objw.Write("~")
 
             iSegCount += 1
@@ -354,9 +357,10 @@ Public Class Screenco
             objw.Write(sp)
             objw.Write("ZZ")
             objw.Write(sp)
-            objw.Write(dPriceCTT.ToString)
+            objw.Write(dPriceCTT.ToString(System.Globalization.CultureInfo.InvariantCulture))
             objw.Write("~")
 
+            iSegCount += 1
             objw.WriteLine()
             objw.Write("SE")
             objw.Write(sp)
@@ -391,6 +395,7 @@ Public Class Screenco
 
         End Using
         conn.Close()
+        End Using
 
         If bHasData = True Then FTPFile(cVendor, CommonFunctions.sArchiveFileName, CommonFunctions.sVendorFileName, False)
     End Sub
