@@ -104,7 +104,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             If vinylGroupProfile = "Select Profile from List" Then
                 vinylCurrentProfile = GetQuestionCurrentBackEndValue(SourceWindow, "Vinyl Extrusion Component Parts", "Component Profile", True, "")
             Else
-                vinylCurrentProfile = ComponentProfileEntry.CurrentStringValue
+                vinylCurrentProfile = If(ComponentProfileEntry.CurrentStringValue, "")
             End If
 
             ' Visibility at this point is whatever the previous pass left, because
@@ -331,7 +331,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                 If ComponentProfile IsNot Nothing Then
                     If ComponentProfile.CurrentStringValue Is Nothing = False Then
                         If ComponentProfile.Visible = True Then
-                            tempStr = ComponentProfileEntry.CurrentStringValue.ToString
+                            tempStr = ComponentProfile.CurrentStringValue.ToString
                             If tempStr <> "" Then
                                 Dim tempCheck As Object = False
                                 Dim part() As String
