@@ -824,7 +824,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                 sXjmbProfile = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Component Profile", True, "")
                 strFilter = "-"
                 strFilter2 = "-"
-                If sXjmbProfile IsNot Nothing Then
+                If sXjmbProfile IsNot Nothing AndAlso ComponentProfile.CurrentAnswer IsNot Nothing Then
                     XjmbFace.Visible = True
                     XjmbFace.CurrentFloatValue = ComponentProfile.CurrentAnswer.FloatValue
                     rXjmbFace = XjmbFace.CurrentFloatValue
@@ -868,7 +868,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                 If KerfJamb IsNot Nothing Then
                     sDefaultKerfJamb = "No"
                     rXjmbPlaneDown = 0
-                    If Not XjmbPlaneDown Is Nothing And XjmbPlaneDown.Visible Then
+                    If Not XjmbPlaneDown Is Nothing AndAlso XjmbPlaneDown.Visible Then
                         rXjmbPlaneDown = XjmbPlaneDown.CurrentFloatValue
                     End If
                     bSetKerfVal = False
