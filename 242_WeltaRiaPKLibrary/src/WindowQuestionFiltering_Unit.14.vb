@@ -41,7 +41,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                                                 Dim CustoomSpeciesApprovedByStampValue As String
                                                 If Not IsNothing(CustomWoodPartSpeciesApprovedBy) Then
                                                     CustoomSpeciesApprovedByStampValue = CustomWoodPartSpeciesApprovedBy.CurrentStringValue
-                                                    If GenericSpecies = "Custom" Then
+                                                    If GenericSpecies = "Custom" AndAlso GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom WoodPart Species Approval", True, "") = "Yes" Then
                                                         CustomWoodPartSpeciesApprovedBy.Visible = True
                                                         'Stamp it
                                                         CustomWoodPartSpeciesApprovedBy.Locked = True
