@@ -246,6 +246,7 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits WeltaRia.VSAPKLibra
 
             'Capture contents of Component Parts SubCategory answers
             If SubCategory IsNot Nothing Then
+                SubCategory.HideAllAnswers()
                 For Each ans As Answer In SubCategory.Answers
                     strTempSubCategory = ans.BackendName
 
@@ -753,7 +754,7 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits WeltaRia.VSAPKLibra
                         Next
 
                         strLookupKey = "SELECT AttrValue FROM Attributes WHERE "
-                        strLookupKey = strLookupKey & "Attr1 = '" & EscapeSqlLiteral(strSubCategory) & "::" & EscapeSqlLiteral(strSeries) & "'"
+                        strLookupKey = strLookupKey & "Attr1 = '" & EscapeSqlLiteral(strSubCategory) & "::*All'"
                         strLookupKey = strLookupKey & " AND Attr2 ='" & EscapeSqlLiteral(strType) & "'"
                         '   pass the question name they are stored the attribute table, then the attribute column that should be checked(strUnitOfMeasure, strQuantity), then the value that should exist in column two, then the value that should exist in column three.
                         strLookupKey = strLookupKey & " AND Attr3 = '" & EscapeSqlLiteral(strColor) & "::" & EscapeSqlLiteral(strUnitOfMeasure) & "::" & EscapeSqlLiteral(strTempBoxQuantity) & "'"
