@@ -170,6 +170,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             CurrPartSeries = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Component Series", True)
             'Filter them
             If SubCategory IsNot Nothing Then
+                SubCategory.HideAllAnswers()
                 ' From here on, the series is the one currently answered on the window, not each
                 ' series answer. Subcategories are matched against that single series.
                 For Each SubCategoryAnswer As Answer In SubCategory.Answers
@@ -180,7 +181,7 @@ Partial Public Class WindowQuestionFiltering_Unit
 
                     strSQL = strSQL & "Attr1 = '" & Replace(CurrPartSeries, "'", "''") & "::" & Replace(CurrPartSubCat, "'", "''") & "'"
 
-                    strSQL = strSQL & " AND GroupID = 338"
+                    strSQL = strSQL & " AND GroupID = 345"
                     'Fill the attributes data set
                     FillAttributeDataset(strSQL, myAttributeDataTable)
                     For Each myAttributeDataRow In myAttributeDataTable.Rows
@@ -460,7 +461,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                 For Each SizeAnswer As Answer In Size.Answers
                     CurrSize = SizeAnswer.BackendName
                     For Each SizeAnswer1 As Answer In Size.Answers
-                        CurrSize = SizeAnswer1.BackendName
+                        CurrSize = SizeAnswer.BackendName
                         'Attr3:== color::size
                         'Show all the answers that are present in the attributes table
                         strSQL = "SELECT AttrValue FROM Attributes WHERE "
@@ -539,7 +540,6 @@ Partial Public Class WindowQuestionFiltering_Unit
                             strInnerValue = myAttributeDataRow.Item("AttrValue").ToString
                             If strInnerValue <> "" Then
                                 SizeAnswer.Visible = True
-                                SizeAnswer1.Visible = True
                             End If
                         Next
                     Next
