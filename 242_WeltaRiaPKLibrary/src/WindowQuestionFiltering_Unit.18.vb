@@ -201,7 +201,7 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits VSAPKLibrary
             Dim LoopProfile As String = ""
 
             'Fill Part Number
-            LoopStrSQL = "SELECT [Part Number] FROM [Milenix_CompParts_PaintStain]"
+            LoopStrSQL = "SELECT [Part Number] FROM [Milenix_CompParts_MiscHardware]"
             LoopStrSQL = LoopStrSQL & " WHERE [Part Number] <> ''"
             LoopStrSQL = LoopStrSQL & " AND [Hardware Type] = '" & CSSharedFunctions.EscapeForSQL(CurrentHardwareType) & "'"
             LoopStrSQL = LoopStrSQL & " AND [Color] = '" & CSSharedFunctions.EscapeForSQL(CurrentColorControl) & "'"
@@ -505,6 +505,8 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits VSAPKLibrary
 
             End If
 
+            ValidateCurrentQuestion(Color, Nothing)
+
             'Get Color
             GetSelectedColor = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Color", True, "")
 
@@ -514,7 +516,7 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits VSAPKLibrary
                 If Not (CustomColor Is Nothing) Then
                     CustomColor.Visible = True
                 End If
-                ' The approval questions are shown only to internal users.
+                ' Internal users can set the approval; others see it read-only once approved.
                 If Not (CustomColorApproval Is Nothing) And CSSharedFunctions.CC_IsInternal(SourceWindow) Then
                     CustomColorApproval.Visible = True
 
@@ -558,17 +560,17 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits VSAPKLibrary
                         End If
 
 
-                    Else
-                        If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom Color Approval", False, "") = "Yes" Then
-                            CustomColorApprovedBy.Visible = True 'When Internal Color Specialist Releases a query this is were this needs to be
-                            CustomColorApprovedBy.Locked = True
-                            CustomColorApprovedBy.CommonLocked = False
-                            CustomColorApprovalComments.Visible = True
-                            CustomColorApprovalComments.Locked = True
-                            CustomColorApprovalComments.CommonLocked = False
-                        End If
-
                     End If
+                Else
+                    If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom Color Approval", False, "") = "Yes" Then
+                        CustomColorApprovedBy.Visible = True 'When Internal Color Specialist Releases a query this is were this needs to be
+                        CustomColorApprovedBy.Locked = True
+                        CustomColorApprovedBy.CommonLocked = False
+                        CustomColorApprovalComments.Visible = True
+                        CustomColorApprovalComments.Locked = True
+                        CustomColorApprovalComments.CommonLocked = False
+                    End If
+
                 End If
 
             End If
@@ -727,14 +729,12 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits VSAPKLibrary
                         PartNumber.Locked = True
                         PartNumber.CommonLocked = False
                     End If
-                    ' PartNumberValueFound is always True by this point, so this block always
-                    ' runs. It overwrites BasePartNumber with the trimmed part number, or with the
-                    ' placeholder text when no part was found. PKOtherPartData is then queried
-                    ' with that same value.
-                    If PartNumberValueFound = True Then
+                    ' This block runs only when a part was found. BasePartNumber keeps the full
+                    ' value set above, and PKOtherPartData is queried with the trimmed part number.
+                    If PartNumberControlFound = True Then
 
                         PartNumber.Visible = True
-                        If (BasePartNumber Is Nothing) = False Then
+                        If (BasePartNumber Is Nothing) = False AndAlso BasePartNumber.CurrentStringValue = "" Then
                             BasePartNumber.CurrentStringValue = LoopPartNum
                         End If
 
