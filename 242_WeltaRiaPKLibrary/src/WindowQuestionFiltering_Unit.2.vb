@@ -1226,7 +1226,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                             strVendorName = strNewVendorName
                             blnDoNotValidate = True
                             'set vendorname, its milenix matched number and see if we can set will ignore validation flag true
-                            If strVendorName <> "" Then
+                            If strVendorName <> "" And strVendorName <> "UNKNOWN" Then
                                 qVendorName.CurrentStringValue = strVendorName
                                 qVendorName.Locked = True
                                 qVendorName.CommonLocked = CommonLock.Application
@@ -1707,7 +1707,7 @@ OTHER_MILENIX_PARTS_VINYL_EXTRUSION_MATCHING:
                     Dim VendorName As String = PKOtherPartByVendorNameFromNumber(SourceWindow, strNewVendorName)
                     'grab the vendor number from the vendor name when visible and the type of part number selected in Vendor Number is part number
                     If VendorName <> "" Then
-                        If VendorName <> "" Then
+                        If VendorName <> "" And VendorName <> "UNKNOWN" Then
                             qSpecialVendorName.CurrentStringValue = VendorName
                             qSpecialVendorName.Locked = True
                             qSpecialVendorName.CommonLocked = CommonLock.Application
