@@ -209,10 +209,11 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         ' When the window comes from a unit, the window's own series replaces the Component
         ' Series value in UnitSeries, and therefore in CheckSeries. The Series list is cut
-        ' down to that one answer. The Unit Operation filter below still uses CompSeries, the
-        ' question's value.
+        ' down to that one answer. The Unit Operation filter below uses CompSeries, which then
+        ' holds the same series.
         If IsUnitCP = True Then
             UnitSeries = SourceWindow.SeriesName
+            CompSeries = UnitSeries
             If Not Series Is Nothing Then Series.HideAllAnswers()
             If Not Series Is Nothing Then Series.Answers.SetVisible(True, UnitSeries)
         End If
@@ -290,6 +291,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             If Not UnitOperation Is Nothing And strSelection <> "" Then
                 UnitOperation.HideAllAnswers()
                 UnitOperation.Answers.SetVisible(True, strSelection)
+                Call ValidateCurrentQuestion(UnitOperation, Nothing)
+                UnitOperationSelection = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Unit Operation", True, "")
             End If
 
         End If
