@@ -175,6 +175,7 @@ Public Class Genius
                         sw.Write(sReference)
                         sw.Write(rdr("BEG03").ToString)
                         sw.Write(sReference)
+                        sw.Write(sReference)
                         sw.Write(rdr("BEG05").ToString)
                         sw.Write(sReference)
 
@@ -271,6 +272,7 @@ Public Class Genius
                     sw.Write(sReference)
                     sw.Write(rdr("PO104").ToString)
                     sw.Write(sReference)
+                    sw.Write(sReference)
                     sw.Write(rdr("PO106").ToString)
                     sw.Write(sReference)
                     sw.Write(rdr("PO107").ToString)
@@ -316,8 +318,8 @@ Public Class Genius
                 sw.Write(nPOLines.ToString)
                 sw.Write(sReference)
                 ' CTT carries the line count and the sum of PO102. AMT ZZ carries the sum of
-                ' PO104. Both numbers are formatted with Double.ToString in the current culture.
-                sw.Write(nTotalPrice.ToString)
+                ' PO104. Both numbers are written in the invariant culture, with a period.
+                sw.Write(nTotalPrice.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 sw.Write(sPromisedDate)
 
                 nIteration += 1
@@ -327,7 +329,7 @@ Public Class Genius
                 sw.Write(sReference)
                 sw.Write("ZZ")
                 sw.Write(sReference)
-                sw.Write(nPreviousTotalPrice.ToString)
+                sw.Write(nPreviousTotalPrice.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 sw.Write(sPromisedDate)
 
                 nIteration += 1
