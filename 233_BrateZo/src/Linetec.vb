@@ -60,6 +60,8 @@ Public Class Linetec
         ' Only Yes produces a file; Cancel returns at once, and any other result also falls
         ' through without writing anything.
         dResult = frmP.ShowDialog()
+        frmP.Dispose()
+        frmBranch.Dispose()
 
 
         If dResult = Windows.Forms.DialogResult.Cancel Then Exit Sub
