@@ -156,6 +156,7 @@ Public Class CardinalManawa
         ' Only a Yes answer goes on. Cancel, No or any other result returns before any file or
         ' connection is opened.
         Dim result As DialogResult = frmPopUp.ShowDialog()
+        frmPopUp.Dispose()
         If result = DialogResult.Cancel Then Return
 
         If result <> DialogResult.Yes Then Return
