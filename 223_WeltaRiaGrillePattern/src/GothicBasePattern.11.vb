@@ -163,7 +163,7 @@ Partial Public MustInherit Class GothicBasePattern
                 ' The lower rectangle specify type is shown only when a lower rectangle
                 ' exists, or a Phantom layer was found above, and the main type is Hub(s)
                 ' Width or Outside to Outside.
-                If SourceGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" Or PhantomLayerSpecify = True Then
+                If (Not IsNothing(SourceGlass.Questions("Lower Rectangle Pattern")) AndAlso SourceGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes") Or PhantomLayerSpecify = True Then
 
                     Select Case CustomSpecify
                         Case "Hub(s) Width", "Outside to Outside"
@@ -185,9 +185,9 @@ Partial Public MustInherit Class GothicBasePattern
                     End If
 
 
-                    ' Only an exact "No" hides the direction here. Phantom answers go on to
+                    ' A missing question or an exact "No" hides the direction here. Phantom answers go on to
                     ' the specifyDir rules.
-                    If SourceGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "No" Then
+                    If IsNothing(SourceGlass.Questions("Lower Rectangle Pattern")) OrElse SourceGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "No" Then
                         SourceGlass.Questions("Custom Specify Direction").Visible = False
                     Else
                         Select Case specifyDir
