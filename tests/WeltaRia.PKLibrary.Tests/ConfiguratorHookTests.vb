@@ -37,4 +37,28 @@ Public Class ConfiguratorHookTests
         Assert.Equal(0, StepSetFor(WebConfiguratorContext.eModelConstruction, Nothing))
     End Sub
 
+    <Fact>
+    Public Sub AnAnswerLinkedToAnAnswerThatLinksBackIsSelectedAndTheChainEnds()
+        Dim transform As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "205", "PkTransformLogic", 0)
+        Dim data As New DimensionLineTests.ImperialDataAccess
+        ' Clear glass takes the black spacer, whose row points back at clear glass.
+        data.Attributes("11|Glass Type|Clear") = "Glass::Spacer::Black"
+        data.Attributes("11|Spacer|Black") = "Glass::Glass Type::Clear"
+        Dim glassType As New Question With {.BackendName = "Glass Type"}
+        glassType.Answers.Add(New Answer With {.BackendName = "Clear"})
+        glassType.CurrentAnswer = glassType.Answers(0)
+        Dim spacer As New Question With {.BackendName = "Spacer"}
+        spacer.Answers.Add(New Answer With {.BackendName = "Black"})
+        Dim group As New QuestionGroup With {.BackendName = "Glass"}
+        group.Questions.Add(glassType)
+        group.Questions.Add(spacer)
+        Dim unit As New Window With {.DataAccess = data}
+        unit.QuestionGroups.Add(group)
+
+        transform.AfterWindowQuestionChangeLogic(glassType, glassType, unit)
+
+        Assert.Equal("Black", spacer.CurrentAnswerBackendName)
+        Assert.Equal("Clear", glassType.CurrentAnswerBackendName)
+    End Sub
+
 End Class

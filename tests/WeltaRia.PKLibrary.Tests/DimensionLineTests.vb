@@ -207,8 +207,13 @@ Public Class DimensionLineTests
             Return ""
         End Function
 
+        ''' <summary>The attribute rows the brand holds, keyed "group|Attr1|Attr2".</summary>
+        Public ReadOnly Attributes As New Dictionary(Of String, String)
+
         Public Function LookupAttribute(ByVal Attr1 As String, ByVal Attr2 As String, ByVal Attr3 As String, ByVal Group As String) As String Implements WeltaRia.Data.IDataAccess.LookupAttribute
-            Return ""
+            Dim value As String = Nothing
+            Attributes.TryGetValue(Group & "|" & Attr1 & "|" & Attr2, value)
+            Return If(value, "")
         End Function
 
         Public Function GetLeadTimeCodeValue(ByVal LeadTimeCode As String) As Integer Implements WeltaRia.Data.IDataAccess.GetLeadTimeCodeValue

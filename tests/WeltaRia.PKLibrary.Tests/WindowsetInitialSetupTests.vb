@@ -59,6 +59,28 @@ Public Class WindowsetInitialSetupTests
     End Sub
 
     <Fact>
+    Public Sub ASyncIntoASetOfAnotherLayoutWithdrawsTheTargetsSizeApprovalAndKeepsTheSources()
+        Dim source As New Windowset With {.Name = "Casement", .PropertyBag = New Hashtable}
+        Dim target As New Windowset With {.Name = "Casement Twin", .PropertyBag = New Hashtable}
+        Dim approvals As New List(Of Question)
+        For Each windowset As Windowset In {source, target}
+            Dim approval As New Question With {.BackendName = "Approve Size Limitations"}
+            approval.Answers.Add(New Answer With {.BackendName = "Yes"})
+            approval.Answers.Add(New Answer With {.BackendName = "No"})
+            approval.SetCurrentAnswer("Yes")
+            Dim internalUse As New QuestionGroup With {.BackendName = "Internal Use"}
+            internalUse.Questions.Add(approval)
+            UnitWithHelper(windowset, "").QuestionGroups.Add(internalUse)
+            approvals.Add(approval)
+        Next
+
+        NewSetup().BeforeSyncWindowSetData(New SyncWindowSetDataParameters With {.SourceWindowset = source, .TargetWindowset = target})
+
+        Assert.Equal("Yes", approvals(0).CurrentAnswerBackendName)
+        Assert.Equal("No", approvals(1).CurrentAnswerBackendName)
+    End Sub
+
+    <Fact>
     Public Sub StackingRulesHideTheNarrowMullPostUnlessItIsTheChosenOptionWhichIsMarkedInternal()
         Dim group As New WindowGroup
         Dim newSet As New Windowset
