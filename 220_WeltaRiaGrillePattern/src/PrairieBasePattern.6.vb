@@ -1195,7 +1195,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                                 ' A split sill is drawn as two halves, each trimmed
                                                 ' against the latest head bar from one end. This
                                                 ' needs at least one bar in headBars.
-                                                If joineryInfo.SplitSillBar AndAlso offsetComps(iComp).Orientation = DrawSurroundRoutines.Orientation.Sill Then
+                                                If joineryInfo.SplitSillBar AndAlso headBars.Count > 0 AndAlso offsetComps(iComp).Orientation = DrawSurroundRoutines.Orientation.Sill Then
                                                     bSplitSill = True
                                                 End If
                                                 If Not bSplitSill Then
@@ -1334,7 +1334,7 @@ Partial Public MustInherit Class PrairieBasePattern
                         ' the opening.
                         If fFrankY < oGlass.DOStartY + oGlass.Height / 3 - window.StartY Then
                             fFrankY = fCenterY
-                        ElseIf fFrankY > oGlass.DOStartY + oGlass.DOHeight + oGlass.Height / 3 - window.StartY Then
+                        ElseIf fFrankY > oGlass.DOStartY + oGlass.DOHeight - oGlass.Height / 3 - window.StartY Then
                             fFrankY = fCenterY
                         End If
                 End Select
