@@ -236,6 +236,7 @@ Partial Public MustInherit Class PrairieBasePattern
           For iGC = 0 To oWin.glass.Count - 1
             bGlassTouches = False
             For iGP = iGC + 1 To oWin.glass.Count - 1
+              bGlassTouches = False
               ' oGlass2 is always the glass with the lower Y and oGlass1 the higher, so the gap
               ' is positive.
               If oWin.glass(iGC).DOStartY + oWin.glass(iGC).DOHeight < oWin.glass(iGP).DOStartY Then
@@ -420,6 +421,7 @@ Partial Public MustInherit Class PrairieBasePattern
           For iGC = 0 To oWin.glass.Count - 1
             bGlassTouches = False
             For iGN = iGC + 1 To oWin.glass.Count - 1
+              bGlassTouches = False
               ' we find which glass is left most
               If oWin.glass(iGC).DOStartX + oWin.glass(iGC).DOWidth < oWin.glass(iGN).DOStartX Then
                 oGlass = oWin.glass(iGC)
