@@ -212,7 +212,7 @@ Partial Public MustInherit Class PrairieBasePattern
                     End If
                 Case PatternTypes.Frank
                     'for Frank patterns with same given DO size 
-                    If StdPatternInfo.StandardDOSize > 0 And (Math.Abs(StdPatternInfo.StandardDOSize - Me.glass(0).Questions("Horizontal Bar Daylight Opening").CurrentFloatValue) > 0.25 Or Math.Abs(StdPatternInfo.StandardDOSize - Me.glass(0).Questions("Vertical Bar Daylight Opening").CurrentFloatValue) > 0.25) Then
+                    If StdPatternInfo.StandardDOSize > 0 And (Math.Abs(StdPatternInfo.StandardDOSize - SourceGlass.Questions("Horizontal Bar Daylight Opening").CurrentFloatValue) > 0.25 Or Math.Abs(StdPatternInfo.StandardDOSize - SourceGlass.Questions("Vertical Bar Daylight Opening").CurrentFloatValue) > 0.25) Then
                         GrillesOK = False
                     End If
 
