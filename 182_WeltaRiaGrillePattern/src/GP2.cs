@@ -1501,7 +1501,7 @@ namespace WeltaRia.GrillePattern
 								{
 									frankBarY = frankCenterY;
 								}
-								else if (frankBarY > pane.DOStartY + pane.DOHeight + pane.Height / 3f - window.StartY)
+								else if (frankBarY > pane.DOStartY + pane.DOHeight - pane.Height / 3f - window.StartY)
 								{
 									frankBarY = frankCenterY;
 								}
