@@ -104,4 +104,37 @@ Public Class SunburstPatternTests
         Assert.Equal({1, 2, 3, 4, 5, 6, 7, 8}, spokes.Answers.Cast(Of Answer).Where(Function(a) a.Visible).Select(Function(a) CInt(a.FloatValue)).OrderBy(Function(n) n))
     End Sub
 
+    <Fact>
+    Public Sub ASpecifiedDivisionAlignsEveryRadiusBarWhenNoneIsAlignedAndZeroBarsIsNotOffered()
+        ' A semicircle with a lower rectangle under a custom specify division, both radius bars answered not aligned.
+        Dim pane As New Glass With {.DOWidth = 40, .DOHeight = 20, .Width = 40, .Height = 20, .GlassShape = WindowTypes.Half_Circle}
+        pane.DOSegments.AddLineSegment(40, 0, 0, 0)
+        pane.DOSegments.Add(New RadiusSegment(20, 20, 0, CSng(Math.PI), CSng(-Math.PI)))
+        Dim pattern As Object = RectanglePatternTests.LoadPattern("1311", pane, "Number of Spokes=3", "Number Of Radius Bars=0|1|2", "Lower Rectangle Pattern=No|Yes",
+                                                              "Spoke Configuration=Spokes", "Hub Type=None|Open Hub|Closed Hub|Split Hub|Solid Hub", "Standard Hub Type=None", "Radius Bar Type=None",
+                                                              "Scallop Configuration=None", "Springline Type=None", "Horizontal Bars=None", "Internal Spacers=No|Yes",
+                                                              "Standard Number of Spokes=3", "Standard Number of Radius Bars=0", "Rectangle Shape Type=None",
+                                                              "Additional Rectangle Options=None", "Lower Rectangle Specify Type=None", "Grille Config String= ",
+                                                              "Number of Spider Lites=0", "Distance To Scallop=0", "Solid Hub Radius=0",
+                                                              "Align Radius 1 with Vertical=No|Yes", "Align Radius 2 with Vertical=No|Yes")
+        pane.GlassShape = WindowTypes.SemiCircle
+        pane.Questions("Grille Division Type").SetCurrentAnswerAndAnsweredBy(pane.Questions("Grille Division Type").Answers.ItemByName("Custom Specify"))
+        For Each name In {"Align Radius 1 with Vertical", "Align Radius 2 with Vertical"}
+            pane.Questions(name).SetCurrentAnswerAndAnsweredBy(pane.Questions(name).Answers.ItemByName("No"))
+            pane.Questions(name).Visible = True
+        Next
+        ' (The answer's value as the data load gives it.)
+        pane.Questions("Lower Rectangle Pattern").Answers.ItemByName("Yes").StringValue = "Yes"
+        pane.Questions("Lower Rectangle Pattern").SetCurrentAnswerAndAnsweredBy(pane.Questions("Lower Rectangle Pattern").Answers.ItemByName("Yes"))
+        pane.Questions("Number Of Radius Bars").Answers.ItemByName("0").Visible = False
+        Dim aligned() As Boolean = Nothing
+
+        ' (The patterns load by name, so the pattern's own method is reached late bound.)
+        pattern.GetSpecifyRadBars(pane, aligned, {10.0F, 30.0F}, Nothing)
+
+        ' Zero bars cannot be chosen, so both answers turn to Yes and are counted again, once: two bars, both aligned.
+        Assert.Equal({True, True}, aligned)
+        Assert.Equal("Yes", pane.Questions("Align Radius 2 with Vertical").CurrentStringValue)
+    End Sub
+
 End Class
