@@ -118,8 +118,8 @@ Public Class GP1302
             ElseIf IsUltraDoor And (IsFSCExteriorDoors Or IsFSCSwinginDoortransom Or IsFSCSlidingDoor Or IsFSCSlidingDoorTransom) And (Grilleapp.GAI = 10 Or Grilleapp.GAI = 15) Then
 
 
-                SourceGlass.Questions.Item("Grille Division Type").Answers.Item("Custom").Visible = False
-                SourceGlass.Questions.Item("Grille Division Type").Locked = True
+                SGlass.Questions.Item("Grille Division Type").Answers.Item("Custom").Visible = False
+                SGlass.Questions.Item("Grille Division Type").Locked = True
             End If
         Next
 
