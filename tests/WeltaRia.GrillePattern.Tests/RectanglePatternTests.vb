@@ -429,6 +429,34 @@ Public Class RectanglePatternTests
         Assert.Equal(4, pattern.GrilleBars.Count)
     End Sub
 
+    ''' <summary>A brand's library whose custom conditions hold for an exterior door.</summary>
+    Private Class ExteriorDoorLibrary
+        Inherits TestLibrary
+
+        Public Overrides Function RunPKLibraryClassFunction(ByVal LibraryID As Integer, ByVal ClassName As String, ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return FunctionName = "CustomCondition" AndAlso CStr(Parameters(0)) = "IsExteriorDoor"
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub AColonialDoorPanelThatNamesNoLiteCountsKeepsTheStandardCounts()
+        Dim pattern = LoadPattern("1301", 24, 30)
+        pattern.LibraryObject = New ExteriorDoorLibrary With {.DataAccess = pattern.DataAccess}
+        pattern.window.LibraryObject = pattern.LibraryObject
+        ' A fiberglass door whose panel style reads "COLONIAL" with no "3W4H" after it.
+        Dim unit As New QuestionGroup With {.BackendName = "Unit"}
+        unit.Questions.Add(NewQuestion("Sash Material", QuestionTypes.PickList, "Fiberglass"))
+        unit.Questions.Add(NewQuestion("Panel Style", QuestionTypes.PickList, "Colonial"))
+        unit.Questions("Panel Style").CurrentAnswer.HelpDescription = "COLONIAL"
+        pattern.window.QuestionGroups.Add(unit)
+        pattern.Initialize()
+        Dim division = pattern.glass(0).Questions("Grille Division Type")
+        pattern.TrackQuestionChange(division, division.Answers("Typical"))
+        pattern.ApplyLayout()
+
+        Assert.Equal({"0", "0"}, {"Number Wide", "Number High"}.Select(Function(name) pattern.glass(0).Questions(name).CurrentAnswer.BackendName))
+    End Sub
+
     <Fact>
     Public Sub LaysNoBarsOverAGlassOfNegativeSize()
         Dim pattern = LoadPattern("1325", 20, 30)
