@@ -369,7 +369,7 @@ Partial Public Class GetGrilleBarRoutines
             End If
             If JoineryType.ExteriorGrilles.DrawToCutLength And Not JoineryType.ExteriorGrilles.Glass Is Nothing Then
                 oTempBar = GetLineGrilleBar(JoineryType.ExteriorGrilles.Glass, xPoint, yPoint, angle, _
-                    JoineryType.ExteriorGrilles.BarThickness, startTouch, endTouch, ExteriorThickness)
+                    ExteriorThickness, startTouch, endTouch)
 
                 Dim oTempVO1, oTempVO2 As New GrilleBar
                 Try
@@ -385,12 +385,11 @@ Partial Public Class GetGrilleBarRoutines
 
                 If Not IsNothing(oTempVO1) And Not IsNothing(oTempVO2) Then
                     oTempBar = GetLineGrilleBar(JoineryType.ExteriorGrilles.Glass, xPoint, yPoint, angle, _
-                        JoineryType.ExteriorGrilles.BarThickness, oTempVO1, oTempVO2, _
-                        ExteriorThickness)
+                        ExteriorThickness, oTempVO1, oTempVO2)
                 End If
 
             Else
-                oTempBar = GetLineGrilleBar(oGlass, xPoint, yPoint, angle, JoineryType.ExteriorGrilles.BarThickness, startTouch, endTouch, ExteriorThickness)
+                oTempBar = GetLineGrilleBar(oGlass, xPoint, yPoint, angle, ExteriorThickness, startTouch, endTouch)
             End If
             If oTempBar.GrilleBarSegments.Count > 0 Then
                 oGrilleBar.GrilleBarSegmentsAirSpace = oTempBar.GrilleBarSegments
