@@ -70,4 +70,24 @@ Public Class PrairiePatternTests
         End Function
     End Class
 
+    <Fact>
+    Public Sub LayingOutAgainStartsTheTrueDividedLitesOfEveryPaneAfresh()
+        ' Two panes side by side, each still holding a lite of an earlier layout: only the last pane's were dropped.
+        Dim pattern = LoadPrairie("Top & Bottom", "Left & Right")
+        Dim second As New Glass With {.DOStartX = 26, .StartX = 26, .DOWidth = 24, .DOHeight = 36, .Width = 24, .Height = 36, .GlassShape = WindowTypes.Rectangle}
+        second.DOSegments.AddLineSegment(26, 0, 26, 36)
+        second.DOSegments.AddLineSegment(26, 36, 50, 36)
+        second.DOSegments.AddLineSegment(50, 36, 50, 0)
+        second.DOSegments.AddLineSegment(50, 0, 26, 0)
+        pattern.glass.Add(second)
+        pattern.Initialize()
+        For Each pane As Glass In pattern.glass
+            pane.TDLGlass.Add(New WeltaRia.TDLGlass)
+        Next
+
+        pattern.ApplyLayout()
+
+        Assert.All(pattern.glass.Cast(Of Glass), Sub(pane) Assert.Empty(pane.TDLGlass))
+    End Sub
+
 End Class

@@ -465,4 +465,32 @@ Public Class RectanglePatternTests
         Assert.Empty(pattern.GrilleBars)
     End Sub
 
+    <Fact>
+    Public Sub TheStandardCountsComeFromTheSashOfThePaneAndANameIsNoCount()
+        ' The window's first sash holds the pane (and a screen of its own), the second is another sash with grilles: the
+        ' first sash's standard counts are the pane's (the screen's search had dropped the find, and the last sash's stood).
+        Dim pattern As Object = LoadPattern("1325", 20, 30)
+        Dim window As AWindow = pattern.window
+        Dim sashes = {"2", "1"}.Select(Function(count)
+                                           Dim sash As New Window With {.SubUnitType = SubUnitTypes.Sash, .glass = New GlassList}
+                                           Dim group As New QuestionGroup
+                                           group.Questions.Add(NewQuestion("Standard Grille Number Wide", QuestionTypes.Dropdown, count, "None"))
+                                           group.Questions.Add(NewQuestion("Standard Grille Number High", QuestionTypes.Dropdown, "3"))
+                                           sash.QuestionGroups.Add(group)
+                                           window.SubUnits.Add(sash)
+                                           Return sash
+                                       End Function).ToList()
+        sashes(0).glass.Add(window.glass(0))
+        sashes(0).SubUnits.Add(New Window With {.SubUnitType = SubUnitTypes.Screen, .glass = New GlassList})
+
+        Dim standard As Object = pattern.GetStandardPatternProperties(window.glass(0))
+        Assert.Equal({2, 3}, {CInt(standard.NumberWide), CInt(standard.NumberHigh)})
+        Assert.True(standard.UseStandardPattern)
+
+        ' An answer that names no count is no standard (it was read as 0 wide).
+        Dim wide = sashes(0).QuestionGroups.FindQuestion("Standard Grille Number Wide")
+        wide.SetCurrentAnswerAndAnsweredBy(wide.Answers("None"))
+        Assert.False(pattern.GetStandardPatternProperties(window.glass(0)).UseStandardPattern)
+    End Sub
+
 End Class
