@@ -3254,7 +3254,7 @@ Public Class DrawSurroundRoutines
 
     ''' <summary>
     ''' For each neighbouring line/arc pair, including the last member with the first, finds where
-    ''' the line meets the arc and trims the arc to that point. Lines are written back only when
+    ''' the line meets the arc and trims both to that point. Lines are written back only when
     ''' their angle stays within 1° of the angle taken before the trim. Works on the caller's array
     ''' in place.
     ''' </summary>
@@ -3332,7 +3332,8 @@ Public Class DrawSurroundRoutines
 
                 If Not ConnectionPoint Is Nothing Then
                     'Trim the radius
-                    TrimRadiusSegment(RadSeg, ConnectionPoint, IsLineStartSeg)
+                    TrimRadiusSegment(RadSeg, ConnectionPoint, Not IsLineStartSeg)
+                    TrimLineSegment(LoopLineSeg, ConnectionPoint, Not IsLineStartSeg)
 
                     dAngle = SharedLibrary.DrawingHelpers.GetAngle(LoopLineSeg)
                     If oSegs(LoopIndex1).Seg.SegmentType = Segment.SegmentTypes.Line Then
