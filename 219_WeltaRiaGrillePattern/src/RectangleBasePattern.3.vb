@@ -466,8 +466,9 @@ Partial Public MustInherit Class RectangleBasePattern
                 If oJoineryInfo.RoundBarYLocationsfromGlass And aSpecifyHorizontal Is Nothing Then
                     dBarIntervalOffsetRatio = oJoineryInfo.RoundBarLocationsTolerance
                     ' Rounding runs only when CInt of the tolerance is 0, which is for tolerances
-                    ' from -0.5 to 0.5 since CInt rounds halves to even.
-                    If CInt(dBarIntervalOffsetRatio) = 0 Then
+                    ' from -0.5 to 0.5 since CInt rounds halves to even, other than 0 itself,
+                    ' which each gap is divided by.
+                    If CInt(dBarIntervalOffsetRatio) = 0 AndAlso dBarIntervalOffsetRatio <> 0 Then
                         ReDim tempXarray(UBound(aBarPositions) + 1)
                         For i = 0 To UBound(aBarPositions) 'x grid lines
                             If i = 0 Then
@@ -793,7 +794,7 @@ Partial Public MustInherit Class RectangleBasePattern
                 ' horizontal bars, measured from StartX across Width.
                 If oJoineryInfo.RoundBarXLocationsfromGlass And aSpecifyVertical Is Nothing Then
                     dBarIntervalOffsetRatio = oJoineryInfo.RoundBarLocationsTolerance
-                    If CInt(dBarIntervalOffsetRatio) = 0 Then
+                    If CInt(dBarIntervalOffsetRatio) = 0 AndAlso dBarIntervalOffsetRatio <> 0 Then
                         ReDim tempXarray(UBound(aBarPositions) + 1)
                         For i = 0 To UBound(aBarPositions) 'x grid lines
 
