@@ -673,7 +673,7 @@ Partial Public MustInherit Class SunburstBasePattern
             '*NOTE: DO NOT Alter this code pertaining to BarXLoc from above piece of code / if u do, qa tests will fail.
             If UBound(oCalcVals.BarXLoc) >= 0 Then '1
 
-                If oJoineryInfo.RoundBarXLocationsfromGlass Then
+                If oJoineryInfo.RoundBarXLocationsfromGlass AndAlso oJoineryInfo.RoundBarLocationsTolerance <> 0 Then
                     Dim sngTolerance As Single = oJoineryInfo.RoundBarLocationsTolerance
                     Dim sngDivisions() As Single
                     Dim I As Integer
