@@ -290,9 +290,9 @@ Partial Public MustInherit Class SunburstBasePattern
                 If UBound(applylayoutProperties.BarYLoc) >= 0 Then
                     ' Interior gaps are rounded to the tolerance and the leftovers are moved
                     ' to the outer gaps, so the total height is unchanged.
-                    ' RoundBarLocationsTolerance must be non-zero, or CLng gets a non-finite
+                    ' A zero RoundBarLocationsTolerance skips it, or CLng gets a non-finite
                     ' quotient.
-                    If sjoineryInfo.RoundBarYLocationsfromGlass Then
+                    If sjoineryInfo.RoundBarYLocationsfromGlass AndAlso sjoineryInfo.RoundBarLocationsTolerance <> 0 Then
 
                         '*** Stick the remaining dimension at the end  
                         Dim dRoundTo As Single = sjoineryInfo.RoundBarLocationsTolerance
