@@ -488,6 +488,27 @@ Public Class QuestionFilteringTests
     End Sub
 
     <Fact>
+    Public Sub AnInternalUserGetsNoApproverStampOnACustomWoodPartSpeciesUntilItIsApproved()
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.UserObject = New ZALDETIA.User.clsUser With {.Manufacturer = True}
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Component Parts"})
+        Dim approval As New Question With {.BackendName = "Custom WoodPart Species Approval", .Visible = False}
+        asUnit.QuestionGroups("Component Parts").Questions.Add(New Question With {.BackendName = "Species", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Custom"}})
+        asUnit.QuestionGroups("Component Parts").Questions.Add(approval)
+        Dim approvedBy As New Question With {.BackendName = "Custom WoodPart Species Approved By", .Visible = False}
+        Dim vendor As New Question With {.BackendName = "Custom WoodPart Species Vendor", .Visible = False}
+        Dim species As Object() = {unit, asUnit.QuestionGroups("Component Parts").Questions("Species"), approval, approvedBy, New Question, vendor, New Question, New Question, New Question, New Question}
+
+        ' The species custom, the approval not yet answered: the approval shows, no approver is stamped.
+        filter.GetType().GetMethod("FilterCustomWoodPartSpeciesApproval", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, species)
+        Assert.True(approval.Visible)
+        Assert.False(approvedBy.Visible OrElse vendor.Visible)
+        Assert.Equal("", approvedBy.CurrentStringValue)
+    End Sub
+
+    <Fact>
     Public Sub ADealerSeesTheApproverOfAnApprovedAluminumExtrusionRadius()
         Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
         Dim unit As New Window

@@ -98,6 +98,8 @@ Public Class GothicEyebrowTests
 
         Dim marker As LayerContainer = layers(layers.Count - 1)
         Assert.Equal("Operation", marker.sLayerName)
+        ' The marker's layer is appended once.
+        Assert.Single(layers.Cast(Of LayerContainer).Where(Function(l) l.sLayerName = "Operation"))
         Dim firstLine As DrawLine = marker.oPrimes(0)
         Assert.Equal({38.5F, 1.5F, 1.5F}, {firstLine.X1, firstLine.Y1, firstLine.X2})
         Assert.Equal(8.094, firstLine.Y2, 3)
