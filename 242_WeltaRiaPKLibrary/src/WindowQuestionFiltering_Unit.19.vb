@@ -146,6 +146,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             ' SubCategory is narrowed against the series currently selected in Component Series,
             ' not against each Series answer.
             If Not SubCategory Is Nothing Then
+                SubCategory.HideAllAnswers()
                 For Each SubCategoryAnswer As Answer In SubCategory.Answers
                     SubCategoryValue = SubCategoryAnswer.BackendName
                     '       ***NOTE: Check all possibilities and hide answer only if all are blank
@@ -738,9 +739,9 @@ Partial Public Class WindowQuestionFiltering_Unit
                             MetricAnswer.Visible = True
                         End If
                     Next
-                    ' Test 1
+                    ' Test 3
                     MySql = "SELECT AttrValue FROM Attributes WHERE "
-                    MySql = MySql & "Attr1 = '" & Replace(LastSelectedSeries, "'", "''") & "::" & Replace(ComponentProduct, "'", "''") & "'"
+                    MySql = MySql & "Attr1 = '" & Replace(LastSelectedSeries, "'", "''") & "::*All'"
                     MySql = MySql & " AND Attr2 = '" & Replace(LastSelectedDiameter, "'", "''") & "::" & Replace(LastSelectedLength, "'", "''") & "::" & Replace(LastSelectedHeadDriveTypes, "'", "''") & "::" & Replace(LastSelectedHeadShape, "'", "''") & "::" & Replace(LastSelectedThreadType, "'", "''") & "'"
                     MySql = MySql & " AND Attr3 = '" & Replace(LastSelectedMaterial, "'", "''") & "::" & Replace(ScrewColorValue, "'", "''") & "'"
                     MySql = MySql & " AND GroupID = 340"
@@ -753,7 +754,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                             MetricAnswer.Visible = True
                         End If
                     Next
-                    ' Test 2
+                    ' Test 4
                     MySql = "SELECT AttrValue FROM Attributes WHERE "
                     MySql = MySql & "Attr1 = '*All::*All'"
                     MySql = MySql & " AND Attr2 = '" & Replace(LastSelectedDiameter, "'", "''") & "::" & Replace(LastSelectedLength, "'", "''") & "::" & Replace(LastSelectedHeadDriveTypes, "'", "''") & "::" & Replace(LastSelectedHeadShape, "'", "''") & "::" & Replace(LastSelectedThreadType, "'", "''") & "'"
