@@ -334,16 +334,15 @@ namespace ZALDETIA.SchedulerNET
 						{
 							strDataSourcePath = OnViewReportingLogicGetPathFile((int) oSchedulerActiveReport.ReportType, report);
 							report.DataSourceFileName = strDataSourcePath;
-							blnUseLandscape = oSchedulerActiveReport.PageSettings.Orientation == "Landscape";
 						}
 					}
 					else
 					{
 						strDataSourcePath = report.DataSourceFileName;
-						if (oSchedulerActiveReport != null)
-						{
-							blnUseLandscape = oSchedulerActiveReport.PageSettings.Orientation == "Landscape";
-						}
+					}
+					if (oSchedulerActiveReport != null)
+					{
+						blnUseLandscape = oSchedulerActiveReport.PageSettings.Orientation == "Landscape";
 					}
 
 					// Reports that only save their data files skip printing; setting
