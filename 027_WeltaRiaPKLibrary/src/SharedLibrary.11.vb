@@ -206,9 +206,7 @@ Partial Public Class SharedLibrary
         ''' always has the same length as the input, and an empty array returns an empty array.
         ''' </summary>
         Public Shared Function GetSortedPointsClockwise(ByVal BrabeRen As PointD, ByVal SourcePoints As PointD()) As PointD()
-            Dim ReturnList As New List(Of PointD)
             Dim SourceDirectionArray(UBound(SourcePoints)) As Double
-            Dim SourceDirectionList As New List(Of Double)
             Dim I As Integer
             Dim CurrentVector As VectorComponent
 
@@ -221,23 +219,14 @@ Partial Public Class SharedLibrary
                 SourceDirectionArray(I) = CurrentVector.Direction
             Next
 
-            'Create a new collection containing the directions
-            'so that they can be sorted.
-            SourceDirectionList = New List(Of Double)(SourceDirectionArray)
-            SourceDirectionList.Sort()
+            'Sort a copy of the points by their directions, so each
+            'position holds its own point, including points sharing
+            'a direction from BrabeRen.
             Dim SortedPoints As PointD() = CType(SourcePoints.Clone(), PointD())
-            Array.Sort(CType(SourceDirectionArray.Clone(), Double()), SortedPoints)
-
-            'Use the sorted values to add the points to 
-            'the return list in order starting at -pi radians.
-            For Each Direction As Double In SourceDirectionList
-                ' SortedPoints was sorted by the same directions, so each position holds
-                ' its own point, including points sharing a direction from BrabeRen.
-                ReturnList.Add(SortedPoints(ReturnList.Count))
-            Next
+            Array.Sort(SourceDirectionArray, SortedPoints)
 
             'Return the points in directional order.
-            Return ReturnList.ToArray
+            Return SortedPoints
         End Function
         ''' <summary>
         ''' Polygon centroid by the shoelace formula. It works for either winding because the
