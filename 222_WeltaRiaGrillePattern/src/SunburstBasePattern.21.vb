@@ -721,8 +721,8 @@ Partial Public MustInherit Class SunburstBasePattern
                     ' RecallValidateSpecifyOptions bounds the re-run. The first all-flagged pass
                     ' calls itself once with the same questions. A nested pass that again finds
                     ' all lites flagged calls once more with no questions, and that call does not
-                    ' recurse. The flag is cleared on the way out, and Exit Sub skips the rest of
-                    ' this pass.
+                    ' recurse. The flag is cleared on the way out, and GoTo RestoreGlobals skips the
+                    ' rest of this pass but still puts back the saved joinery values.
                     If RecallValidateSpecifyOptions Then
                         If ChangedQuestion IsNot Nothing AndAlso OrigQuestion IsNot Nothing Then
                             ValidateSpecifyOptions(SourceGlass, Nothing, Nothing)
@@ -732,14 +732,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         ValidateSpecifyOptions(SourceGlass, ChangedQuestion, OrigQuestion)
                     End If
                     RecallValidateSpecifyOptions = False
-                    If doneResettingGlobals Then
-                        jii.DivisionStartPoint = OrigDivStartPoint
-                        jii.LightSpeed_HeadOffset = OrigHeadOffset
-                        jii.LightSpeed_LeftOffset = OrigLeftOffset
-                        jii.LightSpeed_SillOffset = OrigBottomOffset
-                        jii.LightSpeed_RightOffset = OrigRightOffset
-                    End If
-                    Exit Sub
+                    GoTo RestoreGlobals
                 End If
 
                 If DOMullionLite > 0 Then
@@ -995,14 +988,7 @@ Partial Public MustInherit Class SunburstBasePattern
                             ValidateSpecifyOptions(SourceGlass, ChangedQuestion, OrigQuestion)
                         End If
                         RecallValidateSpecifyOptions = False
-                        If doneResettingGlobals Then
-                            jii.DivisionStartPoint = OrigDivStartPoint
-                            jii.LightSpeed_HeadOffset = OrigHeadOffset
-                            jii.LightSpeed_LeftOffset = OrigLeftOffset
-                            jii.LightSpeed_SillOffset = OrigBottomOffset
-                            jii.LightSpeed_RightOffset = OrigRightOffset
-                        End If
-                        Exit Sub
+                        GoTo RestoreGlobals
                     End If
                 End If
                 '-------------------------------------------------------------------------------------------
@@ -1183,14 +1169,7 @@ Partial Public MustInherit Class SunburstBasePattern
                             ValidateSpecifyOptions(SourceGlass, ChangedQuestion, OrigQuestion)
                         End If
                         RecallValidateSpecifyOptions = False
-                        If doneResettingGlobals Then
-                            jii.DivisionStartPoint = OrigDivStartPoint
-                            jii.LightSpeed_HeadOffset = OrigHeadOffset
-                            jii.LightSpeed_LeftOffset = OrigLeftOffset
-                            jii.LightSpeed_SillOffset = OrigBottomOffset
-                            jii.LightSpeed_RightOffset = OrigRightOffset
-                        End If
-                        Exit Sub
+                        GoTo RestoreGlobals
                     End If
 
                     If DOMullionLite > 0 Then
@@ -1335,6 +1314,7 @@ Partial Public MustInherit Class SunburstBasePattern
 
             End If
         Next
+RestoreGlobals:
         ' Crucial to the success of placing back into the original conditions
         If doneResettingGlobals Then
             ' against the new globals settings newly asserted in this function
