@@ -346,10 +346,8 @@ Partial Public MustInherit Class RectangleBasePattern
                 '    'always include checkrail bars
                 If bar.GrilleBarType = GrilleBarTypes.Checkrail Then
                     RectVerticalGrilleBars.Add(bar)
-                    RadialVerticalGrilleBars.Add(bar)
-                Else
-                    RadialVerticalGrilleBars.Add(bar)
                 End If
+                RadialVerticalGrilleBars.Add(bar)
 
             End If
 
