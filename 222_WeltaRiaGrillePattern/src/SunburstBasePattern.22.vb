@@ -132,14 +132,7 @@ Partial Public MustInherit Class SunburstBasePattern : Inherits PatternLibrary
         If (intNumberVertical >= 2) Then
             ReDim BarUpperYCoords(intNumberVertical - 2)
         Else
-
-            Select Case JoineryWindowType
-                Case ParadigmPlus.WindowTypes.Full_Arch, ParadigmPlus.WindowTypes.Sector
-                    intNumberVertical = 0
-                Case Else
-                    intNumberVertical = 0
-            End Select
-
+            intNumberVertical = 0
         End If
         fltBarThickness = Me.Grilleapp.BarThickness
 
