@@ -89,8 +89,7 @@ Public Class Screenco
                 ' The envelope and header segments, from ISA through the bill-to N4, come from the
                 ' first row only; each later row adds just PO1, CTP and PID.
                 If bFirstLine Then
-                    ' ISA and GS lie outside the transaction set, so the count starts one lower.
-                    iSegCount -= 1
+                    ' ISA and GS lie outside the transaction set, so neither is counted.
                     objw.Write("ISA")
                     objw.Write(sp)
                     objw.Write(rReader("ISA01").ToString)
@@ -129,7 +128,6 @@ Public Class Screenco
                         objw.Write("P")
                     End If
                     objw.Write("~")
-                    iSegCount += 1
                     objw.WriteLine()
 
                     objw.Write("GS")
