@@ -1503,16 +1503,16 @@ Partial Public Class WindowQuestionFiltering_Unit
 
                         Dim arrOtherData As String() = Split(CSSharedFunctions.PKOtherPartData(SourceWindow, strPartNumber), "|")
                     End If
-                    If Not HasPartNumber Then
-                        strPartNumber = "Part Not in Sharepoint - Contact Customer Service"
-                        HasPartNumber = True
-                    End If
+                End If
+                If Not HasPartNumber Then
+                    strPartNumber = "Part Not in Sharepoint - Contact Customer Service"
+                    HasPartNumber = True
+                End If
 
-                    If Not PartNumber Is Nothing Then
-                        PartNumber.CurrentStringValue = strPartNumber
-                        PartNumber.Locked = True
-                        PartNumber.CommonLocked = WeltaRia.CommonLock.Unlocked
-                    End If
+                If Not PartNumber Is Nothing Then
+                    PartNumber.CurrentStringValue = strPartNumber
+                    PartNumber.Locked = True
+                    PartNumber.CommonLocked = WeltaRia.CommonLock.Unlocked
                 End If
                 ValidateCurrentQuestion(PartNumber, Nothing)
                 ValidateCurrentQuestion(BasePartNumber, Nothing)
