@@ -202,9 +202,8 @@ Partial Public Class WindowQuestionFiltering_Unit
         If bHasVisibleUnit = True Then UnitOperation.Visible = True : UnitOperation.SetSystemModified(True)
         ValidateCurrentQuestion(UnitOperation, Nothing)
 
-        ' This is read before the from-unit override below, so the strike type and all later
-        ' queries filter on the Unit Operation question's current answer, not on the value derived
-        ' from the unit.
+        ' This is read before the from-unit override below; when that override maps a value, it
+        ' replaces this one, so the strike type and all later queries filter on the mapped value.
         UnitSeriesBackendValue = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Unit Operation", True, "")
 
         If bIsFromUnit = True Then
@@ -226,7 +225,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             End If
             ' The override applies only when a mapping was found; otherwise the filtered answers
             ' from the loop above stay visible.
-            If UnitOperation Is Nothing = False And NewUnitBackEndValue <> "" Then UnitOperation.HideAllAnswers() : UnitOperation.Answers.SetVisible(True, NewUnitBackEndValue)
+            If UnitOperation Is Nothing = False And NewUnitBackEndValue <> "" Then UnitOperation.HideAllAnswers() : UnitOperation.Answers.SetVisible(True, NewUnitBackEndValue) : ValidateCurrentQuestion(UnitOperation, Nothing) : UnitSeriesBackendValue = NewUnitBackEndValue
         End If
 
         ProductNameAnswer = SeriesBackendValue & " " & UnitSeriesBackendValue
