@@ -254,8 +254,8 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits WeltaRia.VSAPKLibra
             HardwareType.HideAllAnswers()
         End If
         ' Unit Operation is read here, before the from-unit block below changes which of its
-        ' answers are visible. The hardware query and all later queries use the answer as it stood
-        ' at this point.
+        ' answers are visible. The hardware query and all later queries use this answer unless
+        ' that block maps a different operation.
         CurrentUnitOperationActualValue = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Unit Operation", True, "")
         If CheckComponentPartsFromUnit = True Then
             Dim CheckSlidingDoor As Boolean = CSSharedFunctions.CC_IsSlidingDoor(SourceWindow)
@@ -275,11 +275,13 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits WeltaRia.VSAPKLibra
             ElseIf CheckFoldingDoor = True Then
                 CurrentComponentPartUnitOperation = "Folding Door"
             End If
-            ' Only the mapped operation is shown here. The value used for the queries was already
-            ' read at the top of this step.
+            ' Only the mapped operation is shown here, and it becomes the value used for the
+            ' queries.
             If UnitOperation IsNot Nothing And CurrentComponentPartUnitOperation <> "" Then
                 UnitOperation.HideAllAnswers()
                 UnitOperation.Answers.SetVisible(True, CurrentComponentPartUnitOperation)
+                ValidateCurrentQuestion(UnitOperation, Nothing)
+                CurrentUnitOperationActualValue = CurrentComponentPartUnitOperation
             End If
         End If
 
@@ -319,7 +321,7 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits WeltaRia.VSAPKLibra
         ' Hinge Component Part and Individual Part are offered only for the "Door Hinge Component"
         ' hardware type. Otherwise all their answers stay hidden, yet their current values are
         ' still used as conditions in the later queries.
-        If CurrentHardwareTypeBackEndActualValue = "Door Hinge Component" Then
+        If CurrentHardwareTypeBackEndActualValue = "Door Hinge Component" And HingeComponentPart IsNot Nothing Then
             TestQuery = "SELECT [Hinge Component Part] FROM [Milenix_CompParts_DoorHinge]"
             TestQuery += " WHERE [Associated Products] LIKE '" & CSSharedFunctions.EscapeForSQL(CurrentSeriesBackEndActualValue) & "%'"
             TestQuery += " AND [Hardware Type] = '" & CSSharedFunctions.EscapeForSQL(CurrentHardwareTypeBackEndActualValue) & "'"
@@ -348,7 +350,7 @@ Partial Public Class WindowQuestionFiltering_Unit : Inherits WeltaRia.VSAPKLibra
         If IndividualPart IsNot Nothing Then
             IndividualPart.HideAllAnswers()
         End If
-        If CurrentHardwareTypeBackEndActualValue = "Door Hinge Component" Then
+        If CurrentHardwareTypeBackEndActualValue = "Door Hinge Component" And IndividualPart IsNot Nothing Then
             TestQuery = "SELECT [Individual Part] FROM [Milenix_CompParts_DoorHinge]"
             TestQuery += " WHERE [Associated Products] LIKE '" & CSSharedFunctions.EscapeForSQL(CurrentSeriesBackEndActualValue) & "%'"
             TestQuery += " AND [Hardware Type] = '" & CSSharedFunctions.EscapeForSQL(CurrentHardwareTypeBackEndActualValue) & "'"
