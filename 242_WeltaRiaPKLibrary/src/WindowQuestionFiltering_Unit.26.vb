@@ -274,8 +274,8 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         Me.ValidateCurrentQuestion(UnitOperation)
 
-        ' This is read before the component-parts override below. So sSashOperation uses the
-        ' operation as validated here, not the one forced from the parent unit.
+        ' This is read before the component-parts override below. When that override forces an
+        ' operation from the parent unit, it is validated and read again there.
         sBackupOperation = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Unit Operation")
 
 
@@ -302,6 +302,8 @@ Partial Public Class WindowQuestionFiltering_Unit
                 'Hide ALL Unit Operations - then make appropriate ones visible
                 UnitOperation.HideAllAnswers()
                 UnitOperation.Answers.SetVisible(True, sComponentPartsOperationBasedOnUnit)
+                Me.ValidateCurrentQuestion(UnitOperation)
+                sBackupOperation = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Unit Operation")
             End If
         End If
 
