@@ -611,6 +611,7 @@ Partial Public Class WindowQuestionFiltering_Unit
         ' From here on, ComponentModel holds the chosen Model answer rather than a
         ' sub-category name. Later comparisons such as "Sterling" or "Glastra/Wood" therefore
         ' test the model.
+        ValidateCurrentQuestion(Model, Nothing)
         ComponentModel = GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Model", True, "")
 
         Dim GoToToAddSpringScreen As Boolean = False
@@ -747,28 +748,28 @@ Partial Public Class WindowQuestionFiltering_Unit
             If PPLFiltered.Contains("711") Then IsCustomPPL711 = True
 
             'If Reversible Operating Sliding Window Half Screen Then no top plunger for F/F/F or F/F/A (Sterling, XL Sterling, Traditional) or (Classic, Heritage, and Vista Luxe)
-            If (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung") And
-               ComponentProduct.Contains("Full Screen")) And SourceWindow.Shape = WindowTypes.Window And
+            If (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung")) And
+               ComponentProduct.Contains("Full Screen") And SourceWindow.Shape = WindowTypes.Window And
                ComponentModel = "Sterling" Then
                 IsCustomPPLBL = True
-            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung") And
-               ComponentProduct.Contains("Full Screen")) And SourceWindow.Shape = WindowTypes.Window And
+            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung")) And
+               ComponentProduct.Contains("Full Screen") And SourceWindow.Shape = WindowTypes.Window And
                ComponentModel = "XL Sterling" Then
                 IsCustomPPLTL = True
                 IsCustomPPLBL = True
-            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung") And
-               ComponentProduct.Contains("Full Screen")) And SourceWindow.Shape = WindowTypes.Window And
+            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung")) And
+               ComponentProduct.Contains("Full Screen") And SourceWindow.Shape = WindowTypes.Window And
                ComponentModel = "Majesta" Then
                 IsCustomPPLTL = True
                 IsCustomPPLBL = True
-            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung") And
-               ComponentProduct.Contains("Full Screen")) And SourceWindow.Shape = WindowTypes.Window And
+            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung")) And
+               ComponentProduct.Contains("Full Screen") And SourceWindow.Shape = WindowTypes.Window And
                ComponentModel = "Magnum" Then
                 IsCustomPPLTL = True
                 IsCustomPPLBL = True
                 IsCustomPPLPIN = True
-            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung") And
-               ComponentProduct.Contains("Full Screen")) And SourceWindow.Shape = WindowTypes.Window And
+            ElseIf (ComponentProduct.Contains("Double Hung") Or ComponentProduct.Contains("Single Hung")) And
+               ComponentProduct.Contains("Full Screen") And SourceWindow.Shape = WindowTypes.Window And
                ComponentModel = "Old World Classic" Then
                 IsCustomPPLTL = True
                 IsCustomPPLBL = True
