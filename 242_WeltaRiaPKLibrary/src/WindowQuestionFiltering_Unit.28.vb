@@ -157,10 +157,12 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         ' An unanswered construction reads as "", which is not "Floating Panel", so the bead
         ' profile is shown then too. Only a floating panel skips it.
-        If sPanelInsertConstruction <> "Floating Panel" Then
-            InsertBeadProfile.Visible = True
+        If InsertBeadProfile IsNot Nothing Then
+            If sPanelInsertConstruction <> "Floating Panel" Then
+                InsertBeadProfile.Visible = True
+            End If
+            ValidateCurrentQuestion(InsertBeadProfile, Nothing)
         End If
-        ValidateCurrentQuestion(InsertBeadProfile, Nothing)
     End Sub
 
     ''' <summary>
@@ -268,7 +270,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                 End If
             Else
                 'Set As Info Only For SMW/SMP Importing Purposes
-                If GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom Panel Insert Approval", False, "") = "Yes" Then
+                If GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom Wood Insert Approval", False, "") = "Yes" Then
                     CustomWoodInsertApprovedBy.Visible = True
                     CustomWoodInsertApprovedBy.Locked = True
                     CustomWoodInsertApprovedBy.CommonLocked = CommonLock.PKLockByPKRelations
@@ -396,7 +398,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                 End If
             Else
                 'Set As Info Only For SMW/SMP Importing Purposes
-                If GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom Panel Insert Approval", False, "") = "Yes" Then
+                If GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Custom Insert Bead Approval", False, "") = "Yes" Then
                     CustomInsertBeadApprovedBy.Visible = True
                     CustomInsertBeadApprovedBy.Locked = True
                     CustomInsertBeadApprovedBy.CommonLocked = CommonLock.PKLockByPKRelations
@@ -475,10 +477,10 @@ Partial Public Class WindowQuestionFiltering_Unit
         sClipType = GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Clip Type", True, "")
         sSize = GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Size", True, "")
 
-        ' When any of the five stand-alone types applies, the method ends here, before unit of
+        ' When none of the five stand-alone types applies, the method ends here, before unit of
         ' measure or box quantity is touched and before either is validated. Past this point
-        ' both lookup keys stay "-".
-        If bIsStandaloneSilicone = True Or bIsStandaloneClip = True Or bIsStandaloneStain = True Or bIsStandaloneCoilStock = True Or bIsStandaloneScrews = True Then
+        ' the lookup keys are set from the matching type.
+        If Not (bIsStandaloneSilicone = True Or bIsStandaloneClip = True Or bIsStandaloneStain = True Or bIsStandaloneCoilStock = True Or bIsStandaloneScrews = True) Then
             Exit Sub
         End If
 
