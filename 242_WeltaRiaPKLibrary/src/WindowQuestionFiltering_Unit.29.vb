@@ -157,6 +157,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             End If
         Next
 
+        Dim sSpecificAttributeValue As String = sAttributeValue
+
         ' The lookups run from most specific to least specific. First the exact series and
         ' product, then both wildcarded, then the product wildcarded, then the series
         ' wildcarded. Attr2, Attr3 and the group stay the same throughout.
@@ -224,6 +226,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             End If
         Next
 
+        If sSpecificAttributeValue <> "" Then sAttributeValue = sSpecificAttributeValue
+
         Dim AdditionalItem1ID As String = ""
         Dim AdditionalItem1Select As String = CStr(0)
         Dim sAdditionalItem1PartNumber As String = ""
@@ -246,9 +250,9 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         Dim strArray2() As String
 
-        ' sAttributeValue holds the value of the last row read across all four queries. It
-        ' stays empty when none of them returned a row. Splitting an empty string gives one
-        ' element, so no item is filled.
+        ' sAttributeValue holds the value of the last exact-match row read, or else the last
+        ' row read across the wildcard queries. It stays empty when none of them returned a
+        ' row. Splitting an empty string gives one element, so no item is filled.
         strArray2 = Split(sAttributeValue, "::")
 
         ' Fields 0 and 1 are skipped, and each item then takes three fields: ID, part number,
@@ -388,15 +392,19 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         ValidateCurrentQuestion(AdditionalItem2, Nothing)
         ValidateCurrentQuestion(AdditionalItem2PartNumber, Nothing)
+        ValidateCurrentQuestion(AdditionalItem2Quantity, Nothing)
 
         ValidateCurrentQuestion(AdditionalItem3, Nothing)
         ValidateCurrentQuestion(AdditionalItem3PartNumber, Nothing)
+        ValidateCurrentQuestion(AdditionalItem3Quantity, Nothing)
 
         ValidateCurrentQuestion(AdditionalItem4, Nothing)
         ValidateCurrentQuestion(AdditionalItem4PartNumber, Nothing)
+        ValidateCurrentQuestion(AdditionalItem4Quantity, Nothing)
 
         ValidateCurrentQuestion(AdditionalItem5, Nothing)
         ValidateCurrentQuestion(AdditionalItem5PartNumber, Nothing)
+        ValidateCurrentQuestion(AdditionalItem5Quantity, Nothing)
 
     End Sub
 
