@@ -282,7 +282,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                                     _strStops += "-A"
                                 ElseIf strHinging = "FAAFR" And (strReverseOperation = "All" Or strReverseOperation = "Right Center") Then
                                     _strStops += "-A"
-                                ElseIf strComponentPartType = "Left" Or strComponentPartType = "Right" Then
+                                ElseIf strReverseOperation = "Left" Or strReverseOperation = "Right" Then
                                     _strStops += "-S"
                                 End If
                             End If
