@@ -83,7 +83,7 @@ Partial Public Class WindowQuestionFiltering_Unit
         ElseIf PartVal.Contains("B5157") Then
             Dept = "WSTPB5157"
         ElseIf PartVal.Contains("B5257") Then
-            Dept = "WSTP5257"
+            Dept = "WSTPB5257"
         ElseIf PartVal.Contains("B5706") Then
             Dept = "WSTPB5706"
 
