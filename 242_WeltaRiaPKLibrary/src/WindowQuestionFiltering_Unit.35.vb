@@ -63,7 +63,7 @@ Partial Public Class WindowQuestionFiltering_Unit
         ' dev-server condition applies only to the three unit types. Sash kits, interior doors and
         ' generation display units are hidden on any server.
         If ((strDisplayUnit = "Complete Unit" Or strDisplayUnit = "Mull Kit" Or strDisplayUnit = "Frame Only") _
-            And booIsUserOnDevServer = True) _
+            And booIsUserOnDevServer = False) _
             Or booSashKit = True Or booInteriorDoor = True Or booGDInternal = True Then
             DisplayUnit.Visible = False
             Exit Sub
