@@ -76,13 +76,12 @@ Partial Public Class WindowQuestionFiltering_Unit
 
        If StyleColonSeparated <> "" Then
          PanelsWithoutGlass = Split(StyleColonSeparated, "::")
-         ' Fields 0 to 3 are read only when at least one more field follows them. For
-         ' "Standard::No Glass" (UBound 1) only field 0 is taken. Any field not read keeps its
-         ' "NA" or "Undecided" default.
-         If UBound(PanelsWithoutGlass) > 0 Then PanelsWithoutGlassAnswer = PanelsWithoutGlass(0)
-         If UBound(PanelsWithoutGlass) > 1 Then PanelWithGlassAnswer = PanelsWithoutGlass(1)
-         If UBound(PanelsWithoutGlass) > 2 Then DecorativeGlassAnswer = PanelsWithoutGlass(2)
-         If UBound(PanelsWithoutGlass) > 3 Then PanelGrainAnswer = PanelsWithoutGlass(3)
+         ' Each field that is present is read. For "Standard::No Glass" (UBound 1) fields 0 and
+         ' 1 are taken. Any field not present keeps its "NA" or "Undecided" default.
+         If UBound(PanelsWithoutGlass) >= 0 Then PanelsWithoutGlassAnswer = PanelsWithoutGlass(0)
+         If UBound(PanelsWithoutGlass) >= 1 Then PanelWithGlassAnswer = PanelsWithoutGlass(1)
+         If UBound(PanelsWithoutGlass) >= 2 Then DecorativeGlassAnswer = PanelsWithoutGlass(2)
+         If UBound(PanelsWithoutGlass) >= 3 Then PanelGrainAnswer = PanelsWithoutGlass(3)
          If UBound(PanelsWithoutGlass) >= 4 Then PanelStyleAnswer = PanelsWithoutGlass(4)
        End If
 
