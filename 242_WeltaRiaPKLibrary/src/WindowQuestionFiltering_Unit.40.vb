@@ -193,14 +193,13 @@ Partial Public Class WindowQuestionFiltering_Unit
                                     If oWindow.QuestionGroups("Unit") IsNot Nothing AndAlso oWindow.QuestionGroups("Unit").Questions("Clad Profile") IsNot Nothing AndAlso oWindow.QuestionGroups("Unit").Questions("Clad Profile").Answers.Item(strCladProBEV) IsNot Nothing Then
                                         oWindow.QuestionGroups("Unit").Questions("Clad Profile").SetCurrentAnswer(strCladProBEV)
                                         oWindow.QuestionGroups("Unit").Questions("Clad Profile").Locked = True
-                                        ' Exit For leaves only the inner window loop. Within each
-                                        ' window set, at most one window after the reference is
-                                        ' set and locked before moving on to the next set.
-                                        Exit For
+                                        ' Continue For moves on to the next window in the set, so
+                                        ' every window after the reference is set and locked.
+                                        Continue For
                                     Else
                                         ' A window whose Clad Profile question or matching answer
-                                        ' is missing also ends the scan of its window set.
-                                        Exit For
+                                        ' is missing is skipped and the scan of its set goes on.
+                                        Continue For
                                     End If
                                 End If
                             Next
