@@ -658,7 +658,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                         vintageCode = "VMSVNTX"
                     End If
                 End If
-                If isSlidingDoorTransom AndAlso wodType = "Complete Unit" Or wodType = "Mull Kit" Or wodType = "Frame Only" Then
+                If isSlidingDoorTransom AndAlso (wodType = "Complete Unit" Or wodType = "Mull Kit" Or wodType = "Frame Only") Then
                     Select Case frameProfile
                         Case "VLSPSS", "VLRSPSS"
                             vintageCode = "UTVNT2"
