@@ -39,10 +39,10 @@ Partial Public Class WindowQuestionFiltering_Unit
         If CustomStileRailLeadTime Is Nothing Then Exit Sub
 
         Dim CustomStileRailApprovalValue As String
-        Dim BottomRail12Value As String
-        Dim TopRailValue As String
-        Dim LeftStileValue As String
-        Dim RightStileValue As String
+        Dim BottomRail12Value As String = ""
+        Dim TopRailValue As String = ""
+        Dim LeftStileValue As String = ""
+        Dim RightStileValue As String = ""
 
         ' which field triggers this filtering method
         Dim IsSliderDoor As Boolean
@@ -73,10 +73,12 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         ' Rail and stile choices come from the first glass sub-unit of the source window, and
         ' they are read before the door kind is checked.
-        TopRailValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Top Rail")
-        LeftStileValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Left Stile")
-        RightStileValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Right Stile")
-        BottomRail12Value = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Bottom Rail")
+        If SashList.Count > 0 Then
+            TopRailValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Top Rail")
+            LeftStileValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Left Stile")
+            RightStileValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Right Stile")
+            BottomRail12Value = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Bottom Rail")
+        End If
 
         IsSliderDoor = CSSharedFunctions.CC_IsSlidingDoor(SourceWindow)
         IsMultiSlide = CSSharedFunctions.CC_IsMultiSlide(SourceWindow)
@@ -144,8 +146,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             End If
 
             If ShowCustomCS = True Then
-                ' The header's glass sashes are added to the same list, which already holds
-                ' the source window's own glass sashes.
+                ' The list is rebuilt from the header's glass sashes only.
+                SashList = New ParadigmPlus.WindowList
                 For Each SashWindow In FindSubUnits(HeaderWindow, "Glass")
                     SashList.Add(SashWindow)
                 Next
