@@ -305,7 +305,9 @@ Partial Public Class WindowQuestionFiltering_Unit
                         If sUnitThickness = "" Then
                             If sCurrentThickness <> "" Then
                                 sUnitThickness = sCurrentThickness
-                                oWindow.QuestionGroups("Unit").Questions("Panel Thickness").CommonLocked = CommonLock.Locked
+                                If oWindow.QuestionGroups("Unit").Questions("Panel Thickness") IsNot Nothing Then
+                                    oWindow.QuestionGroups("Unit").Questions("Panel Thickness").CommonLocked = CommonLock.Locked
+                                End If
                             End If
                         ElseIf sUnitThickness <> "" Then
                             If CC_IsAllStat(oWindow) = False Then
