@@ -517,6 +517,8 @@ Partial Public Class WindowQuestionFiltering_Unit
                             sCurrentAnswer = "LS-SL"
                         ElseIf sPocket = "L" Then
                             sCurrentAnswer = "S"
+                        ElseIf sPocket = "R" Then
+                            sCurrentAnswer = "R"
                         ElseIf sPocket = "B" Then
                             sCurrentAnswer = "R"
                         End If
@@ -570,7 +572,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                             sCurrentAnswer = "R"
                         ElseIf sCurrentAnswerRR = "S" Then
                             sCurrentAnswer = "S"
-                        ElseIf sCurrentAnswerRL = "L" And bPocket_on_Solid_Panel = True Then
+                        ElseIf sCurrentAnswerRR = "L" And bPocket_on_Solid_Panel = True Then
                             sCurrentAnswer = "L"
                         Else
                             sCurrentAnswer = "LS-LR"
@@ -902,9 +904,9 @@ Partial Public Class WindowQuestionFiltering_Unit
                                     sCurrentAnswer = "R"
                                 End If
                             Case "R"
-                                ' This tests sCurrentAnswerR, the 2nd panel's answer, rather than
-                                ' the 4th's.
-                                If sCurrentAnswerR = "R" Or sQNumberPanels <= 9 Then
+                                ' This tests sCurrentAnswerLR, the 4th panel's answer, as the
+                                ' previous panel.
+                                If sCurrentAnswerLR = "R" Or sQNumberPanels <= 9 Then
                                     sCurrentAnswer = "R"
                                 Else
                                     sCurrentAnswer = "MS-LR"
