@@ -364,6 +364,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             For intSubUnits = 0 To lstSubUnits.Count - 1
                 If lstSubUnits.Item(intSubUnits).QuestionGroups.Item("Unit") IsNot Nothing Then
                     qPanelFunction = lstSubUnits.Item(intSubUnits).QuestionGroups.Item("Unit").Questions("Panel Function")
+                Else
+                    qPanelFunction = Nothing
                 End If
                 If qPanelFunction IsNot Nothing Then
                     If Not strStackingDirection = "Stack to Center" Then
