@@ -291,7 +291,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                                             Case "Hardware"
                                                 bHasHardware = True
                                             Case "Weatherstrip"
-                                                bHasWeatherstrip = True
+                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasWeatherstrip = True
                                             Case "Glazing Bead"
                                                 bHasGlazingBead = True
                                             Case "Saddle Only"
@@ -313,19 +313,19 @@ Partial Public Class WindowQuestionFiltering_Unit
                                             Case "ADA Ramp Kit"
                                                 bHasADARampKit = True
                                             Case "Door Handle Sets"
-                                                bHasDoorHandleSets = True
+                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasDoorHandleSets = True
                                             Case "Door Hinges"
-                                                bHasDoorHinges = True
+                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasDoorHinges = True
                                             Case "Door Locking Hardware"
                                                 bHasDoorLockingHardware = True
                                             Case "Door Strikes"
-                                                bHasDoorStrikes = True
+                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasDoorStrikes = True
                                             Case "Window Operating Hardware"
-                                                bHasWindowOperatingHardware = True
+                                                If (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasWindowOperatingHardware = True
                                             Case "Door Weatherstrip"
                                                 bHasDoorWeatherstrip = True
                                             Case "Window Weatherstrip"
-                                                bHasWindowWeatherstrip = True
+                                                If (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasWindowWeatherstrip = True
                                             Case "Paint/Stain"
                                                 bHasPaintStain = True
                                         End Select
@@ -341,21 +341,12 @@ Partial Public Class WindowQuestionFiltering_Unit
 
 
                                         ' Runs after every matched answer, not only the
-                                        ' matching type. The last matched answer of the last
-                                        ' WID therefore decides these flags. For example, a
-                                        ' door handle set found on an earlier WID is cleared
-                                        ' if a later match comes from a window built from
-                                        ' component parts.
+                                        ' matching type. A window built from component parts
+                                        ' adds the window part types; flags found on other
+                                        ' WIDs are kept.
                                         If (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then
-                                            bHasWeatherstrip = False
-                                            bHasDoorHandleSets = False
-                                            bHasDoorHinges = False
-                                            bHasDoorStrikes = False
                                             bHasWindowWeatherstrip = True
                                             bHasWindowOperatingHardware = True
-                                        Else
-                                            bHasWindowOperatingHardware = False
-                                            bHasWindowWeatherstrip = False
                                         End If
                                     End If
                                 End If
