@@ -227,7 +227,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                         Dim SplitProfileDescription() As String
                         Dim CheckProfileBak As Object
 
-                        TempString = ComponentProfileEntry.CurrentStringValue.ToString()
+                        TempString = ComponentProfile.CurrentStringValue.ToString()
 
 
                         If Not TempString = "" Then
