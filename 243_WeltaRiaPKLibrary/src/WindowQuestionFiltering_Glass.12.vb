@@ -274,9 +274,11 @@ Partial Public Class WindowQuestionFiltering_Glass
                         CustomGlazingBeadApprovedByNotes.Visible = True
                         CustomGlazingBeadApprovedByNotes.Locked = False
                         CustomGlazingBeadApprovedByNotes.CommonLocked = CommonLock.Common
-                        ' With approval, internal users also get the bead profile and the cost and
-                        ' lead time questions.
+                        ' With approval, internal users also get the bead profile, the vendor and
+                        ' vendor quote, and the cost and lead time questions.
                         CustomGlazingBeadProfile.Visible = True
+                        CustomGlazingBeadVendor.Visible = True
+                        CustomGlazingBeadVendorQuote.Visible = True
                         CustomGlazingBeadListAddon.Visible = True
                         CustomGlazingBeadShipListAddon.Visible = True
                         CustomGlazingBeadLeadTime.Visible = True
