@@ -222,8 +222,10 @@ Partial Public Class WindowQuestionFiltering_Glass
         End If
 
         If CC_Is118ThickDBL(CBT) Then
-            Tempered.HideAllAnswers()
-            Tempered.Answers("Yes").Visible = True
+            If Tempered.Answers("Yes") IsNot Nothing Then
+                Tempered.HideAllAnswers()
+                Tempered.Answers("Yes").Visible = True
+            End If
         End If
 
         ' Shows "No" again for internal intent without hiding the other answers, so it adds to any
