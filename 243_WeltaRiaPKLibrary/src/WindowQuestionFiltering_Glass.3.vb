@@ -435,16 +435,16 @@ Partial Public Class WindowQuestionFiltering_Glass
                     If blnSmallSize Then
                         Select Case strGlassType
                             Case "Lami85", "Lami85-TE"
-                                blnIsLamiExcept = False
-                            Case Else
                                 blnIsLamiExcept = True
+                            Case Else
+                                blnIsLamiExcept = False
                         End Select
                     Else
                         Select Case strGlassType
                             Case "Lami80", "Lami80-TE"
-                                blnIsLamiExcept = False
-                            Case Else
                                 blnIsLamiExcept = True
+                            Case Else
+                                blnIsLamiExcept = False
                         End Select
                     End If
                 ElseIf blnIsForgentCasementAwningDirectSet Or blnIsForgentDoubleHungDirectSet Then
@@ -454,31 +454,31 @@ Partial Public Class WindowQuestionFiltering_Glass
                     If blnSmallSize Then
                         Select Case strGlassType
                             Case "Lami81", "Lami81-TE", "Lami85", "Lami85-TE"
-                                blnIsLamiExcept = False
-                            Case Else
                                 blnIsLamiExcept = True
+                            Case Else
+                                blnIsLamiExcept = False
                         End Select
                     ElseIf blnMediumSize Then
                         Select Case strGlassType
                             Case "Lami80", "Lami80-TE", "Lami85", "Lami85-TE"
-                                blnIsLamiExcept = False
-                            Case Else
                                 blnIsLamiExcept = True
+                            Case Else
+                                blnIsLamiExcept = False
                         End Select
                     ElseIf blnLargeSize Then
                         Select Case strGlassType
                             Case "Lami80", "Lami80-TE", "Lami81", "Lami85", "Lami85-TE"
-                                blnIsLamiExcept = False
-                            Case Else
                                 blnIsLamiExcept = True
+                            Case Else
+                                blnIsLamiExcept = False
                         End Select
                     Else
-                        blnIsLamiExcept = True
+                        blnIsLamiExcept = False
                     End If
                 Else
                     ' Forgent units outside the casement, awning, picture and direct-set groups
                     ' get no laminated types under impact performance.
-                    blnIsLamiExcept = True
+                    blnIsLamiExcept = False
                 End If
             End If
 
