@@ -21,7 +21,7 @@ Partial Public Class WindowQuestionFiltering_Glass
 
         'Glass Tab Not Needed
         If bAllowTab Then
-            GlassTabGroup.HideAllQuestions()
+            If Not GlassTabGroup Is Nothing Then GlassTabGroup.HideAllQuestions()
             ' The second hide runs only when the window has at least one glass entry and the group
             ' was found.
             If SourceWindow.glass.Count <> 0 AndAlso Not GlassGroup Is Nothing Then
@@ -148,18 +148,18 @@ Partial Public Class WindowQuestionFiltering_Glass
             If Not (sGlassShape = "Pentoid" Or sGlassShape = "Trapezoid" Or _
                 sGlassShape = "Right Triangle" Or sGlassShape = "Isosceles Triangle" Or _
                 sGlassShape.Contains("Clipped Corner")) Then
-                ' Rise and run are handled only for shapes without a roof pitch. For pitched
-                ' shapes they are left as they are, whatever the entry answer.
+                ' The roof pitch entry is hidden only for shapes without a roof pitch. Rise and
+                ' run are then handled from the entry answer for every shape.
                 If Not RoofPitchEntry Is Nothing Then RoofPitchEntry.Visible = False
-                'When the pitch entry is Yes, then we need to check the custom pitch values
-                Dim sRoofPitchEntry As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(prodGroup, "Glass", "Roof Pitch Entry", True, "")
-                ' The compare is exact and case-sensitive, so an empty answer also hides rise and
-                ' run.
-                If sRoofPitchEntry <> "Yes" Then
-                    'Hide the rise and run controls
-                    If Not RoofPitchRise Is Nothing Then RoofPitchRise.Visible = False
-                    If Not RoofPitchRun Is Nothing Then RoofPitchRun.Visible = False
-                End If
+            End If
+            'When the pitch entry is Yes, then we need to check the custom pitch values
+            Dim sRoofPitchEntry As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(prodGroup, "Glass", "Roof Pitch Entry", True, "")
+            ' The compare is exact and case-sensitive, so an empty answer also hides rise and
+            ' run.
+            If sRoofPitchEntry <> "Yes" Then
+                'Hide the rise and run controls
+                If Not RoofPitchRise Is Nothing Then RoofPitchRise.Visible = False
+                If Not RoofPitchRun Is Nothing Then RoofPitchRun.Visible = False
             End If
             'Facing question
             If Not (sGlassShape.Contains("Quarter Segment") Or sGlassShape.Contains("Quarter Circle") Or _
@@ -390,8 +390,8 @@ Partial Public Class WindowQuestionFiltering_Glass
             If CSSharedFunctions.CC_IsInternal(SourceWindow) Then
                 'Need to validate the approval field
                 ShipGlassLooseApproval.Visible = True
-                ' Internal users answer the ship-loose approval. Other users see the result only
-                ' through the Custom Glass Spacer Approval answer.
+                ' Internal users answer the ship-loose approval. Other users see only the result
+                ' of that answer.
                 ShipGlassLooseApprovalValue = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Ship Glass Loose Approval", True, "")
                 If Not ShipGlassLooseApprovedBy Is Nothing Then
                     'For the Approved by field
@@ -423,9 +423,9 @@ Partial Public Class WindowQuestionFiltering_Glass
                     End If 'ShipGlassLooseApprovalValue = "Yes"
                 End If 'Not ShipGlassLooseApprovedBy Is Nothing
             Else 'If CSSharedFunctions.CC_IsInternal(SourceWindow) Then
-                ' Non-internal users see both fields locked, and only when the spacer approval is
-                ' "Yes".
-                If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Custom Glass Spacer Approval", False, "") = "Yes" Then
+                ' Non-internal users see both fields locked, and only when the ship-loose approval
+                ' is "Yes".
+                If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Ship Glass Loose Approval", False, "") = "Yes" Then
                     ShipGlassLooseApprovedBy.Visible = True
                     ShipGlassLooseApprovedBy.Locked = True
                     ShipGlassLooseApprovedBy.CommonLocked = CommonLock.LockFalse
