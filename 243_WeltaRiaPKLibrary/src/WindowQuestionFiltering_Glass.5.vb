@@ -455,7 +455,7 @@ Partial Public Class WindowQuestionFiltering_Glass
         If oWindow.Count > 1 Then
             tmpGlazingWidth = oWindow(1).Height
         End If
-        If oWindow.Count > 2 Then
+        If oWindow.Count > 1 Then
             tmpGlazingHeight = oWindow(1).Width
         End If
 
