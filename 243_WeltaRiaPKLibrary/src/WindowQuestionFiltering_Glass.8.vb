@@ -395,14 +395,14 @@ Partial Public Class WindowQuestionFiltering_Glass
             ElseIf (IsCustomUnit Or IsOtherShape Or IsStandAloneComponentPartsGlass) And strGlassThickness = "Triple Glazed" Then
                 TempStr = "CU-TPL"
             ElseIf strGlass <> "H-K LoE 240 Insulated" And strGlass <> "Solar Advanced Control Low-E" And IsTripleGlazed = False And strGlass <> "Single Glazed" _
-                And (IsExteriorDoor = False Or IsFoldingDoorOrWindow = False Or IsSlidingDoor = False Or IsLiftandSlide = False Or IsMultiSlide = False) _
+                And (IsExteriorDoor = False And IsFoldingDoorOrWindow = False And IsSlidingDoor = False And IsLiftandSlide = False And IsMultiSlide = False) _
                 And Not LookupAttribute1505 And IsInteriorDoor = False And Not windquesthead And EP_IncreaseLimitCrank = False Then
                 TempStr = "ALL045" ' Use this for queries in the PK
             ElseIf strGlass <> "H-K LoE 240 Insulated" And strGlass <> "Solar Advanced Control Low-E" And IsTripleGlazed = False _
-                And (IsExteriorDoor = False Or IsFoldingDoorOrWindow = False Or IsSlidingDoor = False Or IsLiftandSlide = False Or IsMultiSlide = False) _
+                And (IsExteriorDoor = False And IsFoldingDoorOrWindow = False And IsSlidingDoor = False And IsLiftandSlide = False And IsMultiSlide = False) _
                 And Not LookupAttribute1505 And IsInteriorDoor = False And Not windquesthead Then
                 TempStr = "ALL055"
-            ElseIf (IsExteriorDoor = False Or IsFoldingDoorOrWindow = False Or IsSlidingDoor = False Or IsLiftandSlide = False Or IsMultiSlide = False) _
+            ElseIf (IsExteriorDoor = False And IsFoldingDoorOrWindow = False And IsSlidingDoor = False And IsLiftandSlide = False And IsMultiSlide = False) _
                 And Not LookupAttribute1505 And IsInteriorDoor = False And Not windquesthead Then
                 TempStr = "ALL046"
             ElseIf windquesthead Then
@@ -736,7 +736,7 @@ Partial Public Class WindowQuestionFiltering_Glass
         ' Component parts without glass get no glass answers
         If IsComponentPartsHardwareNoGlass Or IsComponentPartsExtCasing Or IsComponentPartsIntCasing Or IsComponentPartsExtensionJambs Or IsBulkFasteners Or IsBulkPaint Or IsComponentPartsFrameComponents Or IsComponentPartsSashComponents Or IsComponentPartsWeatherstrip Or IsComponentPartsOperatorCover Or IsComponentPartsGlazingBead _
             Or (IsComponentPartsStops AndAlso Not IsComponentPartsStopsNeedGlassOption) Or IsComponentPartsOtherComponent Or IsComponentPartsMiscKit Or IsComponentPartsPDLKit Or IsComponentPartsSaddle Then
-            GlassType.HideAllAnswers()
+            If Not GlassType Is Nothing Then GlassType.HideAllAnswers()
         End If
 
         ' And binds tighter than Or. Frame Only counts only when the unit is not a hung or pocket
@@ -763,7 +763,7 @@ Partial Public Class WindowQuestionFiltering_Glass
         ' Fiberglass door panels show glass only for the listed glass size or the custom panel
         ' style with glass.
         If strSashMat = "Fiberglass" And (IsNewKDoorPanels Or IsCGImyQ) And Not (strGlassSize.Contains("Milenix Glass") Or strPanel = "Custom Panel Style w/ Glass") Then
-            GlassType.Visible = False
+            If Not GlassType Is Nothing Then GlassType.Visible = False
         End If
 
         ' Doors cannot keep these Lamis - switch them to Custom
