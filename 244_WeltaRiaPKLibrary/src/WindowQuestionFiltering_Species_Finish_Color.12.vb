@@ -190,7 +190,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                         ExteriorFrameFinishType.Visible = True
                     End If
                 Next
-                If ComponentParts = "" Then
+                If ComponentParts <> "" Then
                     ComponentParts = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Component Part", True, "")
                     If ComponentParts = "Astragal Margin Cover" Or ComponentParts = "Screen Astragal" Then
                         ExteriorSashFinishType.HideAllAnswers()
