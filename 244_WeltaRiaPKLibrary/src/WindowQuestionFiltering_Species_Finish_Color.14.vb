@@ -286,7 +286,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                         ExteriorBarColor.Visible = True
                         ValidateColorAnswersFromTable(SourceWindow, strExteriorSashFinish, ExteriorBarColor) 'should be consistent with frame and sash elements if specified
                         If strExteriorSashFinish = "Polyester" And Not CC_IsFieldService(SourceWindow) Then
-                            If Not ExteriorColor.Answers("Hartford Green") Is Nothing Then
+                            If Not ExteriorBarColor.Answers("Hartford Green") Is Nothing Then
                                 ' The bar selection is reset to "Undecided" for every unit type,
                                 ' but the answers are hidden only for Complete Unit and Mull Kit.
                                 If Not ExteriorBarColor.CurrentAnswer Is Nothing AndAlso ExteriorBarColor.CurrentAnswer Is ExteriorBarColor.Answers("Hartford Green") Then
