@@ -43,7 +43,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
         If strExteriorFrameFinish = "Primed Latex" Or strExteriorFrameFinish = "KP2 Primed" Or strExteriorFrameFinish = "Unfinished" Or strExteriorFrameFinish = "Primed" Or strExteriorFrameFinish = "Double Coat Clear" Or strExteriorFrameFinish = "Stain with Double Coat Sealer" Then
             strExteriorFrameFinish = "K-Kron2"
         ElseIf strExteriorFinishType = "Primed Latex" Or strExteriorFinishType = "KP2 Primed" Or strExteriorFinishType = "Unfinished" Or strExteriorFinishType = "Primed" Then
-            strExteriorFinishType = "K-Kron2"
+            strExteriorFrameFinish = "K-Kron2"
         ElseIf (bolIsFSCExteriorDoor Or bolIsFSCSlidingDoor) And strUnitModel = "Complementary Forgent - Wood" Then
             strExteriorFrameFinish = "Forgent"
         End If
