@@ -143,7 +143,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                                     ' contains "Custom".
                                     If TempString.Contains("Custom") Then
                                         CustomInteriorCasingFinish.Visible = True
-                                        CustomInteriorCasingFinishValue = CustomInteriorCasingFinish.CurrentStringValue.ToString
+                                        CustomInteriorCasingFinishValue = win.QuestionGroups("Species-Finish-Color").Questions("Custom Interior Casing/Accessories Finish").CurrentStringValue.ToString
                                     End If
                                 Else
                                     If InteriorCasingFinishValue <> "" Then
