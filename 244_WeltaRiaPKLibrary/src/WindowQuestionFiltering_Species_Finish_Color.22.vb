@@ -372,23 +372,21 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                         For Each Win As Window In WS.Windows
                             Interior_CasingandAccessoriesColor = CSSharedFunctions.GetQuestionCurrentBackEndValue(Win, "Species-Finish-Color", "Interior Casing/Accessories Color", True, "")
                             If Interior_Casing_Color = "" Then
-                                ' The value copied to the rest of the group is the finish, not a
-                                ' color. Inside this branch it is always "Stained", so every later
-                                ' window gets "Stained" as its Interior Casing/Accessories Color
-                                ' answer.
-                                Interior_Casing_Color = InteriorCasingAccessoriesFinish
-                                ' Only the first window's own color is checked for "Custom". The
-                                ' text captured comes from the question passed in, not from that
-                                ' window.
+                                ' The value copied to the rest of the group is the first window's
+                                ' Interior Casing/Accessories Color, so every later window gets
+                                ' that color as its answer.
+                                Interior_Casing_Color = Interior_CasingandAccessoriesColor
+                                ' Only the first window's own color is checked for "Custom", and
+                                ' the custom text is taken from that same window.
                                 If Interior_CasingandAccessoriesColor.Contains("Custom") Then
                                     CustomInteriorCasingColor.Visible = True
-                                    Custom_Interior_Casing_Color = CustomInteriorCasingColor.CurrentStringValue.ToString
+                                    Custom_Interior_Casing_Color = Win.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Custom Interior Casing/Accessories Color").CurrentStringValue.ToString
                                 End If
                             ElseIf Not Interior_Casing_Color = "" Then
                                 Win.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Interior Casing/Accessories Color").SetCurrentAnswer(Interior_Casing_Color)
                                 Win.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Interior Casing/Accessories Color").Locked = True
                                 ' Custom text is copied only when the first window's color
-                                ' contained "Custom" and the passed question held non-empty text.
+                                ' contained "Custom" and its custom text is not empty.
                                 If Not Custom_Interior_Casing_Color = "" Then
                                     Win.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Custom Interior Casing/Accessories Color").CurrentStringValue = Custom_Interior_Casing_Color
                                     Win.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Custom Interior Casing/Accessories Color").Locked = True
