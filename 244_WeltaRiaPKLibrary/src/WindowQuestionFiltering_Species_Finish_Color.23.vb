@@ -343,6 +343,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                         strExteriorFeatureColorValue = "2nd Custom Color" Or
                         strExteriorFeatureFrameColorValue = "2nd Custom Color" Or
                         strExteriorFeatureSashColorValue = "2nd Custom Color" Or
+                        strExteriorFilmFrameColorValue = "2nd Custom Color" Or
                         strExteriorFilmSashColorValue = "2nd Custom Color" Or
                         strExteriorFilmCasingAcessoriesColorValue = "2nd Custom Color" Or
                         strExteriorAstragalColorValue = "2nd Custom Color" Or
@@ -363,6 +364,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                         strExteriorFeatureColorValue = "3rd Custom Color" Or
                         strExteriorFeatureFrameColorValue = "3rd Custom Color" Or
                         strExteriorFeatureSashColorValue = "3rd Custom Color" Or
+                        strExteriorFilmFrameColorValue = "3rd Custom Color" Or
                         strExteriorFilmSashColorValue = "3rd Custom Color" Or
                         strExteriorFilmCasingAcessoriesColorValue = "3rd Custom Color" Or
                         strExteriorAstragalColorValue = "3rd Custom Color" Or
