@@ -174,7 +174,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                 ' Panel inserts of any other material hide the question, and the key stays empty.
                 ChangeSpecies.Visible = False
             End If
-        ElseIf CC_IsUltra And (CC_IsFSCExteriorDoor Or CC_IsFSCSlidingDoor Or CC_IsFSCSwingingDoorTransom Or CC_IsFSCSlidingDoorTransom) Or (CC_IsForgent And (CurrentProfile.Contains("Wood") Or CasingStopInterior) Or (CurrentProfile.Contains("Wood") Or CC_IsComponentPartsGlazingBead)) Then
+        ElseIf CC_IsUltra And (CC_IsFSCExteriorDoor Or CC_IsFSCSlidingDoor Or CC_IsFSCSwingingDoorTransom Or CC_IsFSCSlidingDoorTransom) Or (CC_IsForgent And (CurrentProfile.Contains("Wood") Or CasingStopInterior) Or CurrentProfile.Contains("Wood")) Then
             InteriorSpeciesAnswers = "PINE"
 
         ElseIf CC_IsVivante Then
@@ -317,7 +317,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                 If GrilleApp = "Performance Divided Lites" And Not CurrentZALDETIA_FinishOptions = "Glass Only" Then
                     InteriorSpeciesAnswers = "WOOD"
                 End If
-                If GrilleApp = "Performance Divided Lites" And Not CurrentZALDETIA_FinishOptions = "Glass Only" Then
+                If Not GrilleApp = "Performance Divided Lites" And Not CurrentZALDETIA_FinishOptions = "Glass Only" Then
                     InteriorSpeciesAnswers = "ALL"
                 End If
                 If CurrentPanelType = "Deluxe" Or CurrentPanelType = "Rustic" Or CurrentPanelGlass = "Venting Glass" Or CurrentPanelGlass = "Glass With Blinds" Then
