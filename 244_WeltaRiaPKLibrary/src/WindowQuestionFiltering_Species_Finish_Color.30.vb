@@ -1035,6 +1035,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                                 strDefaultAnswer = "Black"
                         End Select
                         Select Case strEC
+                            Case ""
                             Case "Abalone", "Alabaster", "Beige", "Camel", "Natural Cotton", "Ultra Pure White", "White", "Ivory", "French Vanilla", "Linen", "Ecru", "Seashell", "True White", "Classic White", "Ceramic"
                                 strDefaultAnswer = "White"
                             Case Else
@@ -1286,7 +1287,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                                     strDefaultAnswer = "Hartford Green"
                                 Case "White", "Cream White"
                                     strDefaultAnswer = "White"
-                                Case "Sandlewood", "Burnt Almond(T)", "Burnt Almond(S)", "Pebble Grey", "Desert Clay", "Debert Clay", "Cream"
+                                Case "Sandlewood", "Burnt Almond (T)", "Burnt Almond (S)", "Pebble Grey", "Desert Clay", "Debert Clay", "Cream"
                                     strDefaultAnswer = "Beige"
                                 Case "Red Velvet"
                                     strDefaultAnswer = "Chutney"
@@ -1878,7 +1879,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                                     ' "Rustic"; "Ivory" keeps "Beige".
                                     If strEColor <> "" Or Not (strUnit = "Sash Only" Or strUnit = "Astragal Only") And strEFColor <> "" Or (strUnit = "Sash Only" Or strUnit = "Astragal Only") And strESColor <> "" Then
                                         Select Case strTemp
-                                            Case "Rustic", "Hartford Green", "Chutney", "Juniper", "Autumn Oak", "Dark Forest Green", "Merlot", "MudPie", "Antique Red", "Gingersnap", "Slate", "Steel Gray", "Truffle", "Silverstorm", "Cosmic Gray", "Driftwood", "Night Sky", "Cafe Noir", "Espresso", "Hazelnut", "Roma", "Nutmeg", "Cider", "Bronze", "Copper Canyon"
+                                            Case "Rustic", "Hartford Green", "Chutney", "Juniper", "Autumn Oak", "Dark Forest Green", "Merlot", "MudPie", "Antique Red", "Gingersnap", "Slate", "Truffle", "Silverstorm", "Cosmic Gray", "Driftwood", "Night Sky", "Cafe Noir", "Espresso", "Hazelnut", "Roma", "Nutmeg", "Cider", "Bronze", "Copper Canyon"
                                                 strDefaultAnswer = "Rustic"
                                             Case "Coal Black", "Sapphire", "Emerald Isle", "Lunar", "Shale", "Shadow", "Anchor Gray", "Coastal Storm", "Onyx", "Corbeau", "Midnight", "Steel Gray"
                                                 strDefaultAnswer = "Black"
