@@ -866,6 +866,10 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
         ValidateCurrentQuestion(StopSpecies)
         ValidateCurrentQuestion(GlazingBeadSpecies)
         ValidateCurrentQuestion(ExteriorCasingSpecies)
+        ValidateCurrentQuestion(Basic4916JambSpecies)
+        ValidateCurrentQuestion(BlindStopSpecies)
+        ValidateCurrentQuestion(InsideHalfHeadJambSpecies)
+        ValidateCurrentQuestion(OutsideJambFillerSpecies)
 
     End Sub
 #End Region
