@@ -201,7 +201,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
             If CC_IsLinealBulkParts(oSMG.WIDs.Item(i)) Then bLinealBulkProduct = True
             If CC_IsComponentPartsSillOnly(oSMG.WIDs.Item(i)) Then bComponentPartsSillOnly = True
             If CC_IsAuthComponentBackOrder(oSMG.WIDs.Item(i)) Then bComponentPartsBackOrder = True
-            If CC_IsOtherShape(oSMG.WIDs.Item(i)) Then bComponentPartsBackOrder = True
+            If CC_IsOtherShape(oSMG.WIDs.Item(i)) Then bOtherShape = True
         Next
         ' For Windquest, every mull except a jamb interlock with "Standard Mull" sets the flag.
         ' For other series, only head/sill mulls whose option is missing or lacks "Corner" set it.
