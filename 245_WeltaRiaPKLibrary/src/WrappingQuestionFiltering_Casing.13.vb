@@ -195,7 +195,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
 
                     If strJambDepth <> "" Then fracvJambDepth = Frac2Num(strJambDepth)
 
-                    If strJambDepth <> "" Then fracvJambBase = Frac2Num(strJambBase)
+                    If strJambBase <> "" Then fracvJambBase = Frac2Num(strJambBase)
 
                     Dim bRect As Boolean = CSSharedFunctions.CC_IsRectangle(oSMG.WIDs(i))
 
