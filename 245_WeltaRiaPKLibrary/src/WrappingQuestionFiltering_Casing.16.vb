@@ -390,6 +390,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
                         '// Replaces a portion of the XJB's code | "prepare for install" and "install prep" are not TRUE | "Reinforced 1/2" Mull" = SELECTED MULL OPTION
                         '// Start of Code Block A
 
+                        Dim ShallowReinforcedMull As Boolean = False
                         For Each oMull As Mull In oSMG.mulls
                             VlsaMullOptionBackendName = ""
                             If oMull.SelectedMullOption IsNot Nothing Then
@@ -404,13 +405,16 @@ Partial Public Class WrappingQuestionFiltering_Casing
                                 If WoodDepthCalc >= 7 Then
                                     ExactMixCasingFlag = True
                                 Else
-                                    ExactMixCasingFlag = False
+                                    ShallowReinforcedMull = True
                                 End If
                             Else
                                 ExactMixCasingFlag = True
                             End If
 
                         Next '// Ends the For-Each loop cycling through all mulls
+                        If ShallowReinforcedMull Then
+                            ExactMixCasingFlag = False
+                        End If
 
                         '// End of Code Block A
                         '/////////////////////////////////////////////
