@@ -482,9 +482,9 @@ Partial Public Class WrappingQuestionFiltering_Casing
                     InstallationPrepQ = JambQG.Questions("Installation Prep")
                 End If
 
-                If JambDepthQ.CurrentAnswer IsNot Nothing AndAlso _
+                If JambDepthQ IsNot Nothing AndAlso JambDepthQ.CurrentAnswer IsNot Nothing AndAlso _
                     JambDepthQ.CurrentAnswerBackendName = "Other" AndAlso _
-                    InstallationPrepQ.CurrentAnswer IsNot Nothing AndAlso _
+                    InstallationPrepQ IsNot Nothing AndAlso InstallationPrepQ.CurrentAnswer IsNot Nothing AndAlso _
                     InstallationPrepQ.CurrentAnswerBackendName.Contains("Remove Fin") AndAlso _
                     FrameGrooveFiller.CurrentAnswer IsNot Nothing AndAlso _
                     (FrameGrooveFiller.CurrentAnswerBackendName = "Stepped" Or FrameGrooveFiller.CurrentAnswerBackendName = "Flush") AndAlso _
