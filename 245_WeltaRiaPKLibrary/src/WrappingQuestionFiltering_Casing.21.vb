@@ -134,13 +134,13 @@ Partial Public Class WrappingQuestionFiltering_Casing
             'Show Kerf Jamb question for inswing and outswing exterior doors
             If CC_IsExteriorDoor(oSMG.WIDs(i)) Then bHasExtDoors = True
             Dim strOperation = GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Unit", "Operation", True, "")
-            ' And binds tighter than Or, so this reads as Inswing, or Outswing with 2 1/4" frame
-            ' and 5.25 depth, or 1 3/4" frame with 4.5625 depth. It runs after the sliding door
+            ' This reads as Inswing, or Outswing with either 2 1/4" frame and 5.25 depth or
+            ' 1 3/4" frame and 4.5625 depth. It runs after the sliding door
             ' and depth hides, so it can re-show the question. The interior door, pocket window
             ' and lift-and-slide checks further down still win.
             If bHasExtDoors And _
-                (strOperation = "Inswing" Or (strOperation = "Outswing" And (strCurrentFrameThickness = "2 1/4""" And CurrentJambDepth = 5.25) Or _
-                (strCurrentFrameThickness = "1 3/4""" And CurrentJambDepth = 4.5625))) And _
+                (strOperation = "Inswing" Or (strOperation = "Outswing" And ((strCurrentFrameThickness = "2 1/4""" And CurrentJambDepth = 5.25) Or _
+                (strCurrentFrameThickness = "1 3/4""" And CurrentJambDepth = 4.5625)))) And _
                 Not bVinyl Then
                 bKerfJambsVisible = True
             End If
