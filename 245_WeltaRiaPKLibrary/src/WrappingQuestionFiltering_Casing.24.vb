@@ -67,9 +67,9 @@ Partial Public Class WrappingQuestionFiltering_Casing
         If UBound(strAll) > 22 Then If oOverallPerformanceGroup.Questions("Air Infiltration") IsNot Nothing Then oOverallPerformanceGroup.Questions("Air Infiltration").CurrentStringValue = Trim(strAll(22))
         If UBound(strAll) > 23 Then If oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-17 (metric)") IsNot Nothing Then oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-17 (metric)").CurrentStringValue = Trim(strAll(23))
         If UBound(strAll) > 24 Then If oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-11 (metric)") IsNot Nothing Then oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-11 (metric)").CurrentStringValue = Trim(strAll(24))
-        ' Runs after the index 16 line, so when the list reaches index 25, this value replaces
-        ' the CSA A440 S1-17 value written from index 16.
-        If UBound(strAll) >= 25 Then If oOverallPerformanceGroup.Questions("CSA A440 S1-17") IsNot Nothing Then oOverallPerformanceGroup.Questions("CSA A440 S1-17").CurrentStringValue = Trim(strAll(25))
+        ' Index 25 holds the CSA A440 S1-19 value, the edition after the S1-17 value written
+        ' from index 16.
+        If UBound(strAll) >= 25 Then If oOverallPerformanceGroup.Questions("CSA A440 S1-19") IsNot Nothing Then oOverallPerformanceGroup.Questions("CSA A440 S1-19").CurrentStringValue = Trim(strAll(25))
 
 
         ' Everything below only reveals and locks. When the value is not "Yes", the fields
@@ -117,8 +117,8 @@ Partial Public Class WrappingQuestionFiltering_Casing
                 If oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-11 (metric)") IsNot Nothing Then oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-11 (metric)").Visible = True : oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-11 (metric)").Locked = True : oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-11 (metric)").CommonLocked = CommonLock.Locked
                 If oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-08 (metric)") IsNot Nothing Then oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-08 (metric)").Visible = True : oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-08 (metric)").Locked = True : oOverallPerformanceGroup.Questions("AAMA/WDMA/CSA 101/I.S.2/A440-08 (metric)").CommonLocked = CommonLock.Locked
             End If
-            ' CSA A440 S1-19 is shown and locked but has no position in the stored list, so
-            ' this method never assigns its value.
+            ' CSA A440 S1-19 is shown and locked with the value taken from index 25 of the
+            ' stored list.
             If oOverallPerformanceGroup.Questions("CSA A440 S1-19") IsNot Nothing Then oOverallPerformanceGroup.Questions("CSA A440 S1-19").Visible = True : oOverallPerformanceGroup.Questions("CSA A440 S1-19").Locked = True : oOverallPerformanceGroup.Questions("CSA A440 S1-19").CommonLocked = CommonLock.Locked
             If oOverallPerformanceGroup.Questions("CSA A440 S1-17") IsNot Nothing Then oOverallPerformanceGroup.Questions("CSA A440 S1-17").Visible = True : oOverallPerformanceGroup.Questions("CSA A440 S1-17").Locked = True : oOverallPerformanceGroup.Questions("CSA A440 S1-17").CommonLocked = CommonLock.Locked
             If oOverallPerformanceGroup.Questions("CSA A440 S1-09") IsNot Nothing Then oOverallPerformanceGroup.Questions("CSA A440 S1-09").Visible = True : oOverallPerformanceGroup.Questions("CSA A440 S1-09").Locked = True : oOverallPerformanceGroup.Questions("CSA A440 S1-09").CommonLocked = CommonLock.Locked
