@@ -72,7 +72,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
                             If MullLimitationsApprovedBy = "" Then
                                 oMullLimApprovedBy.CurrentStringValue = CustomString("ReturnUserTimeStamp", oSMG.WIDs(0).ParentCommon, oSMG.WIDs(0))
                             End If
-                            oMullLimApprovedByComments.Visible = True
+                            If oMullLimApprovedByComments IsNot Nothing Then oMullLimApprovedByComments.Visible = True
                         ElseIf currentApprovedValue = "No" Then
                             oMullLimApprovedBy.CurrentStringValue = ""
                         End If
@@ -83,10 +83,14 @@ Partial Public Class WrappingQuestionFiltering_Casing
                 ' Non-internal users never see the Approve question. They only see the
                 ' approver and comments, locked, once approval is already "Yes".
                 If GetQuestionCurrentBackEndValue(SourceWrap, "Mull Assembly", "Approve Mull Limitations", False) = "Yes" Then
-                    oMullLimApprovedBy.Visible = True
-                    oMullLimApprovedBy.Locked = True
-                    oMullLimApprovedByComments.Visible = True
-                    oMullLimApprovedByComments.Locked = True
+                    If oMullLimApprovedBy IsNot Nothing Then
+                        oMullLimApprovedBy.Visible = True
+                        oMullLimApprovedBy.Locked = True
+                    End If
+                    If oMullLimApprovedByComments IsNot Nothing Then
+                        oMullLimApprovedByComments.Visible = True
+                        oMullLimApprovedByComments.Locked = True
+                    End If
                 End If
             End If
 
