@@ -180,10 +180,10 @@ Partial Public Class WrappingQuestionFiltering_Casing
                                         If CC_Is4500(oSMG.WIDs.Item(0)) Then
                                             FourFiveHundredMullExists = True
                                         End If
-                                        If CC_IsFSCSlidingDoor(oSMG.WIDs.Item(0)) Then
+                                        If CC_IsFSCSlidingDoor(oWin) Then
                                             FSCDoorMullExists = True
                                         End If
-                                        If CC_IsFSCSlidingDoorTransom(oSMG.WIDs.Item(0)) Then
+                                        If CC_IsFSCSlidingDoorTransom(oWin) Then
                                             FSCDoorTransMullExists = True
                                         End If
                                     Next
@@ -299,10 +299,10 @@ exitsec2:
                                         If CC_Is4500(oSMG.WIDs.Item(0)) Then
                                             FourFiveHundredMullExists = True
                                         End If
-                                        If CC_IsFSCSlidingDoor(oSMG.WIDs.Item(0)) Then
+                                        If CC_IsFSCSlidingDoor(oWin) Then
                                             FSCDoorMullExists = True
                                         End If
-                                        If CC_IsFSCSlidingDoorTransom(oSMG.WIDs.Item(0)) Then
+                                        If CC_IsFSCSlidingDoorTransom(oWin) Then
                                             FSCDoorTransMullExists = True
                                         End If
                                         sModel = GetQuestionCurrentBackEndValue(oWin, "Unit", "Model")
@@ -381,8 +381,8 @@ exitsec2:
                                                 End If
 
                                                 If oWin.SeriesName = "Windquest Series" Then WindquestMullExists = True
-                                                If CC_IsSlidingDoor(oSMG.WIDs.Item(0)) Then SlidingDoorMullExists = True
-                                                If CC_IsSlidingDoorTransom(oSMG.WIDs.Item(0)) Then SlidingDoorTransomMullExists = True
+                                                If CC_IsSlidingDoor(oWin) Then SlidingDoorMullExists = True
+                                                If CC_IsSlidingDoorTransom(oWin) Then SlidingDoorTransomMullExists = True
 
                                             Next
                                             ' Windquest is matched on the exact series name and
@@ -444,10 +444,10 @@ exitsec2:
                                         If CC_Is4500(oWin) Then
                                             FourFiveHundredMullExists = True
                                         End If
-                                        If CC_IsFSCSlidingDoor(oSMG.WIDs.Item(0)) Then
+                                        If CC_IsFSCSlidingDoor(oWin) Then
                                             FSCDoorMullExists = True
                                         End If
-                                        If CC_IsFSCSlidingDoorTransom(oSMG.WIDs.Item(0)) Then
+                                        If CC_IsFSCSlidingDoorTransom(oWin) Then
                                             FSCDoorTransMullExists = True
                                         End If
                                     Next
