@@ -218,6 +218,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
 
     End Sub
     Private Sub Validate_NailingfinQuestion(ByVal SourceWrap As AVSAWrapping, ByVal oSMG As SubMullGroup, ByRef NailingFin As Question)
+        If NailingFin Is Nothing Then Exit Sub
 
         '###############################################################################################################################
         ' This function filters "Nailing Fin" question
