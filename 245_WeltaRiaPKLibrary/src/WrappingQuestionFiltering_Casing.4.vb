@@ -40,9 +40,9 @@ Partial Public Class WrappingQuestionFiltering_Casing
         If Not aluminumFloorSill AndAlso currentDoorSillValue.StartsWith("Match Aluminum,") Then
             FloorSillColor.Visible = True
 
-            ' Once a door sill is chosen, every colour except the current one is hidden. Nothing
-            ' here shows hidden colours again.
-            If currentFloorSillValue <> "" Then
+            ' Once a door sill and its colour are chosen, every colour except that one is
+            ' hidden, so the floor sill matches the door sill.
+            If currentFloorSillValue <> "" AndAlso currentColorValue <> "" Then
                 For Each currentColorChoice In FloorSillColor.Answers
                     If currentColorChoice.BackendName <> currentColorValue Then
                         currentColorChoice.Visible = False
