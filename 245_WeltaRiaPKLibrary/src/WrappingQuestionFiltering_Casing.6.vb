@@ -344,7 +344,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
         ' A complementary pivot door without VistaLuxe AL is left with No Casing as its only
         ' visible answer.
         If blnHasPivotDoor = True And blnHasVistaLuxeAL = False And blnHasComplementary = True Then
-            If Casing.Answers IsNot Nothing Then
+            If Casing.Answers IsNot Nothing AndAlso Casing.Answers("No Casing") IsNot Nothing Then
                 Casing.HideAllAnswers()
                 Casing.Answers("No Casing").Visible = True
             End If
