@@ -321,9 +321,9 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             If Not interiorOverlap Is Nothing AndAlso
                             interiorOverlap.CurrentFloatValue <> 0 AndAlso
                             interiorOverlap.CurrentFloatValue >= 0 Then
-                                If Not interiorOverlap Is Nothing AndAlso
-                                    interiorOverlap.CurrentFloatValue <> 0 AndAlso
-                                    interiorOverlap.CurrentFloatValue >= 0 Then
+                                If Not interiorOverlap2 Is Nothing AndAlso
+                                    interiorOverlap2.CurrentFloatValue <> 0 AndAlso
+                                    interiorOverlap2.CurrentFloatValue >= 0 Then
 
                                     Dim BarWidth As Single = interiorOverlap.CurrentFloatValue
                                     Dim InteriorCopingOffset As Single = interiorOverlap2.CurrentFloatValue
@@ -519,9 +519,9 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             If Not interiorOverlap Is Nothing AndAlso
                             interiorOverlap.CurrentFloatValue <> 0 AndAlso
                             interiorOverlap.CurrentFloatValue >= 0 Then
-                                If Not interiorOverlap Is Nothing AndAlso
-                                    interiorOverlap.CurrentFloatValue <> 0 AndAlso
-                                    interiorOverlap.CurrentFloatValue >= 0 Then
+                                If Not interiorOverlap2 Is Nothing AndAlso
+                                    interiorOverlap2.CurrentFloatValue <> 0 AndAlso
+                                    interiorOverlap2.CurrentFloatValue >= 0 Then
 
                                     BarWidth = interiorOverlap.CurrentFloatValue
                                     InteriorCopingOffset = interiorOverlap2.CurrentFloatValue
@@ -530,7 +530,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                     Settings.InteriorGrilles.Coping_Offset_4_Sides = InteriorCopingOffset * -1
                                     Settings.InteriorGrilles.Bar_Width_4_Length_Calc = BarWidth
 
-                                    Settings.InteriorGrilles.Stem_Thickness_T_Intersection = BarWidth
+                                    Settings.InteriorGrilles.Stem_Thickness_T_Intersection = oWindow.Grilleapp.barThickness - (BarWidth * 2)
                                     Settings.InteriorGrilles.Stem_Thickness_X_Intersection_WideCR = (sashBarThickness - (BarWidth * 2))
                                     Settings.InteriorGrilles.Bar_Width_4_Length_Calc_at_T_Intersection = BarWidth
                                     Settings.InteriorGrilles.Stem_Thickness_X_Intersection = oWindow.Grilleapp.barThickness - (BarWidth * 2)
@@ -542,13 +542,13 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         Dim HasBarProfileExteriorOvalCraftsman As Boolean = False
                         Dim HasBarProfileExteriorSquareCraftsman As Boolean = False
 
-                        ' Both flags are read from the interior bar profile answer.
+                        ' Both flags are read from the exterior bar profile answer.
                         If modelValue = "Craftsman" And Not oWindow.Grilleapp Is Nothing Then
-                            If CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow.Grilleapp.Questions("Bar Profile - Interior"), True) = "Square (S4S)" Then
+                            If CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow.Grilleapp.Questions("Bar Profile - Exterior"), True) = "Square (S4S)" Then
                                 HasBarProfileExteriorSquareCraftsman = True
                             End If
 
-                            If CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow.Grilleapp.Questions("Bar Profile - Interior"), True) = "Ovolo" Then
+                            If CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow.Grilleapp.Questions("Bar Profile - Exterior"), True) = "Ovolo" Then
                                 HasBarProfileExteriorOvalCraftsman = True
                             End If
                         End If
