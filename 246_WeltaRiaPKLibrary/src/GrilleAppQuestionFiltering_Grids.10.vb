@@ -208,7 +208,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         'Return Negative numbers if the pt. is not found on the boundries of the 2 bars
                         Dim RealConnPt As Boolean = True
                         Dim AIntPTDist As Double = CalcLength(GrilleBar1.DrawStartX, GrilleBar1.DrawStartY, AIntPTs(0), AIntPTs(1))
-                        If IsPointOnBar(AIntPTs(0), AIntPTs(1), GrilleBar1, -1) = True And IsPointOnBar(AIntPTs(0), AIntPTs(1), GrilleBar1, -1) = True Then
+                        If IsPointOnBar(AIntPTs(0), AIntPTs(1), GrilleBar1, -1) = True And IsPointOnBar(AIntPTs(0), AIntPTs(1), GrilleBar2, -1) = True Then
                             'They intesected and are Real
                         Else
                             'Not Real Make Invis
@@ -407,8 +407,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     Else
                         APoint1 = Nothing
                     End If
-                    RealPts(0) = -1
-                    RealPts(1) = -1
+                    RealPts(0) = -999
+                    RealPts(1) = -999
                     ' A point with either coordinate exactly 0 is skipped.
                     If Not APoint1 Is Nothing AndAlso (Not APoint1.X = 0 And Not APoint1.Y = 0) Then
                         Dim APtAngle As Double
