@@ -108,13 +108,10 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     dParallelBarSlope = (oParallelLineSeg(0).EndY - oParallelLineSeg(0).StartY) / _
                                         (oParallelLineSeg(0).EndX - oParallelLineSeg(0).StartX)
 
-                    ' Intercept from the two-point form b = (y2 - y1*x2/x1) / (1 - x2/x1).
-                    ' Example: (1,1)-(3,3) gives (3 - 3) / (1 - 3) = 0.
-                    dParallelBarYIntercept = (oParallelLineSeg(0).EndY - _
-                                             oParallelLineSeg(0).StartY * _
-                                             oParallelLineSeg(0).EndX / _
-                                             oParallelLineSeg(0).StartX) / _
-                                             (1 - (oParallelLineSeg(0).EndX / oParallelLineSeg(0).StartX))
+                    ' Intercept from the point-slope form b = y1 - m*x1.
+                    ' Example: (1,1)-(3,3) gives 1 - 1 = 0.
+                    dParallelBarYIntercept = oParallelLineSeg(0).StartY - _
+                                             dParallelBarSlope * oParallelLineSeg(0).StartX
 
                     ' dTempSlope holds the intercept c of the perpendicular through the second
                     ' line's start, y = -x/m + c, so c = StartY + StartX/m.
@@ -285,7 +282,13 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             Case GrilleBarTypes.DoubleMiter, GrilleBarTypes.LeftMiter, GrilleBarTypes.RightMiter
                 For i = 0 To GBBom.Notches.Count - 1
                     If GBBom.Notches(i).BarIsWideCheckrail Then
-                        SplitGBBom = GBBom
+                        ' The after-piece is a copy, so the cuts below leave it apart from GBBom.
+                        SplitGBBom = New GrilleBarBom With {.BarAngle = GBBom.BarAngle, .Quantity = GBBom.Quantity, .OSRadius = GBBom.OSRadius, .ISRadius = GBBom.ISRadius, _
+                            .NumberOfNotches = GBBom.NumberOfNotches, .EndX = GBBom.EndX, .EndY = GBBom.EndY, .CenterX = GBBom.CenterX, .CenterY = GBBom.CenterY, _
+                            .BarType = GBBom.BarType, .BarType_Radius = GBBom.BarType_Radius, .BarThickness = GBBom.BarThickness, .EndWorkType = GBBom.EndWorkType, _
+                            .GrilleBar = GBBom.GrilleBar, .BarIsWideCheckrail = GBBom.BarIsWideCheckrail, .bEndSplit = GBBom.bEndSplit, _
+                            .StartCopeAngle = GBBom.StartCopeAngle, .EndCopeAngle = GBBom.EndCopeAngle}
+                        SplitGBBom.BarCutAngle = New Single(1) {GBBom.BarCutAngle(0), GBBom.BarCutAngle(1)}
                         SplitGBBom.BarCutAngle(0) = GBBom.Notches(i).CutAngle
                         Dim dNewLen As Single
                         ' Twice the distance from the notch point to its centre, i.e. the full
@@ -435,6 +438,11 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 
         Dim dLinef_m As Double, dLinef_b As Double
         Dim sDist As Double
+
+        ' Vertical line: the distance is the X gap alone.
+        If dLineStartX = dLineEndX Then
+            Return Math.Abs(sX - dLineStartX)
+        End If
 
         Calculate_m_b(dLineStartX, dLineStartY, dLineEndX, dLineEndY, dLinef_m, dLinef_b)
 
