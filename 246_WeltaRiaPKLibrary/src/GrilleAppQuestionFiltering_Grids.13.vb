@@ -666,7 +666,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
           End If
         Next
         If bContinue = False Then
-          Dim StartAngle As Single
+          Dim StartAngle As Single = 0
           For Each oGrilleBarSegment As ISegment In GBBom(i).GrilleBar.GrilleBarSegments
             If oGrilleBarSegment.SegmentType = SegmentTypes.Radius Then
               oRadiusSegment = oGrilleBarSegment
