@@ -104,7 +104,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     Dim bnContinue As Boolean = True
                     ' Limit of 1/4" on exterior grille bars with air frame.
 
-                    If GBBom(i).Notches Is Nothing OrElse GBBom(i).Notches.Count > 0 Then
+                    If GBBom(i).Notches IsNot Nothing AndAlso GBBom(i).Notches.Count > 0 Then
                         If GBBom(i).BarType = GrilleBarTypes.flat_exterior_grille_bar_no_airframe Then
                             Select Case oW.Grillepattern.GPI
                                 Case GPIValues.SEM_Grid_Custom_Muntin_Grid, _
@@ -183,7 +183,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             'End angles
                         End If
                     Else
-                        ' Reached only for a bar whose notch list is empty, so the whole bar is
+                        ' Reached only for a bar whose notch list is missing or empty, so the whole bar is
                         ' one segment bounded by its two end cuts.
                         dBarLessNotches = GBBom(i).Length
                         bnContinue = True
