@@ -49,7 +49,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             grillebar = CType(GBArrayList.Item(barCount), GrilleBarBom)
             For barCount2 = 0 To grillebar.Quantity - 1
                 Dim CutLength As Single
-                Dim Quantity As Object = CType(grillebar.Quantity, Object)
+                Dim Quantity As Object = CType(If(BarSizeFractionFirst = BarSizeFractionSecond, grillebar.Quantity, 1), Object)
                 Dim BarThickness As Single
                 CutLength = CType((GBArrayList.Item(barCount).EndX - GBArrayList.Item(barCount).StartX), Single)
                 BarThickness = grillebar.BarThickness
@@ -431,7 +431,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 
                 ' With no distinct second bar size, each list entry yields one part whose quantity
                 ' covers all its copies. With a second size, one part is added for every copy, and
-                ' each still carries the entry's full quantity.
+                ' each carries a quantity of one.
                 If BarSizeFractionFirst = BarSizeFractionSecond Then Exit For
             Next
 
