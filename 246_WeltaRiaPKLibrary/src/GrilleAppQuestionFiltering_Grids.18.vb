@@ -93,11 +93,11 @@ Partial Class GrilleAppQuestionFiltering_Grids
             Dim gb As GrilleBarBom = CType(GBArrayList.Item(i), GrilleBarBom)
             ' When Rad1BarWidth equals Rad2BarWidth this loop stops after its first pass, so each
             ' bar entry yields one part carrying the entry's full quantity. When the two sizes
-            ' differ, every pass adds another part with that same full quantity: an entry of 3
-            ' gives three parts of quantity 3 each.
+            ' differ, every pass adds another part with a quantity of one: an entry of 3
+            ' gives three parts of quantity 1 each.
             For j As Integer = 0 To gb.Quantity - 1
 
-                Dim BarQTY As Object = gb.Quantity
+                Dim BarQTY As Object = If(Rad1BarWidth = Rad2BarWidth, gb.Quantity, 1)
                 Dim Thickness As Single = gb.BarThickness
 
                 ' The per-bar width, rounded to 1/64", replaces the unit-level text. It drives the
@@ -635,9 +635,8 @@ Partial Class GrilleAppQuestionFiltering_Grids
                                     AddNewPartInstruction(oNewPart, "Finish", CSSharedFunctions.GetSpeciesFinishColorDescription(oWindow, "PDL", "Exterior", True).Finish)
                                     AddNewPartInstruction(oNewPart, "Bar Material", SpeciesExt)
 
-                                    ' These assembly instructions have no existing-instruction
-                                    ' check, so they are added once for every exterior PVC bar
-                                    ' processed.
+                                    ' AddNewAssemblyInstruction keeps an existing instruction, so
+                                    ' only the first exterior PVC bar processed sets these.
                                     AddNewAssemblyInstruction(oGrilleAssembly, "Exterior Color", CSSharedFunctions.GetSpeciesFinishColorDescription(oWindow, "PDL", "Exterior", True).Color)
                                     AddNewAssemblyInstruction(oGrilleAssembly, "Exterior Finish", CSSharedFunctions.GetSpeciesFinishColorDescription(oWindow, "PDL", "Exterior", True).Finish)
                                     AddNewAssemblyInstruction(oGrilleAssembly, "Bar Material", CSSharedFunctions.GetSpeciesFinishColorDescription(oWindow, "PDL", "Exterior", True).DW_Material)
