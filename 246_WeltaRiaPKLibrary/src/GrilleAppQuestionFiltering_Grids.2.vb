@@ -176,7 +176,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
         ElseIf (GetGrilleAppBackEndValue(SourceGA) = "True Divided Lites") Then
             'Changed per SIR 40359
             If (Not (GlassThickness = "Single Glazed" Or GlassThickness = "No Glass - Open for Single Glazed") Or _
-                (CC_IsExteriorDoor(SourceGA.window) Or CC_IsExteriorDoor(SourceGA.window) Or CC_IsSlidingDoor(SourceGA.window))) And
+                (CC_IsExteriorDoor(SourceGA.window) Or CC_IsSwingingDoorTransom(SourceGA.window) Or CC_IsSlidingDoor(SourceGA.window))) And
                 UnitType <> "Traditional" Then
                 return_string = "ALL054"
             ElseIf UnitType <> "Traditional" Then
