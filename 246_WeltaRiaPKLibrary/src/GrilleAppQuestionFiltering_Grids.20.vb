@@ -354,8 +354,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     ' own, the flag follows glass(0)'s division type. On Windquest units, a Number
                     ' Wide above 2 also sets it.
                     If sGrilleVertBar = "Yes" And Not sDivisionType = "Custom Specify" Then
-                        If Not oGlass.Questions("Grille Division Type") Is Nothing Then
-                            If Not oGlass.Questions("Grille Division Type").CurrentAnswer Is Nothing Then
+                        If Not oWindow.glass(0).Questions("Grille Division Type") Is Nothing Then
+                            If Not oWindow.glass(0).Questions("Grille Division Type").CurrentAnswer Is Nothing Then
                                 If oWindow.glass(0).Questions("Grille Division Type").CurrentAnswerBackendName = "Custom Specify" Then
                                     'add the number wide/high
                                     sGrilleCustSpec = "Yes"
@@ -948,7 +948,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
         child1inst = New MultilevelBomInstruction("EDI Fastener", sPushPinName)
         child1.Instructions.Add(child1inst)
 
-        child1inst = New MultilevelBomInstruction("EDI Fastener Part Number", sPushPinInstAssy)
+        child1inst = New MultilevelBomInstruction("EDI Fastener Part Number", sPushPinPN)
         child1.Instructions.Add(child1inst)
 
         ' Only "Primed Latex" is sent as Primed; every other value, including empty, goes as
