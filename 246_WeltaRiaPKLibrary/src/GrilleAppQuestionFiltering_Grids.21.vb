@@ -397,8 +397,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         End If
                     End If
                     If strVertBarDirection = "Yes" And strDivisionType <> "Custom Specify" Then
-                        If Not oGlass.Questions("Grille Division Type") Is Nothing Then
-                            If Not oGlass.Questions("Grille Division Type").CurrentAnswer Is Nothing Then
+                        If Not oWindow.glass(0).Questions("Grille Division Type") Is Nothing Then
+                            If Not oWindow.glass(0).Questions("Grille Division Type").CurrentAnswer Is Nothing Then
                                 If oWindow.glass(0).Questions("Grille Division Type").CurrentAnswerBackendName = "Custom Specify" Then
                                     strSpecifyCustom = "Yes"
                                 ElseIf IsWindquest Then
@@ -1135,7 +1135,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                 PriceRounded += (barQty * (CommonConstants.PK_LookupAttribute(oWindow, "443", "CRAFTSMAN-RECTANGLE-PDL-INT", strBarSize, "-")))
             End If
 
-        ElseIf strVertBarStr = "Diamond" Then
+        ElseIf strVertBarStr = "Diamond" Or oWindow.Grillepattern.GPI = 25 Or oWindow.Grillepattern.GPI = 1325 Then
             PriceRounded += (barQty * (CommonConstants.PK_LookupAttribute(oWindow, "443", "DIAMOND-ANY-PDL-INT", strBarSize, "-")))
 
         ElseIf strVertBarStr = "Starburst" Then
@@ -1145,7 +1145,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             PriceRounded += ((barQty - leftA) * (CommonConstants.PK_LookupAttribute(oWindow, "443", "RADIUS-ANY-PDL-INT", strBarSize, "-")))
             PriceRounded += (leftA * (CommonConstants.PK_LookupAttribute(oWindow, "443", "LOWER-COLONIAL-ANY-PDL-INT", strBarSize, "-")))
         Else
-            ' Every other pattern, including any that became "PER DWG", is priced by lite
+            ' Every other pattern, including any non-Diamond that became "PER DWG", is priced by lite
             ' group. A uses the lower colonial rate; B, C and F use the radius rate; D and E
             ' use the gothic spider rate. Diamond lite counts add nothing here.
             PriceRounded += (leftA * (CommonConstants.PK_LookupAttribute(oWindow, "443", "LOWER-COLONIAL-ANY-PDL-INT", strBarSize, "-")))
