@@ -1174,7 +1174,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             If oGlass.GlassShape = WeltaRia.WindowTypes.Rectangle Then
                 TotalProfiles += CountTotalTotal * CommonConstants.PK_LookupAttribute(oWindow, "443", "CRAFTSMAN-RECTANGLE-PDL-EXT", BarSize, "-")
             End If
-        ElseIf GPIDesc = "Diamond" Then
+        ElseIf (oWindow.Grillepattern.GPI = 25) Or (oWindow.Grillepattern.GPI = 1325) Then
             TotalProfiles += CountTotalTotal * CommonConstants.PK_LookupAttribute(oWindow, "443", "DIAMOND-ANY-PDL-EXT", BarSize, "-")
 
         ElseIf GPIDesc = "Starburst" Then
