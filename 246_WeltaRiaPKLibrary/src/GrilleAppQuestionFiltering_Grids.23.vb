@@ -151,12 +151,15 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             ElseIf strBarMaterialExt = "Wood" Then
                 strBarMaterial = "Wood"
             End If
-            ' This check runs whatever the result above and can only switch to Wood. Nothing in
-            ' this method sets the material back to Extruded, so a Craftsman model or an earlier
-            ' Wood result always stands.
+            ' This check runs whatever the result above and can only switch to Wood, or from
+            ' Extruded to PVC when the PDL material is PVC. Nothing in this method sets the
+            ' material back to Extruded, so a Craftsman model or an earlier Wood result always
+            ' stands.
             Dim Material As Object = CSSharedFunctions.GetSpeciesFinishColorDescription(oWindow, "PDL", "Exterior").DW_Material
             If Material <> "Aluminum" And Material <> "Metal" And Not Material.contains("PVC") Then
                 strBarMaterial = "Wood"
+            ElseIf Material = "PVC" And strBarMaterial = "Extruded" Then
+                strBarMaterial = "PVC"
             End If
 
             Dim strBeveled As String = "Beveled"
