@@ -185,8 +185,9 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             'Add Bar Profile
             If oGrilleAssembly.Instructions("Bar Profile - Interior") Is Nothing Then
                 ' Exterior grids still set the interior bar profile on the assembly when
-                ' absent. Craftsman models take the grille app answer; all others get Beveled.
-                If bIsWoodProductsCraftsman Then
+                ' absent. Craftsman models with a grille app take its answer; all others get
+                ' Beveled.
+                If bIsWoodProductsCraftsman And Not oWindow.Grilleapp Is Nothing Then
                     strProfile = GetQuestionCurrentBackEndValue(oWindow.Grilleapp.Questions("Bar Profile - Interior"), True)
                     AddNewAssemblyInstruction(oGrilleAssembly, "Bar Profile - Interior", strProfile)
                 Else
@@ -346,7 +347,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 
     ''' <summary>
     ''' Gives the counted number of horizontal and vertical bars the special cope angle,
-    ''' splitting a part when its quantity differs from the number needed.
+    ''' splitting a part when its quantity exceeds the number still needed.
     ''' </summary>
     Private Sub SplitBarsInAssemblyWithDifferentCopeAngles(ByVal oWindow As AWindow, ByVal oGlass As Glass, ByVal oPDLAssembly As TormeVex.MultilevelBom, ByVal sBarThickness1 As Single, ByVal sBarThickness2 As Single)
         'These bars are required so they will be added to the end
@@ -414,11 +415,12 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                 If oBarPart.Instructions("Cope Angle 1") IsNot Nothing And oBarPart.Instructions("Cope Angle 2") IsNot Nothing And oBarPart.Instructions("Quantity") IsNot Nothing Then
                     Dim strBarOrientation As String = GetInstructionValues(oBarPart.Instructions("Part Orientation"))
 
-                    If strBarOrientation = "Horizontal" Then
-                        ' Each horizontal part is handled on its own. An exact quantity match
-                        ' gets the special angle on both ends; otherwise the full needed
-                        ' quantity is split off that same part.
-                        If GetInstructionValues_Numeric(oBarPart.Instructions("Quantity")) = dblQtyNeededForHorizontalBarsWithCopeAngle Then
+                    If strBarOrientation = "Horizontal" And dblQtyNeededForHorizontalBarsWithCopeAngle > 0 Then
+                        ' Horizontal parts draw on the quantity still needed. A part no larger
+                        ' than it gets the special angle on both ends; otherwise the remaining
+                        ' needed quantity is split off that same part.
+                        If GetInstructionValues_Numeric(oBarPart.Instructions("Quantity")) <= dblQtyNeededForHorizontalBarsWithCopeAngle Then
+                            dblQtyNeededForHorizontalBarsWithCopeAngle -= GetInstructionValues_Numeric(oBarPart.Instructions("Quantity"))
                             oBarPart.Instructions("Cope Angle 1").Value = strCorrectedCopeAngle
                             oBarPart.Instructions("Cope Angle 2").Value = strCorrectedCopeAngle
                         Else
@@ -443,9 +445,11 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             'subtract to other part
                             oBarPart.Instructions("Quantity").Value = CDbl(oBarPart.Instructions("Quantity").Value) - dblQtyNeededForHorizontalBarsWithCopeAngle
                             oBarPart.Value = CDbl(oBarPart.Instructions("Quantity").Value)
+                            dblQtyNeededForHorizontalBarsWithCopeAngle = 0
                         End If
-                    ElseIf strBarOrientation = "Vertical" Then
-                        If GetInstructionValues_Numeric(oBarPart.Instructions("Quantity")) = dblQtyNeededForVerticalBarsWithCopeAngle Then
+                    ElseIf strBarOrientation = "Vertical" And dblQtyNeededForVerticalBarsWithCopeAngle > 0 Then
+                        If GetInstructionValues_Numeric(oBarPart.Instructions("Quantity")) <= dblQtyNeededForVerticalBarsWithCopeAngle Then
+                            dblQtyNeededForVerticalBarsWithCopeAngle -= GetInstructionValues_Numeric(oBarPart.Instructions("Quantity"))
                             oBarPart.Instructions("Cope Angle 1").Value = strCorrectedCopeAngle
                             oBarPart.Instructions("Cope Angle 2").Value = strCorrectedCopeAngle
                         Else
@@ -463,6 +467,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             'subtract to other part
                             oBarPart.Instructions("Quantity").Value = CDbl(oBarPart.Instructions("Quantity").Value) - dblQtyNeededForVerticalBarsWithCopeAngle
                             oBarPart.Value = CDbl(oBarPart.Instructions("Quantity").Value)
+                            dblQtyNeededForVerticalBarsWithCopeAngle = 0
                         End If
                     End If
                     ' Every bar with both cope angle instructions loses a trailing side
