@@ -105,7 +105,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
       Array.Sort(glassX)
       Array.Sort(glassY)
     End If
-    GetGlassLocationPosition = Location.Left 'Default Position
+    GetGlassLocationPosition = "" 'Default Position
     If Not Window.ParentWindowset Is Nothing Then
       For iGlass = 0 To UBound(glassY)
         If InStr(Window.ShortDescription, "Hung") > 0 Or InStr(Window.ShortDescription, "P over P") > 0 Then
@@ -121,7 +121,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
               ' For a bottom pane in a unit of one pane, or four or more, the search stops with
               ' the default value.
               Exit For
-            ElseIf iGlass = 1 And iGlass = UBound(glassY) Then
+            ElseIf iGlass = UBound(glassY) Then
               Return "Glass1"
             Else
               Return "Glass2"
@@ -231,7 +231,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
   End Function
   Public Function calcGrilleLites(ByVal oWG As WeltaRia.AWindowGroup) As Boolean
     If Not IsNothing(oWG) Then
-      CalcLitesFromCNC(oWG)
+      Return CalcLitesFromCNC(oWG)
     End If
   End Function
   Private Sub CalcLitesFromCNCWithOffsets(ByVal oSubUnit As Window, ByRef LiteCountInfo As GrilleAppQuestionFiltering_Grids.LiteCountStuff, Offsets As OffsetSettings)
@@ -358,9 +358,10 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 
     Dim oEx As Exception
     Try
-      ' A failure here is swallowed. oPCs stays Nothing and no question is changed.
+      ' A failure here ends the calculation, no question is changed and False is returned.
       oPCs = owg.CombineGrilleBars(False)
     Catch oEx
+      Return False
     End Try
 
     WriteServerLog("BeginCNC", True)
@@ -457,6 +458,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
     Next
 
     WriteServerLog("EndCNC")
+    Return True
 
   End Function
   Private Shared Sub WriteServerLog(ByVal text As String, Optional ByVal WriteStack As Boolean = False)
