@@ -238,7 +238,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         If radbar.GrilleBar.GrilleBarSegments.Count > 0 Then
                             Dim test As ISegment
                             For Each test In radbar.GrilleBar.GrilleBarSegments
-                                starty = Math.Min(radbar.GrilleBar.GrilleBarSegments(0).GetStartPoint.Y, starty)
+                                starty = Math.Min(test.GetStartPoint.Y, starty)
                             Next
                         End If
                         EndY = radbar.GrilleBar.CenterY + radbar.GrilleBar.Radius
@@ -330,7 +330,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
         Select Case oHubSettings.HubShape
             ' A "Normal" radius bar on these shapes is looked up as Elliptical.
             Case WindowTypes.PrimeEllipticalB, WindowTypes.PrimeElliptical, WindowTypes.SquaredArchedDiamond, WindowTypes.PrimeArchedDiamond
-                q = oHubSettings.oGlass.Questions("Radius Bar Type")
+                If Not oHubSettings.oGlass Is Nothing Then q = oHubSettings.oGlass.Questions("Radius Bar Type")
                 If Not q Is Nothing AndAlso Not q.CurrentAnswer Is Nothing AndAlso q.CurrentAnswer.BackendName = "Normal" Then
                     oHubSettings.HubShape = WindowTypes.Elliptical
                 End If
