@@ -166,6 +166,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             Dim y2 As Single
             Dim oGrilleBar As GrilleBar
 
+            If IsNothing(oGrilleBars) Then Return
+
             For Each oGrilleBar In oGrilleBars
                 x1 = oGrilleBar.DrawStartX
                 y1 = oGrilleBar.DrawStartY
