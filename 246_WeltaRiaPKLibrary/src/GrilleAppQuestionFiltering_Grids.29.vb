@@ -51,12 +51,12 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     End With
 
                     ' An end cap matches when the DLO segment's endpoints equal the cap's
-                    ' endpoints in either orientation. The x pair and the y pair each pick their
-                    ' orientation separately.
-                    If ((CheckMe(ctestp0x, tp0x, testtol) And CheckMe(ctestp1x, tp1x, testtol)) Or _
-                        (CheckMe(ctestp0x, tp1x, testtol) And CheckMe(ctestp1x, tp0x, testtol))) AndAlso _
-                        ((CheckMe(ctestp0y, tp0y, testtol) And CheckMe(ctestp1y, tp1y, testtol)) Or _
-                        (CheckMe(ctestp0y, tp1y, testtol) And CheckMe(ctestp1y, tp0y, testtol))) Then
+                    ' endpoints in either orientation. The x pair and the y pair must agree on the
+                    ' same orientation.
+                    If (CheckMe(ctestp0x, tp0x, testtol) And CheckMe(ctestp1x, tp1x, testtol) And _
+                        CheckMe(ctestp0y, tp0y, testtol) And CheckMe(ctestp1y, tp1y, testtol)) OrElse _
+                        (CheckMe(ctestp0x, tp1x, testtol) And CheckMe(ctestp1x, tp0x, testtol) And _
+                        CheckMe(ctestp0y, tp1y, testtol) And CheckMe(ctestp1y, tp0y, testtol)) Then
                         hasEndCap = True
                         WriteServerLog("cncEndCapSeg1 " & cncEndCapSeg.Length, False)
                         Exit For
