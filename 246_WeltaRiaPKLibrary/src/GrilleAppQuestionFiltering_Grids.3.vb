@@ -139,7 +139,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     List_Interior.Add("Triangular")
 
                 End If
-            ElseIf GlazingBeadType = "Square (S4S)" Or IsVistaLuxe Or GlazingBeadType = "Impact - Square (S4S)" Or GlazingBeadType = "Secure Glazed - Square (S4S)" And Bar_InteriorPerformance Then
+            ElseIf (GlazingBeadType = "Square (S4S)" Or IsVistaLuxe Or GlazingBeadType = "Impact - Square (S4S)" Or GlazingBeadType = "Secure Glazed - Square (S4S)") And Bar_InteriorPerformance Then
                 List_Interior.Add("Beveled")
                 List_Interior.Add("Ovolo")
                 List_Interior.Add("Custom")
