@@ -267,13 +267,14 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             pntA = inssegpt
                             degAtoLine1Start = GetAngle(RadSeg.CenterX, RadSeg.CenterY, Startpt.X, Startpt.Y)
                             degAVertex = GetAngle(RadSeg.CenterX, RadSeg.CenterY, pntA.X, pntA.Y) - degAtoLine1Start
-                            ' A sweep over PI from a start below PI is rewritten as a negative,
-                            ' clockwise sweep. Example: start 1.0 and point at 5.5 give 4.5, which
-                            ' becomes 5.5 - 2*PI - 1.0 = -1.28.
-                            If degAtoLine1Start < PI And degAVertex > PI Then
-                                If degAVertex > 0 Then
-                                    degAVertex = GetAngle(RadSeg.CenterX, RadSeg.CenterY, pntA.X, pntA.Y) - 2 * PI - degAtoLine1Start
-                                End If
+                            ' The sweep takes the sign of the DLO arc's own sweep, wrapping by a full
+                            ' turn when needed. Example: on a clockwise arc, start 1.0 and point at 5.5
+                            ' give 4.5, which becomes 4.5 - 2*PI = -1.78. A point that IsPointOnRadius
+                            ' took within its 0.00001 tolerance past an end keeps its tiny sweep.
+                            If RadSeg.EndAngle > 0 And degAVertex < -0.00001 Then
+                                degAVertex = degAVertex + 2 * PI
+                            ElseIf RadSeg.EndAngle <= 0 And degAVertex > 0.00001 Then
+                                degAVertex = degAVertex - 2 * PI
                             End If
                             ' The fifth argument is the sweep from the start angle, not an end
                             ' angle, matching how IsPointOnArc adds EndAngle to StartAngle.
@@ -291,10 +292,10 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         End If
                         ' The final piece gets the same wrap rule as the pieces in the loop above.
                         degAVertex = degAtoLine1End - degAtoLine1Start
-                        If degAtoLine1Start < PI And degAVertex > PI Then
-                            If degAVertex > 0 Then
-                                degAVertex = GetAngle(RadSeg.CenterX, RadSeg.CenterY, pntA.X, pntA.Y) - 2 * PI - degAtoLine1Start
-                            End If
+                        If RadSeg.EndAngle > 0 And degAVertex < -0.00001 Then
+                            degAVertex = degAVertex + 2 * PI
+                        ElseIf RadSeg.EndAngle <= 0 And degAVertex > 0.00001 Then
+                            degAVertex = degAVertex - 2 * PI
                         End If
                         aRadSeg = New WeltaRia.RadiusSegment(RadSeg.Radius, RadSeg.CenterX, RadSeg.CenterY, degAtoLine1Start, degAVertex)
                         SplitDLOSegmentslist.Add(aRadSeg)
