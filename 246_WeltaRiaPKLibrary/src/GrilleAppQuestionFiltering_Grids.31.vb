@@ -743,7 +743,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                 ' the length test below rejects points beyond the end.
                 Dim dLineAngle As Double = GetAngle(LineSeg)
                 Dim dPointAngle As Double = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
-                If Math.Abs(dLineAngle - dPointAngle) < dTol Then
+                If Math.Abs(dLineAngle - dPointAngle) < dTol OrElse (2 * Math.PI) - Math.Abs(dLineAngle - dPointAngle) < dTol Then
                     ' End coordinates and both lengths are rounded to 6 and then 5 decimals so
                     ' float noise cannot push a point at the end just past the length.
                     Dim dLineLength As Double = Math.Sqrt((LineSeg.StartX - Math.Round(Math.Round(LineSeg.EndX, 6), 5)) ^ 2 + (LineSeg.StartY - Math.Round(Math.Round(LineSeg.EndY, 6), 5)) ^ 2)
