@@ -49,6 +49,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             Else
                                 Compare = 1
                             End If
+                        ElseIf Math.Abs(ComparePoint.Y - MyPoint.Y) < 0.0000125 Then
+                            Compare = 1
                         ElseIf MyPoint.Y < ComparePoint.Y Then
                             Compare = -1
                         Else
@@ -180,6 +182,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                 If EndAngle < 0 Then
                     StartAngle = StartAngle + EndAngle
                     EndAngle = Math.Abs(EndAngle)
+                    If StartAngle < 0 Then StartAngle = StartAngle + 2 * Math.PI
                 End If
                 If Math.Round(Math.Round(TempAngle, 6), 5) >= Math.Round(Math.Round(StartAngle, 6), 5) - Tolerance Then
                     If Math.Round(Math.Round(TempAngle, 6), 5) <= Math.Round(Math.Round(StartAngle + EndAngle, 6), 5) + Tolerance Then
@@ -434,7 +437,9 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         Return 1
                     End If
                 Else
-                    If TDLPT.Y < SearchPT.Y Then
+                    If Math.Abs(SearchPT.Y - TDLPT.Y) < 0.0000125 Then
+                        Return 1
+                    ElseIf TDLPT.Y < SearchPT.Y Then
                         Return -1
                     Else
                         Return 1
