@@ -142,8 +142,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 				End If
 			Next
 
-			' A pane with only radius bars is skipped entirely, including its radius bars.
-			If aInteriorBars.Count <= 0 Then Continue For
+			' A pane with no bars of either kind is skipped entirely.
+			If aInteriorBars.Count <= 0 AndAlso aExteriorBars.Count <= 0 Then Continue For
 
 			'------------------------------------------------------------------------------
 			'BT-894 Interior Grilles, Interior/External Wide Checkrails
