@@ -186,14 +186,14 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                                 ' origin, not from the parent bar. Example: origin
                                                 ' 2, coping 0.25, notch 20, stem 0.5 puts the start
                                                 ' at 22.75.
-                                                sGBBom.StartX = StartXLocation + Settings.Coping_Offset_4_Sides + tempArrNotchSet.Item(tempArrNotchSet.Count - 1).Length + Settings.Stem_Thickness_X_Intersection
+                                                sGBBom.StartX = StartXLocation + Settings.Coping_Offset_4_Sides + tempArrNotchSet.Item(tempArrNotchSet.Count - 1).Length + If(tempArrNotchSet.Item(tempArrNotchSet.Count - 1).bariswidecheckrail, Settings.Stem_Thickness_X_Intersection_WideCR, Settings.Stem_Thickness_X_Intersection)
                                                 sGBBom.EndX = sGBBom.StartX + sGBBom.Length
                                                 sGBBom.StartY = GBBom.StartY
                                                 sGBBom.EndY = GBBom.EndY
                                             Case GrilleBarTypes.Horizontal_Cut_for_Location_of_Vertical
                                                 sGBBom.StartX = GBBom.StartX
                                                 sGBBom.EndX = GBBom.EndX
-                                                sGBBom.StartY = StartYLocation + Settings.Coping_Offset_4_Sides + tempArrNotchSet.Item(tempArrNotchSet.Count - 1).Length + Settings.Stem_Thickness_X_Intersection
+                                                sGBBom.StartY = StartYLocation + Settings.Coping_Offset_4_Sides + tempArrNotchSet.Item(tempArrNotchSet.Count - 1).Length + If(tempArrNotchSet.Item(tempArrNotchSet.Count - 1).bariswidecheckrail, Settings.Stem_Thickness_X_Intersection_WideCR, Settings.Stem_Thickness_X_Intersection)
                                                 sGBBom.EndY = sGBBom.StartY + sGBBom.Length
                                         End Select
                                         ' The last piece starts at a crossing and ends at the
@@ -244,7 +244,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                                 ' Example: origin 2, coping 0.25, notch 10, stem 0.5
                                                 ' start this piece at 12.75. With a 7.5 length it
                                                 ' ends at 20.25.
-                                                sGBBom.StartX = tempArrNotchSet.Item(i).Length + Settings.Stem_Thickness_X_Intersection + StartXLocation + Settings.Coping_Offset_4_Sides
+                                                sGBBom.StartX = tempArrNotchSet.Item(i).Length + If(tempArrNotchSet.Item(i).BarIsWideCheckrail, Settings.Stem_Thickness_X_Intersection_WideCR, Settings.Stem_Thickness_X_Intersection) + StartXLocation + Settings.Coping_Offset_4_Sides
                                                 sGBBom.EndX = sGBBom.StartX + sGBBom.Length
                                                 sGBBom.StartY = GBBom.StartY
                                                 sGBBom.EndY = GBBom.EndY
@@ -304,7 +304,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             ' bar leaves the list only when that piece kept a positive length.
                             ' Otherwise the parent stays in the list beside any pieces already
                             ' added.
-                            If sGBBom.Length > 0 Then
+                            If tempArrNotchSet.Count > 0 AndAlso sGBBom.Length > 0 Then
                                 GBArrList.Remove(GBBom)
                             End If
                         End If
