@@ -79,7 +79,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                 If temp(1) > oGrilleBar.CenterY Then
                                     x = CSng(2 * GBBom.OSRadius * Math.Asin(dx / 2 / GBBom.OSRadius))
                                 Else
-                                    x = CSng(Math.PI * GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin(dx / 2 / GBBom.OSRadius)))
+                                    x = CSng(GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin(dx / 2 / GBBom.OSRadius)))
                                 End If
                                 Dim n1, d2 As Single
                                 If oGrilleBar.DrawStartY > oGrilleBar.DrawEndY Then
@@ -137,7 +137,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                     If temp(1) > oGrilleBar.CenterY Then
                                         Notch.Length = CSng(2 * GBBom.OSRadius * Math.Asin(dx / 2 / GBBom.OSRadius))
                                     Else
-                                        Notch.Length = CSng(Math.PI * GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin(dx / 2 / GBBom.OSRadius)))
+                                        Notch.Length = CSng(GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin(dx / 2 / GBBom.OSRadius)))
                                     End If
                                 Else
                                     ' Straight bars measure Length as the direct distance from
@@ -168,9 +168,9 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                         ' as a positive value. Perpendicular bars give 0, and
                                         ' bars 45° apart give 45.
                                         If tan1 > tan2 Then
-                                            Notch.CutAngle = CSng(((Math.PI / 2 - (tan1 - tan2)) * 180) / Math.PI)
+                                            Notch.CutAngle = CSng(((Math.PI / 2 - ((tan1 - tan2) Mod Math.PI)) * 180) / Math.PI)
                                         Else
-                                            Notch.CutAngle = CSng(((Math.PI / 2 - (tan2 - tan1)) * 180) / Math.PI)
+                                            Notch.CutAngle = CSng(((Math.PI / 2 - ((tan2 - tan1) Mod Math.PI)) * 180) / Math.PI)
                                         End If
                                         Notch.CutAngle = Math.Abs(Notch.CutAngle)
                                     End If
@@ -274,8 +274,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                     Dim isReminder90 As Boolean
                                     currBarAngle = GetAngle(oGrilleBar) * 180 / Math.PI
                                     notchBarAngle = GetAngle(oGBBomList(i).GrilleBar) * 180 / Math.PI
-                                    isReminder90 = (Math.Abs(currBarAngle - notchBarAngle) / 90 + 1 >= CInt(Math.Abs(currBarAngle - notchBarAngle) / 90)) _
-                                        And (Math.Abs(currBarAngle - notchBarAngle) / 90 - 1 <= CInt(Math.Abs(currBarAngle - notchBarAngle) / 90))
+                                    isReminder90 = (Math.Abs(currBarAngle - notchBarAngle) / 90 + 0.0001 >= CInt(Math.Abs(currBarAngle - notchBarAngle) / 90)) _
+                                        And (Math.Abs(currBarAngle - notchBarAngle) / 90 - 0.0001 <= CInt(Math.Abs(currBarAngle - notchBarAngle) / 90))
                                     If isReminder90 Then
                                         If IsNotchEndTouching Then
                                             GBBom.NumberOfNotches.StraightStraight90ButtJoint += 1
