@@ -433,7 +433,9 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
             Case "PAS 4662"
                 'two raised panels (glazing area off head) over one panel
                 Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Opening", "General Sash Or Slab Options", "Number of Intermediate Rails", "1", "")
-                Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Row 1", "General Sash Or Slab Options", "Number of Intermediate Stiles", "0", "")
+                Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Column 1", "Intermediate Stiles and Panels", "Panel Type", "Wood", "Row 1")
+                Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Column 2", "Intermediate Stiles and Panels", "Panel Type", "Wood", "Row 1")
+                Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Row 1", "General Sash Or Slab Options", "Number of Intermediate Stiles", "1", "")
                 Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Row 1", "Intermediate Stiles and Panels", "Panel Type", "Wood", "")
                 Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Wood Panel", "Intermediate Stiles and Panels", "Wood Panel Type", sCurrentWoodPanelStyle, "Row 1")
                 Call zSetStandardSubUnit_QuestionAnswer_Copy(SourceWindow, "Wood Panel", "Intermediate Stiles and Panels", "Panel Configuration", "None", "Row 1")
