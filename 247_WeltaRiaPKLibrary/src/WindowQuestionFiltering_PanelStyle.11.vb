@@ -67,7 +67,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                     strFractionalStileRailWidth = zOffsetsIntermediateRails(SourceWindow, oParent, oSlab, oSubUnit.SubUnitName)
                 ElseIf strDimensionName = "Intermediate Rail Location" Then
                     ' These two branches set only sngStileRailWidth. strFractionalStileRailWidth
-                    ' stays "", so the width compared below is 0.
+                    ' stays "", so the location is compared below as it is.
                     sngStileRailWidth = zOffsetsIntermediateRailLocations(SourceWindow, oParent, oSlab, oSubUnit.SubUnitName)
                 ElseIf strDimensionName = "Intermediate Rail Location from Bottom of Slab" Then
                     sngStileRailWidth = zOffsetsIntermediateRailLocationsFromBottomOfSlab(SourceWindow, oParent, oSlab, oSubUnit.SubUnitName)
@@ -75,10 +75,10 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
             Case "IntermediateStile"
                 strFractionalStileRailWidth = zOffsetsIntermediateStiles(SourceWindow, oParent, oSlab, oSubUnit.SubUnitName)
         End Select
-        sngStandardStileRailWidth = 0
+        sngStandardStileRailWidth = sngStileRailWidth
         ' An empty offset, from sliding doors, modified intermediates or unmatched names, skips
-        ' the sticking deduction. The width then stays 0 and only an answer with FloatValue 0 can
-        ' match.
+        ' the sticking deduction. The width then stays 0, or the rail location, and only an answer
+        ' with that FloatValue can match.
         If strFractionalStileRailWidth <> "" Then
             ' For example, "4 17/32" gives 4.53125, minus one sticking width. An intermediate
             ' member has sticking on both sides, so it loses 4.53125 minus twice the sticking
