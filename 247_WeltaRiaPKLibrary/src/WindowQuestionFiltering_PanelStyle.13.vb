@@ -436,10 +436,10 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                                 ' glazing bead offset and this rail's own height. For example,
                                 ' 30 − 4 − 0.25 − 2 = 23.75.
                                 SourceWindow.TrackDimensionChange(oRailIRLBSMeas, NewDimension.Value - oWindow.Height - GetStile_And_RailGlazingBeadDetailOffset(oParentWindow) - SourceWindow.Height)
-                                ' If the tracked value did not take, the new dimension falls
-                                ' back to the old value.
+                                ' If the tracked value did not take, the new dimension is
+                                ' worked back from the measurement that stands.
                                 If Not SinglesAreEqual(oRailIRLBSMeas.Value, NewDimension.Value - oWindow.Height - GetStile_And_RailGlazingBeadDetailOffset(oParentWindow) - SourceWindow.Height) Then
-                                    NewDimension.Value = OldDimension.Value
+                                    NewDimension.Value = oRailIRLBSMeas.Value + oWindow.Height + GetStile_And_RailGlazingBeadDetailOffset(oParentWindow) + SourceWindow.Height
                                 End If
                             End If
                         End If
