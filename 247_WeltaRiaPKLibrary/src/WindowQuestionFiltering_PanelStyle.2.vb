@@ -772,7 +772,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
 
                     ' Every style listed here shares the same layout: one rail, a wood Row 1 with
                     ' no stiles, and a glass Row 2.
-                    Case "1 Lite Over 1 Panel", "1 Lite Over Pet Portal", "1 Lite Over 1 Panel - 4-5/8"" Cross Rail at 24""", "1 Lite Over 1 Panel - 4-5/8"" Cross Rail at 30""", "1 Lite Over 1 Panel - 8"" Cross Rail at 40""", "PA 4661", "PAS 4661", "PR 4661", "PAS 4662", "PA 4982", "PAS 4982", "PR 4982"
+                    Case "1 Lite Over 1 Panel", "1 Lite Over Pet Portal", "1 Lite Over 1 Panel - 4-5/8"" Cross Rail at 24""", "1 Lite Over 1 Panel - 4-5/8"" Cross Rail at 30""", "1 Lite Over 1 Panel - 8"" Cross Rail at 40""", "PA 4661", "PAS 4661", "PR 4661", "PA 4982", "PAS 4982", "PR 4982"
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Opening", "General Sash Or Slab Options", "Number of Intermediate Rails", "1", "")
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Row 1", "General Sash Or Slab Options", "Number of Intermediate Stiles", "0", "")
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Row 1", "Intermediate Stiles and Panels", "Panel Type", "Wood", "")
@@ -794,7 +794,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Right Wood Panel", "Intermediate Stiles and Panels", "Wood Panel Type", PanelHorizontalProfileBehavior, "Wood Panel")
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Row 2", "General Sash Or Slab Options", "Number of Intermediate Stiles", "0", "")
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Row 2", "Intermediate Stiles and Panels", "Panel Type", "Glass", "")
-                    Case "1 Lite Over 2 Panels", "1 Lite Over 2 Panels - 4-5/8"" Cross Rail at 24""", "1 Lite Over 2 Panels - 4-5/8"" Cross Rail at 30""", "1 Lite Over 2 Panels - 8"" Cross Rail at 40""", "PA 4662", "PR 4662"
+                    Case "1 Lite Over 2 Panels", "1 Lite Over 2 Panels - 4-5/8"" Cross Rail at 24""", "1 Lite Over 2 Panels - 4-5/8"" Cross Rail at 30""", "1 Lite Over 2 Panels - 8"" Cross Rail at 40""", "PA 4662", "PAS 4662", "PR 4662"
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Opening", "General Sash Or Slab Options", "Number of Intermediate Rails", "1", "")
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Column 1", "Intermediate Stiles and Panels", "Panel Type", "Wood", "Row 1")
                         SetStandardSubUnit_QuestionAnswer(SourceWindow, "Column 2", "Intermediate Stiles and Panels", "Panel Type", "Wood", "Row 1")
