@@ -207,7 +207,6 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
             pp.Start()
         End If
         Dim bCurrentAnswerChanged As Boolean = False
-        For Each lPanelDefault In lDimensionDefaults
             Dim lSubUnitList As WindowList
             If Len(lPanelDefault.ParentSubUnitName) > 0 Then
                 lSubUnitList = GetAllSubUnitsWithName(SourceWindow, lPanelDefault.ParentSubUnitName)
@@ -263,7 +262,6 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                     End If
                 Next
             Next
-        Next
         If Not pp Is Nothing Then pp.Stop()
         Return bCurrentAnswerChanged
     End Function
