@@ -131,6 +131,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                     Case "Rail Radius"
                         oPD.Answer = zNewGetAvailableDimensionAnswers(SourceWindow, strSlabSubunitName, strParentSubUnitName, strSubUnitName, strQuestion, strCurrentAnswer)
                 End Select
+                If Len(oPD.Answer) = 0 Then oPD.Answer = strCurrentAnswer
                 ' Writing the item back keeps the changed Answer in the list even when
                 ' PanelDefaults is a value type.
                 lDimensionDefaults.Item(i) = oPD
@@ -246,7 +247,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         ' returned.
         Dim hit As Window = FindChildSubUnit(currSlabSubunit, strSubUnitName)
         If hit Is Nothing Then Return strReturn
-        If (hit.ParentWindow.SubUnitName = strParentSubUnitName Or strParentSubUnitName = "") Or Not (hit.ParentWindow.ParentWindow Is Nothing AndAlso hit.ParentWindow.ParentWindow.SubUnitName = strParentSubUnitName) Then
+        If (hit.ParentWindow.SubUnitName = strParentSubUnitName Or strParentSubUnitName = "") Or (hit.ParentWindow.ParentWindow IsNot Nothing AndAlso hit.ParentWindow.ParentWindow.SubUnitName = strParentSubUnitName) Then
             If hit.SubUnitName = strSubUnitName Then
                 Dim oDimension As Dimension = hit.Dimensions(strDimensionName)
                 If oDimension IsNot Nothing Then
