@@ -850,7 +850,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                                 End If
                             End If
 
-                            If bCG Then
+                            If bCG And Not (sPerformance = "Impact Missile D - Zone 3" And sOperation = "Outswing" And sPanelThickness = "2 1/4""") Then
                                 oDimension.SetCurrentAnswerAndAnsweredBy(oDimension.Answers("Bottom Rail Answer 6"""), AnsweredBy.InferredDefault)
                             End If
                         Else
