@@ -49,8 +49,8 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         dIntermediateLocation = 0
 
         dIntermediateLocationAnswer = zOffsetsIntermediateRailLocations(Sourcewindow, oWindow, oParentUnit, dSubUnitName)
-        ' This stays 40 when the answer is numeric but the subunit is not Intermediate Rail 1, 2
-        ' or 3. A non-numeric answer is returned as it came back, and neither location dimension
+        ' This stays 40 when the answer is numeric but the subunit is not Intermediate Rail 1
+        ' to 6. A non-numeric answer is returned as it came back, and neither location dimension
         ' is touched.
         dIntermediateLocationFromBottomOfSlab = 40
         If IsNumeric(dIntermediateLocationAnswer) Then
@@ -70,7 +70,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                 templabel = dSubUnitName
 
                 Select Case templabel
-                    Case "Intermediate Rail 1", "Intermediate Rail 2", "Intermediate Rail 3"
+                    Case "Intermediate Rail 1", "Intermediate Rail 2", "Intermediate Rail 3", "Intermediate Rail 4", "Intermediate Rail 5", "Intermediate Rail 6"
                         ' The from-bottom figure adds the sill rail height, this rail's own height
                         ' and the glazing bead offset to the worked-out location. For example, 20
                         ' + 4.5 + 4.5 + 0.25 = 29.25.
