@@ -78,21 +78,23 @@ Partial Public Class WindowDimensionFiltering : Inherits WeltaRia.VSAPKLibrary
         ' dNumHigh holds the "Number Wide" answer, so the test against 2 is on that value.
         ' Example: a UT16 unit under a UT14 parent with dNumHigh 3 becomes UT17 here. The next
         ' block does not move it back, because the parent is not UT16.
-        If SquareOut = WindowTypes.UT17 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT14 And dNumHigh = 2 And bhasmull = False Then
-            SquareOut = WindowTypes.UT15
-        ElseIf SquareOut = WindowTypes.UT19 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT12 And dNumHigh = 2 And bhasmull = False Then
-            SquareOut = WindowTypes.UT13
-        ElseIf SquareOut = WindowTypes.UT16 And (SourceWindow.ParentWindowset.Shape = WindowTypes.UT12 Or SourceWindow.ParentWindowset.Shape = WindowTypes.UT14) And dNumHigh > 2 Then
-            SquareOut = WindowTypes.UT17
-        End If
+        If SourceWindow.ParentWindowset IsNot Nothing Then
+            If SquareOut = WindowTypes.UT17 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT14 And dNumHigh = 2 And bhasmull = False Then
+                SquareOut = WindowTypes.UT15
+            ElseIf SquareOut = WindowTypes.UT19 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT12 And dNumHigh = 2 And bhasmull = False Then
+                SquareOut = WindowTypes.UT13
+            ElseIf SquareOut = WindowTypes.UT16 And (SourceWindow.ParentWindowset.Shape = WindowTypes.UT12 Or SourceWindow.ParentWindowset.Shape = WindowTypes.UT14) And dNumHigh > 2 Then
+                SquareOut = WindowTypes.UT17
+            End If
 
-        ' This runs after the first block, so a unit remapped to UT17 above is checked again
-        ' against its parent here. Only a parent of UT16 or UT18 sends the unit back to that
-        ' shape.
-        If SquareOut = WindowTypes.UT17 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT16 Then
-            SquareOut = WindowTypes.UT16
-        ElseIf SquareOut = WindowTypes.UT19 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT18 Then
-            SquareOut = WindowTypes.UT18
+            ' This runs after the first block, so a unit remapped to UT17 above is checked again
+            ' against its parent here. Only a parent of UT16 or UT18 sends the unit back to that
+            ' shape.
+            If SquareOut = WindowTypes.UT17 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT16 Then
+                SquareOut = WindowTypes.UT16
+            ElseIf SquareOut = WindowTypes.UT19 And SourceWindow.ParentWindowset.Shape = WindowTypes.UT18 Then
+                SquareOut = WindowTypes.UT18
+            End If
         End If
 
         ' This result is also reused in the transom branches to return "XX" rather than "X".
