@@ -158,7 +158,7 @@ Partial Public Class WindowDimensionFiltering
             Else
                 ' This routine only hides answers and never makes any visible again. Vinyl hides
                 ' 10, while every other material hides 9.
-                If SourceWindowset.ProductConfiguration = ProductConfigurations.pcWindowsetBay Then
+                If SourceWindowset.ProductConfiguration = ProductConfigurations.pcWindowsetBay AndAlso Not oFourMullDeflDim Is Nothing Then
                     If CC_IsVinyl(SourceWindow) Then
                         If Not oFourMullDeflDim.Answers("10") Is Nothing Then
                             oFourMullDeflDim.Answers("10").Visible = False
