@@ -199,8 +199,8 @@ Partial Public Class WindowDimensionFiltering
                   GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswer IsNot Nothing AndAlso _
                   (GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswer.Visible) Then
 
-                If (currentGlass.Dimensions(DimCurrentWindowLeftStile.BackendName).Answers(Replace(GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswerBackendName, "Left", "Right")) IsNot Nothing) AndAlso _
-                   (currentGlass.Dimensions(DimCurrentWindowLeftStile.BackendName).Answers(Replace(GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswerBackendName, "Left", "Right")).Visible) Then
+                If (currentGlass.Dimensions(DimCurrentWindowRightStile.BackendName).Answers(Replace(GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswerBackendName, "Left", "Right")) IsNot Nothing) AndAlso _
+                   (currentGlass.Dimensions(DimCurrentWindowRightStile.BackendName).Answers(Replace(GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswerBackendName, "Left", "Right")).Visible) Then
 
                   DimCurrentWindowRightStile.CurrentAnswer = DimCurrentWindowRightStile.Answers(Replace(GlassList(0).Dimensions(DimCurrentWindowLeftStile.BackendName).CurrentAnswerBackendName, "Left", "Right"))
 
@@ -471,7 +471,7 @@ Partial Public Class WindowDimensionFiltering
                   DimLeftStileReplacement.FloatValue = DimCurrentWindowLeftStile.CurrentAnswer.FloatValue
                   DimCurrentWindowRightStile.CurrentAnswer = DimLeftStileReplacement
                   DimCurrentWindowRightStile.Locked = True
-                  ValidateCurrentDimension(DimCurrentWindowLeftStile, currentGlass)
+                  ValidateCurrentDimension(DimCurrentWindowRightStile, currentGlass)
                 End If
 
               End If
