@@ -179,7 +179,7 @@ Partial Public Class WindowDimensionFiltering
                 End If
             End If
 
-            If SourceWindow.Shape = WindowTypes.HalfCircle And SourceWindow.ParentWindowset.Name.Contains("Half Circle w/o Legs") And iNumWide = 1 Then
+            If SourceWindow.Shape = WindowTypes.HalfCircle AndAlso Not SourceWindow.ParentWindowset Is Nothing AndAlso SourceWindow.ParentWindowset.Name.Contains("Half Circle w/o Legs") AndAlso iNumWide = 1 Then
                 'Half Round being selected for KestrelVinylWoodclad Eyebrows
                 isKVWEyebrow = True
             End If
@@ -352,7 +352,7 @@ CheckCustomAnswer:
 
             ' The Custom height is appended only when the windowset is not grow-size and at least
             ' one height passed.
-            If Not oWindow.ParentWindowset Is Nothing AndAlso oWindow.ParentWindowset.GrowSize = False AndAlso oAL.Count > 0 AndAlso oWinDim2.Answers("Custom") IsNot Nothing Then
+            If Not oWindow.ParentWindowset Is Nothing AndAlso oWindow.ParentWindowset.GrowSize = False AndAlso oAL.Count > 0 AndAlso oWinDim2.Answers("Custom") IsNot Nothing AndAlso oAL.Contains(oWinDim2.Answers("Custom")) = False AndAlso (IsKVWEyebrowHalfRound(oWindow) = False) AndAlso (CSSharedFunctions.CC_IsExteriorDoor(oWindow) = False Or oWindow.SeriesName <> "Classic Series") Then
                 oAL.Add(oWinDim2.Answers("Custom"))
             End If
         End If
