@@ -171,9 +171,9 @@ Partial Public Class DrawingOverrideFunctions
             DrawingInfo.Parameters.Add("Glass Lower Head Offset", 1.25)
             DrawingInfo.Parameters.Add("Distance Between Glass", 1.375)
             If window.Shape = WindowTypes.CircleHead Or window.Shape = WindowTypes.ArchTopDoubleHung Or window.Shape = WindowTypes.EyebrowHead Or window.Shape = WindowTypes.TriangleHead Then
-                DrawingInfo.Parameters.Add("Glass Upper Head Offset", 5.40625)
+                DrawingInfo.Parameters("Glass Upper Head Offset").FloatValue = 5.40625
             Else
-                DrawingInfo.Parameters.Add("Glass Upper Head Offset", 3.28125)
+                DrawingInfo.Parameters("Glass Upper Head Offset").FloatValue = 3.28125
             End If
             Result = False
             ''Old World Classic 103 Series End
@@ -191,9 +191,9 @@ Partial Public Class DrawingOverrideFunctions
             DrawingInfo.Parameters.Add("Glass Lower Head Offset", 1.5)
             DrawingInfo.Parameters.Add("Distance Between Glass", 1.125)
             If window.Shape = WindowTypes.CircleHead Or window.Shape = WindowTypes.ArchTopDoubleHung Or window.Shape = WindowTypes.EyebrowHead Or window.Shape = WindowTypes.TriangleHead Then
-                DrawingInfo.Parameters.Add("Glass Upper Head Offset", 3.6875)
+                DrawingInfo.Parameters("Glass Upper Head Offset").FloatValue = 3.6875
             Else
-                DrawingInfo.Parameters.Add("Glass Upper Head Offset", 3.78125)
+                DrawingInfo.Parameters("Glass Upper Head Offset").FloatValue = 3.78125
             End If
             Result = False
             ''Majesta Heritage Series End
@@ -211,9 +211,9 @@ Partial Public Class DrawingOverrideFunctions
             DrawingInfo.Parameters.Add("Glass Lower Head Offset", 1.71875)
             DrawingInfo.Parameters.Add("Distance Between Glass", 1.125)
             If window.Shape = WindowTypes.CircleHead Or window.Shape = WindowTypes.ArchTopDoubleHung Or window.Shape = WindowTypes.EyebrowHead Or window.Shape = WindowTypes.TriangleHead Then
-                DrawingInfo.Parameters.Add("Glass Upper Head Offset", 3.640625)
+                DrawingInfo.Parameters("Glass Upper Head Offset").FloatValue = 3.640625
             Else
-                DrawingInfo.Parameters.Add("Glass Upper Head Offset", 3.734375)
+                DrawingInfo.Parameters("Glass Upper Head Offset").FloatValue = 3.734375
             End If
             Result = False
             ''Majesta Ultra Series End
