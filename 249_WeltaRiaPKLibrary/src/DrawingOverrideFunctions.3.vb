@@ -85,6 +85,7 @@ Partial Public Class DrawingOverrideFunctions
             If MainSash.glass.Count > 0 Then
                 If Not MainSash.Dimensions("Window Top Rail") Is Nothing AndAlso Not MainSash.Dimensions("Window Top Rail").CurrentAnswer Is Nothing _
                 AndAlso MainSash.Dimensions("Window Top Rail").Visible Then
+                    MillTopRailHeight(aux) = MainSash.Dimensions("Window Top Rail").CurrentAnswer.ToString
                     If MainSash.Dimensions("Window Top Rail").CurrentAnswer.ToString <> "Custom" Then
                         MillTopRailHeightValue(aux) = MainSash.Dimensions("Window Top Rail").CurrentAnswer.FloatValue
                     Else
@@ -96,6 +97,7 @@ Partial Public Class DrawingOverrideFunctions
                 End If
                 If Not MainSash.Dimensions("Window Bottom Rail") Is Nothing AndAlso Not MainSash.Dimensions("Window Bottom Rail").CurrentAnswer Is Nothing _
                 AndAlso MainSash.Dimensions("Window Bottom Rail").Visible Then
+                    MillBottomRailHeight(aux) = MainSash.Dimensions("Window Bottom Rail").CurrentAnswer.ToString
                     If MainSash.Dimensions("Window Bottom Rail").CurrentAnswer.ToString <> "Custom" Then
                         MillBottomRailHeightValue(aux) = MainSash.Dimensions("Window Bottom Rail").CurrentAnswer.FloatValue
                     Else
@@ -111,6 +113,7 @@ Partial Public Class DrawingOverrideFunctions
                     ' when that dimension is hidden.
                     leftStileType = MainSash.Dimensions("Window Left Stile").CurrentAnswer.ToString
                     If (MainSash.Dimensions("Window Left Stile").Visible) Then
+                        MillLeftStileWidth(aux) = MainSash.Dimensions("Window Left Stile").CurrentAnswer.ToString
                         If MainSash.Dimensions("Window Left Stile").CurrentAnswer.ToString <> "Custom" Then
                             MillLeftStileWidthValue(aux) = MainSash.Dimensions("Window Left Stile").CurrentAnswer.FloatValue
                         Else
@@ -125,6 +128,7 @@ Partial Public Class DrawingOverrideFunctions
                 If Not MainSash.Dimensions("Window Right Stile") Is Nothing AndAlso Not MainSash.Dimensions("Window Right Stile").CurrentAnswer Is Nothing Then
                     rightStileType = MainSash.Dimensions("Window Right Stile").CurrentAnswer.ToString
                     If MainSash.Dimensions("Window Right Stile").Visible Then
+                        MillRightStileWidth(aux) = MainSash.Dimensions("Window Right Stile").CurrentAnswer.ToString
                         If MainSash.Dimensions("Window Right Stile").CurrentAnswer.ToString <> "Custom" Then
                             MillRightStileWidthValue(aux) = MainSash.Dimensions("Window Right Stile").CurrentAnswer.FloatValue
                         Else
@@ -421,7 +425,7 @@ Partial Public Class DrawingOverrideFunctions
                                 WindowTopRailTopHOC = 2.625
                             End If
                             If MillBottomRailHeight(0) = "Standard Bottom Rail" Then
-                                WindowTopRailTopHOC = 2.625
+                                WindowBottomRailBottomHOC = 2.625
                             End If
                         End If
                     Else
@@ -455,17 +459,16 @@ Partial Public Class DrawingOverrideFunctions
 
                         OpenigSwingDoorLeftHOC = 2.4375
 
+                    ElseIf MillRightStileWidth(1) = "Standard Right Wide Stile" Then
+                        OpenigSwingDoorLeftHOC = 4.53125
                         If SourceWindow.SeriesName = "Ultra Series" Then
                             If MillTopRailHeight(1) = "Standard Top Rail" Then
                                 TransomSwingDoorTopHOC = 2.625
                             End If
                             If MillBottomRailHeight(1) = "Standard Bottom Rail" Then
-                                TransomSwingDoorTopHOC = 2.625
+                                TransomSwingDoorBottomHOC = 2.625
                             End If
                         End If
-
-                    ElseIf MillRightStileWidth(1) = "Standard Right Wide Stile" Then
-                        OpenigSwingDoorLeftHOC = 4.53125
 
                     Else
                         OpenigSwingDoorLeftHOC = MillRightStileWidthValue(1)
@@ -528,9 +531,9 @@ Partial Public Class DrawingOverrideFunctions
                         End If
                         If MillTopRailHeight(1) = "Standard Top Rail" Then
 
-                            WindowTopRailTopHOC = 2.625
+                            TransomSwingDoorTopHOC = 2.625
                         Else
-                            WindowTopRailTopHOC = MillTopRailHeightValue(1)
+                            TransomSwingDoorTopHOC = MillTopRailHeightValue(1)
                         End If
                         If MillBottomRailHeight(0) = "Standard Bottom Rail" Then
 
@@ -540,9 +543,9 @@ Partial Public Class DrawingOverrideFunctions
                         End If
                         If MillBottomRailHeight(1) = "Standard Bottom Rail" Then
 
-                            WindowBottomRailBottomHOC = 2.625
+                            TransomSwingDoorBottomHOC = 2.625
                         Else
-                            WindowBottomRailBottomHOC = MillBottomRailHeightValue(1)
+                            TransomSwingDoorBottomHOC = MillBottomRailHeightValue(1)
                         End If
                         'Change to Stiles Left to Right
                         If MillLeftStileWidth(0) = "Standard Left Regular Stile" Or MillLeftStileWidth(0) = "Standard Left Stile" Then
@@ -643,9 +646,9 @@ Partial Public Class DrawingOverrideFunctions
                     WindowTopRailTopHOC = MillTopRailHeightValue(0)
                 End If
                 If MillTopRailHeight(1) = "Standard Top Rail" Then
-                    WindowTopRailTopHOC = WindowTopRailBottomHOC
+                    TransomSwingDoorTopHOC = WindowTopRailBottomHOC
                 Else
-                    WindowTopRailTopHOC = MillTopRailHeightValue(1)
+                    TransomSwingDoorTopHOC = MillTopRailHeightValue(1)
                 End If
                 If MillBottomRailHeight(0) = "Standard Bottom Rail" Then
                     WindowBottomRailBottomHOC = WindowTopRailBottomHOC
@@ -653,9 +656,9 @@ Partial Public Class DrawingOverrideFunctions
                     WindowBottomRailBottomHOC = MillBottomRailHeightValue(0)
                 End If
                 If MillBottomRailHeight(1) = "Standard Bottom Rail" Then
-                    WindowBottomRailBottomHOC = WindowTopRailBottomHOC
+                    TransomSwingDoorBottomHOC = WindowTopRailBottomHOC
                 Else
-                    WindowBottomRailBottomHOC = MillBottomRailHeightValue(1)
+                    TransomSwingDoorBottomHOC = MillBottomRailHeightValue(1)
                 End If                    'Change to Stiles Left to Right
                 If MillLeftStileWidth(0) = "Standard Left Regular Stile" Or MillLeftStileWidth(0) = "Standard Left Stile" Then
                     OpenigSwingDoorTopHOC = WindowBottomRailTopHOC
