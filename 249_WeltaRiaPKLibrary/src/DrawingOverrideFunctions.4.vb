@@ -117,6 +117,7 @@ Partial Public Class DrawingOverrideFunctions
                 If Not oUnit.Dimensions("Window Top Rail") Is Nothing AndAlso Not oUnit.Dimensions("Window Top Rail").CurrentAnswer Is Nothing Then
                     ' A hidden rail dimension leaves the value at 0, even if it has an answer.
                     If oUnit.Dimensions("Window Top Rail").Visible Then       'check if the window top rail field is visible for the window and use this value
+                        SashTopRailType(SashUnitCount) = oUnit.Dimensions("Window Top Rail").CurrentAnswer.ToString
                         ' A named size uses its own FloatValue. Only "Custom" falls through to
                         ' the "Specify" dimension, which must also be answered and visible.
                         If Not oUnit.Dimensions("Window Top Rail").CurrentAnswer.ToString = "Custom" Then
@@ -131,6 +132,7 @@ Partial Public Class DrawingOverrideFunctions
 
                 If Not oUnit.Dimensions("Window Bottom Rail") Is Nothing AndAlso Not oUnit.Dimensions("Window Bottom Rail").CurrentAnswer Is Nothing Then
                     If oUnit.Dimensions("Window Bottom Rail").Visible Then
+                        SashBottomRailType(SashUnitCount) = oUnit.Dimensions("Window Bottom Rail").CurrentAnswer.ToString
                         If Not oUnit.Dimensions("Window Bottom Rail").CurrentAnswer.ToString = "Custom" Then
                             Sash1BottomRailUnit(SashUnitCount) = oUnit.Dimensions("Window Bottom Rail").CurrentAnswer.FloatValue
                         ElseIf Not oUnit.Dimensions("Specify Window Bottom Rail") Is Nothing Then
@@ -149,6 +151,7 @@ Partial Public Class DrawingOverrideFunctions
                     ' seal thickness.
                     Sash1Face = oUnit.Dimensions("Window Left Stile").CurrentAnswer.ToString
                     If oUnit.Dimensions("Window Left Stile").Visible Then
+                        SashLeftStileType(SashUnitCount) = oUnit.Dimensions("Window Left Stile").CurrentAnswer.ToString
                         If Not oUnit.Dimensions("Window Left Stile").CurrentAnswer.ToString = "Custom" Then
                             Sash1LeftStileUnit(SashUnitCount) = oUnit.Dimensions("Window Left Stile").CurrentAnswer.FloatValue
                         ElseIf Not oUnit.Dimensions("Specify Window Left Stile") Is Nothing Then
@@ -162,6 +165,7 @@ Partial Public Class DrawingOverrideFunctions
                 If Not oUnit.Dimensions("Window Right Stile") Is Nothing AndAlso Not oUnit.Dimensions("Window Right Stile").CurrentAnswer Is Nothing Then
                     Sash2Face = oUnit.Dimensions("Window Right Stile").CurrentAnswer.ToString
                     If oUnit.Dimensions("Window Right Stile").Visible Then
+                        SashRightStileType(SashUnitCount) = oUnit.Dimensions("Window Right Stile").CurrentAnswer.ToString
                         If Not oUnit.Dimensions("Window Right Stile").CurrentAnswer.ToString = "Custom" Then
                             Sash1RightStileUnit(SashUnitCount) = oUnit.Dimensions("Window Right Stile").CurrentAnswer.FloatValue
                         ElseIf Not oUnit.Dimensions("Specify Window Right Stile") Is Nothing Then
@@ -538,10 +542,10 @@ Partial Public Class DrawingOverrideFunctions
                     ElseIf SashLeftStileType(0) = "Standard Left Wide Stile" Then
                         GlassLeftSideOffset = 4.53125
                         ' Ultra only: a wide left stile on a standard rail raises this sash's
-                        ' head offset to 2.625. This replaces the 2.4375 set just above.
+                        ' head or sill offset to 2.625. This replaces the 2.4375 set just above.
                         If SourceWindow.SeriesName = "Ultra Series" Then
                             If SashTopRailType(0) = "Standard Top Rail" Then GlassLeftHeadOffset = 2.625
-                            If SashBottomRailType(0) = "Standard Bottom Rail" Then GlassLeftHeadOffset = 2.625
+                            If SashBottomRailType(0) = "Standard Bottom Rail" Then GlassLeftSillOffset = 2.625
                         End If
                     Else
                         GlassLeftSideOffset = Sash1LeftStileUnit(0)
@@ -564,7 +568,7 @@ Partial Public Class DrawingOverrideFunctions
                         GlassCenterLeftInterlockOffset = 4.53125
                         If SourceWindow.SeriesName = "Ultra Series" Then
                             If SashTopRailType(1) = "Standard Top Rail" Then GlassCenterHeadOffset = 2.625
-                            If SashBottomRailType(1) = "Standard Bottom Rail" Then GlassCenterHeadOffset = 2.625
+                            If SashBottomRailType(1) = "Standard Bottom Rail" Then GlassCenterSillOffset = 2.625
                         End If
                     Else
                         GlassCenterLeftInterlockOffset = Sash1LeftStileUnit(1)
@@ -590,12 +594,12 @@ Partial Public Class DrawingOverrideFunctions
 
                     If SashRightStileType(2) = "Standard Right Regular Stile" Or SashRightStileType(2) = "Standard Right Stile" Then
                         GlassRightSideOffset = 2.4375
-                        If SourceWindow.SeriesName = "Ultra Series" Then
-                            If SashTopRailType(2) = "Standard Top Rail" Then GlassRightHeadOffset = 2.625
-                            If SashBottomRailType(2) = "Standard Bottom Rail" Then GlassRightHeadOffset = 2.625
-                        End If
                     ElseIf SashRightStileType(2) = "Standard Right Wide Stile" Then
                         GlassRightSideOffset = 4.53125
+                        If SourceWindow.SeriesName = "Ultra Series" Then
+                            If SashTopRailType(2) = "Standard Top Rail" Then GlassRightHeadOffset = 2.625
+                            If SashBottomRailType(2) = "Standard Bottom Rail" Then GlassRightSillOffset = 2.625
+                        End If
                     Else
                         GlassRightSideOffset = Sash1RightStileUnit(2)
                     End If
