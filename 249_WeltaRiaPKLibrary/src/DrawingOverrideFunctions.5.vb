@@ -89,6 +89,7 @@ Partial Public Class DrawingOverrideFunctions
                 If Not SubUnit.Dimensions("Window Top Rail") Is Nothing Then
                     If Not SubUnit.Dimensions("Window Top Rail").CurrentAnswer Is Nothing Then
                         If SubUnit.Dimensions("Window Top Rail").Visible Then
+                            TopSashArray(GlassCount) = SubUnit.Dimensions("Window Top Rail").CurrentAnswer.ToString
                             ' A "Custom" answer carries no size of its own. The size then comes
                             ' from the matching "Specify ..." question. If that question is
                             ' missing, hidden or unanswered, the slot keeps 0.
@@ -111,6 +112,7 @@ Partial Public Class DrawingOverrideFunctions
                 If Not SubUnit.Dimensions("Window Bottom Rail") Is Nothing Then
                     If Not SubUnit.Dimensions("Window Bottom Rail").CurrentAnswer Is Nothing Then
                         If SubUnit.Dimensions("Window Bottom Rail").Visible Then
+                            BottomSashArray(GlassCount) = SubUnit.Dimensions("Window Bottom Rail").CurrentAnswer.ToString
                             If SubUnit.Dimensions("Window Bottom Rail").CurrentAnswer.ToString <> "Custom" Then
                                 Sill(GlassCount) = SubUnit.Dimensions("Window Bottom Rail").CurrentAnswer.FloatValue
                             Else
@@ -134,6 +136,7 @@ Partial Public Class DrawingOverrideFunctions
                         ' the "3""" inset rule in the transom-profile branch.
                         LeftStileChoice = SubUnit.Dimensions("Window Left Stile").CurrentAnswer.ToString
                         If SubUnit.Dimensions("Window Left Stile").Visible Then
+                            LeftStileSashArray(GlassCount) = SubUnit.Dimensions("Window Left Stile").CurrentAnswer.ToString
                             If SubUnit.Dimensions("Window Left Stile").CurrentAnswer.ToString <> "Custom" Then
                                 LeftStile(GlassCount) = SubUnit.Dimensions("Window Left Stile").CurrentAnswer.FloatValue
                             Else
@@ -157,6 +160,7 @@ Partial Public Class DrawingOverrideFunctions
                         ' or not.
                         RightStileChoice = SubUnit.Dimensions("Window Right Stile").CurrentAnswer.ToString
                         If SubUnit.Dimensions("Window Right Stile").Visible Then
+                            RightStileSashArray(GlassCount) = SubUnit.Dimensions("Window Right Stile").CurrentAnswer.ToString
 
                             If SubUnit.Dimensions("Window Right Stile").CurrentAnswer.ToString <> "Custom" Then
                                 RightStile(GlassCount) = SubUnit.Dimensions("Window Right Stile").CurrentAnswer.FloatValue
@@ -710,7 +714,7 @@ Partial Public Class DrawingOverrideFunctions
                                 Sash1Top = 2.625
                             End If
                             If BottomSashArray(0) = "Standard Bottom Rail" Then
-                                Sash1Top = 2.625
+                                Sash1Bottom = 2.625
                             End If
                         End If
                     Else
@@ -741,7 +745,7 @@ Partial Public Class DrawingOverrideFunctions
                                 Sash2Top = 2.625
                             End If
                             If BottomSashArray(1) = "Standard Bottom Rail" Then
-                                Sash2Top = 2.625
+                                Sash2Bottom = 2.625
                             End If
                         End If
 
@@ -771,7 +775,7 @@ Partial Public Class DrawingOverrideFunctions
                                 Sash3Top = 2.625
                             End If
                             If BottomSashArray(2) = "Standard Bottom Rail" Then
-                                Sash3Top = 2.625
+                                Sash3Bottom = 2.625
                             End If
                         End If
 
@@ -797,20 +801,20 @@ Partial Public Class DrawingOverrideFunctions
                         Sash4Left = 2.4375
                     ElseIf LeftStileSashArray(3) = "Standard Left Wide Stile" Then
                         Sash4Left = 4.53125
+                        If SourceWindow.SeriesName = "Ultra Series" Then
+                            If TopSashArray(3) = "Standard Top Rail" Then
+                                Sash4Top = 2.625
+                            End If
+                            If BottomSashArray(3) = "Standard Bottom Rail" Then
+                                Sash4Bottom = 2.625
+                            End If
+                        End If
                     Else
                         Sash4Left = LeftStile(3)
                     End If
 
                     If RightStileSashArray(3) = "Standard Right Regular Stile" Or RightStileSashArray(3) = "Standard Right Stile" Then
                         Sash4Right = 2.4375
-                        If SourceWindow.SeriesName = "Ultra Series" Then
-                            If TopSashArray(3) = "Standard Top Rail" Then
-                                Sash4Top = 2.625
-                            End If
-                            If BottomSashArray(3) = "Standard Bottom Rail" Then
-                                Sash4Top = 2.625
-                            End If
-                        End If
 
                     ElseIf RightStileSashArray(3) = "Standard Right Wide Stile" Then
 
