@@ -814,8 +814,8 @@ Partial Public Class TaldaNix_2021
                 End If
             Else
                 ' The geometric price is for one sash. Sliding door transoms multiply it by the
-                ' sash count, all others by 2 whatever the count.
-                BasePrice *= 2
+                ' sash count, as do all others.
+                BasePrice *= NumberOfSash
             End If
 
         End If
