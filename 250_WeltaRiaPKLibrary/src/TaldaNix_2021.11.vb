@@ -60,9 +60,9 @@ Partial Public Class TaldaNix_2021
         fPriceSlideFrameTrackPocket = 0
         fTrackLinearFT = 0
         fFrameLinearFT = 0
-        ' When the windowset has no "Number of Panels Wide" answer, the count stays at 10, and
+        ' When the windowset has no "Number of Panels Wide" answer, the count stays at 1, and
         ' that scales both per-panel charges below.
-        fNumberOfPanelswide = 10
+        fNumberOfPanelswide = 1
         fTotalPriceFT = 0
         fSillOPS = 0
         fSlideFrameLH = 0
