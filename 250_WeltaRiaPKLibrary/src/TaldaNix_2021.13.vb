@@ -134,9 +134,9 @@ Partial Public Class TaldaNix_2021
         If sPanelStyle <> "Full Lite" Or bCustomStileRailDoor Then
             'BEGIN OF CUSTOM STILE RAIL DOOR CALC
             fReturnCustomPrice = CustomValue("ReturnCustomStileRailDoorPrice", Nothing, oSlabSU)
-            ' The override is applied only when the price so far is positive. A zero base total
-            ' stays zero and is caught by the fallback below.
-            If FoldingWindowPanelPrice > 0 Then FoldingWindowPanelPrice = fReturnCustomPrice
+            ' The override is applied only when the price so far and the custom price are both
+            ' positive. A zero base total stays zero and is caught by the fallback below.
+            If FoldingWindowPanelPrice > 0 AndAlso fReturnCustomPrice > 0 Then FoldingWindowPanelPrice = fReturnCustomPrice
         End If
 
         '2023-306 Frame Thickness multiplier for Bifold - the multiplier is added here in the obvious panel calc AND NOT THE FRAME calcs
@@ -495,9 +495,8 @@ Partial Public Class TaldaNix_2021
 
             iSashPerFt = iSashPerFt * 2
 
-            ' The top rail's choice of key is reused below: a left stile outside the wide band
-            ' keeps this key, and a right stile outside the band keeps whatever key the left stile
-            ' left behind.
+            ' Each member below picks its own key: WideStiles6 inside the wide band, otherwise
+            ' Stiles458.
             If fTopRailDeduct > 4.594 And fTopRailDeduct < 6.5625 Then
                 strPrestigeRailStile = "WideStiles6"
             Else
@@ -515,6 +514,8 @@ Partial Public Class TaldaNix_2021
             'LEFT RAIL
             If fLeftRailDeduct > 4.594 And fLeftRailDeduct < 6.5625 Then
                 strPrestigeRailStile = "WideStiles6"
+            Else
+                strPrestigeRailStile = "Stiles458"
             End If
             lookupStylePrice = poParentWindow.LookupPricingAttr(strPrestigeRailStile, "176", "-", "-", iProduct)
             iAddedStilePerFt2 = lookupStylePrice * (fPanelHeight / 12)
@@ -522,6 +523,8 @@ Partial Public Class TaldaNix_2021
             'RIGHT RAIL
             If fRightRailDeduct > 4.594 And fRightRailDeduct < 6.5625 Then
                 strPrestigeRailStile = "WideStiles6"
+            Else
+                strPrestigeRailStile = "Stiles458"
             End If
             lookupStylePrice = poParentWindow.LookupPricingAttr(strPrestigeRailStile, "176", "-", "-", iProduct)
             iAddedStilePerFt4 = lookupStylePrice * (fPanelHeight / 12)
