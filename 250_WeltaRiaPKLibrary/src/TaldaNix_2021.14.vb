@@ -421,7 +421,7 @@ Partial Public Class TaldaNix_2021
         End If
 
         If sPanel_Sash = "8 Panels" Then
-            dblADJ_Both_1_2_3_Height = dblRail4_Location - dblPanel_1_Top_Width - dblRail3_Width
+            dblADJ_Both_1_2_3_Height = decBoth_Lockl_4_6_PanelsX2 - dblPanel_1_Top_Width - dblRail3_Width
             dblADJ_Both_1_2_3_Height = SharedLibrary.MathHelpers.Round(dblADJ_Both_1_2_3_Height, 2, GeneralMath.RoundDirection.Nearest)
             dblADJ_Both_1_2_3_Height /= 12
         End If
@@ -463,13 +463,13 @@ Partial Public Class TaldaNix_2021
         End If
 
         ' Bottom panel height in inches, plus 1: rail 1 location less rail 1 width less sill rail
-        ' width, for example 40 - 4.5 - 9 + 1 = 27.5. 8 Panels uses the rail 3 location and width
-        ' instead.
+        ' width, for example 40 - 4.5 - 9 + 1 = 27.5. 8 Panels uses the rail 2 location and width
+        ' instead, as its middle row starts at rail 2.
         If sPanel_Sash <> "8 Panels" Then
             dblADJ_Height_8_9_Width = dblPanel_1_Top_Width - dblRail1_Width - dblDoor_Overall_Width + 1
             dblADJ_Height_8_9_Width = SharedLibrary.MathHelpers.Round(dblADJ_Height_8_9_Width, 2, GeneralMath.RoundDirection.Nearest)
         ElseIf sPanel_Sash = "8 Panels" Then
-            dblADJ_Height_8_9_Width = decBoth_Lockl_4_6_PanelsX2 - dblRail3_Width - dblDoor_Overall_Width + 1
+            dblADJ_Height_8_9_Width = decClampPrice - decBoth_Lock_8PanelsX2 - dblDoor_Overall_Width + 1
             dblADJ_Height_8_9_Width = SharedLibrary.MathHelpers.Round(dblADJ_Height_8_9_Width, 2, GeneralMath.RoundDirection.Nearest)
         End If
 
@@ -565,9 +565,8 @@ Partial Public Class TaldaNix_2021
                 decCrossRail2Price = dblHold1 * decCrossRail2Price
                 decCrossRail2Price = SharedLibrary.MathHelpers.Round(decCrossRail2Price, 1, GeneralMath.RoundDirection.Nearest)
             End If
-            ' Rail 3 is added only for 6 Panels. dblRail3_Width is read only for 8 Panels, so this
-            ' test sees 0 and the CrossRail4 rate is taken.
-            If sPanel_Sash = "6 Panels" Then
+            ' Rail 3 is added only for 8 Panels, the only style for which dblRail3_Width is read.
+            If sPanel_Sash = "8 Panels" Then
                 If dblRail3_Width = 8 Then
                     strSection = "CrossRail8"
                     decCrossRail3Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
@@ -591,6 +590,7 @@ Partial Public Class TaldaNix_2021
             strSection = "CrossRail4"
             decPanel_LockR1 = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
             decPanel_LockR1 = dblADJ_Height_1_2_3 * decPanel_LockR1
+            decRail_Total = decPanel_LockR1
         End If
 
         ' strSection is not set here. These lookups reuse whatever section the code above left in
@@ -748,7 +748,7 @@ Partial Public Class TaldaNix_2021
         End If
 
         ' Panel tiers. When either side is 12 inches or less, panels up to 1 sq ft take the flat
-        ' PanelSQFT1 price, panels under 3 sq ft the flat PanelSQFT3 price, and panels over 3 sq
+        ' PanelSQFT1 price, panels up to 3 sq ft the flat PanelSQFT3 price, and panels over 3 sq
         ' ft the PanelSQFT999 rate per square foot. When both sides exceed 12 inches the XLami
         ' sections are used instead. Example: 28 by 27.5 inches is about 5.35 sq ft with both
         ' sides over 12, so the XLamiPanelSQFT999 rate is multiplied by 5.35.
@@ -756,7 +756,7 @@ Partial Public Class TaldaNix_2021
             If dblPanel_1_Musin_Height <= 1 Then
                 strSection = "PanelSQFT1"
                 dblPanel1_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
-            ElseIf dblPanel_1_Musin_Height < 3 Then
+            ElseIf dblPanel_1_Musin_Height <= 3 Then
                 strSection = "PanelSQFT3"
                 dblPanel1_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
             ElseIf dblPanel_1_Musin_Height > 3 Then
@@ -766,7 +766,7 @@ Partial Public Class TaldaNix_2021
                 dblPanel1_Price = SharedLibrary.MathHelpers.Round(dblPanel1_Price, 1, GeneralMath.RoundDirection.Nearest)
             End If
         ElseIf dblADJ_Height_1_2_3_Width > 12 And dblADJ_Height_8_9_Width > 12 Then
-            If dblPanel_1_Musin_Height < 3 Then
+            If dblPanel_1_Musin_Height <= 3 Then
                 strSection = "XLamiPanelSQFT"
                 dblPanel1_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
             ElseIf dblPanel_1_Musin_Height > 3 Then
@@ -788,7 +788,7 @@ Partial Public Class TaldaNix_2021
                 If dblPanel_1_Both_Height <= 1 Then
                     strSection = "PanelSQFT1"
                     dblPanel2_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
-                ElseIf dblPanel_1_Both_Height < 3 Then
+                ElseIf dblPanel_1_Both_Height <= 3 Then
                     strSection = "PanelSQFT3"
                     dblPanel2_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
                 ElseIf dblPanel_1_Both_Height > 3 Then
@@ -798,7 +798,7 @@ Partial Public Class TaldaNix_2021
                     dblPanel2_Price = SharedLibrary.MathHelpers.Round(dblPanel2_Price, 1, GeneralMath.RoundDirection.Nearest)
                 End If
             ElseIf dblADJ_Height_1_2_3_Width > 12 And dblADJ_Top_1_2_3_Width > 12 Then
-                If dblPanel_1_Both_Height < 3 Then
+                If dblPanel_1_Both_Height <= 3 Then
                     strSection = "XLamiPanelSQFT"
                     dblPanel2_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
                 ElseIf dblPanel_1_Both_Height > 3 Then
@@ -819,7 +819,7 @@ Partial Public Class TaldaNix_2021
                 If dblPanel_1_Top_Height <= 1 Then
                     strSection = "PanelSQFT1"
                     dblPanel3_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
-                ElseIf dblPanel_1_Top_Height < 3 Then
+                ElseIf dblPanel_1_Top_Height <= 3 Then
                     strSection = "PanelSQFT3"
                     dblPanel3_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
                 ElseIf dblPanel_1_Top_Height > 3 Then
@@ -829,7 +829,7 @@ Partial Public Class TaldaNix_2021
                     dblPanel3_Price = SharedLibrary.MathHelpers.Round(dblPanel3_Price, 1, GeneralMath.RoundDirection.Nearest)
                 End If
             ElseIf dblADJ_Height_1_2_3_Width > 12 And dblADJ_Top_8_9_Width > 12 Then
-                If dblPanel_1_Top_Height < 3 Then
+                If dblPanel_1_Top_Height <= 3 Then
                     strSection = "XLamiPanelSQFT"
                     dblPanel3_Price = oWindow.LookupPricingAttr(CStr(strSection), "175", "-", "-", intPricing_Book_ID)
                 ElseIf dblPanel_1_Top_Height > 3 Then
