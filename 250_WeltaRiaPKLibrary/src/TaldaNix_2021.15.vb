@@ -1425,7 +1425,7 @@ Partial Public Class TaldaNix_2021
                             For Each oPanel As Window In CommonConstants.FindSubUnits(oSlabSU, "Wood Panel")
                                 For Each subDimension4 As Dimension In oPanel.Dimensions
                                     If subDimension4.DisplayName = "Wood Panel Width" Then
-                                        dWoodPanelWidth1 = subDimension4.Value
+                                        dWoodPanelWidth = subDimension4.Value
                                         bWoodPanel7a = True
                                     ElseIf subDimension4.DisplayName = "Wood Panel Height" Then 'TFS#4549
                                         dWoodPanelHeight2 = subDimension4.Value
@@ -1446,31 +1446,31 @@ Partial Public Class TaldaNix_2021
                     End If
 
                     ' Wood panel tiers depend on the narrow side. When either side is 12.25 in
-                    ' or less: up to 1 sq ft is PanelSQFT1, under 3 sq ft is PanelSQFT3, and
-                    ' over 3 sq ft is PanelSQFT999. When both sides are wider: under 3 sq ft
-                    ' is XLamiPanelSQFT, and over 3 sq ft is XLamiPanelSQFT999. An area of
-                    ' exactly 3 sq ft matches no tier. Examples: 12 x 30 in is 2.5 sq ft,
-                    ' PanelSQFT3; 14 x 14 in is about 1.36 sq ft, XLamiPanelSQFT.
+                    ' or less: up to 1 sq ft is PanelSQFT1, up to 3 sq ft is PanelSQFT3, and
+                    ' over 3 sq ft is PanelSQFT999. When both sides are wider: up to 3 sq ft
+                    ' is XLamiPanelSQFT, and over 3 sq ft is XLamiPanelSQFT999. Examples: 12 x
+                    ' 30 in is 2.5 sq ft, PanelSQFT3; 14 x 14 in is about 1.36 sq ft,
+                    ' XLamiPanelSQFT.
                     If dWoodPanelWidth1 <= 12.25 Or dWoodPanelHeight2 <= 12.25 Then
                         If dWoodPanelAreaSqft <= 1 Then 'TFS#3818
                             sBottom = "PanelSQFT1"
                             dWoodPanelPrice2 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        ElseIf dWoodPanelAreaSqft < 3 Then 'TFS#3818
+                        ElseIf dWoodPanelAreaSqft <= 3 Then 'TFS#3818
                             sBottom = "PanelSQFT3"
                             dWoodPanelPrice2 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                         ElseIf dWoodPanelAreaSqft > 3 Then 'TFS#3818
                             sBottom = "PanelSQFT999"
                             dWoodPanelPrice2 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                            dWoodPanelPrice2 *= dTotalSashAreaSqft 'TFS#3555
+                            dWoodPanelPrice2 *= dWoodPanelAreaSqft 'TFS#3555
                             dWoodPanelPrice2 = MathHelpers.Round(dWoodPanelPrice2, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                         End If
-                    ElseIf dWoodPanelAreaSqft < 3 Then 'TFS#3347
+                    ElseIf dWoodPanelAreaSqft <= 3 Then 'TFS#3347
                         sBottom = "XLamiPanelSQFT"
                         dWoodPanelPrice2 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                     ElseIf dWoodPanelAreaSqft > 3 Then 'TFS#3347
                         sBottom = "XLamiPanelSQFT999"
                         dWoodPanelPrice2 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        dWoodPanelPrice2 = dWoodPanelPrice1 * dTotalSashAreaSqft 'TFS#3555
+                        dWoodPanelPrice2 *= dWoodPanelAreaSqft 'TFS#3555
                         dWoodPanelPrice2 = MathHelpers.Round(dWoodPanelPrice2, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                     End If
                 ElseIf sMatl = "Extruded" Then
@@ -1503,19 +1503,19 @@ Partial Public Class TaldaNix_2021
                     End If
 
                     If dWoodPanelWidth <= 12.25 Or dWoodPanelHeight2 <= 12.25 Then
-                        If dWoodPanelAreaSqft <= 1 Then 'TFS#3818
+                        If dWoodPanelAreaSqft1 <= 1 Then 'TFS#3818
                             sBottom = "PanelSQFT1"
                             dWoodPanelPrice2x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        ElseIf dWoodPanelAreaSqft1 < 3 Then 'TFS#3818
+                        ElseIf dWoodPanelAreaSqft1 <= 3 Then 'TFS#3818
                             sBottom = "PanelSQFT3"
                             dWoodPanelPrice2x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                         ElseIf dWoodPanelAreaSqft1 > 3 Then 'TFS#3818
                             sBottom = "PanelSQFT999"
                             dWoodPanelPrice2x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                            dWoodPanelPrice2x *= dWoodPanelAreaSqft 'TFS#3555
+                            dWoodPanelPrice2x *= dWoodPanelAreaSqft1 'TFS#3555
                             dWoodPanelPrice2x = MathHelpers.Round(dWoodPanelPrice2x, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                         End If
-                    ElseIf dWoodPanelAreaSqft1 < 3 Then 'TFS#3347
+                    ElseIf dWoodPanelAreaSqft1 <= 3 Then 'TFS#3347
                         sBottom = "XLamiPanelSQFT"
                         dWoodPanelPrice2x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                     ElseIf dWoodPanelAreaSqft1 > 3 Then 'TFS#3347
@@ -1677,16 +1677,16 @@ Partial Public Class TaldaNix_2021
                         If dWoodPanelAreaSqft2 <= 1 Then 'TFS#3818
                             sBottom = "PanelSQFT1"
                             dWoodPanelPrice3 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        ElseIf dWoodPanelAreaSqft2 < 3 Then 'TFS#3818
+                        ElseIf dWoodPanelAreaSqft2 <= 3 Then 'TFS#3818
                             sBottom = "PanelSQFT3"
                             dWoodPanelPrice3 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                         ElseIf dWoodPanelAreaSqft2 > 3 Then 'TFS#3818
                             sBottom = "PanelSQFT999"
                             dWoodPanelPrice3 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                            dWoodPanelPrice3 *= dTotalSashAreaSqft 'TFS#3555
+                            dWoodPanelPrice3 *= dWoodPanelAreaSqft2 'TFS#3555
                             dWoodPanelPrice3 = MathHelpers.Round(dWoodPanelPrice3, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                         End If
-                    ElseIf dWoodPanelAreaSqft2 < 3 Then 'TFS#3347
+                    ElseIf dWoodPanelAreaSqft2 <= 3 Then 'TFS#3347
                         sBottom = "XLamiPanelSQFT"
                         dWoodPanelPrice3 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                     ElseIf dWoodPanelAreaSqft2 > 3 Then 'TFS#3347
@@ -1721,19 +1721,19 @@ Partial Public Class TaldaNix_2021
                 End If
 
                 If dWoodPanelWidth <= 12.25 Or dWoodPanelHeight3 <= 12.25 Then
-                    If dWoodPanelAreaSqft2 <= 1 Then 'TFS#3818
+                    If dWoodPanelAreaSqft3 <= 1 Then 'TFS#3818
                         sBottom = "PanelSQFT1"
                         dWoodPanelPrice3x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                    ElseIf dWoodPanelAreaSqft3 < 3 Then 'TFS#3818
+                    ElseIf dWoodPanelAreaSqft3 <= 3 Then 'TFS#3818
                         sBottom = "PanelSQFT3"
                         dWoodPanelPrice3x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                     ElseIf dWoodPanelAreaSqft3 > 3 Then 'TFS#3818
                         sBottom = "PanelSQFT999"
                         dWoodPanelPrice3x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        dWoodPanelPrice3x *= dWoodPanelAreaSqft2 'TFS#3555
+                        dWoodPanelPrice3x *= dWoodPanelAreaSqft3 'TFS#3555
                         dWoodPanelPrice3x = MathHelpers.Round(dWoodPanelPrice3x, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                     End If
-                ElseIf dWoodPanelAreaSqft3 < 3 Then 'TFS#3347
+                ElseIf dWoodPanelAreaSqft3 <= 3 Then 'TFS#3347
                     sBottom = "XLamiPanelSQFT"
                     dWoodPanelPrice3x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                 ElseIf dWoodPanelAreaSqft3 > 3 Then 'TFS#3347
@@ -1898,7 +1898,7 @@ Partial Public Class TaldaNix_2021
                         If dWoodPanelAreaSqft4 <= 1 Then 'TFS#3818
                             sBottom = "PanelSQFT1"
                             dWoodPanelPrice4 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        ElseIf dWoodPanelAreaSqft4 < 3 Then 'TFS#3818
+                        ElseIf dWoodPanelAreaSqft4 <= 3 Then 'TFS#3818
                             sBottom = "PanelSQFT3"
                             dWoodPanelPrice4 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                         ElseIf dWoodPanelAreaSqft4 > 3 Then 'TFS#3818
@@ -1907,7 +1907,7 @@ Partial Public Class TaldaNix_2021
                             dWoodPanelPrice4 *= dWoodPanelAreaSqft4 'TFS#3555
                             dWoodPanelPrice4 = MathHelpers.Round(dWoodPanelPrice4, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                         End If
-                    ElseIf dWoodPanelAreaSqft4 < 3 Then 'TFS#3347
+                    ElseIf dWoodPanelAreaSqft4 <= 3 Then 'TFS#3347
                         sBottom = "XLamiPanelSQFT"
                         dWoodPanelPrice4 = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                     ElseIf dWoodPanelAreaSqft4 > 3 Then 'TFS#3347
@@ -1940,19 +1940,19 @@ Partial Public Class TaldaNix_2021
                 End If
 
                 If dWoodPanelWidth <= 12.25 Or dWoodPanelHeight4 <= 12.25 Then
-                    If dWoodPanelAreaSqft4 <= 1 Then 'TFS#3818
+                    If dWoodPanelAreaSqft5 <= 1 Then 'TFS#3818
                         sBottom = "PanelSQFT1"
                         dWoodPanelPrice4x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                    ElseIf dWoodPanelAreaSqft5 < 3 Then 'TFS#3818
+                    ElseIf dWoodPanelAreaSqft5 <= 3 Then 'TFS#3818
                         sBottom = "PanelSQFT3"
                         dWoodPanelPrice4x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                     ElseIf dWoodPanelAreaSqft5 > 3 Then 'TFS#3818
                         sBottom = "PanelSQFT999"
                         dWoodPanelPrice4x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                        dWoodPanelPrice4x = dWoodPanelPrice3x * dWoodPanelAreaSqft2 'TFS#3555
+                        dWoodPanelPrice4x *= dWoodPanelAreaSqft5 'TFS#3555
                         dWoodPanelPrice4x = MathHelpers.Round(dWoodPanelPrice4x, 1, GeneralMath.RoundDirection.vsaRound) 'TFS#6102
                     End If
-                ElseIf dWoodPanelAreaSqft1 < 3 Then 'TFS#3347
+                ElseIf dWoodPanelAreaSqft5 <= 3 Then 'TFS#3347
                     sBottom = "XLamiPanelSQFT"
                     dWoodPanelPrice4x = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                 ElseIf dWoodPanelAreaSqft5 > 3 Then 'TFS#3347
@@ -2052,7 +2052,7 @@ Partial Public Class TaldaNix_2021
                                     If dHalfSashAreaSqft <= 1 Then
                                         sBottom = "PanelSQFT1"
                                         dFlatPanelPriceGlass = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
-                                    ElseIf dHalfSashAreaSqft < 3 Then
+                                    ElseIf dHalfSashAreaSqft <= 3 Then
                                         sBottom = "PanelSQFT3"
                                         dFlatPanelPriceGlass = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                                     ElseIf dHalfSashAreaSqft > 3 Then
@@ -2061,7 +2061,7 @@ Partial Public Class TaldaNix_2021
                                         dFlatPanelPriceGlass *= dHalfSashAreaSqft
                                         dFlatPanelPriceGlass = MathHelpers.Round(dFlatPanelPriceGlass, 1, GeneralMath.RoundDirection.vsaRound)
                                     End If
-                                ElseIf dHalfSashAreaSqft < 3 Then 'TFS#3347
+                                ElseIf dHalfSashAreaSqft <= 3 Then 'TFS#3347
                                     sBottom = "XLamiPanelSQFT"
                                     dFlatPanelPriceGlass = oParentWindow.LookupPricingAttr(sBottom, "175", "-", "-", iPriceBookID)
                                 ElseIf dHalfSashAreaSqft > 3 Then 'TFS#3347
