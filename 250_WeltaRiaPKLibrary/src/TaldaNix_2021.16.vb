@@ -726,7 +726,7 @@ Partial Public Class TaldaNix_2021
                         If Not oLStileDim.CurrentAnswer Is Nothing Then
                             If Not oLStileDim.CurrentAnswer.DisplayName.Contains("Standard") And Not oLStileDim.CurrentAnswer.DisplayName.StartsWith("3") And Not oLStileDim.CurrentAnswer.DisplayName.StartsWith("4") And sPanelStyle = "Full Lite" Then
                                 bCheckLeftStile = True
-                                If sPanelStyle <> "Full Lite" Then
+                                If sPanelStyle = "Full Lite" Then
                                     bChangeLeftStile = True
                                 End If
                             ElseIf oLStileDim.CurrentAnswer.DisplayName.StartsWith("5") And CSSharedFunctions.CC_IsVistaLuxe(currentWindow) And CSSharedFunctions.CC_IsMultiSlide(currentWindow) And CSSharedFunctions.IsStileAndRailOverlapProduct(currentWindow) Then
@@ -1303,12 +1303,11 @@ Partial Public Class TaldaNix_2021
                     dPanelSQFT = (oPanel.Width - 1) * (oPanel.Height - 1) / 144
 
                     If oPanel.Width <= 12.25 Or oPanel.Height <= 12.25 Then
-                        ' Up to 1 sq ft and under 3 sq ft are flat prices; over 3 sq ft is per
-                        ' square foot. Exactly 3 sq ft matches neither test here or in the
-                        ' laminate bands, so that panel price stays 0.
+                        ' Up to 1 sq ft and up to 3 sq ft are flat prices; over 3 sq ft is per
+                        ' square foot, here and in the laminate bands.
                         If dPanelSQFT <= 1 Then
                             dPanelPrice = currentWindow.LookupPricingAttr("PanelSQFT1", "175", "-", "-", iPriceBookID)
-                        ElseIf dPanelSQFT < 3 Then
+                        ElseIf dPanelSQFT <= 3 Then
                             dPanelPrice = currentWindow.LookupPricingAttr("PanelSQFT3", "175", "-", "-", iPriceBookID)
                         ElseIf dPanelSQFT > 3 Then
                             dPanelPrice = currentWindow.LookupPricingAttr("PanelSQFT999", "175", "-", "-", iPriceBookID)
@@ -1318,7 +1317,7 @@ Partial Public Class TaldaNix_2021
                     Else
                         'If the length of either side of the panel is greater than 12 inches,
                         'use the laminate panel price
-                        If dPanelSQFT < 3 Then
+                        If dPanelSQFT <= 3 Then
                             dPanelPrice = currentWindow.LookupPricingAttr("XLamiPanelSQFT", "175", "-", "-", iPriceBookID)
                         ElseIf dPanelSQFT > 3 Then
                             dPanelPrice = currentWindow.LookupPricingAttr("XLamiPanelSQFT999", "175", "-", "-", iPriceBookID)
