@@ -449,8 +449,7 @@ Partial Public Class TaldaNix_2021
 
             End If
 
-            ' Bottom lookups key on sashFunctionality, which holds the series name only after
-            ' the non-kit block above has run. Otherwise it is still "-".
+            ' Bottom lookups key on sashFunctionality, which holds the series name.
             If oBottomSashSize <> "Oversized" Then
 
                 If ZA = "Traditional" Then
@@ -493,6 +492,8 @@ Partial Public Class TaldaNix_2021
                 ' Bottom x is half of the width plus 4, plus twice the height plus 3. Example:
                 ' 30 x 36 gives 17 + 75 = 92.
                 totalLFBtm = (SashWidth2 + 4) / 2 + (SashHeight2 + SashHeight2 + 3)
+
+                sashFunctionality = sSeries
 
                 attrAddtlCtrl = "UIcharge1"
                 UIcharge1 = oCurrentWindow.LookupPricingAttr(sashFunctionality, "624", SashType, attrAddtlCtrl, iPricebookId)
