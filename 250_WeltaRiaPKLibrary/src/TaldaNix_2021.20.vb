@@ -181,7 +181,7 @@ Inherits VSAPKLibrary
                         If dAdjacentFrameWidth = 20 And (dCenterFrameWidth = 40 Or dCenterFrameWidth = 20) And (lNumberWide = 4) Then
                             bIsSmallHead = True
                         End If
-                    ElseIf dAdjacentFrameWidth <= 20 And dCenterFrameWidth <= 40 Then
+                    ElseIf dAdjacentFrameWidth <= 20 And dCenterFrameWidth <= 40 And lNumberWide <> 5 Then
                         sBowEndFrame = "N1N2"
                     ElseIf dAdjacentFrameWidth <= 20 And dCenterFrameWidth <= 60 And lNumberWide = 5 Then
                         sBowEndFrame = "N1N3"
