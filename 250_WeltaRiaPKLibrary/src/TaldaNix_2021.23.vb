@@ -384,7 +384,7 @@ Partial Public Class TaldaNix_2021
 
             '#1 XD Panel Height Charge - IOH - Custom Size - Both Panels - Operated Sash
             '#3 XD Panel Height Charge - IOH - Custom Size - One Panels - Operated Sash
-            If IsCustomHeightUnit And (isSubUnitIncludedSash And (CurveMaterial = "Wood" Or CurveMaterial = "Extruded")) _
+            If IsCustomHeightUnit And (Not IsCustomWidthUnit) And (isSubUnitIncludedSash And (CurveMaterial = "Wood" Or CurveMaterial = "Extruded")) _
               And (Not CurveSize = "Oversized") And (IsInsulatedGlasUnit) And IsExteriorDoor _
               And (Not IsCustomStileRailDoor) And (Not IsRemodbyCustomSizeForPricingException) And (Not IsSpecialRaisedPanelDoor) And (Not IsVistaLuxe) Then
 
