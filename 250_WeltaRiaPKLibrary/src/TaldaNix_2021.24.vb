@@ -524,7 +524,7 @@ Partial Public Class TaldaNix_2021
                 ElseIf sSeriesNam = "Ultra Series" Then
                     dTotalBasePrice = DataAccess.LookupPricingDim("UltraDHSashKitPrices 2017", "0", oWindow.Width, oWindow.Height, ErrorCode, BookID)
                 End If
-            ElseIf (bIsDoubleHung Or bIsSingleHung) And (Not (sModelName = "Old World Classic") And Not (sModelName = "Magnum") And Not (sModelName = "Majesta") And Not bIsCustomHeightUnit And Not dSashSplit = 0.5) Then
+            ElseIf (bIsDoubleHung Or bIsSingleHung) And (Not (sModelName = "Old World Classic") And Not (sModelName = "Magnum") And Not (sModelName = "Majesta") And bIsCustomSizeUnit = False And Not dSashSplit = 0.5) Then
                 dTotalBasePrice = DataAccess.LookupPricingAttr("DH Cottage Style Base Charge - book sizes 2017", "0", sSeriesID, sBasePriceSeries, BookID)
 
             ElseIf (bIsDoubleHung Or bIsSingleHung) And (Not (sModelName = "Old World Classic") And Not (sModelName = "Magnum") And Not (sModelName = "Majesta") And bIsCustomSizeUnit = True And Not dSashSplit = 0.5) Then
@@ -1305,7 +1305,7 @@ Partial Public Class TaldaNix_2021
             Else
                 dSqFtCharge = DataAccess.LookupPricingAttr("TiltTurn SF Charge SGL 2017", "0", sGrilleType, "", BookID)
             End If
-            dSqFtCharge = dSqFtCharge * dWindowSqrFt
+            dSqFtCharge = dSqFtCharge * dSqFt
             dTotalBasePrice = dTotalBasePrice + dSqFtCharge
 
             ' Finished-frame units add a subsill charge per foot of box width.
