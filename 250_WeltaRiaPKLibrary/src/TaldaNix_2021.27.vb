@@ -492,9 +492,9 @@ Partial Public Class [TaldaNix_2021]
                 fFrameLFT = oSU.LookupPricingAttr(InteriorFrameFinish, "1665", "-", "-", nPriceBookID)
                 fFrmSqFt = oSU.LookupPricingAttr(sLOOKUPTYPE + " FrameHJ - Interior", "1666", "-", "-", nPriceBookID)
                 fFrameSFT = oSU.LookupPricingAttr(sLOOKUPTYPE + " FrameS - Interior", "1666", "-", "-", nPriceBookID)
-                ' The door interior frame is priced over the frame perimeter plus the width run,
-                ' using the FrameS factor.
-                fFinMatPrice = fFinMatPrice + (FRAMEPerimeterLFT + SRFrmPerimLFT) * fFrameSFT * fFrameLFT * fFinMat
+                ' The door interior frame is priced over the frame perimeter with the FrameHJ factor,
+                ' plus the width run with the FrameS factor.
+                fFinMatPrice = fFinMatPrice + (FRAMEPerimeterLFT * fFrmSqFt + SRFrmPerimLFT * fFrameSFT) * fFrameLFT * fFinMat
             End If
         End If
 
