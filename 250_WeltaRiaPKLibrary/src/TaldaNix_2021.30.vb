@@ -630,7 +630,7 @@ Partial Public Class TaldaNix_2021
             For Each wUnit In oGlassSubUnits
                 If wUnit.glass.Count <> 0 Then
                     If Not wUnit.glass(0) Is Nothing Then
-                        sngCurrentCostPPVertical = CSSharedFunctions.CustomValue("CalculateGlassBaseCost", ocommon, wUnit)
+                        sngCurrentCostPPVertical += CSSharedFunctions.CustomValue("CalculateGlassBaseCost", ocommon, wUnit)
                     End If
                 End If
             Next wUnit
