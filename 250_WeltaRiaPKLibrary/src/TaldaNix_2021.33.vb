@@ -348,7 +348,7 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
         'do this up here or we will add twice
         If LooseFrame Or PanelStyle.Contains("Custom") Then
             If Not UseNewXDFrame Then
-                If Hinging = "Sdlt" Then
+                If Hinging = "SDLT" Then
                     fbrDoorExtrudedFramePrice = DataAccess.LookupPricingAttr("XD Fiberglass Door Frame Only - Sdlt", "0", LookupPricing, "", PriceBookID)  ' adding Financial impact 
                 Else
                     If ATwoWideDoor Then
@@ -369,7 +369,7 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
 
         If LooseSash And Not PanelStyle.Contains("Custom") Then
             If Not UseNewXDFrame Then
-                If Hinging = "Sdlt" Then
+                If Hinging = "SDLT" Then
                     fbrDoorPanelFramePrice = DataAccess.LookupPricingAttr("XD Fiberglass Door Panel Only Deduct - Sdlt", "0", LookupPricing, "", PriceBookID)  ' adding Financial impact 
                 Else
                     If ATwoWideDoor Then
