@@ -280,8 +280,8 @@ Partial Public Class TaldaNix_2021
             End If
 
             ' The center panel is sized from the second glass with the same allowances. This runs
-            ' for every nominal size, not only oversized. With no glass the area stays 0.
-            If lstGlasses.Count > 0 Then
+            ' for every nominal size, not only oversized. With no second glass the area is not recalculated.
+            If lstGlasses.Count > 1 Then
                 GlassPanelWidth = lstGlasses.Item(1).Width
                 GlassPanelHeight = lstGlasses.Item(1).Height
                 If IsRegularStiles = True Or strExtraWidth = "Yes" Then
