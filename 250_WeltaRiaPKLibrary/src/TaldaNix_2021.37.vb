@@ -224,13 +224,13 @@ Partial Public Class TaldaNix_2021
       End If
       If UBound(vSubValues) > 1 Then
         sSFH = vSubValues(1)
-        If sSFH = "0" Then
+        If sSFH = "0" AndAlso UBound(vSubValues) >= 3 Then
           sSFH = vSubValues(3)
         End If
       End If
       If UBound(vSubValues) >= 2 Then
         sMulled = vSubValues(2)
-        If sMulled = "0" Then
+        If sMulled = "0" AndAlso UBound(vSubValues) >= 4 Then
           sMulled = vSubValues(4)
         End If
       End If
@@ -509,6 +509,7 @@ Partial Public Class TaldaNix_2021
     ' above is replaced entirely by the Forgent price.
     If bIsComponentPartsWoodPartForgent Or (bIsStandardCompParts And bIsGlazingBeadKit And sSeriesName.Contains("Forgent")) Then
 
+      Dim sForgentPart As String = sPart
       'check for forgent messaging
       sPart = "Forgent Cost Mulitplier1"
       sLookupArg3 = "-"
@@ -572,6 +573,7 @@ Partial Public Class TaldaNix_2021
       End If
 
       nCompPartPrice = nForgentPrice
+      sPart = sForgentPart
 
     End If
 
