@@ -470,7 +470,7 @@ Partial Public Class TaldaNix_2021
             ' Glass stops are looked up only when neither casing type applies. Otherwise the
             ' price stays 0.
             If (Not blnCompPartExtCasing) And (Not blnCompPartIntCasing) Then
-                dblGlassStopPrice = oWindow.LookupPricingAttr(CStr(vComponentParts), "576", sPart3, CStr(vZone), iPriceBookID) 'Lookup Glass Stop price
+                dblGlassStopPrice = oWindow.LookupPricingAttr(CStr(vComponentParts), "576", sPart4, CStr(vZone), iPriceBookID) 'Lookup Glass Stop price
             End If
             'Glass stop height
             If dblExtCasingHt <> 0 Then dblGlassStopPrice = dblGlassStopPrice * dblExtCasingHt
