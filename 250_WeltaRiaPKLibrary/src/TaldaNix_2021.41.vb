@@ -225,6 +225,11 @@ Partial Public Class TaldaNix_2021
             If bIsSlidingDoor Then companyStandards = "GA"
 
             If bIsGAVPSlidingDoor = False And bIsCasementProduct = False Then
+                If sIsComplete = "Complete Set" Then
+                    componentPartLengths = NextLargestBSPerFt
+                Else
+                    componentPartLengths = componentPartLength1
+                End If
                 componentPartPrice = DataAccess.LookupPricingDim(companyStandards, "75", diffSize, 0, pricingCode, nPricingBookID)
                 componentPartLimitCheck = componentPartLengths * componentPartPrice
             ElseIf bIsGAVPSlidingDoor Then
@@ -325,7 +330,7 @@ Partial Public Class TaldaNix_2021
                         End If
                         componentPartLimitCheck = componentPartPrice + (componentPartLengths * answer)
                     ElseIf bMultiWideCasementPricing = False Then
-                        If sIsComplete = "Component Part Kit" Then
+                        If sIsComplete = "Complete Set" Then
                             componentPartLengths = pdfBoxSizePerFt
                         Else
                             componentPartLengths = componentPartLength1
