@@ -508,14 +508,14 @@ Partial Public Class TaldaNix_2021
                                 dComponentPartsPrice = DataAccess.LookupPricingDim(strSpecTypeYesNo, "27", dFlatCasingWidth, 0, ePricingReturnCode, iPriceBookID)
                                 dComponentPartsPrice = oWindow.LookupPricingAttr(strSpecTypeComponentParts, "192", "-", "-", iPriceBookID)
                             ElseIf strSpecTypeComponentParts = "Oak" Then
-                                dCasingSpecies3Price = DataAccess.LookupPricingDim(strSpecTypeYesNo, "28", dFlatCasingWidth, 0, ePricingReturnCode, iPriceBookID)
+                                dComponentPartsPrice = DataAccess.LookupPricingDim(strSpecTypeYesNo, "28", dFlatCasingWidth, 0, ePricingReturnCode, iPriceBookID)
                             End If
                         End If
 
                     ElseIf strPartSill = "Exterior Casing" And Not (strCompCasingWidth.Contains("SILL NOSING") Or strCompCasingWidth.Contains("SILL NSG")) Then
                         ' Profiles containing these codes are mapped to a standard width key for
                         ' table 191. All other profiles use table 190.
-                        If Not strCompCasingWidth.Contains("2825") And Not strCompCasingWidth.Contains("2826") And Not strCompCasingWidth.Contains("2831") And Not strCompCasingWidth.Contains("2832") Then
+                        If Not strCompCasingWidth.Contains("2825") And Not strCompCasingWidth.Contains("2826") And Not strCompCasingWidth.Contains("2831") And Not strCompCasingWidth.Contains("2832") And Not strCompCasingWidth.Contains("2821") Then
                             strPartWidth = "-"
                             strPartWidth2 = "-"
                             'ComponentPartSpeciesUpcharge
@@ -542,7 +542,20 @@ Partial Public Class TaldaNix_2021
                             ' factor − price, with the factor from dim table 2 keyed by the band
                             ' letter. For example, 20.00 with a factor of 1.2 adds 4.00.
                             If (dProfileThicknessDim > 1.0625) Or (dFlatCasingThickness > 1.0625) Then
-                                dCasingQty_9 = dCasingPrice_9 * oCommon.LookupPricingDim(strProfileThickness, "2", dProfileThicknessDim, 0, ePricingReturnCode, iPriceBookID) - dCasingPrice_9
+                                Dim dThicknessDim As Single = dProfileThicknessDim
+                                Dim strThicknessBand As String = strProfileThickness
+                                If dProfileThicknessDim <= 0 And strBrickMouldWidth = "Special Width Flat Casing" Then
+                                    dThicknessDim = dFlatCasingThickness
+                                    strThicknessBand = ""
+                                    If dThicknessDim <= 1.25 Then
+                                        strThicknessBand = "A"
+                                    ElseIf dThicknessDim <= 1.75 Then
+                                        strThicknessBand = "B"
+                                    ElseIf dThicknessDim <= 2 Then
+                                        strThicknessBand = "C"
+                                    End If
+                                End If
+                                dCasingQty_9 = dCasingPrice_9 * oCommon.LookupPricingDim(strThicknessBand, "2", dThicknessDim, 0, ePricingReturnCode, iPriceBookID) - dCasingPrice_9
                             End If
                         End If
                     End If
