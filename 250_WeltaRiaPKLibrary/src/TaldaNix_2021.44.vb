@@ -107,9 +107,9 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
             bNCPNotLessThanStd = False
         End If
 
-        ' Only the first matching flag sets the price, so a part flagged as both frame
-        ' component and casing takes the frame-component price.
-        If bNCPFrameComponents Then
+        ' Only the first matching flag sets the price, so a part flagged as both casing
+        ' and frame component takes the casing price.
+        If bNCPStopsOperatorCover Then
 
             fNCPComponentPrice = CustomValue("ReturnComponentPartsNonVinylPrice", oCommon, oWindow)
 
@@ -427,7 +427,7 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
         fWeatherstripGasketInInches = 0
 
         ' Only Latitude Series vinyl gets a length here. Any other vinyl series keeps 0, so
-        ' with a quantity of 1 or more its price is the minimum charge alone. Casement, awning
+        ' a complete set with a quantity of 1 or more is priced at the minimum charge alone. Casement, awning
         ' and doors take the full perimeter: 36 x 48 gives (36 + 48) * 2 / 12 = 14 ft. Hung
         ' units take two widths and one height (36 x 48 gives 10 ft), and sliders take two
         ' heights and one width.
@@ -613,9 +613,8 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
 
         If bSashVinyl = True Then
 
-            ' Vinyl pricing always uses the Latitude length worked out above, whatever piece
-            ' was chosen. Non-vinyl uses the lineal feet worked out per piece.
-            fFinalPrice = fWeatherstripGasketInInches * fWeatherstripMultiplier
+            ' Vinyl pricing uses the lineal feet worked out per piece, as non-vinyl does.
+            fFinalPrice = fWeatherstripLinealFeet * fWeatherstripMultiplier
 
         ElseIf bSashVinyl = False Then
 
