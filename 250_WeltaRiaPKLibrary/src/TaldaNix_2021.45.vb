@@ -326,7 +326,7 @@ Partial Public Class TaldaNix_2021
                     ElseIf (BeadNeed_Piece_Str = "Left") Or (BeadNeed_Piece_Str = "Right") Then
                         BeadNeeded = RoughOpeningHeight / 12
                     ElseIf (BeadNeed_Piece_Str = "Top") Or (BeadNeed_Piece_Str = "Bottom") Then
-                        BeadNeeded = RoughOpeningWidth / 2 / 12
+                        BeadNeeded = RoughOpeningWidth / 4 / 12
                     End If
                 ElseIf (BeadType_Str = "Bead for Center Left Panel") Or (BeadType_Str = "Bead for Center Right Panel") Then
                     If BeadNeed_Piece_Str = "Complete Set" Then
@@ -400,13 +400,13 @@ Partial Public Class TaldaNix_2021
                 BasePrice2 = oWindow.LookupPricingAttr(DividerNotchSize_Str, "529", "-", "-", BookId)  'MLStep
 
                 If BeadNeed_Piece_Str = "Complete Set" And BeadType_Str = "Bead for All" Then
-                    BeadPrice = GliderHeight / 2 + RoughOpeningWidth / 12 * BasePrice1 'MLStep
+                    BeadPrice = (GliderHeight / 2 + RoughOpeningWidth / 12) * BasePrice1 'MLStep
                     BeadPrice = BeadPrice + (GliderHeight / 2 + RoughOpeningWidth / 12) * BasePrice2 'MLStep
 
                     BeadPrice = Round(BeadPrice, 0.05, RoundDirection.Nearest)
 
-                ElseIf (Qty_Str = "Complete Set") And (BeadType_Str = "Bead for Bottom Sash") Then
-                    BeadPrice = Round(RoughOpeningWidth / 12 * BasePrice1 + (RoughOpeningWidth + RoughOpeningHeight / 2 * 2 / 12) * BasePrice2, 0.05, RoundDirection.Nearest) 'MLStep
+                ElseIf (BeadNeed_Piece_Str = "Complete Set") And (BeadType_Str = "Bead for Bottom Sash") Then
+                    BeadPrice = Round(RoughOpeningWidth / 12 * BasePrice1 + ((RoughOpeningWidth + RoughOpeningHeight / 2 * 2) / 12) * BasePrice2, 0.05, RoundDirection.Nearest) 'MLStep
 
                 ElseIf (BeadType_Str = "Bead for Bottom Sash") And (BeadNeed_Piece_Str = "Bottom") Then
                     ' The bottom piece of the bottom sash uses rate 527, and its top piece uses
@@ -422,7 +422,7 @@ Partial Public Class TaldaNix_2021
                 ElseIf (BeadType_Str = "Bead for Top Sash") And ((BeadNeed_Piece_Str = "Top") Or (BeadNeed_Piece_Str = "Bottom")) Then
                     BeadPrice = GliderWidthMiltion * BasePrice2 'MLStep
                 ElseIf (BeadNeed_Piece_Str = "Left") Or (BeadNeed_Piece_Str = "Right") Then 'updated 04-26-2011
-                    BeadPrice = RoughOpeningHeight / 2 / 12 * BasePrice2
+                    BeadPrice = BeadNeeded * BasePrice2
                 Else
                     ' Any other combination uses the length found above at rate 529.
                     BeadPrice = BeadNeeded * BasePrice2 'MLStep
@@ -451,7 +451,7 @@ Partial Public Class TaldaNix_2021
                     ElseIf BeadNeed_Piece_Str = "Left" Then
                         BeadPrice = RoughOpeningHeight / 12 * BasePrice2
                     Else
-                        BeadPrice = BeadNeeded * BeadPrice
+                        BeadPrice = BeadNeeded * BasePrice2
                     End If
                 ElseIf (BeadType_Str = "Bead for Right (Direct Set)") Then
                     ' Bead for Right (Direct Set) always prices the whole sash, one width and two
