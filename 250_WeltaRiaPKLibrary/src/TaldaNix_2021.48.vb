@@ -154,7 +154,7 @@ Partial Public Class TaldaNix_2021
                     If strWhichPiece = "Head" Or strWhichPiece = "Complete Set" Then decHead = (oWindow.Width / 12)
                     If strWhichPiece = "Left" Or strWhichPiece = "Complete Set" Then decLeft = (oWindow.Height / 12)
                     If strWhichPiece = "Right" Or strWhichPiece = "Complete Set" Then decRight = (oWindow.Height / 12)
-                    If strWhichPiece = "Sill" Or strWhichPiece = "Complete Set" Then decSill = oWindow.Width
+                    If strWhichPiece = "Sill" Or strWhichPiece = "Complete Set" Then decSill = (oWindow.Width / 12)
                     If strWhichPiece = "Complete Set" And blnComponentParts_ExtensionJambs = False Then
                         lngLength1 = decHead
                         lngLength2 = decSill
