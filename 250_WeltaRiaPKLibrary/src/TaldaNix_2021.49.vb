@@ -283,10 +283,7 @@ Private Function StandAloneComplementaryPartsPrice(ByVal oCommon As VSACommon, _
         'stand alone configured pricing using quantity
         If (bUseComponentPricingFromCost = False) Or (bUseComponentPricingFromCostTest = True And bUseComponentPricingFromCost = True) Then
             'get quantity
-            fltPartQty3 = oWindow.QuestionGroups.Item("Complementary Parts").Questions.Item("Items #3 Quantity").CurrentFloatValue
-            ' Parts 3, 4 and 10 read their quantity from questions spelled "Items #N
-            ' Quantity", and the other parts from "Item #N Quantity". The names are matched
-            ' exactly as written.
+            fltPartQty3 = oWindow.QuestionGroups.Item("Complementary Parts").Questions.Item("Item #3 Quantity").CurrentFloatValue
             If fltPartQty3 >= 1 Then
                 oPartsPrice3QTY = (oPartsPrice3 * fltPartQty3)
             End If
@@ -320,7 +317,7 @@ Private Function StandAloneComplementaryPartsPrice(ByVal oCommon As VSACommon, _
         'stand alone configured pricing using quantity
         If (bUseComponentPricingFromCost = False) Or (bUseComponentPricingFromCostTest = True And bUseComponentPricingFromCost = True) Then
             'get quantity
-            fltPartQty4 = oWindow.QuestionGroups.Item("Complementary Parts").Questions.Item("Items #4 Quantity").CurrentFloatValue
+            fltPartQty4 = oWindow.QuestionGroups.Item("Complementary Parts").Questions.Item("Item #4 Quantity").CurrentFloatValue
             If fltPartQty4 >= 1 Then
                 oPartsPrice4QTY = (oPartsPrice4 * fltPartQty4)
             End If
@@ -521,7 +518,7 @@ Private Function StandAloneComplementaryPartsPrice(ByVal oCommon As VSACommon, _
         'stand alone configured pricing using quantity
         If (bUseComponentPricingFromCost = False) Or (bUseComponentPricingFromCostTest = True And bUseComponentPricingFromCost = True) Then
             'get quantity
-            fltPartQty10 = oWindow.QuestionGroups.Item("Complementary Parts").Questions.Item("Items #10 Quantity").CurrentFloatValue
+            fltPartQty10 = oWindow.QuestionGroups.Item("Complementary Parts").Questions.Item("Item #10 Quantity").CurrentFloatValue
             If fltPartQty10 >= 1 Then
                 oPartsPrice10QTY = (oPartsPrice10 * fltPartQty10)
             End If
@@ -593,8 +590,8 @@ Private Function StandAloneComplementaryPartsPriceByCost(ByVal oCommon As VSACom
     bUseComponentPricingFromCost = CC_UseComponentPricingFromCost(oWindow)
     bUseComponentPricingFromCostTest = False
 
-    ' strReturn picks the material and quantity questions. Here parts 8 and 9 use the "Items
-    ' #N Quantity" spelling, and these names must match the configurator questions exactly.
+    ' strReturn picks the material and quantity questions. These names must match the
+    ' configurator questions exactly.
     Select Case strReturn
         Case "Part1 Price"
             strQuestionMaterial = "Item #1"
@@ -619,10 +616,10 @@ Private Function StandAloneComplementaryPartsPriceByCost(ByVal oCommon As VSACom
             strQuestionQuantity = "Item #7 Quantity"
         Case "Part8 Price"
             strQuestionMaterial = "Item #8"
-            strQuestionQuantity = "Items #8 Quantity"
+            strQuestionQuantity = "Item #8 Quantity"
         Case "Part9 Price"
             strQuestionMaterial = "Item #9"
-            strQuestionQuantity = "Items #9 Quantity"
+            strQuestionQuantity = "Item #9 Quantity"
         Case "Part10 Price"
             strQuestionMaterial = "Item #10"
             strQuestionQuantity = "Item #10 Quantity"
