@@ -537,7 +537,7 @@ Partial Public Class TaldaNix_2021
                                 dRadiusSegTransLow = DataAccess.LookupPricingAttr("Radius - DH\SH SEGMENT - non-std drop 2017", "0", sSeries_ID, "", iPricebook)
                                 dRadiusUnitAdd = dRadiusSegTransLow
                             End If
-                        ElseIf (sMajestaModel = "Magnum" Or sMajestaModel = "Majesta" Or bIsOWClassic) And Not bIsSashKit Then
+                        ElseIf (sMajestaModel = "Magnum" Or sMajestaModel = "Majesta" Or sMajestaModel = "Match Magnum Profile" Or bIsMajestaProduct Or bIsOWClassic) And Not bIsSashKit Then
                             dRadiusSegTransLow = DataAccess.LookupPricingAttr("Radius - Magnum DH SEG 2017", "0", sSashMat, "", iPricebook)
                             dRadiusUnitAdd = dRadiusSegTransLow
                         End If
