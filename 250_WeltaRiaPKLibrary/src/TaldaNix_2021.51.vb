@@ -394,7 +394,7 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
                     sngPartPriceTotal = sngTotalPrice
                     sngPricePer = sngPartPriceTotal
 
-                ElseIf strPartDimUnitAnswer.Contains("EACH") = True Or strPartDimUnitAnswer.Contains("each") = True Or strPartDimUnitAnswer.Contains("Each") = True Then
+                ElseIf strPartDimUnitAnswer.Contains("EACH") = True Or strPartDimUnitAnswer.Contains("each") = True Or strPartDimUnitAnswer.Contains("Each") = True Or strPartDimUnitAnswer.Contains("PAIR") = True Then
 
                     If strSize = "Specify in Inches" Then
                         sngPartLengthInFeet = vntPartLengthAnswer / 12
