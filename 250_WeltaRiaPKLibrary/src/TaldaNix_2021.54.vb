@@ -973,7 +973,7 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
                 If IsOctagon Or IsTrapezoid Or IsRightTriangle Or IsIsoscelesTriangle Or IsPentoid Or IsClippedCorner Or IsDoubleClippedCorner Then
                     BasePrice = UIcharge1 * (LongSide * LongSide) + UIcharge2 * LongSide + Adjustment
                 End If
-                BasePrice = BasePrice + ColorCost + GlazingBeadCost + StraightStopCost + RadiusStopCost + LaborCost
+                BasePrice = BasePrice + ColorCost + GlazingBeadCost + StraightJambCost + RadiusJambCost + StraightStopCost + RadiusStopCost + LaborCost
             End If
 
             ' Loose-part multipliers run after both the rectangle and shape branches, so they
