@@ -201,7 +201,7 @@ Partial Public Class TaldaNix_2021
         ' --------------------------------------------------------------------------
         ' Adjust Price - Screen Price
         ' --------------------------------------------------------------------------
-        If sScreenType = "Retractable Screen" Or sScreenType = "Swinging Screen" And sProductCat = "CS" Then
+        If (sScreenType = "Retractable Screen" Or sScreenType = "Swinging Screen") And sProductCat = "CS" Then
             ' The factor is looked up by screen type and multiplies base plus colour surcharge; a
             ' factor of 0 from the book makes that part of the price 0.
             dScreenFactor = oWindow.LookupPricingAttr(sScreenType, sBasePriceGlass, "-", "-", nBookID)
@@ -488,7 +488,7 @@ Partial Public Class TaldaNix_2021
                 sProductType = "CS"
                 sSeriesID = "623"
 
-            ElseIf bDBH Or bSLH Or bSingle Or bDS Or bDouble Or bTS Or bDBHBay Or bSLHBay Or bStack Then
+            ElseIf (bDBH Or bSLH Or bSingle Or bDS Or bDouble Or bTS Or bDBHBay Or bSLHBay Or bStack) And Not ((bSingle Or bDouble) And sScreenType = "Retractable Screen") Then
                 sProductType = "DH"
                 sSeriesID = "624"
             ElseIf (bSingle Or bDouble Or bTriple Or bTripDouble) And sScreenType = "Retractable Screen" Then ' Moving double slider screens to slider port code
