@@ -250,6 +250,7 @@ Partial Public Class TaldaNix_2021
                 If isRadiusHead Then
                     WrapScreenPrice = WrapScreenPrice + DataAccess.LookupPricingAttr("Screen - CS-AW Wood Wrap Radius Screen Add 2017", "0", UltraScreen, "", i_PriceBook)
                 End If
+                ScreenPrice = ScreenPrice + WrapScreenPrice
             End If
 
             ' For doors the anodized add comes from a color table or a multiplier. The multiplier
@@ -265,7 +266,7 @@ Partial Public Class TaldaNix_2021
                     ' For every product other than the door sliding and swinging screens, the
                     ' anodized add is the screen price again (100% of base). It uses ScreenPrice
                     ' before the radius or gothic add, so those adds are never doubled here.
-                    AnoScreenPrice = ScreenPrice * 2
+                    AnoScreenPrice = ScreenPrice
                 End If
                 AnoScreenPrice = Round(AnoScreenPrice, 0.1, RoundDirection.Up)
             End If
