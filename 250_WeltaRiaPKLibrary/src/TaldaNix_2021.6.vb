@@ -667,7 +667,7 @@ Partial Public Class TaldaNix_2021
                     'If no extra hardware is needed return zero no lookup required
                     'Updated for Enhancement #4355. Updated the lookup 
                     'for bays to factor in the stationary units
-                    If varVentPieces + intStatPieces >= 2 And varVentPieces > 2 Then
+                    If blnIsFirstOfMultiWideCS = True And varVentPieces + intStatPieces >= 2 And varVentPieces > 2 Then
                         sglPriceLookupVent = DataAccess.LookupPricingAttr("CSHardwareCharge Vent-Stat Non-Vinyl 2017", "0", strPriceLookup, "", Response)
                         sglExtraPrice = sglPriceLookupVent
                         'Subtract 2 support lineals
