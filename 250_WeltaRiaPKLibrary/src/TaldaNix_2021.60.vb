@@ -599,7 +599,7 @@ Partial Public Class TaldaNix_2021
 
         End If
 
-        sizeCharge = screenSizeCharge
+        sizeCharge = widthSubtotal
         Return sizeCharge
 
     End Function
