@@ -641,7 +641,7 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
                 End If
             End If
 
-        ElseIf bIsSashKit Or (bIsDoubleHung Or bIsSingleHung Or bIsDoubleHungBay Or bIsSingleHungBay) And bIsLooseSash And (bIsCombinationProducts And bIsStnSH) Then
+        ElseIf (bIsSashKit Or (bIsDoubleHung Or bIsSingleHung Or bIsDoubleHungBay Or bIsSingleHungBay) And bIsLooseSash) And (bIsCombinationProducts And bIsStnSH) Then
             dblXVal = oGlassSU.Width + oGlassSU.Height
             strSeriesCollection = "Cottage Sash::" + strModel
 
