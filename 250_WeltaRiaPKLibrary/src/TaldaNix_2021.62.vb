@@ -139,6 +139,7 @@ Partial Public Class TaldaNix_2021
                 If bTransom = True Then
                     sglA = oTopParentWindow.LookupPricingAttr(sAnodCasing, "22", sParent1Desc, sParent3Desc, iPriblockID)
                     sglQ7 = sCustomPrice * sglA
+                    sCustomPrice = sglQ7
                 End If
             End If
 
