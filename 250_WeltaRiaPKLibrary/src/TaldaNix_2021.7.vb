@@ -380,7 +380,7 @@ Partial Public Class TaldaNix_2021
             End If
 
 
-        ElseIf ((bIsCasement = True) And ofirstmultiwideCasement) Or CSSharedFunctions.CC_IsUserOnDevServer(oWindow) And CSSharedFunctions.CC_IsLastOfMultiWideCS(oWindow) _
+        ElseIf (((bIsCasement = True) And ofirstmultiwideCasement) Or (CSSharedFunctions.CC_IsUserOnDevServer(oWindow) And CSSharedFunctions.CC_IsLastOfMultiWideCS(oWindow))) _
             And fullmodel.Contains("Push Out") = False Then
             If oVents < 2 Then
                 ProcessArea = 0.0
