@@ -256,6 +256,9 @@ Partial Public Class TaldaNix_2021
                     dfinalPrice = UI * oWindow.LookupPricingAttr("UIList", "1684", "-", "1Wide", iPriceBookID)
                     dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList", "1684", "-", "1Wide", iPriceBookID)
                     dPrice = oWindow.LookupPricingAttr("Oversized", "1684", "-", "-", iPriceBookID)
+                    If (argon = "No Glass") Then
+                        dfinalLitePrice = 0
+                    End If
                     dUIPrice = (dfinalPrice + dfinalLitePrice) * dPrice
                 End If
 
@@ -634,7 +637,7 @@ Partial Public Class TaldaNix_2021
                 If (WidthList = "FORGENT-IP10") Then
                     If (oWindow.Width <= 143.5) Then
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList10", "1685", "12-0", "4Wide", iPriceBookID)
-                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "9-0", "4Wide", iPriceBookID)
+                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                     ElseIf (oWindow.Width > 143.5 Or oWindow.Height > 95.5) Then
                         dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList10", "1685", "12-0", "4Wide", iPriceBookID)
@@ -644,7 +647,7 @@ Partial Public Class TaldaNix_2021
                 If (WidthList = "FORGENT-IP15") Then
                     If (oWindow.Width <= 143.5) Then
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList15", "1685", "12-0", "4Wide", iPriceBookID)
-                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "9-0", "4Wide", iPriceBookID)
+                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                     ElseIf (oWindow.Width > 143.5 Or oWindow.Height > 95.5) Then
                         dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList15", "1685", "12-0", "4Wide", iPriceBookID)
@@ -654,7 +657,7 @@ Partial Public Class TaldaNix_2021
                 If (WidthList = "FORGENT-IP20") Then
                     If (oWindow.Width <= 143.5) Then
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList20", "1685", "12-0", "4Wide", iPriceBookID)
-                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "9-0", "4Wide", iPriceBookID)
+                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                     ElseIf (oWindow.Width > 143.5 Or oWindow.Height > 95.5) Then
                         dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList20", "1685", "12-0", "4Wide", iPriceBookID)
@@ -664,7 +667,7 @@ Partial Public Class TaldaNix_2021
                 If (WidthList = "FORGENT-IP25") Then
                     If (oWindow.Width <= 143.5) Then
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList25", "1685", "12-0", "4Wide", iPriceBookID)
-                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "9-0", "4Wide", iPriceBookID)
+                        dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                     ElseIf (oWindow.Width > 143.5 Or oWindow.Height > 95.5) Then
                         dfinalSidePrice = UI * oWindow.LookupPricingAttr("UIList", "1685", "12-0", "4Wide", iPriceBookID)
                         dfinalLitePrice = sqft * oWindow.LookupPricingAttr("SqftList25", "1685", "12-0", "4Wide", iPriceBookID)
