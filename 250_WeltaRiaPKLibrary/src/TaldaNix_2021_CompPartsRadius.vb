@@ -305,30 +305,36 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
 
 
         Dim tstSMGSoftVal As String = ""
-        ' Each matching member of the group overwrites patternFabCategory, so the last
-        ' matching window in WIDs decides the category. The shape flags are only ever set to
+        ' A matching member of the group overwrites patternFabCategory only when no member of
+        ' higher precedence has set it in this loop. The shape flags are only ever set to
         ' True here, so any single member can switch one on for the whole group.
         If SMGContainsMullFlag Then
             For Each WID In SMG.WIDs
                 If WID.Shape = WindowTypes.oval Then
                     patternFabCategory = "OV"
                     Oval = True
+                    tstSMGSoftVal = "OV"
                 ElseIf (WID.Shape = WindowTypes.QuarterHalfElliptical Or WID.Shape = WindowTypes.QuarterHalfEllipticalOpposite Or WID.Shape = WindowTypes.QuarterHalfRadius Or WID.Shape = WindowTypes.QuarterHalfRadiusOpposite) And tstSMGSoftVal <> "OV" Then
                     patternFabCategory = "EH"
                     Ellipse = True
-                ElseIf (WID.Shape = WindowTypes.OverRake Or WID.Shape = WindowTypes.OverRakeOpp) And (tstSMGSoftVal <> "OV" Or tstSMGSoftVal <> "EH") Then
+                    tstSMGSoftVal = "EH"
+                ElseIf (WID.Shape = WindowTypes.OverRake Or WID.Shape = WindowTypes.OverRakeOpp) And (tstSMGSoftVal <> "OV" And tstSMGSoftVal <> "EH") Then
                     patternFabCategory = "GT"
                     Gothic = True
-                ElseIf WID.Shape = WindowTypes.FullCircleOval And (tstSMGSoftVal <> "OV" Or tstSMGSoftVal <> "EH" Or tstSMGSoftVal <> "GT") Then
+                    tstSMGSoftVal = "GT"
+                ElseIf WID.Shape = WindowTypes.FullCircleOval And (tstSMGSoftVal <> "OV" And tstSMGSoftVal <> "EH" And tstSMGSoftVal <> "GT") Then
                     patternFabCategory = "FC"
                     FullCircleOval = True
-                ElseIf (WID.Shape = WindowTypes.circle Or WID.Shape = WindowTypes.HalfCircleBottom) And (tstSMGSoftVal <> "OV" Or tstSMGSoftVal <> "EH" Or tstSMGSoftVal <> "GT" Or tstSMGSoftVal <> "FC") Then
+                    tstSMGSoftVal = "FC"
+                ElseIf (WID.Shape = WindowTypes.circle Or WID.Shape = WindowTypes.HalfCircleBottom) And (tstSMGSoftVal <> "OV" And tstSMGSoftVal <> "EH" And tstSMGSoftVal <> "GT" And tstSMGSoftVal <> "FC") Then
                     patternFabCategory = "HC"
                     HalfRound = True
-                ElseIf (WID.Shape = WindowTypes.QuarterCircleBottomLeft Or WID.Shape = WindowTypes.QuarterCircleBottomRight) And (tstSMGSoftVal <> "OV" Or tstSMGSoftVal <> "EH" Or tstSMGSoftVal <> "GT" Or tstSMGSoftVal <> "FC" Or tstSMGSoftVal <> "HC") Then
+                    tstSMGSoftVal = "HC"
+                ElseIf (WID.Shape = WindowTypes.QuarterCircleBottomLeft Or WID.Shape = WindowTypes.QuarterCircleBottomRight) And (tstSMGSoftVal <> "OV" And tstSMGSoftVal <> "EH" And tstSMGSoftVal <> "GT" And tstSMGSoftVal <> "FC" And tstSMGSoftVal <> "HC") Then
                     patternFabCategory = "QTR"
                     QuarterRound = True
-                ElseIf (WID.Shape = WindowTypes.PentagonEqualLeft Or WID.Shape = WindowTypes.PentagonEqualRight Or WID.Shape = WindowTypes.HalfHexagonBottom Or WID.Shape = WindowTypes.HalfOctagonBottom) And (tstSMGSoftVal <> "OV" Or tstSMGSoftVal <> "EH" Or tstSMGSoftVal <> "GT" Or tstSMGSoftVal <> "FC" Or tstSMGSoftVal <> "HC" Or tstSMGSoftVal <> "QTR") Then
+                    tstSMGSoftVal = "QTR"
+                ElseIf (WID.Shape = WindowTypes.PentagonEqualLeft Or WID.Shape = WindowTypes.PentagonEqualRight Or WID.Shape = WindowTypes.HalfHexagonBottom Or WID.Shape = WindowTypes.HalfOctagonBottom) And (tstSMGSoftVal <> "OV" And tstSMGSoftVal <> "EH" And tstSMGSoftVal <> "GT" And tstSMGSoftVal <> "FC" And tstSMGSoftVal <> "HC" And tstSMGSoftVal <> "QTR") Then
                     patternFabCategory = "SEG"
                     SegmentNoLegs = True
                 End If
