@@ -563,7 +563,7 @@ Partial Public Class TaldaNix_2021
                 SashOnlyMultiplier = DataAccess.LookupPricingAttr("Sash Only Multiplier-Magnum DHS 2017", "0",
                                                     SashOnlyProdMfgAnswer, "", Pricelist)
                 'apply multiplier
-                Price = Price / SashOnlyMultiplier
+                Price = Price * SashOnlyMultiplier
                 IsSashOnlyPricing = True
 
             ElseIf IsOWClassic = True Then
