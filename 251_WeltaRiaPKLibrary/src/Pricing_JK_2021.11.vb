@@ -607,7 +607,7 @@ Partial Public Class Pricing_JK_2021
         bIsExteriorDoor = False
 
         For Each oWid As WeltaRia.AWindow In holdSMG.WIDs
-            If CSSharedFunctions.CC_IsExteriorDoor(oWindow) = True Then
+            If CSSharedFunctions.CC_IsExteriorDoor(oWid) = True Then
                 bIsExteriorDoor = True
             End If
         Next
