@@ -576,7 +576,7 @@ Partial Public Class Pricing_JK_2021
             If sSeriesDesc = "Wood" And sClad = "Yes" Then
                 sSizeDesc = "Classic"
             End If
-            sSize = sSeriesDesc & "-" & sAngleOfDeflection
+            sSize = sSizeDesc & "-" & sAngleOfDeflection
             sRoughOpening = DataAccess.LookupDimAttr(sSize, "8", dSMGOverallBSWidth, dROHeight, rc)
         End If
         If bIsCasementBow Then
@@ -987,7 +987,7 @@ Partial Public Class Pricing_JK_2021
                 ' of this branch.
                 If dBrickMold >= 5.25 And dBrickMold <= 7.5625 And sRoughOpening = "Non-Oversized" And Not (sHopener = "Walk Out") Then
                     dExtJmbPrice = DataAccess.LookupPricingDim(sSize, "19", dSMGOverallBSWidth, dROHeight, rc, iPriceBookID)
-                ElseIf dBrickMold > 7.5625 And sRoughOpening = "Non-Oversized" Or sRoughOpening = "Oversized" And Not (sHopener = "Walk Out") Then
+                ElseIf (dBrickMold > 7.5625 And sRoughOpening = "Non-Oversized" Or sRoughOpening = "Oversized") And Not (sHopener = "Walk Out") Then
                     ' Four-side rough opening in feet, adding 3 1/4 to the width and taking 1/2
                     ' off the height. For 96 wide and 60 high: (96 + 3.25 + 59.5) x 2 / 12 =
                     ' 26.458. This overwrites the value fetched at 494, so later blocks in this
@@ -1000,9 +1000,9 @@ Partial Public Class Pricing_JK_2021
                     dRate = DataAccess.LookupPricingDim(sScale, "9", dBrickMold, 0, rc, iPriceBookID)
                     dExtJmbPrice = dSMGOverallBoxSizePerFt * dRate
                     dExtJmbPrice = MathHelpers.Round(dExtJmbPrice, 0.05, GeneralMath.RoundDirection.Up)
-                    If sHopener = "No Head Board, No Seat Board" Then
-                        dExtJmbPrice /= 2
-                    End If
+                End If
+                If sHopener = "No Head Board, No Seat Board" Then
+                    dExtJmbPrice /= 2
                 End If
             End If
 
@@ -1121,9 +1121,9 @@ Partial Public Class Pricing_JK_2021
                     dRate = DataAccess.LookupPricingDim(sScale, "9", dBrickMold, 0, rc, iPriceBookID)
                     dExtJmbPrice = dSMGOverallBoxSizePerFt * dRate
                     dExtJmbPrice = MathHelpers.Round(dExtJmbPrice, 0.1, GeneralMath.RoundDirection.Up)
-                    If sHopener = "No Head Board, No Seat Board" Then
-                        dExtJmbPrice /= 2
-                    End If
+                End If
+                If sHopener = "No Head Board, No Seat Board" Then
+                    dExtJmbPrice /= 2
                 End If
             End If
 
@@ -1472,6 +1472,7 @@ Partial Public Class Pricing_JK_2021
                 ' opening; the rest use the overall box size.
                 If Not bIsDoubleSingleHungStudio And Not bIsDoubleSingleHungTransom And bIsDHProduct Then
                     dExtJmbPrice = dRate + dSMGOverallRoughOpeningPerFt * dRate2
+                    dExtJmbPrice = MathHelpers.Round(dExtJmbPrice, 1, GeneralMath.RoundDirection.Up)
                 Else
                     dExtJmbPrice = dRate + dSMGOverallBoxSizePerFt * dRate2
                     If Not bIsDoubleSingleHungStudio And Not bIsDoubleSingleHungTransom And bIsDHProduct Then
@@ -1547,6 +1548,7 @@ Partial Public Class Pricing_JK_2021
                     dExtJmbPrice = MathHelpers.Round(dExtJmbPrice, 0.05, GeneralMath.RoundDirection.Up)
                 End If
             ElseIf Not bIsRectangle And Not bIsGeometric And bIsTransomProduct And (Not bIsStandardRoundTop Or bIsFullCircleOval) And (sFrameType = "OGEE Direct Set" Or sFrameType = "Beveled Direct Set") And dBrickMold >= 2.75 Then
+                dRate = DataAccess.LookupPricingAttr("Ext Jambs - Radius Base Charge Non-Vinyl 2017", "0", sScale, "", iPriceBookID)
                 dRate2 = DataAccess.LookupPricingDim(sScale, "56", dBrickMold, 0, rc, iPriceBookID)
                 dExtJmbPrice = dRate + (oWindow.Width + oWindow.Height) * 2 / 12 * dRate2
                 If bISCASEMENT And Not bIsOversized Then
@@ -1694,7 +1696,7 @@ Partial Public Class Pricing_JK_2021
                                 ' without legs counts the width alone.
                                 dRunningLengthPerFt = (dSMGOverallROWidth + dSMGOverallROHeight * 2) / 12
                             ElseIf sShapeCode = "B" Or sShapeCode = "D" Then
-                                dRunningLengthPerFt /= 12
+                                ' Eyebrows keep the full running length.
                             ElseIf sShapeCode = "C" Or sShapeCode = "C2" Then
                                 dRunningLengthPerFt = (dSMGOverallROWidth + dSMGOverallROHeight) / 12
                             ElseIf sShapeCode = "J2" Then
@@ -1825,7 +1827,7 @@ Partial Public Class Pricing_JK_2021
                     If sShapeCode = "A" Or sShapeCode = "A2" Or sShapeCode = "H" Or sShapeCode = "I" Or sShapeCode = "I2" Or sShapeCode = "J" Then
                         dMullRunningLengthPerFt = (dSMGMullBoxWidth + 0.5 + (dSMGMullBoxHeight + 0.5) * 2) / 12
                     ElseIf sShapeCode = "B" Or sShapeCode = "D" Then
-                        dMullRunningLengthPerFt /= 12
+                        ' Eyebrows keep the full running length.
                     ElseIf sShapeCode = "C" Or sShapeCode = "C2" Then
                         dMullRunningLengthPerFt = (dSMGMullBoxWidth + 0.5 + (dSMGMullBoxHeight + 0.5)) / 12
                     ElseIf sShapeCode = "J2" Then
