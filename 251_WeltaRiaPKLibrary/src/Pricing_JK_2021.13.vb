@@ -282,7 +282,7 @@ Partial Public Class Pricing_JK_2021 : Inherits VSAPKLibrary
         mIsDoor = False
 
         For Each oWID In mSMG.WIDs
-            If (CC_IsDoor(oWindow)) Then mIsDoor = True
+            If (CC_IsDoor(oWID)) Then mIsDoor = True
         Next
 
         mmullwidth = 0
