@@ -644,8 +644,10 @@ Partial Public Class Pricing_JK_2021
 
         '*****MANTEL WIDTH SIZE 1 OR 2 PANEL
         fWidth = 1.0#
-        If Not oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide") Is Nothing Then
-            fWidth = oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
+        If Not oWindow.ParentWindowset Is Nothing Then
+            If Not oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide") Is Nothing Then
+                fWidth = oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
+            End If
         End If
 
         If sOperation = "Outswing" Then
