@@ -294,6 +294,9 @@ Partial Public Class Pricing_JK_2021
             Multiplier = 0
 
             SeparationList = Split(GlassSize, " x ", 2)
+            If UBound(SeparationList) < 1 Then
+                Return Nothing
+            End If
 
             ' Only the width part can carry a glass line prefix. Each prefix is removed so that
             ' Frac2Num gets just the dimension text.
