@@ -391,7 +391,7 @@ Partial Public Class Pricing_JK_2021
                 sSashSplit = oMainWindow.Dimensions("Sash Split").CurrentAnswer.DisplayName
             End If
 
-            If nWidth = 20 Or nWidth = 24 Or nWidth = 28 Or nWidth = 32 Or nWidth = 36 Or nWidth = 40 Or nWidth = 44 And Not sSashSplit = "Custom" Then
+            If (nWidth = 20 Or nWidth = 24 Or nWidth = 28 Or nWidth = 32 Or nWidth = 36 Or nWidth = 40 Or nWidth = 44) And Not sSashSplit = "Custom" Then
                 bWindow11Feet6Inch = True
             End If
             If nHeight = 34 Or nHeight = 38 Or nHeight = 46 Or nHeight = 50 Or nHeight = 54 Or nHeight = 58 Or nHeight = 62 Or nHeight = 66 Or nHeight = 70 Or nHeight = 74 Or nHeight = 78 Then
@@ -1606,7 +1606,7 @@ Partial Public Class Pricing_JK_2021
                     ' The glass charges are skipped for no-glass units and for Art glass.
                     If Not sGlazing = "NG" And Not sGlassType = "Art" Then
                         If Not bIsDoor Then
-                            If (sTempered = "Yes" Or sTempered = "Yes, Inside Pane Only - Fire Glass") And sGlassType = "Clear" Or Not sGlassType = "Clear" And Not sGlassType = "Custom" And Not sGlassPattern = "Pattern 62" Then
+                            If ((sTempered = "Yes" Or sTempered = "Yes, Inside Pane Only - Fire Glass") And sGlassType = "Clear" Or Not sGlassType = "Clear" And Not sGlassType = "Custom") And Not sGlassPattern = "Pattern 62" Then
                                 nTDLGlassPrice = nTotalLites * DataAccess.LookupPricingAttr(sGlassType, "300", sTempered, sGlazing, iPriceBookID)
                             End If
                             If Not sGlassPattern = "" And Not sGlassPattern = "Custom" Then
@@ -2075,7 +2075,7 @@ Partial Public Class Pricing_JK_2021
                             End If
                         End If
                     End If
-                    If sInternalSpacers = "Bronze" Or sInternalSpacers = "Mill Finish" And Not bIsNoChargeMillPDLSpacersAuthorized Then
+                    If (sInternalSpacers = "Bronze" Or sInternalSpacers = "Mill Finish") And Not bIsNoChargeMillPDLSpacersAuthorized Then
                         nPDLPrice += nTotalLites * DataAccess.LookupPricingAttr(sYes, "227", "-", "-", iPriceBookID)
                     End If
                     ' Loose and component glass pay for spacers per lite: 541 for A lites and 542
@@ -2435,9 +2435,9 @@ Partial Public Class Pricing_JK_2021
                         ' through to perimeter pricing.
                         If nWoodGrillePrice <> 0 Then
                             ' An open hub adds 387.
-                            If sHubType = "Open Hub" And Not sShapeCode = "Oval" Then
+                            If sHubType = "Open Hub" And Not sShapeCode = "OV" Then
                                 nWoodGrillePrice += DataAccess.LookupPricingAttr(sYes, "387", "-", "-", iPriceBookID)
-                            ElseIf sHubType = "Solid Hub" And sShapeCode = "Oval" Then
+                            ElseIf sHubType = "Solid Hub" And sShapeCode = "OV" Then
                                 nWoodGrillePrice += DataAccess.LookupPricingAttr(sYes, "387", "-", "-", iPriceBookID) * 2
                             End If
                             If sGrilleapp = "Wood Removable Grille" And Not sGrilleSpecies2 = "Pine" And Not sGrilleSpecies2 = "Special" Then
@@ -2501,7 +2501,7 @@ Partial Public Class Pricing_JK_2021
                             nWoodGrillePrice = oLitesTotal + nWoodGrilleFramePrice
                             oWoodGrilleMinimum = DataAccess.LookupPricingAttr(sYes, "523", "-", "-", iPriceBookID)
                             If nWoodGrillePrice < oWoodGrilleMinimum Then
-                                nWoodGrillePrice = oWoodGrilleMinimum - oLitesTotal
+                                nWoodGrilleFramePrice = oWoodGrilleMinimum - oLitesTotal
                             End If
                         End If
                         If sGrilleapp = "Wood Removable Grille" And Not sGrilleSpecies2 = "Pine" And Not sGrilleSpecies2 = "Special" Then
