@@ -135,12 +135,10 @@ Partial Public Class Pricing_JK_2021
         If bCompleteUnit Or (bLooseSash And bSUAll) Then
 
 
-            ' And binds tighter than Or, so this is true in two cases. One is a secondary pull
-            ' with the primary panel on a left pocket. The other is a primary pull with the
-            ' primary panel on a right pocket. Parentheses added here would change which units are
-            ' charged.
-            If sEdgePull_Secondary = "Yes" And ((sPocketType = "Pocket on Left - ISV" Or sPocketType = "Pocket on Both Sides") And sPrimaryPanelPosition = "L") Or
-           (sPocketType = "Pocket on Right - ISV" Or sPocketType = "Pocket on Both Sides") And sPrimaryPanelPosition = "R" And
+            ' True when both pulls are chosen and the primary panel is on a pocket side, left or
+            ' right. The parentheses make both pull tests apply to each side.
+            If sEdgePull_Secondary = "Yes" And ((sPocketType = "Pocket on Left - ISV" Or sPocketType = "Pocket on Both Sides") And sPrimaryPanelPosition = "L" Or
+           (sPocketType = "Pocket on Right - ISV" Or sPocketType = "Pocket on Both Sides") And sPrimaryPanelPosition = "R") And
            sEdgePull_Primary = "Yes" Then
 
                 sApplyEdgePull = "Yes"
