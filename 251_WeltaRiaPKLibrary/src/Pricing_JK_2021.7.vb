@@ -200,15 +200,15 @@ Partial Public Class Pricing_JK_2021
                     Price = LookupPricingAttr(DoorHandleType, "416", TempCKBOX, HardwareColor, PriceBookID)
                 End If
 
+                If DoorHandleType = "No Lock - Bore Options w/ 2 Point Flush Bolt" Or DoorHardwareItem = "No Handle - Guts Only" Or DoorHandleType = "Multi-Point Prep Apply Strikes" Or DoorHandleType = "Multi-Point Prep Apply Guts" Or DoorHandleType = "Single Prep Apply Strikes" Or DoorHandleType = "Single Point Prep Apply Guts" Or DoorHandleType = "No Lock - Bore Options w/ 2 Point Flush Bolt" Or DoorHardwareItem = "No Handle - Guts Only" Or DoorHandleType.Contains("Apply Strikes") Then
+                    Price = LookupPricingAttr(DoorHandleType, "416", TempCKBOX, HardwareColor, PriceBookID)
+                End If
+
                 ' Multiplies by the venting panel count only for non-folding units that are not
                 ' French hinged and have more than one vent. For example, 40 with 3 venting panels
                 ' gives 120.
                 If IsFoldingDoorOrWindow = False And TempCKBOX = "N" And VentNumber > 1 Then
                     Price = Price * VentNumber
-                End If
-
-                If DoorHandleType = "No Lock - Bore Options w/ 2 Point Flush Bolt" Or DoorHardwareItem = "No Handle - Guts Only" Or DoorHandleType = "Multi-Point Prep Apply Strikes" Or DoorHandleType = "Multi-Point Prep Apply Guts" Or DoorHandleType = "Single Prep Apply Strikes" Or DoorHandleType = "Single Point Prep Apply Guts" Or DoorHandleType = "No Lock - Bore Options w/ 2 Point Flush Bolt" Or DoorHardwareItem = "No Handle - Guts Only" Or DoorHandleType.Contains("Apply Strikes") Then
-                    Price = LookupPricingAttr(DoorHandleType, "416", TempCKBOX, HardwareColor, PriceBookID)
                 End If
 
                 If TempCKBOX = "Y" Then
