@@ -234,9 +234,9 @@ Partial Public Class Pricing_JK_2021
 
                 ' The special-height charge applies only to custom-height units at or under the
                 ' limit, so a unit never gets both multi-point charges.
-                If (((sOperation = "Inswing") And (tCoverHeight <= 98.71875) Or _
+                If ((((sOperation = "Inswing") And (tCoverHeight <= 98.71875) And (sSashMaterial <> "Fiberglass")) Or _
                     ((sOperation = "Outswing") And (tCoverHeight <= 98.59375) And (sSashMaterial <> "Fiberglass")) Or _
-                    ((sOperation = "Inswing") And (tCoverHeight <= 97.96875)) Or _
+                    ((sOperation = "Inswing") And (tCoverHeight <= 97.96875) And (sSashMaterial = "Fiberglass")) Or _
                     ((sOperation = "Outswing") And (tCoverHeight <= 97.78125) And (sSashMaterial = "Fiberglass"))) And _
                     bIsCustomHeightUnit) Then
 
