@@ -597,9 +597,6 @@ Do_Nothing:
                 ' the new price is rebuilt from the item cost columns below.
                 If (VinylExtrusionsPrice > 0.0 And VinylExtrusionsPrice < 999998.0) Then
                     bFoundNewPrice = True
-                    If dQuantity > 1 Then
-                        VinylExtrusionsPrice = VinylExtrusionsPrice * dQuantity
-                    End If
                     fNewPrice = VinylExtrusionsPrice
                 End If
 
