@@ -190,4 +190,37 @@ Public Class PricingTests
         Assert.True(found)
     End Sub
 
+    <Fact>
+    Public Sub AnOversizedGardenAireWithOneGlassPricesItsCenterPanelOnThatGlass()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (124, 'HK', 'Classic Series', '-', 10, NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'GA Oversized Base Charge-3 wide 2017', '0', '', 50, NULL)")
+            Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Garden Aire"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.Dimensions = New DimensionList
+            asUnit.DataAccess = DirectCast(pricing, AVSAObject).DataAccess
+            Answer(unit, "Unit", "Unit Type", "Complete Unit")
+            Answer(unit, "Unit", "Nominal Size", "Oversized")
+            Dim glass As New Window
+            DirectCast(glass, AWindow).SubUnitName = "Glass"
+            DirectCast(glass, AWindow).Width = 30
+            DirectCast(glass, AWindow).Height = 80
+            asUnit.SubUnits.Add(glass)
+            DirectCast(glass, AWindow).ParentWindow = unit
+
+            ' Each panel is 38.25 x 91.1875 in, 24.22 sq ft: at 10 a sq ft, 242.2 rounded up to 243. The
+            ' center panel, with no second glass of its own, is priced on the same glass as the outer two.
+            Dim found As Boolean
+            Assert.Equal(50 + 3 * 243.0F, CSng(pricing.CustomValue("ReturnGardenAire3WideBasePrice", New VSACommon, unit, found)), 2)
+        End Using
+    End Sub
+
 End Class
