@@ -223,4 +223,45 @@ Public Class PricingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ACasementsScreenSizeChargeByFormulaIsItsWidthSubtotalWithTheScreenAmount()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthCharge1', 0, NULL)",
+                "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthCharge2', 0, NULL)",
+                "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthCharge3', 2, NULL)",
+                "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthAdjustment1', 10, NULL)",
+                "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'Screen', 15, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0), WeltaRia.PKLibrary.TaldaNix_2021)
+            Dim unit As New Window With {.DataAccess = database.Open(), .PropertyBag = New System.Collections.Hashtable,
+                .LibraryObject = New VSALibrary With {.PropertyBag = New System.Collections.Hashtable}}
+            unit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Call Width"}, New Dimension With {.BackendName = "Call Height"}}
+            Dim windowset As New Windowset With {.Name = "Casement"}
+            windowset.Windows.Add(unit)
+            DirectCast(unit, AWindow).ParentWindowset = windowset
+            DirectCast(unit, AWindow).SeriesName = "Classic Series"
+            DirectCast(unit, AWindow).Width = 24
+            DirectCast(unit, AWindow).Height = 36
+
+            ' (24 + 36) at 2 is 120, plus the width adjustment 10 and the screen amount 15.
+            Assert.Equal(145.0F, pricing.CustomValue("ReturnNonStandardScreenSizeChargeByFormula", New VSACommon, unit), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AStandAloneWoodWrapScreenIsPricedAtItsWrapPrice()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (1784, '', 'Alder Wrap Screen', '', 42, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0), WeltaRia.PKLibrary.TaldaNix_2021)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window
+            Answer(unit, "Component Parts", "Component Product", "Alder Wrap Screen")
+
+            Assert.Equal(42.0F, pricing.CustomValue("ReturnStandAloneScreenPrice", New VSACommon, unit), 3)
+        End Using
+    End Sub
+
 End Class
