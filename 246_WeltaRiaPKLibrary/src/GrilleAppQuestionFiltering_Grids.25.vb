@@ -664,11 +664,13 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             ' below.
             Case WindowTypes.halfCircle, WindowTypes.Eyebrow
                 'half circles and eyebrows have valid lite quantities only  for specific pattern codes
-                Select Case oW.Grillepattern.GPI
-                    Case 1, 5, 25, 1301, 1305, 1325
-                    Case Else
-                        bValidLiteCountGrill = False
-                End Select
+                If Not oW.Grillepattern Is Nothing Then
+                    Select Case oW.Grillepattern.GPI
+                        Case 1, 5, 25, 1301, 1305, 1325
+                        Case Else
+                            bValidLiteCountGrill = False
+                    End Select
+                End If
         End Select
 
 
