@@ -327,6 +327,17 @@ Public Class QuestionFilteringTests
     End Sub
 
     <Fact>
+    Public Sub TheGridFilterCountsNoLitesOnAHalfCircleWithoutAGrillePattern()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1008", "GrilleAppQuestionFiltering_Grids", 0), WeltaRia.PKLibrary.GrilleAppQuestionFiltering_Grids)
+        Dim unit As New Window With {.Width = 30, .Height = 15, .WindowType = WindowTypes.halfCircle}
+        Dim total, rectangles, shapes As Integer
+
+        filter.GetABLiteCountInformation(unit, total, rectangles, shapes)
+
+        Assert.Equal({0, 0, 0}, {total, rectangles, shapes})
+    End Sub
+
+    <Fact>
     Public Sub TheUnitFilterGivesTheGroupsOtherUnitsTheFirstUnitsFrameThickness()
         Using database As New LocalDatabase()
             Dim group As New WindowGroup
