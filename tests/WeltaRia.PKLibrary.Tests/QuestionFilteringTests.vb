@@ -536,4 +536,22 @@ Public Class QuestionFilteringTests
         Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
     End Sub
 
+    <Fact>
+    Public Sub ADealerSeesTheApproverOfACustomStileOnASlidingDoorWithoutGlassSubUnits()
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.ParentWindowset = New Windowset With {.Name = "Sliding Patio Door"}
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+        For Each question In {"Panel Style|Specify Stiles", "Custom Stile/Rail Approval|Yes"}
+            asUnit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = question.Split("|"c)(0), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = question.Split("|"c)(1)}})
+        Next
+        Dim approvedBy As New Question With {.BackendName = "Custom Stile/Rail Approved By"}
+        Dim stileRail As Object() = {unit, asUnit.QuestionGroups("Unit").Questions("Custom Stile/Rail Approval"), approvedBy, New Question, New Question, New Question, New Question, New Question, New Question}
+
+        ' A unit with no glass sub-unit to read rails from, its panel style specified: the approver shows, locked.
+        filter.GetType().GetMethod("FilterCustomStileRailApproval", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, stileRail)
+        Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
+    End Sub
+
 End Class
