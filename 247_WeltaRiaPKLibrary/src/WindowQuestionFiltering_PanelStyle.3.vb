@@ -235,8 +235,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                                         If Not pr Is Nothing Then pr.Stop()
                                     End If
                                     ' This runs even when the answer was already current, and it
-                                    ' gets the same Dimension as new and old, so a revert in the
-                                    ' location branch leaves the value as it is.
+                                    ' gets the same Dimension as new and old.
                                     Call BeforeWindowDimensionChangeLogic_SnR(lDimension, lDimension, oW)
                                 End If
 
@@ -389,9 +388,9 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                                 ' height; for example 30 - 4 - 0.25 - 2 = 23.75.
                                 SourceWindow.TrackDimensionChange(irDim, NewDimension.Value - railaw.Height - GetStile_And_RailGlazingBeadDetailOffset(parentr) - SourceWindow.Height)
                                 ' If the tracked change did not land on the computed value, the
-                                ' location goes back to its old value so the two stay consistent.
+                                ' location is worked back from the centerline so the two stay consistent.
                                 If Not CommonConstants.SinglesAreEqual(irDim.Value, NewDimension.Value - railaw.Height - GetStile_And_RailGlazingBeadDetailOffset(parentr) - SourceWindow.Height) Then
-                                    NewDimension.Value = OldDimension.Value
+                                    NewDimension.Value = irDim.Value + railaw.Height + GetStile_And_RailGlazingBeadDetailOffset(parentr) + SourceWindow.Height
                                 End If
                             End If
                         End If
