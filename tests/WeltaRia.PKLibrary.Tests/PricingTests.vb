@@ -36,6 +36,60 @@ Public Class PricingTests
     End Sub
 
     <Fact>
+    Public Sub APrimaryEdgePullOnARightPocketsPrimaryPanelIsChargedByTheBasePriceAlone()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (0, 'Hardware - Lift-Slide Edge Pull 2017', 'Yes', '', 145.5, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window
+            Answer(unit, "Unit", "Unit Type", "Complete Unit")
+            Answer(unit, "Unit", "Pocket", "Pocket on Right - ISV")
+            Answer(unit, "Unit", "Primary Panel", "Right Panel - ISV")
+            Answer(unit, "Hardware-Accessories", "Edge Pull - Primary Panel", "Yes")
+            Answer(unit, "Hardware-Accessories", "Edge Pull - Secondary Panel", "No")
+
+            ' As on a left pocket, the base price covers the one pull and no single pull is added on top.
+            Dim found As Boolean
+            Assert.Equal(145.5F, pricing.CustomValue("ReturnLSEdgePullPriceBase", New VSACommon, unit, found))
+            Assert.Equal(0F, pricing.CustomValue("ReturnLSEdgePullPriceOne", New VSACommon, unit, found))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMantelOnADoorOutsideAWindowsetIsSizedAsOnePanelWithoutFailing()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (410, '3-0', '-', '-', 85, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window
+            DirectCast(unit, AWindow).Width = 36
+            Answer(unit, "Unit", "Operation", "Inswing")
+            Answer(unit, "Hardware-Accessories", "Mantel", "Mantel on Interior and Exterior")
+
+            ' A 36 wide single panel takes the 3-0 mantel, twice for both sides.
+            Dim found As Boolean
+            Assert.Equal(170.0F, pricing.CustomValue("ReturnMantelPrice", New VSACommon, unit, found))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASaddleFinishWithNoGlassSizeIsNotPriced()
+        Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
+        Dim unit As New Window
+        Answer(unit, "Species-Finish-Color", "Saddle Material", "Plastic")
+        Answer(unit, "Species-Finish-Color", "Exterior Sash Finish", "Stained")
+
+        ' Without a width by height there is no sash length to price the saddle on.
+        Dim found As Boolean
+        Assert.Equal(0F, pricing.CustomValue("ReturnSaddleFinishPrice", New VSACommon, unit, found))
+        Assert.True(found)
+    End Sub
+
+    <Fact>
     Public Sub ExtraVentScreensArePricedOnlyOnAMultiWidesFirstUnitSoALoneCasementHasNone()
         Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0)
         Dim unit As New Window
