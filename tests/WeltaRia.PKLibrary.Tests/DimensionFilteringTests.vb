@@ -117,4 +117,17 @@ Public Class DimensionFilteringTests
         Assert.Empty(visibleAnswers(unitOnly))
     End Sub
 
+    <Fact>
+    Public Sub ABayWithoutAnAngleOfDeflectionIsPassedOverForACasement()
+        Dim filtering As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1012", "WindowDimensionFiltering", 0)
+        Dim bay As New Windowset With {.Name = "Casement Bay", .ProductConfiguration = ProductConfigurations.pcWindowsetBay}
+        Dim unit As New Window
+        DirectCast(unit, AWindow).ParentWindowset = bay
+        bay.Windows.Add(unit)
+
+        filtering.GetType().GetMethod("FilterBowBayDeflection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filtering, New Object() {bay, unit})
+
+        Assert.Null(bay.Dimensions("Angle Of Deflection"))
+    End Sub
+
 End Class

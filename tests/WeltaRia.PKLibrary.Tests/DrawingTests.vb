@@ -86,6 +86,20 @@ Public Class DrawingTests
     End Sub
 
     <Fact>
+    Public Sub AnArchedOldWorldClassicDoubleHungTakesTheShapedHeadsUpperGlassOffset()
+        Using database As New LocalDatabase()
+            Dim unit = BillOfMaterialsClassTests.NewUnit(database, "Double Hung", "Heritage Series", "Model", "Old World Classic")
+            DirectCast(unit, AWindow).Shape = WindowTypes.CircleHead
+            Dim info As New DrawingInformation With {.Parameters = New ParametricParameterList}
+
+            Call New DrawingOverrideFunctions().GetGlassOffsetParameters(unit, info)
+
+            ' The shaped head's 5 13/32", not the square head's 3 9/32".
+            Assert.Equal(5.40625F, info.Parameters("Glass Upper Head Offset").FloatValue)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AShapeTakenFromAUnitReadsItsFrameHeadLengthAndAWindowSetsItsTipToTipSize()
         ' 027's GeneralShapeParametric reads the reserved dimensions by the names its updates write back.
         Dim unit As New Window
