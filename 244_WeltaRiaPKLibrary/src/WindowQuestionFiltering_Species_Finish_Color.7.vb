@@ -180,11 +180,10 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                             If CW_EJF = "" Then
                                 CW_EJF = compareAnswer
                                 ' Any backend name containing "Custom" counts. The custom text
-                                ' is taken from the CustomExtensionJambFinish question passed
-                                ' in for SourceWindow, not from the looped window.
+                                ' is taken from the source window.
                                 If compareAnswer.Contains("Custom") Then
                                     CustomExtensionJambFinish.Visible = True
-                                    CW_CEJF = CustomExtensionJambFinish.CurrentStringValue.ToString
+                                    CW_CEJF = CurrentWin.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Custom Extension Jamb Finish").CurrentStringValue.ToString
                                 End If
                             ElseIf CW_EJF <> "" Then
                                 'apply the first window's answer to this window
@@ -347,11 +346,10 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                             ' skipped without changes.
                             If CW_EJC = "" Then
                                 CW_EJC = compareAnswer
-                                ' The custom colour text comes from the question passed in for
-                                ' SourceWindow.
+                                ' The custom colour text comes from the source window.
                                 If compareAnswer.Contains("Custom") Then
                                     CustomExtensionJambColor.Visible = True
-                                    CW_CEJC = CustomExtensionJambColor.CurrentStringValue.ToString
+                                    CW_CEJC = CurrentWin.QuestionGroups.Item("Species-Finish-Color").Questions.Item("Custom Extension Jamb Color").CurrentStringValue.ToString
                                 End If
                             ElseIf CW_EJC <> "" Then
                                 'apply the first window's answer to this window
