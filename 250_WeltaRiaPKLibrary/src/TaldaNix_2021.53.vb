@@ -1392,7 +1392,7 @@ Partial Public Class TaldaNix_2021
 
             ' Tilt-turn units outside Ultra Series add three charges. First a base charge,
             ' then a per-foot charge keyed by hinging over the rough-opening perimeter on four
-            ' sides, then a square-foot charge on the box size. The totals are cleared first
+            ' sides, then a square-foot charge on the rough opening. The totals are cleared first
             ' so no earlier value carries in.
             If (bIsTiltTurn = True And strSeries <> "Ultra Series") Then
                 curPFTotal = 0
@@ -1412,7 +1412,7 @@ Partial Public Class TaldaNix_2021
                 Else
                     curSFtotal = DataAccess.LookupPricingAttr("TiltTurn SF Charge SGL 2017", "0", sPricingLookup, "", iPriceBookID)
                 End If
-                curSFtotal = curSFtotal * boxSizeSqFt
+                curSFtotal = curSFtotal * multiplier_sq_ft
                 curBasePrice = curBasePrice + curSFtotal
                 ' Finished frames also add a subsill charge per foot of box width.
                 If sFrameType = "Finished Frame" Then
