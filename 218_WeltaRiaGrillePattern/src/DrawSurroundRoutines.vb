@@ -3187,7 +3187,7 @@ Public Class DrawSurroundRoutines
             Dim LineAngle As Double = SharedLibrary.DrawingHelpers.GetAngle(LineSeg)
             Dim PointAngle As Double = SharedLibrary.DrawingHelpers.GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
 
-            If Math.Abs(LineAngle - PointAngle) < dTolerance Then
+            If Math.Abs(LineAngle - PointAngle) < dTolerance OrElse (2 * Math.PI) - Math.Abs(LineAngle - PointAngle) < dTolerance Then
                 Dim dPointDistance As Double = Math.Sqrt(((LineSeg.StartX - (Math.Round((Math.Round(LineSeg.EndX, 6)), 5))) ^ 2) + ((LineSeg.StartY - (Math.Round((Math.Round(LineSeg.EndY, 6)), 5))) ^ 2))
                 Dim nNewDistance As Double = Math.Sqrt((LineSeg.StartX - oPoint.X) ^ 2 + (LineSeg.StartY - oPoint.Y) ^ 2)
 
