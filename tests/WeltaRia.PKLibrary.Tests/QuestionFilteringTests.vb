@@ -554,4 +554,54 @@ Public Class QuestionFilteringTests
         Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
     End Sub
 
+    <Fact>
+    Public Sub ADealerSeesTheApproverOfGlassShippedLooseOnceTheShipLooseApprovalIsYes()
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1004", "WindowQuestionFiltering_Glass", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
+        asUnit.QuestionGroups("Glass").Questions.Add(New Question With {.BackendName = "Ship Glass Loose", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Yes"}})
+        ' Only internal users see the approval question; a dealer is shown its result.
+        Dim approval As New Question With {.BackendName = "Ship Glass Loose Approval", .Visible = False, .CurrentAnswer = New Answer With {.BackendName = "Yes"}}
+        asUnit.QuestionGroups("Glass").Questions.Add(approval)
+        Dim approvedBy As New Question With {.BackendName = "Ship Glass Loose Approved By"}
+
+        filter.GetType().GetMethod("FilterShipGlassLooseApproval", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, New Object() {unit, approval, approvedBy, New Question, New Question})
+        Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
+    End Sub
+
+    <Fact>
+    Public Sub TheCasingFilterFillsTheCsaS119RatingFromItsOwnPlaceInTheStoredList()
+        Using database As New LocalDatabase()
+            Dim unit = WrappedUnit(database, "Casement", "Classic Series", {"Unit|Unit Type|Complete Unit"}, {})
+            Dim performance As New QuestionGroup With {.BackendName = "Overall Performance"}
+            For Each name In {"Rating and Certification Info", "CSA A440 S1-17", "CSA A440 S1-19"}
+                performance.Questions.Add(New Question With {.BackendName = name, .QuestionType = QuestionTypes.StringQuestion})
+            Next
+            ' Positions 0 to 25 of the stored list, each holding its own index.
+            performance.Questions("Rating and Certification Info").CurrentStringValue = String.Join(",", Enumerable.Range(0, 26))
+            Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1007", "WrappingQuestionFiltering_Casing", 0)
+
+            filter.GetType().GetMethod("FilterOverallPerformance", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter,
+                New Object() {unit.ParentWrapping, WeltaRia.PKLibrary.MullHelpers.GetSMGFromWindow(unit), performance})
+
+            Assert.Equal("16", performance.Questions("CSA A440 S1-17").CurrentStringValue)
+            Assert.Equal("25", performance.Questions("CSA A440 S1-19").CurrentStringValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnImpactRatedSmallForgentPictureIsOfferedOnlyItsOwnLaminatedGlass()
+        Using database As New LocalDatabase()
+            Dim unit = WrappedUnit(database, "CS/AW Picture", "Forgent Series", {"Performance|Performance|Impact Missile D - Zone 4"}, {})
+            unit.Width = 30
+            unit.Height = 60
+            Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1004", "WindowQuestionFiltering_Glass", 0)
+            Dim visible = Function(glassType As String) CBool(filter.GetType().GetMethod("LamiTypeVisible", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, New Object() {unit, glassType}))
+
+            Assert.True(visible("Lami85"))
+            Assert.False(visible("Lami80"))
+        End Using
+    End Sub
+
 End Class
