@@ -1725,8 +1725,6 @@ Public MustInherit Class AADPGridManager
                     Dim dCurrentColumnCalcWidth As Double = Me.GetColumnCalculatedWidth(Me.ColumnDefinitions(lCurrentColumnIndex))
                     If Me.Cells(lCurrentRowIndex, lCurrentColumnIndex) IsNot Nothing Then
                         Dim oADPSearcher As New GeneralShapeParametric()
-                        ' X moves past a column only when the column is wider than 0.001,
-                        ' whether or not the cell is set.
                         If dCurrentColumnCalcWidth > 0.001 Then
                             oADPSearcher.Shape = ExtendedShapes.Rectangle
                             oADPSearcher.StartX = dCurrentX
@@ -1758,11 +1756,11 @@ Public MustInherit Class AADPGridManager
                             ' each cell with.
                             If Double.IsNaN(Me.CellWidthDeltas(lCurrentRowIndex, lCurrentColumnIndex)) Then Me.CellWidthDeltas(lCurrentRowIndex, lCurrentColumnIndex) = 1
                             If Double.IsNaN(Me.CellHeightDeltas(lCurrentRowIndex, lCurrentColumnIndex)) Then Me.CellHeightDeltas(lCurrentRowIndex, lCurrentColumnIndex) = 1
-                            dCurrentX += dCurrentColumnCalcWidth
                         End If
-                    ElseIf dCurrentColumnCalcWidth > 0.001 Then
-                        dCurrentX += dCurrentColumnCalcWidth
                     End If
+                    ' X moves past a column only when the column is wider than 0.001,
+                    ' whether or not the cell is set.
+                    If dCurrentColumnCalcWidth > 0.001 Then dCurrentX += dCurrentColumnCalcWidth
                 Next lCurrentColumnIndex
             End If
             dCurrentY += dCurrentRowCalcHeight
