@@ -431,11 +431,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Next
 
         ' Handled is True only when at least one property was synced above.
-        If (Handled) Then
-            Return True
-        Else
-            Return False
-        End If
+        Return Handled
 
     End Function
 
@@ -468,11 +464,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             End If
         Next
 
-        If (Handled) Then
-            Return True
-        Else
-            Return False
-        End If
+        Return Handled
 
 
     End Function
