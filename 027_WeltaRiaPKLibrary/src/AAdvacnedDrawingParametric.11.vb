@@ -188,7 +188,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                         If Not LoadedAssembly Is Nothing Then
                             Dim ADPClassType As Type = LoadedAssembly.GetType(ADPNode.Attributes("ClassName").Value, False, False)
                             If ADPClassType IsNot Nothing AndAlso GetType(AAdvacnedDrawingParametric).IsAssignableFrom(ADPClassType) Then
-                                returnADP = LoadedAssembly.CreateInstance(ADPNode.Attributes("ClassName").Value, False, Reflection.BindingFlags.CreateInstance, Nothing, ConstructorOptions, Nothing, Nothing)
+                                returnADP = Activator.CreateInstance(ADPClassType, Reflection.BindingFlags.CreateInstance, Nothing, ConstructorOptions, Nothing, Nothing)
                             End If
                         End If
                     End If
