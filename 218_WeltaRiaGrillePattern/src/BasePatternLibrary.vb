@@ -910,13 +910,12 @@ Public MustInherit Class BasePatternLibrary
                 ' does not survive.
                 thisGlass.Questions.Item("Pattern Limitations").SetCurrentStringValueAndAnsweredBy("", AnsweredBy.Engine)
             End If
+            ' TDL glass from the prior layout is dropped on every glass before the new layout.
+            thisGlass.TDLGlass.Clear()
         Next
 
         'Now Call the ApplyLayout for each pattern
         GrilleBars.Clear()
-        For Each thisGlass In glass
-            thisGlass.TDLGlass.Clear()
-        Next
 
         ' The pattern layout runs on the reordered list, and the order is restored afterwards.
         ApplyLayoutForPattern()
