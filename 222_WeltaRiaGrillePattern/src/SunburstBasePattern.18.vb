@@ -111,8 +111,8 @@ Partial Public MustInherit Class SunburstBasePattern
 
         If Not oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarXOffset) Is Nothing Then
             dim1 = oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarXOffset).Value
-            If Not oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarYOffset) Is Nothing Then dim2 = oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarYOffset).Value
-        ElseIf Not oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarYOffset) Is Nothing Then
+        End If
+        If Not oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarYOffset) Is Nothing Then
             dim2 = oWindow.Dimensions.FindByType(MeasurementTypes.tGlassBarYOffset).Value
         End If
 
