@@ -281,6 +281,8 @@ Partial Public Class WindowQuestionFiltering_Unit
                                 If Not compPartGroup = "" And Not compPartGroup = "-" Then
                                     If FilterComponentPartType_TableCheck(compPartGroup, _componentpartType.BackendName) Then
 
+                                        ' A window built from component parts takes window part types and no door ones.
+                                        Dim bIsWindowFromParts As Boolean = CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)
                                         Select Case _componentpartType.BackendName
                                             Case "Exterior Casing/Accessories"
                                                 bHasExteriorCasingAccessories = True
@@ -291,7 +293,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                                             Case "Hardware"
                                                 bHasHardware = True
                                             Case "Weatherstrip"
-                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasWeatherstrip = True
+                                                If Not bIsWindowFromParts Then bHasWeatherstrip = True
                                             Case "Glazing Bead"
                                                 bHasGlazingBead = True
                                             Case "Saddle Only"
@@ -313,19 +315,19 @@ Partial Public Class WindowQuestionFiltering_Unit
                                             Case "ADA Ramp Kit"
                                                 bHasADARampKit = True
                                             Case "Door Handle Sets"
-                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasDoorHandleSets = True
+                                                If Not bIsWindowFromParts Then bHasDoorHandleSets = True
                                             Case "Door Hinges"
-                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasDoorHinges = True
+                                                If Not bIsWindowFromParts Then bHasDoorHinges = True
                                             Case "Door Locking Hardware"
                                                 bHasDoorLockingHardware = True
                                             Case "Door Strikes"
-                                                If Not (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasDoorStrikes = True
+                                                If Not bIsWindowFromParts Then bHasDoorStrikes = True
                                             Case "Window Operating Hardware"
-                                                If (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasWindowOperatingHardware = True
+                                                If bIsWindowFromParts Then bHasWindowOperatingHardware = True
                                             Case "Door Weatherstrip"
                                                 bHasDoorWeatherstrip = True
                                             Case "Window Weatherstrip"
-                                                If (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then bHasWindowWeatherstrip = True
+                                                If bIsWindowFromParts Then bHasWindowWeatherstrip = True
                                             Case "Paint/Stain"
                                                 bHasPaintStain = True
                                         End Select
@@ -344,7 +346,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                                         ' matching type. A window built from component parts
                                         ' adds the window part types; flags found on other
                                         ' WIDs are kept.
-                                        If (CC_IsWindow(wid) And CC_IsComponentPartsFromUnit(wid)) Then
+                                        If bIsWindowFromParts Then
                                             bHasWindowWeatherstrip = True
                                             bHasWindowOperatingHardware = True
                                         End If
