@@ -460,8 +460,6 @@ Partial Public Class WindowQuestionFiltering_Unit
                 Size.Answers.HideAllAnswers()
                 For Each SizeAnswer As Answer In Size.Answers
                     CurrSize = SizeAnswer.BackendName
-                    For Each SizeAnswer1 As Answer In Size.Answers
-                        CurrSize = SizeAnswer.BackendName
                         'Attr3:== color::size
                         'Show all the answers that are present in the attributes table
                         strSQL = "SELECT AttrValue FROM Attributes WHERE "
@@ -542,7 +540,6 @@ Partial Public Class WindowQuestionFiltering_Unit
                                 SizeAnswer.Visible = True
                             End If
                         Next
-                    Next
                 Next
             End If
 
