@@ -230,6 +230,8 @@ Partial Public Class TaldaNix_2021
         dOverallWidth4 = 0
         dCasingQty_9 = 0
         dProfileThicknessDim = oWindow.QuestionGroups("Component Parts").Questions("Profile Thickness").CurrentFloatValue
+        ' A special width flat casing with no profile thickness takes the flat casing thickness.
+        If dProfileThicknessDim <= 0 And strBrickMouldWidth = "Special Width Flat Casing" Then dProfileThicknessDim = dFlatCasingThickness
 
         strProfileThickness = ""
 
@@ -542,20 +544,7 @@ Partial Public Class TaldaNix_2021
                             ' factor − price, with the factor from dim table 2 keyed by the band
                             ' letter. For example, 20.00 with a factor of 1.2 adds 4.00.
                             If (dProfileThicknessDim > 1.0625) Or (dFlatCasingThickness > 1.0625) Then
-                                Dim dThicknessDim As Single = dProfileThicknessDim
-                                Dim strThicknessBand As String = strProfileThickness
-                                If dProfileThicknessDim <= 0 And strBrickMouldWidth = "Special Width Flat Casing" Then
-                                    dThicknessDim = dFlatCasingThickness
-                                    strThicknessBand = ""
-                                    If dThicknessDim <= 1.25 Then
-                                        strThicknessBand = "A"
-                                    ElseIf dThicknessDim <= 1.75 Then
-                                        strThicknessBand = "B"
-                                    ElseIf dThicknessDim <= 2 Then
-                                        strThicknessBand = "C"
-                                    End If
-                                End If
-                                dCasingQty_9 = dCasingPrice_9 * oCommon.LookupPricingDim(strThicknessBand, "2", dThicknessDim, 0, ePricingReturnCode, iPriceBookID) - dCasingPrice_9
+                                dCasingQty_9 = dCasingPrice_9 * oCommon.LookupPricingDim(strProfileThickness, "2", dProfileThicknessDim, 0, ePricingReturnCode, iPriceBookID) - dCasingPrice_9
                             End If
                         End If
                     End If
