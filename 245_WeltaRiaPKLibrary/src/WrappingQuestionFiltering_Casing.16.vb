@@ -390,7 +390,6 @@ Partial Public Class WrappingQuestionFiltering_Casing
                         '// Replaces a portion of the XJB's code | "prepare for install" and "install prep" are not TRUE | "Reinforced 1/2" Mull" = SELECTED MULL OPTION
                         '// Start of Code Block A
 
-                        Dim ShallowReinforcedMull As Boolean = False
                         For Each oMull As Mull In oSMG.mulls
                             VlsaMullOptionBackendName = ""
                             If oMull.SelectedMullOption IsNot Nothing Then
@@ -405,16 +404,16 @@ Partial Public Class WrappingQuestionFiltering_Casing
                                 If WoodDepthCalc >= 7 Then
                                     ExactMixCasingFlag = True
                                 Else
-                                    ShallowReinforcedMull = True
+                                    ' A shallow reinforced mull clears the flag whatever the
+                                    ' other mulls set.
+                                    ExactMixCasingFlag = False
+                                    Exit For
                                 End If
                             Else
                                 ExactMixCasingFlag = True
                             End If
 
                         Next '// Ends the For-Each loop cycling through all mulls
-                        If ShallowReinforcedMull Then
-                            ExactMixCasingFlag = False
-                        End If
 
                         '// End of Code Block A
                         '/////////////////////////////////////////////
