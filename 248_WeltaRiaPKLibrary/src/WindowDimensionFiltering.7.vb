@@ -303,6 +303,10 @@ Partial Public Class WindowDimensionFiltering
                 bIsStandardCottage = True
             End If
 
+            ' Custom heights are never offered to a vinyl eyebrow half round or a Classic Series
+            ' exterior door.
+            Dim bCustomAllowed As Boolean = (IsKVWEyebrowHalfRound(oWindow) = False) AndAlso (CSSharedFunctions.CC_IsExteriorDoor(oWindow) = False Or oWindow.SeriesName <> "Classic Series")
+
             For Each oCurCallSizeAnswer In oTempAnswerList
                 ' ALL153 keeps only heights whose display name is exactly 2 characters. ALL157
                 ' keeps only those of exactly 5.
@@ -345,14 +349,14 @@ Partial Public Class WindowDimensionFiltering
 ' Answers skipped by the filters above still come here, so Custom heights are offered even when
 ' the table lookup is bypassed.
 CheckCustomAnswer:
-                If (oCurCallSizeAnswer.BackendName.Contains("Custom")) AndAlso (IsKVWEyebrowHalfRound(oWindow) = False) AndAlso (CSSharedFunctions.CC_IsExteriorDoor(oWindow) = False Or oWindow.SeriesName <> "Classic Series") Then
+                If (oCurCallSizeAnswer.BackendName.Contains("Custom")) AndAlso bCustomAllowed Then
                     oAL.Add(oCurCallSizeAnswer)
                 End If
             Next
 
             ' The Custom height is appended only when the windowset is not grow-size and at least
             ' one height passed.
-            If Not oWindow.ParentWindowset Is Nothing AndAlso oWindow.ParentWindowset.GrowSize = False AndAlso oAL.Count > 0 AndAlso oWinDim2.Answers("Custom") IsNot Nothing AndAlso oAL.Contains(oWinDim2.Answers("Custom")) = False AndAlso (IsKVWEyebrowHalfRound(oWindow) = False) AndAlso (CSSharedFunctions.CC_IsExteriorDoor(oWindow) = False Or oWindow.SeriesName <> "Classic Series") Then
+            If Not oWindow.ParentWindowset Is Nothing AndAlso oWindow.ParentWindowset.GrowSize = False AndAlso oAL.Count > 0 AndAlso oWinDim2.Answers("Custom") IsNot Nothing AndAlso oAL.Contains(oWinDim2.Answers("Custom")) = False AndAlso bCustomAllowed Then
                 oAL.Add(oWinDim2.Answers("Custom"))
             End If
         End If
