@@ -22,12 +22,13 @@ Partial Public Class GrilleAppQuestionFiltering_Grids : Inherits ParadigmPlus.VS
             ' 10.0.
             If RoundOutput = True Then Dist = CLng(Dist / 0.0625) * 0.0625
             Dist = Math.Round(Dist, 4)
-            If InStr(CStr(Dist), System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) > 0 Then
-                Dim Frac As String = Mid(CStr(Dist), InStr(CStr(Dist), System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) + 1)
+            Dim iDecimalPos As Integer = InStr(CStr(Dist), System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
+            If iDecimalPos > 0 Then
+                Dim Frac As String = Mid(CStr(Dist), iDecimalPos + 1)
                 If Len(Frac) > 3 Then
                     ' Cuts the text to three decimals instead of rounding, e.g. 10.0625
                     ' becomes 10.062.
-                    Dist = CSng(Mid(CStr(Dist), 1, InStr(CStr(Dist), System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) + 3))
+                    Dist = CSng(Mid(CStr(Dist), 1, iDecimalPos + 3))
                 Else
                     Dist = Math.Round(Dist, 3)
                 End If
