@@ -180,9 +180,12 @@ namespace ZALDETIA.SchedulerNET
                     }
 
                     // if file output allowed in second location..write the file again to the alternate location
-                    if ((File.Exists(fileName)) && OutputFilePath1 != OutputFilePath2 && OutputFilePath2.Trim().Length > 0
-                        && !string.Equals(Path.GetFullPath(fileName), Path.GetFullPath(MakeFileName(OutputFilePath2, scheduleName, batchNumber)), StringComparison.OrdinalIgnoreCase))
-                        File.Copy(fileName, MakeFileName(OutputFilePath2, scheduleName, batchNumber), true);
+                    if ((File.Exists(fileName)) && OutputFilePath1 != OutputFilePath2 && OutputFilePath2.Trim().Length > 0)
+                    {
+                        string secondFileName = MakeFileName(OutputFilePath2, scheduleName, batchNumber);
+                        if (!string.Equals(Path.GetFullPath(fileName), Path.GetFullPath(secondFileName), StringComparison.OrdinalIgnoreCase))
+                            File.Copy(fileName, secondFileName, true);
+                    }
                     
                 }
                 return true;
