@@ -13,11 +13,15 @@ Public Class PricingTests
         oGroup.Questions.Add(New Question With {.BackendName = questionName, .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = answerName}})
     End Sub
 
+    ''' <summary>The brand's local database with its attribute pricing tables, holding these rows.</summary>
+    Private Shared Function PricingDatabase(ByVal ParamArray rows As String()) As LocalDatabase
+        Return New LocalDatabase({"CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                                  "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)"}.Concat(rows).ToArray())
+    End Function
+
     <Fact>
     Public Sub TheLiftSlideEdgePullIsPricedFromTheAttributePricingTableOfItsPocketSide()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (0, 'Hardware - Lift-Slide Edge Pull 2017', 'Yes', '', 145.5, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
             DirectCast(pricing, AVSAObject).DataAccess = database.Open()
@@ -37,9 +41,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub APrimaryEdgePullOnARightPocketsPrimaryPanelIsChargedByTheBasePriceAlone()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (0, 'Hardware - Lift-Slide Edge Pull 2017', 'Yes', '', 145.5, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
             DirectCast(pricing, AVSAObject).DataAccess = database.Open()
@@ -59,9 +61,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub AMantelOnADoorOutsideAWindowsetIsSizedAsOnePanelWithoutFailing()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (410, '3-0', '-', '-', 85, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
             DirectCast(pricing, AVSAObject).DataAccess = database.Open()
@@ -120,9 +120,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub ANiteLatchIsPricedFromItsSliderKindsAttributePrice()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (427, 'SS', '-', '-', 38.25, NULL)",
                 "INSERT INTO AttrPricing VALUES (427, 'Non-SS', '-', '-', 52, NULL)")
             Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1017", "Pricing_MM_2021", 0)
@@ -173,9 +171,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub AnImpactGlassWithATintedLaminateTakesTheTintFactor()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (230, 'HK', '-', '-', 20, NULL)",
                 "INSERT INTO AttrPricing VALUES (578, 'Tint', '-', '-', 1.5, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1018", "Pricing_RH_2021", 0), WeltaRia.PKLibrary.Pricing_RH_2021)
@@ -202,9 +198,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub AForgentPanesGlassBasePriceTakesItsFlatHighAltitudeCharge()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (1679, 'High Altitude', '-', 'Rect', 35, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1017", "Pricing_MM_2021", 0), WeltaRia.PKLibrary.Pricing_MM_2021)
             Dim data = database.Open()
@@ -246,9 +240,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub AnOversizedGardenAireWithOneGlassPricesItsCenterPanelOnThatGlass()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (124, 'HK', 'Classic Series', '-', 10, NULL)",
                 "INSERT INTO AttrPricing VALUES (0, 'GA Oversized Base Charge-3 wide 2017', '0', '', 50, NULL)")
             Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0)
@@ -279,9 +271,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub ACasementsScreenSizeChargeByFormulaIsItsWidthSubtotalWithTheScreenAmount()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthCharge1', 0, NULL)",
                 "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthCharge2', 0, NULL)",
                 "INSERT INTO AttrPricing VALUES (629, 'Classic Series', 'Casement', 'WidthCharge3', 2, NULL)",
@@ -305,9 +295,7 @@ Public Class PricingTests
 
     <Fact>
     Public Sub AStandAloneWoodWrapScreenIsPricedAtItsWrapPrice()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database = PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (1784, '', 'Alder Wrap Screen', '', 42, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0), WeltaRia.PKLibrary.TaldaNix_2021)
             DirectCast(pricing, AVSAObject).DataAccess = database.Open()
