@@ -1,502 +1,586 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Linq;
-using System.Threading;
-using System.Windows.Forms;
-using System.Xml;
-using Ionic.Zlib;
+using System.Xml.Serialization;
+using System.Diagnostics;
+using System.Security.AccessControl;
+using System.Management;
+using System.Runtime.InteropServices;
 using ZALDETIA.AutoloaderLib;
-using ZALDETIA.AutoloaderLib.Resources;
+using ZALDETIA.AutoloaderLib.Shared;
 using ZALDETIA.Autoloader.Shared;
 
 namespace ZALDETIA.Autoloader
 {
-    /// <summary>
-    /// The Autoloader's state and run: it reads its config, checks the machine, signs in, has
-    /// AutoloaderLib compare the local files with the server's manifest (AutoloaderManifest.xml)
-    /// and downloads the files that changed. Its download helpers stand in the other pieces.
-    /// </summary>
     public partial class Autoloader
     {
-        private static readonly string AUTOLOADER_DISABLED_MESSAGE = Strings.AutoloaderDisabledMessage;
-
-        private readonly AutoloaderLib.AutoloaderLib oAutoloaderLib;
-        private clsDownloadInfo m_oDownloadInfo = new clsDownloadInfo();
-        private readonly List<string> m_alPreviousTempDirectories = new List<string>();
-        private readonly AutoloaderPerformanceDataContainer m_oAutoloaderPerformanceDataContainer = new AutoloaderPerformanceDataContainer();
-        private readonly FileStructList alFiles = new FileStructList();
-        private readonly bool m_bRunFromBaseCamp;
-        private AutoloaderStatusThreadHelper m_oALThreadHelper;
-        private string m_sCacheLock = string.Empty;
-        private string m_sAutoloaderErrorMessage;
-
-        private readonly string RootDirectory;
-        private readonly string TempDirectory;
-        private readonly string BraberenBasePath = @"\Braberen";
-        private readonly bool IsSilentMode;
-        private readonly bool RunningFromService;
-        private string UpdateServer;
-        private string ConfiguratorPath;
-        private Guid ConfiguratorID;
-        private int ConfiguratorVersion;
-        private int PKVersion;
-        private Guid UserID;
+        #region Process File chunks with or without compression
 
         /// <summary>
-        /// Arguments as BaseCamp's service passes them: user name, password, "BC" (a BaseCamp
-        /// that takes the BaseCamp parameter) or "Me", "1", then optionally
-        /// "skipuserinteractionui", "terminalserver", "--scheduledtask".
+        /// Get UpdateTable all in chunks compressed.
         /// </summary>
-        public Autoloader(string rootDirectory, string[] args)
+        /// <param name="DatabaseName"></param>
+        /// <param name="TableName"></param>
+        /// <param name="IsInternalUser"></param>
+        /// <param name="FilterRecord"></param>
+        /// <param name="Version"></param>
+        /// <returns>AutoloaderReturnCode</returns>
+        private AutoloaderReturnCode GetSqlToAccessIncrementalUpdateChunkedNZipped(AutoloaderStatusThreadHelper ThreadHelper, ref System.IO.FileStream fileStream, SqlToAccessIncrementalUpdate IncrementalUpdate, string DatabaseName, string TableName, bool IsInternalUser, Guid FilterRecord, int Version, bool startTimer, bool AllowDataCache)
         {
-            RootDirectory = rootDirectory;
-            TempDirectory = rootDirectory + @"\Temp";
-            RunningFromService = args.Length > 2;
-            m_bRunFromBaseCamp = args.Length > 2 && args[2] == "BC";
-            IsSilentMode = args.Contains("skipuserinteractionui");
-            oAutoloaderLib = new AutoloaderLib.AutoloaderLib(rootDirectory);
-            oAutoloaderLib.RunningFromService = RunningFromService;
-            if (args.Length > 1)
-            {
-                oAutoloaderLib.Username = args[0];
-                oAutoloaderLib.Password = args[1];
-            }
-        }
+            // Chunk numbers are 1-based: the loop runs from 1 up to and including totalCount, and
+            // cache file names end in the chunk number.
+            int chunkCount = 1;
+            int totalCount = 0;
+            AutoloaderReturnCode returnCode = AutoloaderReturnCode.Success;
+            bool bResult = true;
+            string sCachePath = string.Empty;
+            string sFilePrefix = string.Empty;
+            bool bWriteToDataCache = false;
+            bool bReadFromDataCache = false;
+            bool bFileExistsInCache = false;
 
-        /// <summary>
-        /// Runs the update and returns the exit code BaseCamp's service reads
-        /// (AutoLoaderCheckExistingRegistryReturnCode). Meanwhile the folder's Heartbeat is written
-        /// each minute, and deleted at the end: BaseCamp's service stops a run whose Heartbeat is missing
-        /// or ten minutes old at its checks every two minutes, and 008's CheckForBackgroundDownload
-        /// reads a fresh one as a download still running.
-        /// </summary>
-        public int Run()
-        {
-            string heartbeat = Path.Combine(RootDirectory, "Heartbeat");
-            // A beat runs under the lock and only while the run goes on: Mono's Timer.Dispose(WaitHandle) signals at once,
-            // without waiting for a beat under way, which then wrote a fresh Heartbeat after the run had ended.
-            object beat = new object();
-            bool running = true;
-            System.Threading.Timer timer = new System.Threading.Timer(state => { lock (beat) if (running) try { File.WriteAllText(heartbeat, DateTime.Now.ToString()); } catch (IOException) { } catch (UnauthorizedAccessException) { } }, null, 0, 60000);
+            string sTitle = DatabaseName + "." + TableName + " Filter: " + FilterRecord.ToString() + " Version: " + IncrementalUpdate.Version.ToString();
             try
             {
-                return RunUpdate();
-            }
-            finally
-            {
-                lock (beat)
+                // When ChunkCount is zero or less, the loop never runs, nothing is written to the
+                // stream, and the method still returns Success.
+                totalCount = IncrementalUpdate.ChunkCount;
+                this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, sTitle);
+                InitializeProgressBar(totalCount, 1, false, ThreadHelper);
+                byte[] byteArray = null;
+                if (AllowDataCache && oAutoloaderLib.DataCacheEnabled)
                 {
-                    running = false;
-                    timer.Dispose();
-                }
-                if (File.Exists(heartbeat))
-                    File.Delete(heartbeat);
-            }
-        }
+                    #region Set up CachePath & FilePrefix
+                    string sToCachePath = string.Empty;
+                    string sFromCachePath = string.Empty;
+                    // The incremental cache path ends in the Version parameter folder. The
+                    // full-table path stops at the filter record, so incremental chunks for
+                    // different versions never share a folder with full-table chunks.
+                    sCachePath = @"\Braberen\" + (string.IsNullOrEmpty(DatabaseName) ? string.Empty : DatabaseName + ".mdb\\")
+                        + (IsInternalUser ? "Internal" : "External") + "\\" + (string.IsNullOrEmpty(TableName) ? string.Empty : TableName + "\\") + FilterRecord.ToString() + "\\" + Version.ToString();
 
-        private int RunUpdate()
-        {
-            try
-            {
-                bool newConfigFile = false;
-                oAutoloaderLib.ParseConfigFile(RootDirectory, ref newConfigFile);
-            }
-            catch (Exception ex)
-            {
-                oAutoloaderLib.PostMessageToLogFile("Cannot read the configuration: " + ex.Message, "Autoloader.Run");
-                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
-            }
-            UpdateServer = oAutoloaderLib.PickBestServerForPK(null);
-            ConfiguratorID = new Guid(AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID);
-
-            // Too little disk space is a warning in the log: the update goes on.
-            string diskSpace = string.Empty;
-            oAutoloaderLib.IsEnoughDiskSpace(oAutoloaderLib.GetMachineInformation(), ref diskSpace);
-
-            if (!oAutoloaderLib.IsSessionIdValid())
-                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
-            UserID = new Guid(oAutoloaderLib.User_ID);
-            try
-            {
-                oAutoloaderLib.MachineID = oAutoloaderLib.GetMID().ToString();
-            }
-            catch (Exception ex)
-            {
-                oAutoloaderLib.PostMessageToLogFile("Cannot read the machine id from the local database (" + oAutoloaderLib.DataProviderType + " " + oAutoloaderLib.DatabaseLocation + "): " + ex.Message, "Autoloader.Run", true);
-                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
-            }
-
-            // A failure after sign-in (a service call refused, a file that can't be written) ends the
-            // run as an error in the log, as an unreachable server does.
-            try
-            {
-                int exitCode = (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
-                string errorMessages = string.Empty;
-                AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail failedSections = AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail.None;
-                if (!oAutoloaderLib.SetupManifestFiles(false, false, ref exitCode, ref errorMessages, ref failedSections))
-                    return exitCode;
-
-                XmlDocument manifest = new XmlDocument();
-                manifest.Load(Path.Combine(RootDirectory, "AutoloaderManifest.xml"));
-                if (oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.AutoloaderUpdates))
-                    return (int)AutoLoaderCheckExistingRegistryReturnCode.AutoloaderUpdateNeeded;
-                XmlElement files = (XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/Files");
-                alFiles.DownloadType = files != null && files.GetAttribute("zipped") == bool.TrueString ? DownloadType.ChunkedNZipped : DownloadType.None;
-                foreach (XmlElement file in manifest.SelectNodes("/AutoloaderManifest/Files/File[@status='open']"))
-                    alFiles.Add(new FileStruct
+                    // Files in this folder are named "<Version>.zip.<chunk>". For example, chunk 3
+                    // of version 12 is "12.zip.3".
+                    sFilePrefix = Version.ToString() + ".zip.";
+                    #endregion
+                    List<string> errorCodes = new List<string>();
+                    // GetCacheLock sets at most one of the two paths that gets used. If a
+                    // from-path comes back, this run downloads and fills the cache. If only a
+                    // to-path comes back, this run reads its chunks from the cache. The from-path
+                    // is checked first, so it wins when both are set.
+                    if (oAutoloaderLib.GetCacheLock(ThreadHelper, ref sToCachePath, ref sFromCachePath, sCachePath, sFilePrefix, totalCount, IncrementalUpdate.Version.ToString(), null, ref errorCodes))
                     {
-                        FileName = file.GetAttribute("name"),
-                        BasePath = file.GetAttribute("basepath"),
-                        FileSize = int.Parse(file.GetAttribute("filesize")),
-                        FileChunk = int.Parse(file.GetAttribute("filechunk")),
-                        Version = file.GetAttribute("version"),
-                        ZipType = (ZipTypes)int.Parse(file.GetAttribute("zip"))
-                    });
-                bool pkUpdate = oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.PK);
-                if (alFiles.Count == 0 && !pkUpdate && manifest.SelectNodes(ConfiguratorTypes).Count == 0)
-                    return (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
+                        if (!string.IsNullOrEmpty(sFromCachePath))
+                        {
+                            bWriteToDataCache = true;
+                            // The lock path is stored on the instance so the finally block can
+                            // release it however the method exits. Because it is a single field,
+                            // only one lock can be held per instance at a time.
+                            this.m_sCacheLock = sFromCachePath;
+                        }
+                        else if (!string.IsNullOrEmpty(sToCachePath))
+                        {
+                            bReadFromDataCache = true;
+                            this.m_sCacheLock = sToCachePath;
+                        }
+                    }
 
-                AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
-                m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
-                // The overall bar steps once a file (GetApplicationFiles): its range is the files' count.
-                status.SetupTotalProgressBarByDelegateOnly(0, alFiles.Count, 1);
-                // The window runs modal on its own thread (its UICreated flag), so that it paints and
-                // answers Cancel while this one downloads; the download's result closes it.
-                Thread uiThread = null;
-                if (!IsSilentMode)
-                {
-                    uiThread = new Thread(() => status.ShowDialog());
-                    uiThread.SetApartmentState(ApartmentState.STA);
-                    uiThread.Start();
-                    while (!status.UICreated && uiThread.IsAlive)
-                        Thread.Sleep(50);
-                }
-                bool updated = false;
-                try
-                {
-                    updated = GetApplicationFiles(m_oALThreadHelper, true) && AddNewConfigurators(manifest) && (!pkUpdate || GetPKData(m_oALThreadHelper))
-                        && UpdateConfigurators(manifest);
-                }
-                finally
-                {
-                    // A download that throws (a file that can't be written) closes the window as a failure too.
-                    if (uiThread == null)
-                        status.Close();
-                    else
+                    // Validation errors are logged even when the lock was not granted. The
+                    // download then goes ahead without the cache.
+                    if (errorCodes.Count > 0)
                     {
-                        if (uiThread.IsAlive)
-                            status.BeginInvoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
-                        uiThread.Join();
+                        LogCacheValidationErrors(errorCodes, null, null);
                     }
                 }
-                return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
+
+                DownloadSources currentDownloadSource = DownloadSources.None;
+                string sCacheFile = string.Empty;
+                while (bResult && chunkCount <= totalCount)
+                {
+                    // A cancel returns straight away without writing a partial version file. The
+                    // finally block still closes the stream and releases the cache lock.
+                    if (ThreadHelper.oThreadedUI.Canceled)
+                        return AutoloaderReturnCode.Canceled;
+
+                    sCacheFile = string.Empty;
+                    // An empty cache file name tells the library call to download the chunk
+                    // instead of reading it from the cache.
+                    if (bReadFromDataCache)
+                        sCacheFile = Path.Combine(sCachePath, sFilePrefix + chunkCount.ToString());
+
+                    if (startTimer)
+                        this.m_oDownloadInfo.StartTimer();
+
+                    // This call sets bFileExistsInCache, which decides how the chunk's size is
+                    // counted in the total. currentDownloadSource records where the chunk came
+                    // from and is used only for logging.
+                    bResult &= oAutoloaderLib.GetSqlToAccessIncrementalUpdateChunkedNZipped(ref byteArray, IncrementalUpdate.UpdateID, chunkCount, sCacheFile, ref bFileExistsInCache, IncrementalUpdate.Base64, out currentDownloadSource);
+                    if (bResult)
+                    {
+                        // This is the chunk size in KB. For example, a 524288-byte chunk gives
+                        // 512.0.
+                        double bytes = byteArray.Length / 1024d;
+                        if (startTimer)
+                            this.m_oDownloadInfo.StopTimer(bytes);
+
+                        this.m_oDownloadInfo.AddToTotalFilesKB(bFileExistsInCache, bytes);
+                        // The chunk is written to the cache before it is appended to the output
+                        // stream, so the cache copy exists even if the later stream write throws.
+                        if (bWriteToDataCache)
+                        {
+                            sCacheFile = Path.Combine(sCachePath, sFilePrefix + chunkCount.ToString());
+                            oAutoloaderLib.WriteFileToCache(sCacheFile, byteArray);
+                        }
+
+                        #region Append file chunk to TempDirectory\SqlToAccessTableFile
+                        //Check for null in case we are unpacking from an incomplete file
+                        if (fileStream != null)
+                        {
+                            // Chunks are appended in order with no separator, so the stream ends
+                            // up as the concatenated compressed file. Flushing after each chunk
+                            // keeps what is on disk in step with the chunk count.
+                            fileStream.Write(byteArray, 0, byteArray.Length);
+                            fileStream.Flush();
+                        }
+                        #endregion
+
+                        this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateProgressBar, null);
+                        if (startTimer)
+                        {                            
+                            this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetPercentCompleted, this.m_oDownloadInfo.PercentCompleted.ToString());
+                            this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetEstTimeLeft, this.m_oDownloadInfo.EstTimeLeft);
+                            this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetTransferRate, this.m_oDownloadInfo.CurrentAvgTransferRate.ToString("f2"));
+                        }
+                        // chunkCount only moves on after a successful chunk. Log messages
+                        // therefore name the chunk that failed.
+                        chunkCount++;
+                    }
+                    else
+                    {
+                        // The timer is stopped with zero bytes so a failed chunk adds nothing to
+                        // the transfer rate.
+                        this.m_oDownloadInfo.StopTimer(0);
+
+                        oAutoloaderLib.PostMessageToLogFile("Failed getting chunk " + chunkCount.ToString() + " for file " + sTitle + ".[Download Source: " + currentDownloadSource.ToString() + "]", "Autoloader.GetSqlToAccessFileChunkedNZipped", true);
+                        break;
+                    }
+                }
+
+                if (bResult)
+                {
+                    oAutoloaderLib.PostMessageToLogFile("Updating SQL To Access incremental update " + IncrementalUpdate.UpdateID.ToString() +
+                                                        " for Database Name: " + DatabaseName +
+                                                        " Table Name: " + TableName +
+                                                        " Filter Record: " + FilterRecord.ToString() +
+                                                        ".[Download Source: " + currentDownloadSource.ToString() + "]",
+                                                        "Autoloader.GetSqlToAccessIncrementalUpdateChunkedNZipped", false);
+                    // The version file is written only after every chunk has reached the cache. A
+                    // cache filled part way therefore never carries a version stamp.
+                    if (bWriteToDataCache)
+                        oAutoloaderLib.UpdateVersionFile(sCachePath, IncrementalUpdate.Version.ToString());
+                }                
             }
             catch (Exception ex)
             {
-                oAutoloaderLib.PostMessageToLogFile("The update failed: " + ex.Message, "Autoloader.Run", true);
-                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
-            }
-        }
-
-        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window (or once it is canceled, or closed by its box: the download goes on).</summary>
-        private object RunDelegateOnThreadedUI(AutoloaderStatus threadedUI, Delegate method, params object[] args)
-        {
-            if (threadedUI == null || method == null || threadedUI.Canceled || (threadedUI.UICreated && !threadedUI.IsHandleCreated))
-                return null;
-            if (!threadedUI.InvokeRequired)
-                return method.DynamicInvoke(args);
-            // Invoke would wait for good on a window its box closed after the check above (its thread's loop has ended): the wait ends with it.
-            IAsyncResult result = threadedUI.BeginInvoke(method, args);
-            while (!result.AsyncWaitHandle.WaitOne(100))
-                if (!threadedUI.IsHandleCreated)
-                    return null;
-            return threadedUI.EndInvoke(result);
-        }
-
-        /// <summary>Sets the bar up for a download's chunks (or files): its counts, percent and time left begin again, from the last rate.</summary>
-        private void InitializeProgressBar(int totalChunks, int step, bool startTimer, AutoloaderStatusThreadHelper threadHelper)
-        {
-            float lastRate = m_oDownloadInfo.CurrentAvgTransferRate;
-            m_oDownloadInfo = new clsDownloadInfo();
-            m_oDownloadInfo.Initialize(totalChunks, 0, 0, lastRate);
-            RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetupSetupProgressBar, 0, totalChunks, step);
-            if (startTimer)
-                m_oDownloadInfo.StartTimer();
-        }
-
-        /// <summary>Logs the cache validation errors, and records them for the server where a list is given.</summary>
-        private void LogCacheValidationErrors(List<string> errors, BrandVersion brand, AutoloaderServerSideUpdateRecordList records)
-        {
-            foreach (string error in errors)
-            {
-                oAutoloaderLib.PostMessageToLogFile(error, "Autoloader.CacheValidationError");
-                if (records != null)
-                {
-                    AutoloaderServerSideUpdateRecord record = records.GetUpdateRecord(Convert.ToInt32(AutoloaderLib.AutoloaderLib.UpdateTypes.CacheValidation));
-                    if (brand != null)
-                        record.RecordBrandProcessed(brand.BrandName);
-                    records.RecordUpdateError(record, error);
-                }
-            }
-        }
-
-        private bool GetFileChunked(AutoloaderStatusThreadHelper threadHelper, ref FileStream fileStream, string fileName)
-        {
-            return oAutoloaderLib.GetFileChunked(ref fileStream, fileName);
-        }
-
-        /// <summary>Downloads a file whole into the temp folder.</summary>
-        private bool GetSingleFile(AutoloaderStatusThreadHelper threadHelper, string fileName, string basePath)
-        {
-            Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + fileName));
-            FileStream fileStream = new FileStream(TempDirectory + fileName, FileMode.Create);
-            try
-            {
-                return GetFileChunked(threadHelper, ref fileStream, basePath + fileName);
+                oAutoloaderLib.PostMessageToLogFile("An exception has occurred when getting chunk " + chunkCount.ToString() + " for file " + sTitle + ": " + ex.Message, "Autoloader.GetSqlToAccessIncrementalUpdateChunkedNZipped", true);
+                // AND-ing with false always leaves bResult false, which makes the method return
+                // SystemError after cleanup.
+                bResult &= false;
             }
             finally
             {
-                fileStream.Close();
-            }
-        }
+                #region Clean up
+                // The caller's stream is always closed here, even though it is passed by ref. The
+                // caller must not write to it afterwards.
+                if (fileStream != null)
+                    fileStream.Close();
+                #endregion
 
-        /// <summary>Downloads a file chunk by chunk into the temp folder, each chunk compressed as zipType says where nZipped.</summary>
-        private bool GetSingleCompressedFile(AutoloaderStatusThreadHelper threadHelper, FileStruct file, string basePath, string fileName2, ZipTypes zipType, bool nZipped, bool getFromAllSources)
-        {
-            Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
-            InitializeProgressBar(file.FileChunk, 1, true, threadHelper);
-            using (FileStream target = new FileStream(TempDirectory + file.FileName, FileMode.Create))
-            {
-                for (int chunk = 1; chunk <= file.FileChunk; chunk++)
+                // The lock is released and the field cleared so a later call on this instance
+                // starts without a stale lock. Cancel is enabled again only when a lock was held.
+                if (m_sCacheLock != null && m_sCacheLock.Length > 0)
                 {
-                    if (threadHelper.oThreadedUI.Canceled)
-                        return false;
-                    m_oDownloadInfo.StartTimer();
-                    byte[] data = null;
-                    int fileZipType = (int)zipType;
-                    bool fileInCache = false;
-                    DownloadSources source;
-                    AutoloaderReturnCode rc = AutoloaderReturnCode.Success;
-                    if (!oAutoloaderLib.GetChunkedNCompressed(ref data, basePath + file.FileName, chunk, fileName2, ref fileZipType, oAutoloaderLib.DataCacheEnabled,
-                            ref fileInCache, out source, ref rc, false, getFromAllSources) || data == null)
-                        return false;
-                    if (nZipped)
-                        data = (ZipTypes)fileZipType == ZipTypes.GZip ? GZipStream.UncompressBuffer(data) : ZlibStream.UncompressBuffer(data);
-                    target.Write(data, 0, data.Length);
-                    m_oDownloadInfo.StopTimer(data.Length / 1024d);
-                    m_oDownloadInfo.AddToTotalFilesKB(fileInCache, data.Length / 1024d);
-                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDUpdateProgressBar);
-                    // The figures each timed chunk shows, as 005's chunked downloads show them.
-                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetPercentCompleted, m_oDownloadInfo.PercentCompleted.ToString());
-                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetEstTimeLeft, m_oDownloadInfo.EstTimeLeft);
-                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetTransferRate, m_oDownloadInfo.CurrentAvgTransferRate.ToString("f2"));
+                    oAutoloaderLib.RemoveLock(m_sCacheLock);
+                    this.m_sCacheLock = string.Empty;
+                    // Cancel is re-enabled through the UI delegate because this runs on the worker
+                    // thread.
+                    this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDEnableCancelBtn, null);
                 }
             }
-            return true;
+
+            if (!bResult)
+                return AutoloaderReturnCode.SystemError;
+
+            return returnCode;
         }
 
-        /// <summary>Unzips the downloaded PK zip files of each brand into its PK folder: the manual ones for a brand they were downloaded for.</summary>
-        private bool UnzipPKFiles(AutoloaderStatusThreadHelper threadHelper, FileStructList pkFileList, BrandVersionList brandVersions, BrandVersionList missingBrands,
-            bool patchFiles, List<int> brandsToSkip, int pkVersion, List<int> brandsProcessedByManualFiles)
+        /// <summary>
+        /// Get UpdateTable in chunks compressed.  Checks DataCache using Version file.
+        /// </summary>
+        /// <param name="DatabaseName"></param>
+        /// <param name="TableName"></param>
+        /// <param name="IsInternalUser"></param>
+        /// <param name="FilterRecord"></param>
+        /// <param name="Version"></param>
+        /// <returns>AutoloaderReturnCode</returns>
+        private AutoloaderReturnCode GetSqlToAccessFileChunkedNZipped(AutoloaderStatusThreadHelper ThreadHelper, ref System.IO.FileStream fileStream, string DatabaseName, string TableName, bool IsInternalUser, Guid FilterRecord, string Version, bool startTimer, bool AllowDataCache, out DownloadSources DownloadSource)
         {
+            DownloadSource = DownloadSources.None;
+            int chunkCount = 1;
+            int totalCount = 0;
+            // This starts as SystemError so that, if the chunk-count lookup throws before
+            // returnCode is set, a failure is still reported.
+            AutoloaderReturnCode returnCode = AutoloaderReturnCode.SystemError;
+            bool bResult = true;
+            string sCachePath = string.Empty;
+            string sFilePrefix = string.Empty;
+            bool bWriteToDataCache = false;
+            bool bReadFromDataCache = false;
+            bool bFileExistsInCache = false;
+
+            string sTitle = DatabaseName + "." + TableName + " Filter: " + FilterRecord.ToString() + " Version: " + Version;
             try
             {
-                foreach (BrandVersion brand in oAutoloaderLib.GetAccessibleBrandVersions(brandVersions, missingBrands != null, BrandVersionList.GetBrandIDs(missingBrands)))
+                bool isMD5;
+                // The chunk count and whether the data is MD5-checked both come from this lookup.
+                // If it fails, returnCode passes through unchanged and nothing is downloaded.
+                returnCode = oAutoloaderLib.GetTotalFileChunkForSQLToAccess(ref totalCount, DatabaseName, TableName, IsInternalUser, FilterRecord, Version, out isMD5);
+                if (returnCode == AutoloaderReturnCode.Success)
                 {
-                    if (brandsToSkip != null && brandsToSkip.Contains(brand.BrandID))
-                        continue;
-                    FileStructList files = patchFiles ? brand.PkPatchFiles : brand.PkFiles;
-                    if (brandsProcessedByManualFiles != null && brandsProcessedByManualFiles.Contains(brand.BrandID))
-                        files = patchFiles ? brand.PkManualPatchFiles : brand.PkManualFiles;
-                    string destination = RootDirectory + "\\" + ConfiguratorPath + "\\pk" + pkVersion + (patchFiles ? ".patch" : string.Empty) + "\\" + brand.BrandName;
-                    foreach (FileStruct file in files ?? new FileStructList())
-                        if (File.Exists(TempDirectory + file.FileName))
-                            AutoloaderLib.AutoloaderLib.UnzipFiles(TempDirectory + file.FileName, destination);
+                    this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, sTitle);
+                    InitializeProgressBar(totalCount, 1, false, ThreadHelper);
+                    byte[] byteArray = null;
+                    if (AllowDataCache && oAutoloaderLib.DataCacheEnabled)
+                    {
+                        #region Set up CachePath & FilePrefix
+                        string sToCachePath = string.Empty;
+                        string sFromCachePath = string.Empty;
+                        // The full-table cache folder has no version part. The data version is
+                        // tracked instead by the version file that GetCacheLock receives.
+                        sCachePath = @"\Braberen\" + (string.IsNullOrEmpty(DatabaseName) ? string.Empty : DatabaseName + ".mdb\\")
+                            + (IsInternalUser ? "Internal" : "External") + "\\" + (string.IsNullOrEmpty(TableName) ? string.Empty : TableName + "\\") + FilterRecord.ToString();
+
+                        // Files here are named after the database and table. For example, database
+                        // "Cfg" and table "Parts" give "Cfg.Parts.zip.1", "Cfg.Parts.zip.2", and
+                        // so on. When the table name is empty, the file is just "Cfg.zip.N".
+                        sFilePrefix = (DatabaseName ?? string.Empty) + (string.IsNullOrEmpty(TableName) ? string.Empty : "." + TableName) + ".zip.";
+                        #endregion
+
+                        List<string> errorCodes = new List<string>();
+                        if (oAutoloaderLib.GetCacheLock(ThreadHelper, ref sToCachePath, ref sFromCachePath, sCachePath, sFilePrefix, totalCount, Version, null, ref errorCodes))
+                        {
+                            if (!string.IsNullOrEmpty(sFromCachePath))
+                            {
+                                bWriteToDataCache = true;
+                                this.m_sCacheLock = sFromCachePath;
+                            }
+                            else if (!string.IsNullOrEmpty(sToCachePath))
+                            {
+                                bReadFromDataCache = true;
+                                this.m_sCacheLock = sToCachePath;
+                            }
+                        }
+
+                        if (errorCodes.Count > 0)
+                        {
+                            LogCacheValidationErrors(errorCodes, null, null);
+                        }
+                    }
+
+                    string sCacheFile = string.Empty;
+                    while (bResult && chunkCount <= totalCount)
+                    {
+                        if (ThreadHelper.oThreadedUI.Canceled)
+                            return AutoloaderReturnCode.Canceled;
+
+                        sCacheFile = string.Empty;
+                        if (bReadFromDataCache)
+                        {
+                            sCacheFile = Path.Combine(sCachePath, sFilePrefix + chunkCount.ToString());                            
+                        }
+
+                        if (startTimer)
+                            this.m_oDownloadInfo.StartTimer();
+
+                        // DownloadSource is an out parameter, so the caller sees the source of the
+                        // last chunk fetched, or None if no chunk was fetched.
+                        bResult &= oAutoloaderLib.GetSqlToAccessChunkedNZipped(ref byteArray, DatabaseName, TableName, FilterRecord, IsInternalUser, Version, chunkCount, sCacheFile, ref bFileExistsInCache, isMD5, out DownloadSource);
+                        if (bResult)
+                        {
+                            double bytes = byteArray.Length / 1024d;
+                            if (startTimer)
+                                this.m_oDownloadInfo.StopTimer(bytes);
+
+                            this.m_oDownloadInfo.AddToTotalFilesKB(bFileExistsInCache, bytes);
+                            if (bWriteToDataCache)
+                            {
+                                sCacheFile = Path.Combine(sCachePath, sFilePrefix + chunkCount.ToString());
+                                oAutoloaderLib.WriteFileToCache(sCacheFile, byteArray);
+                            }
+
+                            #region Append file chunk to TempDirectory
+                            //Check for null in case we are unpacking from an incomplete file
+                            if (fileStream != null)
+                            {
+                                fileStream.Write(byteArray, 0, byteArray.Length);
+                                fileStream.Flush();
+                            }
+                            #endregion
+
+                            this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateProgressBar, null);
+                            if (startTimer)
+                            {
+                                this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetPercentCompleted, this.m_oDownloadInfo.PercentCompleted.ToString());
+                                this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetEstTimeLeft, this.m_oDownloadInfo.EstTimeLeft);
+                                this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetTransferRate, this.m_oDownloadInfo.CurrentAvgTransferRate.ToString("f2"));
+                            }
+
+                            chunkCount++;
+                        }
+                        else
+                        {
+                            this.m_oDownloadInfo.StopTimer(0);
+
+                            oAutoloaderLib.PostMessageToLogFile("Failed getting chunk " + chunkCount.ToString() + " for file " + sTitle, "Autoloader.GetSqlToAccessFileChunkedNZipped", true);
+                            break;
+                        }
+                    }
+
+                    // With an empty version, the chunks are cached but the folder gets no version
+                    // stamp.
+                    if (bResult && bWriteToDataCache && !string.IsNullOrEmpty(Version))
+                        oAutoloaderLib.UpdateVersionFile(sCachePath, Version);
                 }
-                return true;
             }
             catch (Exception ex)
             {
-                oAutoloaderLib.PostMessageToLogFile("Unzipping the PK files failed: " + ex.Message, "Autoloader.UnzipPKFiles", true);
-                return false;
+                oAutoloaderLib.PostMessageToLogFile("An exception has occurred when getting chunk " + chunkCount.ToString() + " for file " + sTitle + ": " + ex.Message, "Autoloader.GetSqlToAccessFileChunkedNZipped", true);
+                bResult &= false;
             }
-        }
-
-        /// <summary>
-        /// Gets the PK manifests of each brand (full, patch, unzipped, manual) and adds the brand's
-        /// files to pkFiles.
-        /// </summary>
-        private void ProcessBrandManifests(Guid configuratorID, int configuratorVersion, int pkVersion, FileStructList pkFiles, BrandVersionList brandVersions)
-        {
-            pkFiles.Version = pkVersion;
-            foreach (BrandVersion brand in brandVersions)
+            finally
             {
-                string manifest = string.Empty, patch, unzipped, manual, manualPatch;
-                oAutoloaderLib.GetZippedPKManifest(ref manifest, configuratorVersion, pkVersion, brand.BrandName, out patch, out unzipped,
-                    BraberenBasePath + "\\" + ConfiguratorPath, out manual, out manualPatch);
-                brand.PkFiles = ReadPKManifest(manifest, pkVersion);
-                brand.PkPatchFiles = ReadPKManifest(patch, pkVersion);
-                brand.PkUnzippedFiles = ReadPKManifest(unzipped, pkVersion);
-                brand.PkManualFiles = ReadPKManifest(manual, pkVersion);
-                brand.PkManualPatchFiles = ReadPKManifest(manualPatch, pkVersion);
-                pkFiles.AddRange(brand.PkFiles);
-            }
-        }
+                #region Clean up
+                if (fileStream != null)
+                    fileStream.Close();
+                #endregion
 
-        /// <summary>The file elements of a PK manifest.</summary>
-        private static FileStructList ReadPKManifest(string manifest, int pkVersion)
-        {
-            FileStructList files = new FileStructList { Version = pkVersion };
-            if (string.IsNullOrEmpty(manifest))
-                return files;
-            XmlDocument document = new XmlDocument();
-            document.LoadXml(manifest);
-            foreach (XmlElement file in document.DocumentElement.SelectNodes("file"))
-                files.Add(new FileStruct
+                if (m_sCacheLock != null && m_sCacheLock.Length > 0)
                 {
-                    FileName = file.GetAttribute("name"),
-                    FileSize = file.HasAttribute("filesize") ? int.Parse(file.GetAttribute("filesize")) : 0,
-                    FileChunk = file.HasAttribute("filechunk") ? int.Parse(file.GetAttribute("filechunk")) : 1,
-                    Version = pkVersion.ToString()
-                });
-            return files;
-        }
-
-        /// <summary>
-        /// Writes a manifest of files to download (status open) into the root folder, in the form of
-        /// AutoloaderManifest.xml's Files, which 005's UpdateFilesManifest closes them in.
-        /// </summary>
-        private void SaveSecondaryManifest(string manifestName, FileStructList files)
-        {
-            XmlDocument manifest = new XmlDocument();
-            XmlElement root = (XmlElement)manifest.AppendChild(manifest.CreateElement("AutoloaderManifest")).AppendChild(manifest.CreateElement("Files"));
-            foreach (FileStruct file in files)
-            {
-                XmlElement element = (XmlElement)root.AppendChild(manifest.CreateElement("File"));
-                element.SetAttribute("name", file.FileName);
-                element.SetAttribute("status", "open");
-            }
-            manifest.Save(Path.Combine(RootDirectory, manifestName));
-        }
-
-        /// <summary>Closes the entry of a downloaded file in the PK manifest.</summary>
-        private void UpdatePKManifest(string finishedFile, string manifestFile)
-        {
-            UpdateFilesManifest(finishedFile, manifestFile);
-        }
-
-        /// <summary>
-        /// The PK section the manifest opened (Autoloader.GetPKData, which 005's messages name): the
-        /// server's configurator version, working path and PK version for the user, the PK's brands
-        /// and their files (PKManifest.xml), downloaded and unzipped by GetPKFilesNew, then recorded in
-        /// the local database as its cache-only path does (with the version's DLL list and dependencies), and the section closed.
-        /// </summary>
-        private bool GetPKData(AutoloaderStatusThreadHelper threadHelper)
-        {
-            try
-            {
-                bool allBrands = false;
-                int[] userBrands = null;
-                BrandVersionList brands = new BrandVersionList(), missingBrands;
-                FileStructList pkFiles = new FileStructList();
-                Guid versionID = Guid.Empty;
-                string clientVersion = string.Empty;
-                int manifestVersion = 0, requiresConfigUpdate = 0, percentage = 0, parentLevel = 0;
-                DateTime createdDate = DateTime.MinValue;
-                PKDLLInfoList pkDLLInfoList = new PKDLLInfoList();
-                PKDependencyList pkDependencyList = new PKDependencyList();
-                string resultsInfo = string.Empty;
-                if (!oAutoloaderLib.GetMostRecentConfiguratorPKInformation(ref ConfiguratorVersion, ref ConfiguratorPath, ref PKVersion, ref allBrands, ref userBrands, ConfiguratorID, UserID)
-                    || !oAutoloaderLib.GetBrandVersions(ref brands, ConfiguratorID, PKVersion, UserID)
-                    || !oAutoloaderLib.GetConfiguratorVersionID(ref versionID, ref clientVersion, ConfiguratorID, ConfiguratorVersion, PKVersion, ref manifestVersion,
-                        ref requiresConfigUpdate, ref percentage, ref pkDLLInfoList, ref resultsInfo, ref parentLevel, ref pkDependencyList, ref createdDate))
-                {
-                    oAutoloaderLib.PostMessageToLogFile("Unable to retrieve PK information from the server for PK version " + PKVersion, "Autoloader.GetPKData", true);
-                    return false;
+                    oAutoloaderLib.RemoveLock(m_sCacheLock);
+                    this.m_sCacheLock = string.Empty;
+                    this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDEnableCancelBtn, null);
                 }
-                // The user's brands, which the brand filter reads (a manifest kept from an earlier run did not set them).
-                oAutoloaderLib.UserHasAccessToAllBrands = allBrands;
-                oAutoloaderLib.UserBrands = userBrands;
-                oAutoloaderLib.IsPKExist(ConfiguratorPath, PKVersion, brands, out missingBrands, null);
-                ProcessBrandManifests(ConfiguratorID, ConfiguratorVersion, PKVersion, pkFiles, brands);
-                SaveSecondaryManifest("PKManifest.xml", pkFiles);
-                // 005 makes each PK file's Temp folder and sets it hidden, which Mono refuses on a folder it has
-                // just made (its DirectoryInfo keeps the state read before Create): the folders are made first, for the brands' manual files too.
-                foreach (FileStruct file in pkFiles.Concat(brands.SelectMany(b => b.PkManualFiles.Concat(b.PkManualPatchFiles))))
-                    Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
-                // The progress counts the PK's files, one step each, as 005's downloads set it up for theirs.
-                InitializeProgressBar(pkFiles.Count, 1, false, threadHelper);
-                RunDelegateOnThreadedUI(threadHelper.oThreadedUI, new AutoloaderStatus.SetupTotalProgressBarDelegate(threadHelper.oTStatus.SetupTotalProgressBarByDelegateOnly), 0, pkFiles.Count, 1);
-                if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
-                    || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
-                    return false;
-                // The PK's DLL list and dependencies, as 005's cache path records them (a failure is only logged); the run recorded neither,
-                // so the test harness read no DLL list for the PK.
-                if (!oAutoloaderLib.UpdateConfiguratorPKDLLList(resultsInfo, PKVersion) || !oAutoloaderLib.UpdatePKDependencies(pkDependencyList, PKVersion))
-                    oAutoloaderLib.PostMessageToLogFile("Unable to update local pk dll tables.", "Autoloader.GetPKData", true);
-                UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.PK);
-                return true;
             }
-            catch (Exception ex)
-            {
-                oAutoloaderLib.PostMessageToLogFile("Getting PK version " + PKVersion + " failed: " + ex.Message, "Autoloader.GetPKData", true);
-                return false;
-            }
+
+            if (!bResult)
+                return AutoloaderReturnCode.SystemError;
+
+            return returnCode;
         }
 
         /// <summary>
-        /// The open Configurator section: each configurator the manifest lists as new is added to the local database
-        /// (008's AddNewConfigurator: its row, with its type, assembly and class, and its version), before its PK, whose
-        /// version row then takes the PK's details; the section is closed. Nothing added them, so the client programs
-        /// found no configurator of the PK the run fetched.
+        /// Get all application files
         /// </summary>
-        private bool AddNewConfigurators(XmlDocument manifest)
+        /// <param name="ThreadHelper"></param>
+        /// <param name="newWay">if true use GetSingleCompressedFile else GetSingleFile</param>
+        /// <returns></returns>
+        private bool GetApplicationFiles(AutoloaderStatusThreadHelper ThreadHelper, bool newWay)
         {
-            if (!oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.Configurator))
-                return true;
-            foreach (XmlElement configurator in manifest.SelectNodes(ConfiguratorTypes + "[@action='" + ConfiguratorAction.New + "']"))
-                if (!oAutoloaderLib.AddNewConfigurator(new AutoloaderLib.ConfiguratorStruct { ConfiguratorID = new Guid(configurator.GetAttribute("id")),
-                    ConfiguratorNewVersion = int.Parse(configurator["Version"].GetAttribute("newversion")), WorkingPath = configurator["Version"].GetAttribute("workingpath"),
-                    PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) }))
-                    return false;
-            UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.Configurator);
-            return true;
-        }
+            bool updateApplicationFilesResult = false;
+            bool bIterativeResult = true;
+            string filesManifestFile = RootDirectory + @"\AutoloaderManifest.xml";
+            bool bNZipped = false;
+            // Both chunked download types are handled as compressed. Any other type leaves
+            // bNZipped false.
+            if (alFiles.DownloadType == DownloadType.ChunkedNZipped)
+                bNZipped = true;
+            else if (alFiles.DownloadType == DownloadType.ChunkedNCompressed)
+                bNZipped = true;
 
-        private const string ConfiguratorTypes = "/AutoloaderManifest/Configurators/ConfiguratorType";
+			foreach (FileStruct fs in alFiles)
+			{
+                if (ThreadHelper.oThreadedUI.Canceled)
+                    return false;
+
+                bool copiedPreviousFile = false;
+                // Earlier temp directories are searched in order, and the first copy whose hash
+                // matches fs.Version is used. This means fs.Version holds a hash value here, not a
+                // version number.
+                foreach (string directory in m_alPreviousTempDirectories)
+                {
+                    // The leading backslash is trimmed because Path.Combine would otherwise treat
+                    // the file name as rooted and drop the directory.
+                    string previousCopy = Path.Combine(directory, fs.FileName.TrimStart(new char[] { '\\' }));
+                    if (File.Exists(previousCopy))
+                    {
+                        string hashValue = oAutoloaderLib.GenerateHashValue(previousCopy);
+                        if (fs.Version.Equals(hashValue))
+                        {
+                            oAutoloaderLib.PostMessageToLogFile("A copy of " + fs.FileName + " already exists.", "GetApplicationFiles", false);
+                            // The target is built by plain concatenation, so fs.FileName is
+                            // expected to start with a separator.
+                            FileInfo targetLocation = new FileInfo(TempDirectory + fs.FileName);
+                            if (!targetLocation.Directory.Exists)
+                                Directory.CreateDirectory(targetLocation.Directory.FullName);
+                            File.Copy(previousCopy, TempDirectory + fs.FileName, true);
+                            // Reused files are entered in the manifest and counted on the total
+                            // progress bar just like downloaded ones.
+                            UpdateFilesManifest(fs.FileName, filesManifestFile);
+                            this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+                            copiedPreviousFile = true;
+                            break;
+                        }
+                    }
+                }
+
+                if (!copiedPreviousFile)
+                {
+                    this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, fs.FileName);
+
+                    //Only update from file server/CDN when using Cluster or External; update from both if using SCCM
+                    bool getFromAllSources = oAutoloaderLib.CacheRole != CacheRoles.UpdateFromCacheOnly || oAutoloaderLib.UseSCCM;
+                    if (newWay)
+                        updateApplicationFilesResult = GetSingleCompressedFile(ThreadHelper, fs, fs.BasePath, string.Empty, fs.ZipType, bNZipped, getFromAllSources);
+                    else //From original single file method
+                        updateApplicationFilesResult = GetSingleFile(ThreadHelper, fs.FileName, fs.BasePath);
+
+                    // The first failure stops the loop, so the files after it are not processed.
+                    // The result is false if any file failed.
+                    bIterativeResult &= updateApplicationFilesResult;
+
+                    if (updateApplicationFilesResult)
+                    {
+                        UpdateFilesManifest(fs.FileName, filesManifestFile);
+                        this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+                    }
+                    else
+                    {
+                        oAutoloaderLib.PostMessageToLogFile("Failed to update file " + fs.FileName, "Autoloader.GetApplicationFiles", true);
+                        break;
+                    }
+                }
+            }
+
+            // A cancel in the middle of the list returns false before this point. An empty list
+            // returns true.
+            return bIterativeResult;
+        }
 
         /// <summary>
-        /// The manifest's other configurator actions, after the PK: an edited one takes the server's names (008's EditConfigurator),
-        /// the Autoloader's own configurator, updated, its Versions row of the new PK version as its current version (008's
-        /// UpdateConfiguratorPKVersion, which logs a version not installed). Nothing called them, so the local row kept its old name and version, and each run listed it again.
+        /// Gets all PK files for given PKVersion
         /// </summary>
-        private bool UpdateConfigurators(XmlDocument manifest)
+        /// <param name="ThreadHelper"></param>
+        /// <param name="newWay"></param>
+        /// <returns></returns>
+        private bool GetPKFiles(AutoloaderStatusThreadHelper ThreadHelper, bool newWay, FileStructList PKFileList, BrandVersionList BrandVersions, BrandVersionList MissingBrands, AutoloaderServerSideUpdateRecord updateRecord, Int32 PKVersionToGet, bool TryToGetPatchFiles)
         {
-            foreach (XmlElement configurator in manifest.SelectNodes(ConfiguratorTypes))
+            bool returnValue = false;
+            if (newWay)
             {
-                AutoloaderLib.ConfiguratorStruct oCS = new AutoloaderLib.ConfiguratorStruct { ConfiguratorID = new Guid(configurator.GetAttribute("id")),
-                    ConfiguratorName = configurator.GetAttribute("name"), SecondaryConfiguratorName = configurator.GetAttribute("secondaryconfiguratorname"),
-                    SecondaryClassName = configurator.GetAttribute("secondaryclassname"), PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) };
-                if (configurator.GetAttribute("action") == ConfiguratorAction.Edit.ToString() && !oAutoloaderLib.EditConfigurator(oCS))
-                    return false;
-                // 008's member points the Autoloader's own configurator's row at the version found: it is called for that one alone
-                // (another configurator's version took its place).
-                if (configurator.GetAttribute("action") == ConfiguratorAction.UpdateVersion.ToString() && oCS.ConfiguratorID == ConfiguratorID)
-                    oAutoloaderLib.UpdateConfiguratorPKVersion(oCS);
+                // This stays null unless patch handling runs. A null list means no brand is
+                // skipped when the full files are fetched.
+                List<int> brandsToSkip = null;
+                List<int> brandsProcessedByManualFiles = new List<int>();
+                if (oAutoloaderLib.UsePKPatchFiles && TryToGetPatchFiles)
+                {
+                    //Try to get manual patch files, if they exist
+                    GetChunkedNZippedManualPKFiles(ThreadHelper, TempDirectory, PKVersionToGet, false, BrandVersions, MissingBrands, updateRecord, true, null, ref brandsProcessedByManualFiles);
+                    //Get standard patch files for other brand/versions
+                    returnValue = GetChunkedNZippedPKFiles(ThreadHelper, TempDirectory, false, PKFileList, BrandVersions, MissingBrands, updateRecord, true, null, brandsProcessedByManualFiles);
+
+                    if (returnValue && !RunningFromService)
+                    {
+                        // Patches are unzipped and applied only on a client. The service only
+                        // downloads them to serve them on.
+                        returnValue &= UnzipPKFiles(ThreadHelper, PKFileList, BrandVersions, MissingBrands, true, null, PKVersionToGet, brandsProcessedByManualFiles);
+                        if (returnValue)
+                        {
+                            //Is there an ILDIFF to run?
+                            brandsToSkip = ApplyPKBinaryPatchFiles(ThreadHelper, BrandVersions, MissingBrands, PKVersionToGet);
+                        }
+                    }
+                    else if (returnValue && RunningFromService) //Just determine if any brands were skipped (don't need to send patch files to clients)
+                    {
+                        // On the service, a brand counts as covered by a patch when it is already
+                        // at the requested PK version and has patch files.
+                        brandsToSkip = new List<int>();
+                        List<BrandVersion> bvsToCheck = new List<BrandVersion>(oAutoloaderLib.GetAccessibleBrandVersions(BrandVersions, MissingBrands != null, BrandVersionList.GetBrandIDs(MissingBrands)));
+
+                        foreach (BrandVersion brandVersion in bvsToCheck)
+                        {
+                            if (brandVersion.BrandPKVersion == PKVersionToGet
+                                && brandVersion.PkPatchFiles != null && brandVersion.PkPatchFiles.Count > 0)
+                            {
+                                brandsToSkip.Add(brandVersion.BrandID);
+                            }
+                        }
+                    }
+                }
+
+                //Always get full files
+                brandsProcessedByManualFiles.Clear();
+                // The manual-brand list is cleared first, so brands handled by patches do not stop
+                // their full files from downloading.
+                GetChunkedNZippedManualPKFiles(ThreadHelper, TempDirectory, PKVersionToGet, false, BrandVersions, MissingBrands, updateRecord, false, brandsToSkip, ref brandsProcessedByManualFiles);
+                returnValue = GetChunkedNZippedPKFiles(ThreadHelper, TempDirectory, false, PKFileList, BrandVersions, MissingBrands, updateRecord, false, brandsToSkip, brandsProcessedByManualFiles);
+
+                if (returnValue && !RunningFromService)
+                    returnValue &= UnzipPKFiles(ThreadHelper, PKFileList, BrandVersions, MissingBrands, false, brandsToSkip, PKVersionToGet, brandsProcessedByManualFiles);
             }
-            return true;
+            else
+                returnValue = GetChunkedPKFiles(ThreadHelper, PKFileList);
+
+            return returnValue;
         }
 
-        /// <summary>The server's record of a PK version (AutoloaderLib.GetConfiguratorVersionID).</summary>
-        private bool GetPKVersionInformation(Guid configuratorID, int configuratorVersion, int pkVersion, ref Guid versionID, ref string clientVersion,
-            ref int manifestVersion, ref int requiresConfigUpdate, ref int percentage, ref int parentLevel, ref DateTime sourceCreatedDate)
+        #region chunked or local file methods
+        /// <summary>
+        /// Get the manual PK files of each accessible brand version, chunked and compressed
+        /// </summary>
+        /// <param name="pkVersion">pass PK Version</param>
+        private void GetChunkedNZippedManualPKFiles(AutoloaderStatusThreadHelper ThreadHelper, string sTempPath, int pkVersion, bool bUsingPkDownloadThread, BrandVersionList BrandVersions, BrandVersionList MissingBrands, AutoloaderServerSideUpdateRecord updateRecord, bool GetPatchFiles, List<int> BrandsToSkip, ref List<int> BrandsProcessedByManualFiles)
         {
-            PKDLLInfoList pkDLLInfoList = new PKDLLInfoList();
-            PKDependencyList pkDependencyList = new PKDependencyList();
-            string resultsInfo = string.Empty;
-            return oAutoloaderLib.GetConfiguratorVersionID(ref versionID, ref clientVersion, configuratorID, configuratorVersion, pkVersion, ref manifestVersion,
-                ref requiresConfigUpdate, ref percentage, ref pkDLLInfoList, ref resultsInfo, ref parentLevel, ref pkDependencyList, ref sourceCreatedDate);
+            // MissingBrands decides the filter. When it is null, the second argument is false and
+            // the brand IDs come from a null list.
+            foreach (BrandVersion bv in oAutoloaderLib.GetAccessibleBrandVersions(BrandVersions, MissingBrands != null, BrandVersionList.GetBrandIDs(MissingBrands)))
+            {
+                FileStructList manualDownloadFiles = new FileStructList();
+
+                if (BrandsToSkip == null || !BrandsToSkip.Contains(bv.BrandID))
+                {
+                    // A fresh empty list is assigned above, so skipped brands never reach the
+                    // download check.
+                    manualDownloadFiles = bv.PkManualFiles;
+
+                    if (GetPatchFiles)
+                    {
+                        //Can only get manual patch files for brand version if the full version exists already, so ignore patch file if full version not yet applied
+                        if (bv.BinaryDiffVersion > 0 && !oAutoloaderLib.IsPKExistForBrand(ConfiguratorPath, bv, bv.BinaryDiffVersion))
+                            manualDownloadFiles = null;
+                        else
+                            manualDownloadFiles = bv.PkManualPatchFiles;
+                    }
+
+                    if (manualDownloadFiles != null && manualDownloadFiles.Count > 0)
+                    {
+                        if (GetChunkedNZippedPKFilesForBrand(ThreadHelper, sTempPath, bUsingPkDownloadThread, manualDownloadFiles, bv, GetPatchFiles, true))
+                        {
+                            // A brand is marked processed only when its download succeeds. A
+                            // failed brand stays off the list, so the standard pass can still
+                            // fetch it.
+                            BrandsProcessedByManualFiles.Add(bv.BrandID);
+                            if (updateRecord != null)
+                            {
+                                updateRecord.RecordBrandProcessed(bv.BrandName);
+                                updateRecord.RecordBrandVersionProcessed(bv.BrandID, bv.BrandPKVersion);
+                            }
+                        }
+                    }
+                }
+            }
         }
+
+        #endregion
+        #endregion
     }
 }

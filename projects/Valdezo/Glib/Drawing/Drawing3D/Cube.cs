@@ -1,26 +1,28 @@
-// The piece of Cube that builds its mesh.
-using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
-
 namespace Valdezo.Glib.Drawing.Drawing3D
 {
-	public partial class Cube
+	/// <summary>
+	/// Cube is 3D object which is matched based on XYZ coordinate system, sides are 
+	/// parallel to axes. 
+	/// </summary>
+	public partial class Cube:Object3D
 	{
-		/// <summary>The eight corners of the box and its six faces.</summary>
-		private void MakeCube(Box3D b)
+		/// <summary>
+		/// Creates a new instance of Cube class.
+		/// </summary>
+		public Cube()
 		{
-			Point3DF l = b.Location;
-			float x2 = l.X + b.Width, y2 = l.Y + b.Height, z2 = l.Z + b.Deep;
-			vertices = new Vector3D[] {
-				new Vector3D(l.X, l.Y, l.Z), new Vector3D(x2, l.Y, l.Z), new Vector3D(x2, y2, l.Z), new Vector3D(l.X, y2, l.Z),
-				new Vector3D(l.X, l.Y, z2), new Vector3D(x2, l.Y, z2), new Vector3D(x2, y2, z2), new Vector3D(l.X, y2, z2) };
-			faces = new Face[] {
-				new Face(fillcolor, 0, 1, 2, 3), new Face(fillcolor, 4, 5, 6, 7), new Face(fillcolor, 0, 1, 5, 4),
-				new Face(fillcolor, 3, 2, 6, 7), new Face(fillcolor, 0, 3, 7, 4), new Face(fillcolor, 1, 2, 6, 5) };
-			center = new Point3DF(l.X + b.Width / 2, l.Y + b.Height / 2, l.Z + b.Deep / 2);
+			// The default cube is 2×2×2 and centred on the origin. It starts at z=1 and has a
+			// negative depth, so it runs back to z=-1.
+			MakeCube(new Box3D(new Point3DF(-1,-1,1),2,2,-2));
+		}
+
+		/// <summary>
+		/// Creates a new instance of Cube using cuboid of 3D space 
+		/// </summary>
+		/// <param name="bound3D">Cuboid in 3D int space</param>
+		public Cube(Box3D bound3D)
+		{
+			MakeCube(bound3D);
 		}
 	}
 }

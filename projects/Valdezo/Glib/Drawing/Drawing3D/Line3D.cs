@@ -1,22 +1,20 @@
-// The piece of Line3D that builds its mesh.
-using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
-
 namespace Valdezo.Glib.Drawing.Drawing3D
 {
-	public partial class Line3D
+	/// <summary>
+	/// Represents a 3-dimensional line.
+	/// </summary>
+	public partial class Line3D:Object3D
 	{
-		/// <summary>A band width wide along Y from start to finish.</summary>
-		private void MakeLine3D(Point3DF start, Point3DF finish, float width)
+		public Line3D()
 		{
-			vertices = new Vector3D[] {
-				new Vector3D(start.X, start.Y, start.Z), new Vector3D(finish.X, finish.Y, finish.Z),
-				new Vector3D(finish.X, finish.Y + width, finish.Z), new Vector3D(start.X, start.Y + width, start.Z) };
-			faces = new Face[] { new Face(fillcolor, 0, 1, 2, 3) };
-			center = new Point3DF((start.X + finish.X) / 2, (start.Y + finish.Y) / 2, (start.Z + finish.Z) / 2);
+			// The default line runs from the origin 2 units along Z and is 0.1 units wide.
+			MakeLine3D(new Point3DF(0,0,0),new Point3DF(0,0,2.0f),0.1f);
 		}
+		public Line3D(Point3DF start,Point3DF finish,float width)
+		{
+			MakeLine3D(start,finish,width);
+		}
+
+
 	}
 }

@@ -1,42 +1,46 @@
-// The piece of Pie3D that builds its mesh.
 using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
-
+using Valdezo.Glib.Drawing;
 namespace Valdezo.Glib.Drawing.Drawing3D
 {
-	public partial class Pie3D
+	/// <summary>
+	/// Represents a 3-dimensional pie.
+	/// </summary>
+	public partial class Pie3D:Object3D
 	{
+		#region Member Functions
+
 		/// <summary>
-		/// A slice of a cylinder of the given radius and height, from start sweeping sweep degrees:
-		/// its bottom and top, its rim and its two cut sides.
+		/// Initializes a new instance of the Pie3D class.
 		/// </summary>
-		private void MakePie3D(Point3DF center, float height, float radius, float start, float sweep)
+		public Pie3D()
 		{
-			this.center = center;
-			int steps = Math.Max(2, (int)Math.Ceiling(Math.Abs(sweep) / 10f) + 1);
-			vertices = new Vector3D[2 + steps * 2];
-			vertices[0] = new Vector3D(center.X, center.Y, center.Z);
-			vertices[1] = new Vector3D(center.X, center.Y, center.Z + height);
-			for (int i = 0; i < steps; i++)
-			{
-				float u = start + sweep * i / (steps - 1);
-				vertices[2 + i] = MakeUVCylinder(center, u, 0, radius, 0);
-				vertices[2 + steps + i] = MakeUVCylinder(center, u, height, radius, 0);
-			}
-			ArrayList list = new ArrayList();
-			int[] bottom = new int[steps + 1], top = new int[steps + 1];
-			bottom[0] = 0; top[0] = 1;
-			for (int i = 0; i < steps; i++) { bottom[i + 1] = 2 + i; top[i + 1] = 2 + steps + i; }
-			list.Add(new Face(fillcolor, bottom));
-			for (int i = 0; i < steps - 1; i++)
-				list.Add(new Face(fillcolor, 2 + i, 3 + i, 3 + steps + i, 2 + steps + i));
-			list.Add(new Face(fillcolor, 0, 2, 2 + steps, 1));
-			list.Add(new Face(fillcolor, 0, 1 + steps, 1 + steps * 2, 1));
-			list.Add(new Face(fillcolor, top));
-			faces = (Face[])list.ToArray(typeof(Face));
+			// The default pie is a quarter slice, starting at 0° and sweeping 90°.
+			MakePie3D(new Point3DF(0,0,0),1.0f,1.0f,0,90);
 		}
+
+		/// <summary>
+		/// Initializes a new instance of the Pie3D class with specified center point , height, radius, start,sweep.
+		/// </summary>
+		/// <param name="center">The center of the pie</param>
+		/// <param name="height">The height of the pie</param>
+		/// <param name="radius">The radius of the pie</param>
+		/// <param name="start">The start angle (in degrees) to begin drawing</param>
+		/// <param name="sweep">the arc that used to define the pie</param>
+		public Pie3D(Point3DF center,float height,float radius,float start,float sweep)
+		{
+			MakePie3D(center,height,radius,start,sweep);
+		}
+
+		private Vector3D MakeUVCylinder(Point3DF center,float u,float v,float radius,float generator )
+		{
+			// In the XY circle of given radius, v lifts the point along Z. With generator=0 the
+			// sine term drops out, so v does not affect Y.
+			float a=(float)(center.X+radius*Math.Cos(GraphicsUtil.ToRadians(u)));
+			float b=(float)(center.Y+radius*(Math.Sin(GraphicsUtil.ToRadians(u))+(v*Math.Sin(GraphicsUtil.ToRadians(generator)))));
+			float c=(float)(center.Z+v*Math.Cos(GraphicsUtil.ToRadians(generator)));
+			Vector3D v1=new Vector3D(a,b,c);
+			return v1;
+		}
+		#endregion
 	}
 }

@@ -1,27 +1,44 @@
-// The piece of Sphere that builds its mesh.
 using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
+using Valdezo.Glib.Drawing;
 
 namespace Valdezo.Glib.Drawing.Drawing3D
 {
-	public partial class Sphere
+	/// <summary>
+	/// Represents a 3-dimensional Sphere.
+	/// </summary>
+	public partial class Sphere:Object3D
 	{
-		/// <summary>A sphere of quads, 30 degrees of longitude and latitude each.</summary>
-		private void MakeSphere3D(Point3DF center, float radius)
+		#region Member Functions
+
+		/// <summary>
+		/// Initializes a new instance of the Sphere class.
+		/// </summary>
+		public Sphere()
 		{
-			this.center = center;
-			const int nu = 12, nv = 6;
-			vertices = new Vector3D[(nu + 1) * (nv + 1)];
-			for (int i = 0; i <= nu; i++)
-				for (int j = 0; j <= nv; j++)
-					vertices[i * (nv + 1) + j] = MakeSphere(center, i * 360f / nu, -90f + j * 180f / nv, radius);
-			faces = new Face[nu * nv];
-			for (int i = 0; i < nu; i++)
-				for (int j = 0; j < nv; j++)
-					faces[i * nv + j] = new Face(fillcolor, i * (nv + 1) + j, (i + 1) * (nv + 1) + j, (i + 1) * (nv + 1) + j + 1, i * (nv + 1) + j + 1);
+			// The default sphere has radius 5 and is centred on the origin.
+			MakeSphere3D(new Point3DF(0,0,0),5);
 		}
+
+		/// <summary>
+		/// Initializes a new instance of the Sphere class with specified center point and radius.
+		/// </summary>
+		/// <param name="center">The center of the sphere.</param>
+		/// <param name="radius">The radius of the sphere.</param>
+		public Sphere(Point3DF center,float radius)
+		{
+			MakeSphere3D(center,radius);
+		}
+
+		private Vector3D MakeSphere(Point3DF center,float u,float v,float radius)
+		{
+			// u is longitude around Y and v is latitude. At v=±90° every u collapses to the pole,
+			// at center.Y±radius.
+			float a=(float)(center.X+radius*Math.Cos(GraphicsUtil.ToRadians(v))*Math.Cos(GraphicsUtil.ToRadians(u)));
+			float b=(float)(center.Y+radius*Math.Sin(GraphicsUtil.ToRadians(v)));
+			float c=(float)(center.Z+radius*Math.Cos(GraphicsUtil.ToRadians(v))*Math.Sin(GraphicsUtil.ToRadians(u)));
+			Vector3D v1=new Vector3D(a,b,c);
+			return v1;
+		}
+		#endregion
 	}
 }

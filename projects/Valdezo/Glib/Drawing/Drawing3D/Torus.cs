@@ -1,37 +1,47 @@
-// The piece of Torus that builds its mesh.
 using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
+using Valdezo.Glib.Drawing;
 
 namespace Valdezo.Glib.Drawing.Drawing3D
 {
-	public partial class Torus
+	/// <summary>
+	/// Represents a 3-dimensional Torus.
+	/// </summary>
+	public partial class Torus:Object3D
 	{
 		/// <summary>
-		/// A ring of quads swept from start through sweep degrees around the axis, with a tube of
-		/// radius2; closed adds the two end circles.
+		/// Initializes a new instance of the Torus class.
 		/// </summary>
-		private void Make3DTorus(float radius, float radius2, float start, float sweep, bool closed)
+		public Torus()
 		{
-			int nu = Math.Max(1, (int)Math.Ceiling(Math.Abs(sweep) / 20f)), nv = 12;
-			vertices = new Vector3D[(nu + 1) * nv];
-			for (int i = 0; i <= nu; i++)
-				for (int j = 0; j < nv; j++)
-					vertices[i * nv + j] = MakeTorus(start + sweep * i / nu, j * 360f / nv, radius, radius2);
-			ArrayList list = new ArrayList();
-			for (int i = 0; i < nu; i++)
-				for (int j = 0; j < nv; j++)
-					list.Add(new Face(fillcolor, i * nv + j, (i + 1) * nv + j, (i + 1) * nv + (j + 1) % nv, i * nv + (j + 1) % nv));
-			if (closed)
-			{
-				int[] first = new int[nv], last = new int[nv];
-				for (int j = 0; j < nv; j++) { first[j] = j; last[j] = nu * nv + j; }
-				list.Add(new Face(fillcolor, first));
-				list.Add(new Face(fillcolor, last));
-			}
-			faces = (Face[])list.ToArray(typeof(Face));
+			// A full ring with axis radius 3 and tube radius 1. A 360° sweep with closed=false
+			// leaves the ends open.
+			Make3DTorus(3,1,0,360,false);
+		}
+
+
+		/// <summary>
+		/// Initializes a new instance of the Torus class.
+		/// </summary>
+		/// <param name="radius">The radius of the axis of the torus.</param>
+		/// <param name="radius2">The radius of the circle revolated about the torus axis.</param>
+		/// <param name="start">The start angle of the section of the tours, in degrees, measured counterclockwise from the X axis</param>
+		/// <param name="sweep">The angle formed by the start angle and end angle of the section of the tours, in degrees</param>
+		/// <param name="closed">sets the opening of the end of the tours .if false, the torus is open at the end, otherwise the torus
+		/// is closed at the end</param>
+		public Torus(float radius,float radius2,float start,float sweep,bool closed)
+		{
+			Make3DTorus(radius,radius2,start,sweep,closed);
+		}
+		private Vector3D MakeTorus(float u,float v,float radius,float a)
+		{
+			// The tube circle (angle v, radius a) is swept around the Z axis (angle u). The result
+			// is centred on the origin because no center is applied.
+			float x=(float)((radius+a*Math.Cos(GraphicsUtil.ToRadians(v)))*Math.Cos(GraphicsUtil.ToRadians(u)));
+			float y=(float)((radius+a*Math.Cos(GraphicsUtil.ToRadians(v)))*Math.Sin(GraphicsUtil.ToRadians(u)));
+			float z=(float)(a*Math.Sin(GraphicsUtil.ToRadians(v)));
+			Vector3D v1=new Vector3D(x,y,z);
+			return v1;
+
 		}
 	}
 }

@@ -1,4 +1,0 @@
-Namespace My
-    Partial Friend Class MyApplication
-    End Class
-End Namespace
