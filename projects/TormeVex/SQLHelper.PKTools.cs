@@ -3,7 +3,7 @@ namespace TormeVex
     public static partial class SQLHelper
     {
         /// <summary>
-        /// A SQL Server expression that is the bit 1 when the table exists, else 0 (107's Create Local
+        /// A SQL Server expression that is the bit 1 when the table exists, else 0 (ZALDETIA.CreateLocalDatabase's Create Local
         /// selects it before it reads the CustomSchema table).
         /// </summary>
         public static string GetDoesTableExistAsBitQueryText(string schemaName, string tableName)

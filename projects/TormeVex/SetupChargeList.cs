@@ -37,7 +37,7 @@ namespace TormeVex
         /// <summary>The sales tax on the labor of the charges whose labor is taxable.</summary>
         public double GetTaxableCustomerLaborCharge() { return Sum(charge => charge.LaborTaxable ? (charge.Tax1 + charge.Tax2) * Labor(charge) : 0); }
 
-        /// <summary>The dealer's first tax: Tax3 (a percent, as 283's invoice takes it) on the dealer price of the charges taxed for both taxes or the first.</summary>
+        /// <summary>The dealer's first tax: Tax3 (a percent, as ZALDETIA.SchedulerNET's invoice takes it) on the dealer price of the charges taxed for both taxes or the first.</summary>
         public double GetDealerTax1() { return Sum(charge => charge.DealerTaxable == TaxCalculationTypes.Both || charge.DealerTaxable == TaxCalculationTypes.Tax1 ? charge.Tax3 / 100 * charge.DealerPrice : 0); }
 
         /// <summary>The dealer's second tax: Tax4 (a percent) on the dealer price of the charges taxed for both taxes or the second.</summary>

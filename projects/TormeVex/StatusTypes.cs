@@ -4,7 +4,7 @@ namespace TormeVex
     {
         Active,
         Inactive,
-        // 173's client search sends InActive for the inactive clients its client list sends as Inactive (one stored status).
+        // ZALDETIA.RemoteDataAccessSQL's client search sends InActive for the inactive clients its client list sends as Inactive (one stored status).
         InActive = Inactive,
 
     }

@@ -3,7 +3,7 @@ using System.Globalization;
 namespace TormeVex
 {
 	/// <summary>
-	/// Helpers over strings. In no part; written from its caller, 239's pricing profile screen,
+	/// Helpers over strings. In no part; written from its caller, WeltaRiaEditor.Screens's pricing profile screen,
 	/// which heads a message box with a lower-case text in title case.
 	/// </summary>
 	public static class StringExtensions

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TormeVex
 {
-    /// <summary>The forms' scaling help (015, 278 and the scheduler's 283 call it through TormeVex).</summary>
+    /// <summary>The forms' scaling help (ZALDETIA.BOMGenerator.GUI, WeltaRiaEditor.RuleBuilder.UI and ZALDETIA.SchedulerNET call it through TormeVex).</summary>
     public static partial class UIHelper
     {
         /// <summary>

@@ -6,7 +6,7 @@ namespace TormeVex
     public static partial class UIHelper
     {
         /// <summary>
-        /// Makes a Windows Forms form the owner of a WPF window (163, 239 and 272 open their WPF dialogs over a form),
+        /// Makes a Windows Forms form the owner of a WPF window (WeltaRia.FavoritesWindows, WeltaRiaEditor.Screens and WeltaRia.PKTestHarness open their WPF dialogs over a form),
         /// through the window's interop helper; TormeVex references no WPF assembly, so the helper is found by name.
         /// </summary>
         public static void SetWPFWindowWithWinFormsParentWindow(System.Windows.DependencyObject window, IWin32Window parent)

@@ -6,7 +6,7 @@ using System.Windows.Input;
 
 namespace TormeVex
 {
-    /// <summary>The touch screens' styles and on-screen keyboard (272's touch quote assessments, 071's line images).</summary>
+    /// <summary>The touch screens' styles and on-screen keyboard (WeltaRia.PKTestHarness's touch quote assessments, ParadigmPlus's line images).</summary>
     public static partial class UIHelper
     {
         /// <summary>A window's bounds in screen pixels.</summary>

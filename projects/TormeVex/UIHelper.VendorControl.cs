@@ -7,7 +7,7 @@ namespace TormeVex
     {
         /// <summary>
         /// The image drawn at MaxSize: a MaxSize square, or, keeping its aspect ratio, with its
-        /// longer side MaxSize (231's vendor icon).
+        /// longer side MaxSize (ZALDETIA.SchedulerNET's vendor icon).
         /// </summary>
         public static Image ResizeImage(Image Source, int MaxSize, bool MaintainAspectRatio)
         {

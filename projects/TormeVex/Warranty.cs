@@ -11,7 +11,7 @@ namespace TormeVex
         }
 
         public Guid ID { get; set; }
-        /// <summary>The warranty's number, as a client's warranties (ClientData.WarrantyIDs) name it (032's client form).</summary>
+        /// <summary>The warranty's number, as a client's warranties (ClientData.WarrantyIDs) name it (ZALDETIA.AdministrativeUI's client form).</summary>
         public int WarrantyID { get; set; }
         public string Name { get; set; }
         public string Code { get; set; }

@@ -19,7 +19,7 @@ namespace TormeVex
 
         public string MergeXML()
         {
-            // 173 hands a null or empty XML for a client it did not read (no client, no parent client): it adds no setting.
+            // ZALDETIA.RemoteDataAccessSQL hands a null or empty XML for a client it did not read (no client, no parent client): it adds no setting.
             if (string.IsNullOrEmpty(m_sOverrideXML))
                 return m_sBaseXML;
             if (string.IsNullOrEmpty(m_sBaseXML))

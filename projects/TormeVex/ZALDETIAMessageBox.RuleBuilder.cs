@@ -6,7 +6,7 @@ namespace TormeVex
 	public partial class ZALDETIAMessageBox
 	{
 		/// <summary>
-		/// The message box with an icon beside its text (278's rule view, 239's drawing parameter
+		/// The message box with an icon beside its text (WeltaRiaEditor.RuleBuilder.UI's rule view, WeltaRiaEditor.Screens's drawing parameter
 		/// lookups). The callers pass true as the last argument; none tells its meaning, so the box
 		/// keeps nothing of it.
 		/// </summary>

@@ -5,7 +5,7 @@ namespace TormeVex
 {
     /// <summary>
     /// The progress box a screen shows while its background worker loads or saves: a message label over a
-    /// progress bar and a Cancel button (020's ZALDETIAThreadBox3 is the box with a log). The screen shows it
+    /// progress bar and a Cancel button (ZALDETIA.ApplicationObject's ZALDETIAThreadBox3 is the box with a log). The screen shows it
     /// modally and hides it from the worker's completed handler.
     /// </summary>
     public class ZALDETIAThreadBox4 : Form

@@ -12,7 +12,7 @@ namespace TormeVex
         public bool AvailableForAllClients { get; set; }
         public bool IsDefault { get; set; }
 
-        /// <summary>The PK test harness's price book list (272) shows the price books by name.</summary>
+        /// <summary>The PK test harness's price book list (WeltaRia.PKTestHarness) shows the price books by name.</summary>
         public override string ToString()
         {
             return Name ?? string.Empty;

@@ -2,7 +2,7 @@ namespace TormeVex.PerformanceData
 {
     public partial class AddPerformanceData
     {
-        /// <summary>A count of the brand's, as the DEC graphic steps (023) record it; records are written at once, so sending them asynchronously changes nothing.</summary>
+        /// <summary>A count of the brand's, as the DEC graphic steps (WeltaRia.DECGraphic.Steps) record it; records are written at once, so sending them asynchronously changes nothing.</summary>
         public void InsertPerformanceRecordOperationTotals(OperationType operation, bool fromConfigurator, ConfiguratorTypes configuratorType, int count,
             int brandID, bool doSendAsync)
         {

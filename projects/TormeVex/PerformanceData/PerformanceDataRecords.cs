@@ -66,7 +66,7 @@ namespace TormeVex.PerformanceData
                 recordBrand ? brandID.ToString() : string.Empty), "Performance");
         }
 
-        /// <summary>The form 293 calls for a configured line or a charge line: one operation, with its outcome and a note.</summary>
+        /// <summary>The form ZALDETIA.UpdatePK calls for a configured line or a charge line: one operation, with its outcome and a note.</summary>
         public void InsertPerformanceRecordOperationTotals(OperationType operation, bool success, ConfiguratorTypes configuratorType,
             object details, bool webQuote, string note, int brandID)
         {

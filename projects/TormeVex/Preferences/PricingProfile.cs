@@ -22,11 +22,11 @@ namespace TormeVex.Preferences
         public int ProfileID { get; set; }
         public string Name { get; set; }
         public DateTime StartDate { get; set; }
-        /// <summary>MaxValue, 173's open end (a NULL EndDate, read as no date and saved as NULL), when the profile has none.</summary>
+        /// <summary>MaxValue, ZALDETIA.RemoteDataAccessSQL's open end (a NULL EndDate, read as no date and saved as NULL), when the profile has none.</summary>
         public DateTime EndDate { get; set; } = DateTime.MaxValue;
         public Quotation.MarkupTypes MarkupType { get; set; }
 
-        /// <summary>Today lies between the start and end dates, both included, as 173's profile list selects them.</summary>
+        /// <summary>Today lies between the start and end dates, both included, as ZALDETIA.RemoteDataAccessSQL's profile list selects them.</summary>
         public bool IsActiveToday()
         {
             return DateTime.Today >= StartDate.Date && DateTime.Today <= EndDate.Date;

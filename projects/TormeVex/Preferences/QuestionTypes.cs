@@ -162,7 +162,7 @@ namespace WeltaRia
         BlankableDiscrete,
         Numeric_Answers_With_Text_Input,
         Informational,
-        // The aliases in this order and 235's GP12 members declared last: Mono prints an aliased value by the members' order
+        // The aliases in this order and WeltaRia.GrillePattern.CS's GP12 members declared last: Mono prints an aliased value by the members' order
         // and count, and so prints each name it printed before they were added.
         Text = TEXT,
         text = TEXT,
@@ -173,13 +173,13 @@ namespace WeltaRia
         dropdown = DropDown,
         textbox = TextBox,
         checkbox = CheckBox,
-        // The stored types 0-3 under the names the editor (273) reads and writes them by, which the configurator's mull
-        // questions (019) and the PK libraries' free text checks (261, 265) compare; the other names keep their numbers.
+        // The stored types 0-3 under the names the editor (WeltaRiaEditor) reads and writes them by, which the configurator's mull
+        // questions (WeltaRia.BusinessLogic) and the PK libraries' free text checks (WeltaRia.PKLibrary) compare; the other names keep their numbers.
         MultiChoiceNumeric = PickList,
         FreeNumeric = MultiPickList,
         FreeText = Numeric,
         MultiChoiceText = TextBox,
-        // 235's GP12
+        // WeltaRia.GrillePattern.CS's GP12
         Option = Informational + 1,
         MutuallyExclusiveOption = Informational + 2,
     }

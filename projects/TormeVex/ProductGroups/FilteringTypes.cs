@@ -5,7 +5,7 @@ namespace TormeVex.ProductGroups
     {
         NotFiltered = 0,
         FilteredBecauseOfProductGroupDates = 1,
-        // The product group helper (018) returns only the two above; 140 reads "not filtered" under
+        // The product group helper (TormeVex) returns only the two above; WeltaRia.Data reads "not filtered" under
         // these names too: the window sets pass on Display, the tree on NoFiltering_GroupNotExpiredYet,
         // the questions try their next key on None, the grilles on NoFiltering or FilterTypeNoFilter,
         // the mulls on Show.

@@ -68,7 +68,7 @@ namespace TormeVex.ProductGroups
         WindowsetDimension = 62,
         WindowsetDimensionAnswer = 63,
         GrilleType = 64,
-        // 140 keys a tree node's product groups under this name; the editor (239) links them as TreeNode.
+        // WeltaRia.Data keys a tree node's product groups under this name; the editor (WeltaRiaEditor.Screens) links them as TreeNode.
         TreeInProductGroup = TreeNode,
         GrillePartQuestion_GrilleApp = 66,
         QuestionExpressionRule_GrillePartQuestion_GrilleApp,
@@ -133,8 +133,8 @@ namespace TormeVex.ProductGroups
         GrilleAppQuestionAnswer,
         Windowsets,
         DimensionsInSeries,
-        // 140 keys a window set's dimensions, layout questions, their answers and its mull options
-        // under these names with the IDs of 018's window set links (WSID first), so they are those links.
+        // WeltaRia.Data keys a window set's dimensions, layout questions, their answers and its mull options
+        // under these names with the IDs of the window set links (WSID first), so they are those links.
         DimensionInWindowsetBOM1 = WSIDtoDim,
         LayoutQuestionBOM1 = 130,
         AnswerInWindowsetBOM1 = WSIDtoDimtoDimAns,
@@ -158,7 +158,7 @@ namespace TormeVex.ProductGroups
         AccessoryDimAnswer,
         AttributeValue,
         WrapQuestionLaneProducts,
-        // 140 keys a mull question's rules under this name.
+        // WeltaRia.Data keys a mull question's rules under this name.
         MullQuestion_CPFRules = 152,
         Tree = TreeNode,
         WindowAnswer = Answer,
@@ -166,7 +166,7 @@ namespace TormeVex.ProductGroups
         PatternAnswer = GrillePatternAnswer,
         TypeApplication = GrilleApp,
         PatternApplication = GrillePattern,
-        // The editor's (239) mull answer, tree node and window dimension answer screens link under these names.
+        // The editor's (WeltaRiaEditor.Screens) mull answer, tree node and window dimension answer screens link under these names.
         MullAnswers = MullAnswer,
         TreeNodes = TreeNode,
         WindowDimensionAnswers = WindowDimensionAnswer,

@@ -94,7 +94,7 @@ namespace TormeVex.ProductGroups
         public static readonly LinkedObjectsForProductGroupsFlags WindowsetDimension = Bit(62);
         public static readonly LinkedObjectsForProductGroupsFlags WindowsetDimensionAnswer = Bit(63);
         public static readonly LinkedObjectsForProductGroupsFlags GrilleType = Bit(64);
-        // The flag of the tree's links (TreeNode: ConvertToFlags gives it), under 140's name.
+        // The flag of the tree's links (TreeNode: ConvertToFlags gives it), under WeltaRia.Data's name.
         public static readonly LinkedObjectsForProductGroupsFlags TreeHiddenByDatesInProductGroup = TreeNode;
         public static readonly LinkedObjectsForProductGroupsFlags GrillePartQuestion = Bit(66);
         public static readonly LinkedObjectsForProductGroupsFlags QuestionExpressionRule = Bit(67);
@@ -141,7 +141,7 @@ namespace TormeVex.ProductGroups
         public static readonly LinkedObjectsForProductGroupsFlags GrilleAppQuestionAnswer = Bit(108);
         public static readonly LinkedObjectsForProductGroupsFlags Windowsets = Bit(109);
         public static readonly LinkedObjectsForProductGroupsFlags DimensionsInSeries = Bit(110);
-        // The flags of 140's window set link names (as in LinkedObjectsForProductGroups) and of its MullOption key.
+        // The flags of WeltaRia.Data's window set link names (as in LinkedObjectsForProductGroups) and of its MullOption key.
         public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM1 = WSIDtoDim;
         public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM2 = WSIDtoLayoutQ;
         public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM1 = WSIDtoDimtoDimAns;

@@ -44,7 +44,7 @@ namespace TormeVex.ProductGroups
 
         /// <summary>
         /// A key of an object known by other IDs than the forms above give (a window set and a
-        /// question GUID, a GUID in an ID's place): as 018 reads a product group link, the ints given
+        /// question GUID, a GUID in an ID's place): as TormeVex reads a product group link, the ints given
         /// fill ObjectID1 to 3 and the GUIDs ObjectGuid1 and 2, each in their order.
         /// </summary>
         public bool SetData(LinkedObjectsForProductGroups LinkType, object iSeriesID = null, object iWindowsetID = null, object iObjectID = null, object iDimensionID = null, object iAnswerID = null)

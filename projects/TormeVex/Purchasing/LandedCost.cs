@@ -13,8 +13,8 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// The Description text is the label shown to users; the member name stays the stored value. 082's templates name
-    /// the part instruction method Part, 285's purchase order PartInstruction: one value.
+    /// The Description text is the label shown to users; the member name stays the stored value. ZALDETIA.SchedulerNET's templates name
+    /// the part instruction method Part, ZALDETIA.SchedulerNET's purchase order PartInstruction: one value.
     /// </summary>
     public enum LandedCostDistributionMethod
     {
@@ -61,7 +61,7 @@ namespace TormeVex.Purchasing
         Weight
     }
 
-    /// <summary>082's templates name the part instruction rate Part, 285's purchase order PartInstruction: one value; NoValue is None.</summary>
+    /// <summary>ZALDETIA.SchedulerNET's templates name the part instruction rate Part, ZALDETIA.SchedulerNET's purchase order PartInstruction: one value; NoValue is None.</summary>
     public enum LandedCostRateType
     {
         [Description("Base and Landed Cost")]
@@ -78,7 +78,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (082's landed cost templates, 285's landed cost control and purchase order); in no
+    /// Written from its callers (ZALDETIA.SchedulerNET's landed cost templates, ZALDETIA.SchedulerNET's landed cost control and purchase order); in no
     /// part. A condition limiting which purchase order lines a landed cost applies to: a range of the line's cost,
     /// quantity, volume or weight (both bounds inclusive, a null bound open), or a purchased parts group the line is
     /// (or, when not inclusive, is not) identical to.
@@ -98,7 +98,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (082's landed cost templates, 285's landed cost control, PO report and purchase
+    /// Written from its callers (ZALDETIA.SchedulerNET's landed cost templates, ZALDETIA.SchedulerNET's landed cost control, PO report and purchase
     /// order); in no part. A cost added to a purchase order on top of its lines' prices (freight, duty, handling): a
     /// fixed or manual amount (Cost), or for Auto a rate (Cost) times the lines' cost, quantity, volume or weight,
     /// distributed over the lines its filters let through. DistributedCosts holds each line's share.
@@ -168,7 +168,7 @@ namespace TormeVex.Purchasing
     /// <summary>A purchase order's landed costs, bound to the landed cost grid.</summary>
     public class LandedCostList : BindingList<LandedCost>
     {
-        /// <summary>The line 285's line editor (frmPurchasedPart) has open, while it is open; else null.</summary>
+        /// <summary>The line ZALDETIA.SchedulerNET's line editor (frmPurchasedPart) has open, while it is open; else null.</summary>
         public PurchasedPartsGroup CurrentPurchasedPartsGroup { get; set; }
 
         public LandedCostList Clone()

@@ -6,7 +6,7 @@ using System.Linq;
 namespace TormeVex.Purchasing
 {
     /// <summary>
-    /// Written from its callers (285's editor, PurchasingClassLibrary and PO report; 229's lot editor); in no part.
+    /// Written from its callers (ZALDETIA.SchedulerNET's editor, PurchasingClassLibrary and PO report; ZALDETIA.SchedulerNET's lot editor); in no part.
     /// One reception of a purchase order line into stock: quantities in stock units (Displayed* in the unit the
     /// user received in), cost per stock unit, and for lot-controlled items the branch and stock left.
     /// </summary>

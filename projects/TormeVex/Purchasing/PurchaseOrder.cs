@@ -6,8 +6,8 @@ using TormeVex.Scheduling;
 namespace TormeVex.Purchasing
 {
     /// <summary>
-    /// Written from its callers (285's purchase order editor, discount and landed cost controls, PO report,
-    /// PurchasingClassLibrary; 117's FormEditPurchaseOrder; 099's AfterLoadPurchaseOrderFromDatabaseParams); in no
+    /// Written from its callers (ZALDETIA.SchedulerNET's purchase order editor, discount and landed cost controls, PO report,
+    /// PurchasingClassLibrary; ZALDETIA.SchedulerNET's FormEditPurchaseOrder; ZALDETIA.SchedulerNET's AfterLoadPurchaseOrderFromDatabaseParams); in no
     /// part. A purchase order: its vendor, ship-to branch, status, dates and terms, its lines (PurchasedPartsGroups),
     /// the lots received against them, and the landed costs and discounts spread over them.
     /// </summary>

@@ -13,7 +13,7 @@ namespace TormeVex.Purchasing
         SpecialPartsOrder,
         Stock,
         Vendor,
-        // 285's purchase order editor types lines and orders made from the item master, and orders of a unit's parts.
+        // ZALDETIA.SchedulerNET's purchase order editor types lines and orders made from the item master, and orders of a unit's parts.
         ItemMaster,
         Unit
     }

@@ -23,7 +23,7 @@ namespace TormeVex.Purchasing
         PartNumber
     }
 
-    /// <summary>Written from its callers (285's discount control and filter dialog); in no part. Which kind of test a discount filter makes.</summary>
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's discount control and filter dialog); in no part. Which kind of test a discount filter makes.</summary>
     public enum VendorDiscountFilterType
     {
         Item,
@@ -51,7 +51,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (285's discount control and filter dialog); in no part. A condition limiting which
+    /// Written from its callers (ZALDETIA.SchedulerNET's discount control and filter dialog); in no part. A condition limiting which
     /// lines a discount applies to: the line's item field equals the value (ignoring case), a line value lies in the
     /// range (both bounds inclusive, a null bound open), the line's quantity reaches RangeMin (Quantity), or the line is (or, when
     /// not inclusive, is not) the purchased parts group named.
@@ -71,7 +71,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (285's discount control, PO report and editor); in no part. A discount taken off a
+    /// Written from its callers (ZALDETIA.SchedulerNET's discount control, PO report and editor); in no part. A discount taken off a
     /// purchase order: a fixed Amount (Cost), a percentage of the lines' cost (Auto, Markup), or a Manual amount,
     /// spread over the lines its filters let through. DistributedDiscounts holds each line's share.
     /// </summary>
@@ -139,7 +139,7 @@ namespace TormeVex.Purchasing
     /// <summary>A purchase order's discounts, bound to the discount grid.</summary>
     public class VendorDiscountList : BindingList<VendorDiscount>
     {
-        /// <summary>The line 285's line editor (frmPurchasedPart) has open, while it is open; else null.</summary>
+        /// <summary>The line ZALDETIA.SchedulerNET's line editor (frmPurchasedPart) has open, while it is open; else null.</summary>
         public PurchasedPartsGroup CurrentPurchasedPartsGroup { get; set; }
 
         public VendorDiscountList Clone()

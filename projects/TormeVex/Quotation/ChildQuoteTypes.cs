@@ -12,7 +12,7 @@ namespace TormeVex.Quotation
         CreditMemo,
         OPTION_QUOTE,
         FieldService,
-        // 016 takes a service order as ServiceOrder and, re-pricing its line on the latest PK, as Service:
+        // ZALDETIA.CallOldParadigm takes a service order as ServiceOrder and, re-pricing its line on the latest PK, as Service:
         // one type (the other values keep theirs; in this order Mono prints ServiceOrder).
         ServiceOrder = FieldService + 2,
         Service = FieldService + 2,

@@ -13,7 +13,7 @@ namespace TormeVex.Quotation
             return root.ToString(SaveOptions.DisableFormatting);
         }
 
-        /// <summary>The same serialization: every caller (016, 172) asks for the full one, which LoadSerialization reads back.</summary>
+        /// <summary>The same serialization: every caller (ZALDETIA.CallOldParadigm, WeltaRia.Client) asks for the full one, which LoadSerialization reads back.</summary>
         public string GetSerialization(bool IncludeLineItems)
         {
             return GetSerialization();

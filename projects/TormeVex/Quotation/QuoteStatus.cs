@@ -17,7 +17,7 @@ namespace TormeVex.Quotation
         Engineer,
         eCreated,
         eDeleted,
-        // 173 deletes a quote as eDeleted and leaves deleted quotes out as Deleted and DELETED: one state (the later values keep
+        // ZALDETIA.RemoteDataAccessSQL deletes a quote as eDeleted and leaves deleted quotes out as Deleted and DELETED: one state (the later values keep
         // theirs; in this order Mono prints each value under its first name).
         Deleted = eDeleted,
         DELETED = eDeleted,
@@ -46,7 +46,7 @@ namespace TormeVex.Quotation
         New,
         Dissected,
         Submitted,
-        // 117's internal requisition quote is saved so until its lines are in.
+        // ZALDETIA.SchedulerNET's internal requisition quote is saved so until its lines are in.
         Suspended = 40,
     }
 }

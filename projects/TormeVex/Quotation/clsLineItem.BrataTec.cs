@@ -1,12 +1,12 @@
 namespace TormeVex.Quotation
 {
-    /// <summary>The line item members 166's delayed release (service orders) calls.</summary>
+    /// <summary>The line item members BrataTec's delayed release (service orders) calls.</summary>
     public partial class clsLineItem
     {
         /// <summary>What the line item's extra fields hold, by index.</summary>
         public enum LineExtraFieldsIndexes
         {
-            /// <summary>The deferred screen marker ("DS", "HasDSLine"), as 044 and 057 read ExtraFields[10].</summary>
+            /// <summary>The deferred screen marker ("DS", "HasDSLine"), as GarvaFen and SolvaNor read ExtraFields[10].</summary>
             LineItemIsDeferred = 10
         }
 

@@ -4,7 +4,7 @@ namespace TormeVex.Quotation
 {
     public partial class clsLineItem
     {
-        /// <summary>The line item's ID, as a customer's programming points (232) key it.</summary>
+        /// <summary>The line item's ID, as a customer's programming points (CydeTro) key it.</summary>
         public Guid ID
         {
             get { return LineItemID; }

@@ -1,9 +1,9 @@
 namespace TormeVex.Quotation
 {
-    /// <summary>The line item member 272's test harness reads and sets.</summary>
+    /// <summary>The line item member WeltaRia.PKTestHarness's test harness reads and sets.</summary>
     public partial class clsLineItem
     {
-        /// <summary>The extra data XML: ExtraDataNative holds it zipped, as 173's line load stores it; null when there is none.</summary>
+        /// <summary>The extra data XML: ExtraDataNative holds it zipped, as ZALDETIA.RemoteDataAccessSQL's line load stores it; null when there is none.</summary>
         public string ExtraData
         {
             get { return ExtraDataNative == null ? null : Zip.UnZipData(ExtraDataNative); }

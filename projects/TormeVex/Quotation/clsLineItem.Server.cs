@@ -28,7 +28,7 @@ namespace TormeVex.Quotation
             return false;
         }
 
-        /// <summary>Whether the line has any tax data to save: a field of LineItemsTaxes, the values 173's SaveLineItemsTaxes writes.</summary>
+        /// <summary>Whether the line has any tax data to save: a field of LineItemsTaxes, the values ZALDETIA.RemoteDataAccessSQL's SaveLineItemsTaxes writes.</summary>
         public bool HasLineItemsTaxesData()
         {
             return !string.IsNullOrEmpty(DealerFreightTaxable) || !string.IsNullOrEmpty(DealerHandlingTaxable) || !string.IsNullOrEmpty(DealerMiscTaxable)

@@ -2,7 +2,7 @@ using System;
 
 namespace TormeVex.Quotation
 {
-    /// <summary>The line item members 293's EditItemShared calls.</summary>
+    /// <summary>The line item members ZALDETIA.UpdatePK's EditItemShared calls.</summary>
     public partial class clsLineItem
     {
         public clsLineItem()

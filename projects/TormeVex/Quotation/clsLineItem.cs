@@ -98,7 +98,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// The fields in the first CDATA section of the extra data's extrafields element: each clsnamevalue element's name
-        /// and value elements' Value attributes (as 155's export reads them); none where it is not XML.
+        /// and value elements' Value attributes (as WeltaRia.BaseCampDealerIntegration's export reads them); none where it is not XML.
         /// </summary>
         private static LineItemExtraData ReadExtraData(byte[] native)
         {

@@ -1,6 +1,6 @@
 namespace TormeVex.Quotation
 {
-    /// <summary>The line members 166's delayed release (service orders) calls.</summary>
+    /// <summary>The line members BrataTec's delayed release (service orders) calls.</summary>
     public partial class clsLineItemMaster
     {
         /// <summary>The hash code of the line this one was copied from.</summary>

@@ -54,7 +54,7 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// Copies the service data of the same line items from another copy of this line, by number: 016's
+        /// Copies the service data of the same line items from another copy of this line, by number: ZALDETIA.CallOldParadigm's
         /// re-pricing on the latest PK gives the copy new line item IDs and keeps its numbers.
         /// </summary>
         public void SyncServiceData(clsLineItemMaster source)

@@ -47,7 +47,7 @@ namespace TormeVex.Quotation
         }
     }
 
-    /// <summary>The line's state as 172 and the session read it, on a line that may be null (172's quick code edits a new group with none): no line is not booked and no special order, as a new line.</summary>
+    /// <summary>The line's state as WeltaRia.Client and the session read it, on a line that may be null (WeltaRia.Client's quick code edits a new group with none): no line is not booked and no special order, as a new line.</summary>
     public static class LineItemMasterStatus
     {
         /// <summary>Whether the line was booked: its first line item has an order date (the session's rule; StartOrderDate is its product group's).</summary>

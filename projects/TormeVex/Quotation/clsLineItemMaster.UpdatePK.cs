@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace TormeVex.Quotation
 {
-    /// <summary>The line members 293's EditItemShared calls.</summary>
+    /// <summary>The line members ZALDETIA.UpdatePK's EditItemShared calls.</summary>
     public partial class clsLineItemMaster
     {
         /// <summary>Locked by the server (ordered or being processed): edits are not saved.</summary>

@@ -1,7 +1,7 @@
-// Written from 069's calls (its custom quote header control); in no part.
+// Written from ZALDETIA.BaseQuoteHeaderCustomControl's calls (its custom quote header control); in no part.
 namespace TormeVex.Quotation
 {
-    /// <summary>The members 069's custom quote header control reads.</summary>
+    /// <summary>The members ZALDETIA.BaseQuoteHeaderCustomControl's custom quote header control reads.</summary>
     public partial class clsQuotation
     {
         /// <summary>Created here and not yet saved; whoever creates the quote sets it.</summary>
@@ -9,7 +9,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// Lead time has run for every line: no live window and door line that the PK did not generate
-        /// still has its lead time at -1 (as 044's lead time generation judges a line).
+        /// still has its lead time at -1 (as GarvaFen's lead time generation judges a line).
         /// </summary>
         public bool LeadTimesComplete()
         {

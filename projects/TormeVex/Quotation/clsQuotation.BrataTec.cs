@@ -3,13 +3,13 @@ using System.Globalization;
 
 namespace TormeVex.Quotation
 {
-    /// <summary>The quote members 166's delayed release (service orders) calls.</summary>
+    /// <summary>The quote members BrataTec's delayed release (service orders) calls.</summary>
     public partial class clsQuotation
     {
         /// <summary>What the quote's extra fields hold, by index.</summary>
         public enum QuoteExtraFieldsIndexes
         {
-            /// <summary>The delayed release flags (DelayedReleaseQuoteCompletedFlag), as 044 reads ExtraFields[5].</summary>
+            /// <summary>The delayed release flags (DelayedReleaseQuoteCompletedFlag), as GarvaFen reads ExtraFields[5].</summary>
             QuoteExcludesDelayedScreenLineItems = 5
         }
 
@@ -47,7 +47,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// Prepares copied lines to be saved as new ones: their locks cleared, their special order approval
-        /// and special order BOM removed when asked (071's alternate and 166's service order pass these).
+        /// and special order BOM removed when asked (ParadigmPlus's alternate and BrataTec's service order pass these).
         /// </summary>
         public void ResetLIMFieldsForCopy(bool removeSpecialOrderApproval, bool pkSetsSpecialOrderPrice, bool deepClone, bool removeBOM)
         {

@@ -14,7 +14,7 @@ namespace TormeVex.Quotation
         /// <summary>The step between the numbers of consecutive lines.</summary>
         public static int LineNumberSeed { get; set; } = 10;
 
-        /// <summary>The number the next line item (unit) gets: one past the highest of the quote's line items, 1 with none (as 016 and 172 read it).</summary>
+        /// <summary>The number the next line item (unit) gets: one past the highest of the quote's line items, 1 with none (as ZALDETIA.CallOldParadigm and WeltaRia.Client read it).</summary>
         public int NextLineItemNumber
         {
             get { return LineItemMasters.Select(master => master.GreatestMinorNumber).DefaultIfEmpty(0).Max() + 1; }
@@ -68,7 +68,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// The promotions the other lines of the quote already use, by the PK vendor backend name of
-        /// each line's brand (String.Empty: the base pricing), as 016 hands them to the configurator,
+        /// each line's brand (String.Empty: the base pricing), as ZALDETIA.CallOldParadigm hands them to the configurator,
         /// so that it counts them when it applies promotions to the line being configured.
         /// </summary>
         public Dictionary<string, AppliedPromotionList> BuildTotalPromotionInformationForConfigurator(CPBrandList availableBrands, Guid lineItemMasterID)

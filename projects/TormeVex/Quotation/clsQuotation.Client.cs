@@ -6,7 +6,7 @@ namespace TormeVex.Quotation
     /// <summary>The members the quoting client (ParadigmPlus) and its quote operations use.</summary>
     public partial class clsQuotation
     {
-        /// <summary>A new quote, with an empty header (132's GetQuote fills it).</summary>
+        /// <summary>A new quote, with an empty header (ZALDETIA.PKTesting's GetQuote fills it).</summary>
         public clsQuotation()
         {
             QuoteHeader = new clsQuoteHeader();

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace TormeVex.Quotation
 {
-    /// <summary>The quote members 071's copy and alternate call.</summary>
+    /// <summary>The quote members ParadigmPlus's copy and alternate call.</summary>
     public partial class clsQuotation
     {
         /// <summary>Some line of the quote holds a special order unit.</summary>

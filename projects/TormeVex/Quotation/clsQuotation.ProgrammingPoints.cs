@@ -9,7 +9,7 @@ namespace TormeVex.Quotation
             return specialHeaderData.TryGetValue(name, out text) ? text : string.Empty;
         }
 
-        /// <summary>Takes the line out of the quote and lists it for deletion, which the server's save (091's SaveQuote) reads.</summary>
+        /// <summary>Takes the line out of the quote and lists it for deletion, which the server's save (ZALDETIA.ZALDETIAManager's SaveQuote) reads.</summary>
         public void DeleteLineItemMaster(clsLineItemMaster line)
         {
             if (LineItemMasters.Remove(line))

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace TormeVex.Quotation
 {
-    /// <summary>The quote members 293's EditItemShared calls when it adds, edits and renumbers lines.</summary>
+    /// <summary>The quote members ZALDETIA.UpdatePK's EditItemShared calls when it adds, edits and renumbers lines.</summary>
     public partial class clsQuotation
     {
         /// <summary>The quote's preferences as XML, as the quote is saved with them.</summary>
@@ -23,7 +23,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// Numbers the lines in their order, each one after the line before it; a line whose number is
-        /// locked (293's incremental insert, 240's conversion) keeps its number, and those after it follow on.
+        /// locked (ZALDETIA.UpdatePK's incremental insert, the older part conversion's Convertor) keeps its number, and those after it follow on.
         /// </summary>
         public void ResetLineItemMasterNumber()
         {

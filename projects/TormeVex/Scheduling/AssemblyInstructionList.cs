@@ -4,7 +4,7 @@ using System.Xml;
 
 namespace TormeVex.Scheduling
 {
-    /// <summary>An assembly's instructions. Serialized as "AssemblyInstructionList" (the element 288's view tag looks for) holding one
+    /// <summary>An assembly's instructions. Serialized as "AssemblyInstructionList" (the element ZALDETIA.SchedulerNET's view tag looks for) holding one
     /// "assemblyinstruction" element (name and value attributes) per instruction.</summary>
     public class AssemblyInstructionList : List<Instruction>
     {

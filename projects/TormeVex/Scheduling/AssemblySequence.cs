@@ -23,7 +23,7 @@ namespace TormeVex.Scheduling
         public int SkippedDeliveryBackOrderReasonID { get; set; }
         public string SkippedDeliveryComment { get; set; } = string.Empty;
     
-        // What 013's split of a work order into assemblies reads and sets.
+        // What ZALDETIA.SchedulerNET.ShippingRevised's split of a work order into assemblies reads and sets.
         public int AssemblyID { get; set; }
         public int ParentAssemblyID { get; set; }
         public AssemblyStatus Status { get; set; }
@@ -34,10 +34,10 @@ namespace TormeVex.Scheduling
         /// <summary>Set when the sequence goes to the shipment AddToNewShipmentID.</summary>
         public bool AddToNewShipment { get; set; }
         public int AddToNewShipmentID { get; set; }
-        // The back order reason and comment 013's shipment completion gives an assembly left off the shipment.
+        // The back order reason and comment ZALDETIA.SchedulerNET.ShippingRevised's shipment completion gives an assembly left off the shipment.
         public int AssemblyInstanceBackOrderReasonID { get; set; }
         public string AssemblyInstanceBackOrderComment { get; set; } = string.Empty;
-        // What tracking shows of a sequence (283's tracking window and assembly view, 290's ScheduleAssemblyControl):
+        // What tracking shows of a sequence (ZALDETIA.SchedulerNET's tracking window and assembly view, ZALDETIA.TrackingShared's ScheduleAssemblyControl):
         // its order, its assembly, where it is and how it is flagged.
         public Guid QuoteID { get; set; }
         public Assembly Assembly { get; set; }

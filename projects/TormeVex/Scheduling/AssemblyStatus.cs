@@ -7,9 +7,9 @@ namespace TormeVex.Scheduling
         InProduction = 1,
         Complete = 2,
         ALL = 3,
-        // 012's schedules screen: its batched tab.
+        // ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen: its batched tab.
         Batch = 4,
-        // 012's schedules list controls: the pending list's and the overall schedule's list status.
+        // ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules list controls: the pending list's and the overall schedule's list status.
         None = 5,
         ESTIMATE = 6,
     }

@@ -1,6 +1,6 @@
 namespace TormeVex.Scheduling
 {
-    /// <summary>A drop's delivery status as the driver's dispatch reports it (013's shipment editor shows Completed, and
+    /// <summary>A drop's delivery status as the driver's dispatch reports it (ZALDETIA.SchedulerNET.ShippingRevised's shipment editor shows Completed, and
     /// Closed, Deferred and Voided as skipped); stored as an int, 0 while nothing is reported.</summary>
     public enum CalculatedDeliveryStatus
     {

@@ -9,12 +9,12 @@ namespace TormeVex.Scheduling
         oShipmentNumber = 1,
         oScheduledDatesSalesOrderSchedule = 2,
         oCustomer = 3,
-        // 082's container list.
+        // ZALDETIA.SchedulerNET's container list.
         ContainerCode,
         ContainerType,
         ContainerBranch,
         ContainerIsActive,
-        // 280's components search and pick list.
+        // ZALDETIA.SchedulerNET's components search and pick list.
         WorkOrderId,
         Customer,
         WOSalesOrderNumber,

@@ -4,7 +4,7 @@ using TormeVex.Scheduling;
 
 namespace TormeVex
 {
-    /// <summary>The shipping helpers 013's shipment editor calls: a zone or method found by name, and the checks of work
+    /// <summary>The shipping helpers ZALDETIA.SchedulerNET.ShippingRevised's shipment editor calls: a zone or method found by name, and the checks of work
     /// orders dropped on a shipment.</summary>
     public static partial class MyUtilities
     {

@@ -2,7 +2,7 @@ namespace TormeVex.Scheduling
 {
     public enum PurchasedPartStatusEnum
     {
-        // 284 saves a purchased part's state as its number and 288's views read PurchasedParts' and PartSequences' STATUS as
+        // ZALDETIA.SchedulerNET saves a purchased part's state as its number and its views read PurchasedParts' and PartSequences' STATUS as
         // 0 (none purchased), 1 (ordered), 2 (received) or 4 (partially received); the other names keep theirs or follow Void.
         Accepted = Void + 1,
         Active,
@@ -10,7 +10,7 @@ namespace TormeVex.Scheduling
         BackOrderedCancelledByVendor,
         Back_Ordered,
         Cancel = 5,
-        // 285 cancels a purchase order as Canceled and takes one as Cancelled: one state (the later values keep theirs; in
+        // ZALDETIA.SchedulerNET cancels a purchase order as Canceled and takes one as Cancelled: one state (the later values keep theirs; in
         // this order Mono prints each value under its own name).
         Cancelled = Cancel + 1,
         Canceled = Cancel + 1,
@@ -40,8 +40,8 @@ namespace TormeVex.Scheduling
         PartialReceipt,
         PartialReceived,
         PartiallyReceived = 4,
-        // 284's purchased part is partially received under both names (its order window sets PartiallyReceived, its
-        // PurchaseLib merges ReceivePartial) and 283's receiving scan reads the stored state as PartiallyReceived: one state
+        // ZALDETIA.SchedulerNET's purchased part is partially received under both names (its order window sets PartiallyReceived, its
+        // PurchaseLib merges ReceivePartial) and ZALDETIA.SchedulerNET's receiving scan reads the stored state as PartiallyReceived: one state
         // (in this order Mono prints it as PartiallyReceived).
         ReceivePartial = PartiallyReceived,
         PartiallyReceivedClosed = PartialReceived + 2,

@@ -32,17 +32,17 @@ namespace TormeVex.Scheduling
         UnScheduled,
         Released,
         Arrived,
-        // 013's shipment editor: a work order frozen or reserved on a shipment, or complete there, and one planned on none.
+        // ZALDETIA.SchedulerNET.ShippingRevised's shipment editor: a work order frozen or reserved on a shipment, or complete there, and one planned on none.
         COFreeze,
         COReserved,
         COWorkOrderComplete,
         NotPlanned,
-        // 287's shipping schedule names these four so.
+        // ZALDETIA.SchedulerNET's shipping schedule names these four so.
         NotStarted = Open,
         OnHold = Hold,
         InProcess = InProgress,
         Finished = Complete,
-        // 013's move of work orders names Canceled so.
+        // ZALDETIA.SchedulerNET.ShippingRevised's move of work orders names Canceled so.
         Cancelled = Canceled
     }
 }

@@ -20,14 +20,14 @@ namespace TormeVex.Scheduling
         public FOB DefaultFOB { get; set; }
         public FOB ShippingAddressDefaultFOB { get; set; }
 
-        /// <summary>153's work order manager reads the chosen method as its name.</summary>
+        /// <summary>ZALDETIA.SchedulerNET's work order manager reads the chosen method as its name.</summary>
         public static implicit operator string(ShippingMethod Method)
         {
             return Method == null ? null : Method.Name;
         }
 
     
-        /// <summary>The combo boxes of 013's shipment and weekly shipment editors list the methods, and read the chosen one's text, by name.</summary>
+        /// <summary>The combo boxes of ZALDETIA.SchedulerNET.ShippingRevised's shipment and weekly shipment editors list the methods, and read the chosen one's text, by name.</summary>
         public override string ToString()
         {
             return Name;

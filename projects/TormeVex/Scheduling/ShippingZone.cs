@@ -8,7 +8,7 @@ namespace TormeVex.Scheduling
         public string Name { get; set; }
         public string Notes { get; set; }
 
-        /// <summary>The weekly shipment's zone list (013, 282) shows the zones by name, and 282's shipment details reads a zone's name from it.</summary>
+        /// <summary>The weekly shipment's zone list (ZALDETIA.SchedulerNET.ShippingRevised, ZALDETIA.SchedulerNET.Shipping) shows the zones by name, and ZALDETIA.SchedulerNET.Shipping's shipment details reads a zone's name from it.</summary>
         public override string ToString()
         {
             return Name ?? string.Empty;

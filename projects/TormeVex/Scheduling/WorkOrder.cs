@@ -144,7 +144,7 @@ namespace TormeVex.Scheduling
         public string ShippingPhone { get; set; } = string.Empty;
         public string ShippingFax { get; set; } = string.Empty;
         public string ShippingIntegrationID { get; set; } = string.Empty;
-        /// <summary>013's paperwork reads the ship-to integration ID under this name.</summary>
+        /// <summary>ZALDETIA.SchedulerNET.ShippingRevised's paperwork reads the ship-to integration ID under this name.</summary>
         public string ShipIntegrationID => ShippingIntegrationID;
         public string ClientIntegrationID { get; set; } = string.Empty;
         public int ShipmentNumber { get; set; }
@@ -160,7 +160,7 @@ namespace TormeVex.Scheduling
         public string WOShippingMethod { get; set; } = string.Empty;
         public string TrackingNumber { get; set; } = string.Empty;
         public int DropNumber { get; set; }
-        // What 013's shipment editor reads and sets of a work order: its client, load, packaging (one unit's weight;
+        // What ZALDETIA.SchedulerNET.ShippingRevised's shipment editor reads and sets of a work order: its client, load, packaging (one unit's weight;
         // Weight is the order's without it, TotalWeight with it), printed flags (1 printed), back order and the move.
         public Guid ClientID { get; set; }
         public bool IsLoaded { get; set; }
@@ -286,7 +286,7 @@ namespace TormeVex.Scheduling
         public static readonly IComparer SortByShippingIntegrationID = new KeyComparer(o => o.ShippingIntegrationID, false);
         public static readonly IComparer SortByDropNumber = new KeyComparer(o => o.DropNumber, false);
 
-        /// <summary>By work order number, as SortByWorkOrderNumber (294's work order column comparer calls it).</summary>
+        /// <summary>By work order number, as SortByWorkOrderNumber (ZALDETIA.SchedulerNET's work order column comparer calls it).</summary>
         public int CompareTo(WorkOrder other)
         {
             return SortByWorkOrderNumber.Compare(this, other);

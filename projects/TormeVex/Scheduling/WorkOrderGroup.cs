@@ -4,7 +4,7 @@ namespace TormeVex.Scheduling
 {
     /// <summary>
     /// The work orders of one drop loaded together on a shipment, with the quantities planned,
-    /// loaded and manufactured. TotalWindowCount, unless set, works it out from the orders as 013's shipment editor
+    /// loaded and manufactured. TotalWindowCount, unless set, works it out from the orders as ZALDETIA.SchedulerNET.ShippingRevised's shipment editor
     /// does: a split group's orders' window counts added up, an unsplit line's count (per unit) times its quantity.
     /// </summary>
     public class WorkOrderGroup : BaseSerialization
@@ -47,7 +47,7 @@ namespace TormeVex.Scheduling
             }
         }
 
-        // 013's shipment editor sets the count it works out from the orders (a unit's count times the quantity).
+        // ZALDETIA.SchedulerNET.ShippingRevised's shipment editor sets the count it works out from the orders (a unit's count times the quantity).
         private int? m_iTotalWindowCount;
 
         public WorkOrderGroup CloneMe()
@@ -57,7 +57,7 @@ namespace TormeVex.Scheduling
             return clone;
         }
     
-        // What 013's shipment editor (AddEditShipmentControl and the dialogs it opens) reads of a group.
+        // What ZALDETIA.SchedulerNET.ShippingRevised's shipment editor (AddEditShipmentControl and the dialogs it opens) reads of a group.
         public int ShipmentID { get; set; }
         public int ShipmentNumber { get; set; }
         public string SalesOrderNumber { get; set; } = string.Empty;
@@ -90,7 +90,7 @@ namespace TormeVex.Scheduling
         /// <summary>Set when the group's shipping values changed and it is to be saved.</summary>
         [Serialization(false)]
         public bool StatusUpdate { get; set; }
-        /// <summary>Set when the group's shipment is finished planning (013's RemoveWorkOrders then asks for back order reasons).</summary>
+        /// <summary>Set when the group's shipment is finished planning (ZALDETIA.SchedulerNET.ShippingRevised's RemoveWorkOrders then asks for back order reasons).</summary>
         public bool IsFinishPlanning { get; set; }
 }
 }

@@ -58,7 +58,7 @@ namespace TormeVex.Scheduling
             }
         }
     
-        // What a drag of groups out of 013's shipment editor hands back from the drop target: which control took them
+        // What a drag of groups out of ZALDETIA.SchedulerNET.ShippingRevised's shipment editor hands back from the drop target: which control took them
         // ("baseShippingControl1", "advancedShippingControl1"), whether it did, and how (StatusMove 1 removed from the
         // shipment, 2 moved to ShipmentID).
         public string DragNDropTo { get; set; } = string.Empty;

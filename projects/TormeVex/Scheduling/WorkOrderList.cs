@@ -62,7 +62,7 @@ namespace TormeVex.Scheduling
             return clone;
         }
     
-        // What a drop of work orders on 013's shipment editor reads: the list's own warning and whether the drop took them.
+        // What a drop of work orders on ZALDETIA.SchedulerNET.ShippingRevised's shipment editor reads: the list's own warning and whether the drop took them.
         public string Warning { get; set; } = string.Empty;
         public bool DragNDropSuccess { get; set; }
 }

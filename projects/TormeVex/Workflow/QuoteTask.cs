@@ -89,7 +89,7 @@ namespace TormeVex
         public int UnavailableDays { get; set; }
         public int BufferDays { get; set; }
 
-        /// <summary>The last day the task may take, buffer days included: the server keeps it as BufferDays (083's quote task).</summary>
+        /// <summary>The last day the task may take, buffer days included: the server keeps it as BufferDays (PrineDex's quote task).</summary>
         public int DeadlineDay
         {
             get { return EndDay + BufferDays; }

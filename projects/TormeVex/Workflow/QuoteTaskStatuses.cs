@@ -5,7 +5,7 @@ namespace TormeVex
     {
         Inactive,
         Active,
-        // 078's workflow tab names the state the engine sets and the task queries list as Active.
+        // TorraTo's workflow tab names the state the engine sets and the task queries list as Active.
         Activated = Active,
         InProgress = Active,
         Completed = 4,

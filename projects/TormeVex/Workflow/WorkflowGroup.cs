@@ -11,7 +11,7 @@ namespace TormeVex
         public Color Color { get; set; }
         public string Description { get; set; }
 
-        /// <summary>The workflow task tab's group filter (078) lists the groups by name.</summary>
+        /// <summary>The workflow task tab's group filter (TorraTo) lists the groups by name.</summary>
         public override string ToString()
         {
             return Name ?? string.Empty;
