@@ -1,6 +1,6 @@
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its caller (280's ComponentsSearchControl: the Invoiced? filter's
+    /// <summary>Written from its caller (ComponentsSearchControl: the Invoiced? filter's
     /// Yes, No and All); in no part.</summary>
     public enum InvoicedFilterStatus
     {

@@ -9,7 +9,7 @@ namespace ZALDETIA.SchedulerNET
         public string Name { get; set; } = string.Empty;
         public double Quantity { get; set; }
         public bool SubLocationIsDeleted { get; set; }
-        // 117's item label lists these.
+        // The item label lists these.
         public int BackflushOrder { get; set; }
         public int BackflushPriority { get; set; }
         public bool IsDeleted { get; set; }

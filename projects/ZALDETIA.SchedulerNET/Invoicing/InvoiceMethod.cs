@@ -1,7 +1,7 @@
 namespace ZALDETIA.SchedulerNET.Invoicing
 {
     /// <summary>How a client takes its invoices: the values of InvoiceInfo.InvoiceMethod and Invoice.InvoiceMethod,
-    /// the client's FaxEmailMethods as the client set-up (032) stores it.</summary>
+    /// the client's FaxEmailMethods as the client set-up (ZALDETIA.AdministrativeUI) stores it.</summary>
     public static class InvoiceMethod
     {
         public const int Print = (int)TormeVex.FaxEmailMethods.Print;

@@ -14,7 +14,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
         public int InvoiceDay { get; set; }
         public string Notes { get; set; } = string.Empty;
 
-        // The pay terms table's columns (as 173 and 284/285 read them) that FillObject fills by name.
+        // The pay terms table's columns (as ZALDETIA.RemoteDataAccessSQL and the purchasing screens read them) that FillObject fills by name.
         public Guid PayTermsID { set => ID = value; }
         public string PayTermsCode { set => Code = value; }
         public string Abbrev { set => Abbreviation = value; }

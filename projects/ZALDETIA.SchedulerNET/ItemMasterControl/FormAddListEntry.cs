@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.ItemMasterControl
 {
     /// <summary>
-    /// The name dialog of 229's purchasing list forms (FormFreeOnBoard, FormPOShippingMethod),
+    /// The name dialog of the purchasing list forms (FormFreeOnBoard, FormPOShippingMethod),
     /// which no part holds: a new entry's name, or with StatusForm 1 the edited entry's.
     /// </summary>
     public class FormAddListEntry : Form

@@ -1,4 +1,4 @@
-// Written from its caller (229's SetupItemMaster, the "Weekly Usage" tab); in no part.
+// Written from its caller (SetupItemMaster, the "Weekly Usage" tab); in no part.
 using System.Windows.Forms;
 using ZALDETIA.SchedulerNET;
 

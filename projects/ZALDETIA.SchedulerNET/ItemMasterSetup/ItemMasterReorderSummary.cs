@@ -1,4 +1,4 @@
-// Written from its callers (229's SetupItemMaster, its "Inventory Management" tab); in no part.
+// Written from its callers (SetupItemMaster, its "Inventory Management" tab); in no part.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

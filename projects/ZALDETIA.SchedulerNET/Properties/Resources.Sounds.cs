@@ -1,8 +1,8 @@
 namespace ZALDETIA.SchedulerNET.Properties
 {
     /// <summary>
-    /// The scan screens' sounds and the invoice screens' toolbar images, which 283's copy of this
-    /// class holds: the parts build as one assembly, where 082's copy stands for the class, so they
+    /// The scan screens' sounds and the invoice screens' toolbar images, which the tracking screens' copy of this
+    /// class holds: both copies build into one assembly, where the schedule screens' copy stands for the class, so they
     /// are added to it here.
     /// </summary>
     internal partial class Resources

@@ -9,7 +9,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.Controls.PropControl
 {
     /// <summary>
-    /// Written from its callers (082's FormPurchaseOrderSearch and its designer); in no part. A combo box whose
+    /// Written from its callers (FormPurchaseOrderSearch and its designer); in no part. A combo box whose
     /// drop-down is a list of check boxes, one per item of its DataSource, labelled by DisplayMemberSingleItem.
     /// Checking one writes the item's ValueMember property (a bool); the box shows the checked items' names.
     /// </summary>

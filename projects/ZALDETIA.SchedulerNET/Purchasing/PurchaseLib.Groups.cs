@@ -4,8 +4,8 @@ using TormeVex.Purchasing;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (285's purchase order editor and landed cost control); in no part. PurchaseLib's
-    /// merging of purchase order lines (PurchasedPartsGroups), beside 284's merging of part records.
+    /// Written from its callers (the purchase order editor and landed cost control); in no part. PurchaseLib's
+    /// merging of purchase order lines (PurchasedPartsGroups), beside the merging of part records.
     /// </summary>
     public static partial class PurchaseLib
     {

@@ -1,4 +1,4 @@
-// The purchase order editor's designer half: 285's seven PurchaseOrderControlRevised pieces hold only methods; no
+// The purchase order editor's designer half: the seven PurchaseOrderControlRevised pieces hold only methods; no
 // part holds the controls they name. Written from the pieces' calls (in no part): the header lists, the parts and
 // history grids, the toolbar and context menu, the discount and landed cost tabs, and the handlers the pieces define
 // wired to their controls.

@@ -1,6 +1,6 @@
-// The purchase order editor's other half: 285's seven PurchaseOrderControlRevised pieces hold only methods; no part
-// holds the control's fields, constructor, events or the members 117's FormEditPurchaseOrder and the pieces call.
-// Written from those calls (in no part), in the style of 284's older PurchaseOrderControl.
+// The purchase order editor's other half: the seven PurchaseOrderControlRevised pieces hold only methods; no part
+// holds the control's fields, constructor, events or the members FormEditPurchaseOrder and the pieces call.
+// Written from those calls (in no part), in the style of the older PurchaseOrderControl.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -84,7 +84,7 @@ namespace ZALDETIA.SchedulerNET
 
         public PurchaseOrderControlRevised()
         {
-            // The glass layer is left out of exported drawings (FindLayerVisible), as in 284's control.
+            // The glass layer is left out of exported drawings (FindLayerVisible), as in the older PurchaseOrderControl.
             m_ExcludedLayers = new ArrayList();
             m_ExcludedLayers.Add("Glass");
             // The purchase units of every line (GetUnitsOfMeasure fills it): the unit's name and the line's ID, which the
@@ -227,7 +227,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>
-        /// Hiding Cancel moves Save into the freed slot (as 284's control).
+        /// Hiding Cancel moves Save into the freed slot (as the older PurchaseOrderControl).
         /// </summary>
         public void HideCancelButton()
         {

@@ -1,4 +1,4 @@
-// Written from their callers (285's purchase order editor, PurchaseOrderControlRevised); in no part: the enum display names of its status list, its vendor shipment chooser and its line validation
+// Written from their callers (the purchase order editor, PurchaseOrderControlRevised); in no part: the enum display names of its status list, its vendor shipment chooser and its line validation
 // messages dialog, and the Decralite image setting it reads.
 using System;
 using System.Collections.Generic;
@@ -109,7 +109,7 @@ namespace ZALDETIA.SchedulerNET
     }
 
     /// <summary>
-    /// 117's special part order search: lists the special order parts not yet on an order whose work order or part
+    /// The special part order search: lists the special order parts not yet on an order whose work order or part
     /// matches the text typed; the rows picked are the part sequences to order.
     /// </summary>
     public class FormSearchSpecialPartOrder : TrackingDialog

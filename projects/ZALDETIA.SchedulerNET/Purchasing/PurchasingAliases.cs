@@ -1,9 +1,9 @@
-// The purchase order screens (285's editor, PurchasingClassLibrary, frmPurchasedPart, 117's FormEditPurchaseOrder)
-// import both TormeVex.Purchasing and ZALDETIA.InventoryManager, whose PurchaseOrder (227's, the inventory screen's
+// The purchase order screens (the editor, PurchasingClassLibrary, frmPurchasedPart, FormEditPurchaseOrder)
+// import both TormeVex.Purchasing and ZALDETIA.InventoryManager, whose PurchaseOrder (the inventory screen's
 // summary of one) is another class; they mean the purchasing model's.
 global using PurchaseOrder = TormeVex.Purchasing.PurchaseOrder;
-// Their lot and lot list, likewise, is the purchasing model's, not 227's inventory PurchaseLot and PurchaseLotList.
+// Their lot and lot list, likewise, is the purchasing model's, not the inventory PurchaseLot and PurchaseLotList.
 global using PurchaseLotList = TormeVex.Purchasing.PurchaseLotList;
 global using PurchaseLot = TormeVex.Purchasing.PurchaseLot;
-// 284's variance dialog names the purchase order's part records without importing the model's namespace.
+// The variance dialog names the purchase order's part records without importing the model's namespace.
 global using PurchasedPart = TormeVex.Purchasing.PurchasedPart;

@@ -1,11 +1,11 @@
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers (285's discount and landed cost controls and purchase order editor); in no part. The purchasing screens' message texts.</summary>
+    /// <summary>Written from its callers (the discount and landed cost controls and purchase order editor); in no part. The purchasing screens' message texts.</summary>
     internal static class Strings
     {
         internal const string PurchaseOrder = "Purchase Order";
         internal const string PleaseCheckTheOverrideCheckBoxToApplyFilters = "Please check the Override check box to apply filters.";
-        // 285's purchase order editor's approval texts ({0}: the order's number).
+        // The purchase order editor's approval texts ({0}: the order's number).
         internal const string POApprovalTooltip = "Purchase order approved by ";
         internal const string POApprovalWarningMessage = "The purchase order total is above your approval amount. It stays pending until a user with a higher approval amount approves it.";
         internal const string POApprovalEmailSubject = "Purchase order {0} needs approval";

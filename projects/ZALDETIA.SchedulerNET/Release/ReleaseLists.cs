@@ -4,8 +4,8 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using TormeVex;
 
-// Written from their caller (012's ReleaseToWIPControl: its Paperwork, Machine and Label Release tabs); in no part.
-// Shaped as 082's CutListRelease beside them: a Select All box over a checked list, the ticks passed on to the host
+// Written from their caller (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's ReleaseToWIPControl: its Paperwork, Machine and Label Release tabs); in no part.
+// Shaped as CutListRelease beside them: a Select All box over a checked list, the ticks passed on to the host
 // through ItemCheck, SkipAction raised while Select All ticks every row.
 namespace ZALDETIA.SchedulerNET
 {

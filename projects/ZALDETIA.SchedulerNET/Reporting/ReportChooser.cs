@@ -16,7 +16,7 @@ namespace ZALDETIA.SchedulerNET
         public delegate void OnPrintReportsHandler(ArrayList Reports);
         public delegate void OnViewReportHandler(IActiveReport Report);
         public delegate void OnFaxReportsHandler(ArrayList Faxes);
-        /// <summary>Sends the chosen reports each order's own way (print, fax, e-mail or vendor file); 082's print/fax list.</summary>
+        /// <summary>Sends the chosen reports each order's own way (print, fax, e-mail or vendor file); the print/fax list.</summary>
         public delegate bool OnSendReportsHandler(ArrayList Reports);
 
         public event OnPrintReportsHandler PrintReports;
@@ -55,7 +55,7 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
-        /// <summary>Whether the reports were printed (285's purchase order editor marks the order sent unless printing does not count as sending).</summary>
+        /// <summary>Whether the reports were printed (the purchase order editor marks the order sent unless printing does not count as sending).</summary>
         public bool IsPrinted { get; private set; }
 
         /// <summary>Whether a report was only viewed, neither printed nor faxed.</summary>

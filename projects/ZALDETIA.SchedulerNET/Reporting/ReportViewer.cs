@@ -40,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
             m_oDataAccess = DataAccess;
         }
 
-        /// <summary>Runs the report on the data file; false (with the error shown, as 142's invoice viewer shows a failed expression) when it could not.</summary>
+        /// <summary>Runs the report on the data file; false (with the error shown, as ZALDETIA.Reporting's invoice viewer shows a failed expression) when it could not.</summary>
         public bool DisplayReport(string Path, string ReportName, string XMLDefinition, string RecordSetPattern, ArrayList AllActiveReports,
             ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences)
         {

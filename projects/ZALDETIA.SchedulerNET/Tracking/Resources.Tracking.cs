@@ -1,7 +1,7 @@
 namespace ZALDETIA.SchedulerNET.Properties
 {
-    /// <summary>The tracking views' toolbar image and the tracking window's crumb separator, which 283's copy of this class holds (a blank placeholder): the parts
-    /// build as one assembly, where 082's copy stands for the class, so it is added to it here.</summary>
+    /// <summary>The tracking views' toolbar image and the tracking window's crumb separator, which the tracking screens' copy of this class holds (a blank placeholder): both copies
+    /// build into one assembly, where the schedule screens' copy stands for the class, so it is added to it here.</summary>
     internal partial class Resources
     {
         internal static System.Drawing.Bitmap XPInfo

@@ -3,8 +3,8 @@ using ZALDETIA.TrackingShared;
 
 namespace ZALDETIA.SchedulerNET.Tracking
 {
-    /// <summary>Written from its caller (283's TrackingDisplayControl; in no part): TrackingDataAccess's calls that
-    /// return the scheduler's own sales order and shipment (104's, in this assembly, which TrackingShared can't
+    /// <summary>Written from its caller (TrackingDisplayControl; in no part): TrackingDataAccess's calls that
+    /// return the scheduler's own sales order and shipment (ZALDETIA.SchedulerNET's, in this assembly, which TrackingShared can't
     /// reference), by stored procedures of their names; the row fills the model by column name.</summary>
     public static class TrackingDataAccessOrders
     {

@@ -7,7 +7,7 @@ using TormeVex.Quotation;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.TrackingShared;
 
-// Written from their callers (283's TrackingDisplayControl; 012's schedules open FormBackOrderReason too; in no
+// Written from their callers (TrackingDisplayControl; ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules open FormBackOrderReason too; in no
 // part): the small dialogs the tracking window opens, built in code, OK and Cancel closing them.
 namespace ZALDETIA.SchedulerNET
 {
@@ -33,7 +33,7 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
-    /// <summary>The reason (from the back-order reasons) and comment for marking work orders back ordered, on 082's
+    /// <summary>The reason (from the back-order reasons) and comment for marking work orders back ordered, on ZALDETIA.SchedulerNET's
     /// BackOrderReasonControl, loaded as the shipment forms load it.</summary>
     public class FormBackOrderReason : TrackingDialog
     {
