@@ -7,7 +7,7 @@ namespace WeltaRia.BusinessLogic
 {
     public partial class BusinessLogicQandA
     {
-        /// <summary>The snapshots as a PK test takes them (172's fourteen-argument form); its three flags are not read: the snapshots are the session's.</summary>
+        /// <summary>The snapshots as a PK test takes them (WeltaRia.Client's fourteen-argument form); its three flags are not read: the snapshots are the session's.</summary>
         public static List<QASnapshot> BuildSnapshots(AWindowGroup windowGroup, List<QASnapshot> questionSnapshot,
             Dictionary<int, Guid> windowGroupTipToTipDimensionIDs, Dictionary<Guid, Dictionary<int, Guid>> windowSetStaticPropIDs,
             NumericDisplayParameters numericDisplayParameters, Dictionary<Guid, Dictionary<Guid, Guid>> windowSetDimensionCache,

@@ -1,6 +1,6 @@
 namespace WeltaRia.BusinessLogic
 {
-    /// <summary>The kinds of window set question the configurator's tree answers (172 parses their names).</summary>
+    /// <summary>The kinds of window set question the configurator's tree answers (WeltaRia.Client parses their names).</summary>
     public enum WindowSetQuestionEnum
     {
         TipToTipDimension,

@@ -6,7 +6,7 @@ using System.Xml.Linq;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>
-    /// Reads a line given as XML in the form 232's charges hand it: <c>&lt;root&gt;&lt;windowset&gt;&lt;windowsetid&gt;n&lt;/windowsetid&gt;
+    /// Reads a line given as XML in the form CydeTro's charges hand it: <c>&lt;root&gt;&lt;windowset&gt;&lt;windowsetid&gt;n&lt;/windowsetid&gt;
     /// &lt;attribute name="question" value="answer"/&gt;...&lt;/windowset&gt;&lt;/root&gt;</c> (no part shows a line's
     /// attributes: they are the window set's attribute elements).
     /// </summary>

@@ -1,3 +1,3 @@
-// Namespaces 023 imports and takes nothing from.
+// Namespaces WeltaRia.DECGraphic.Steps imports and takes nothing from.
 namespace ZALDETIA.Configurator.BusinessLogic { }
 namespace WeltaRia.AppConfig { }

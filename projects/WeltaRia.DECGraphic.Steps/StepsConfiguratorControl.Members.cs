@@ -13,7 +13,7 @@ namespace WeltaRia.DECGraphic.Steps
 {
     /// <summary>
     /// The steps configurator control's other half: its state and its start, refresh, answer and
-    /// finish work, over a configuration session (033) that holds the line's questions and unit.
+    /// finish work, over a configuration session (WeltaRia.BusinessLogic) that holds the line's questions and unit.
     /// Its host window (IStepsConfiguratorParentWindow) shows it, and a subconfigurator over it,
     /// and handles ConfiguratorClosed.
     /// </summary>

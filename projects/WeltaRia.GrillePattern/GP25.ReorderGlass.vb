@@ -2,13 +2,13 @@ Imports System.Linq
 Imports System.Reflection
 
 ''' <summary>
-''' What 147's GP25 calls on itself and no piece of it holds: the pattern library's (218) glass reordering and
+''' What GP25 calls on itself and no piece of it holds: the pattern library's (WeltaRia.GrillePattern) glass reordering and
 ''' specify visibility, written over GP25's own snapshot, hook and joinery, and the library's cut-length glass and
 ''' joint settings, handed GP25's own structures of the same members.
 ''' </summary>
 Partial Public Class GP25
 
-    ''' <summary>Puts the reordered glass in the pattern and its window (218's BasePatternLibrary.ReorderGlass).</summary>
+    ''' <summary>Puts the reordered glass in the pattern and its window (BasePatternLibrary.ReorderGlass).</summary>
     Public Sub ReorderGlass(ByVal ResetToOriginal As Boolean)
         Dim NewGlass As GlassList = ReorderGlass(glass, ResetToOriginal)
         If Not IsNothing(NewGlass) Then
@@ -33,7 +33,7 @@ Partial Public Class GP25
     End Function
 
     ''' <summary>
-    ''' Shows the specify questions a "Custom Specify" division asks for, as the rectangle base (219) does: the type,
+    ''' Shows the specify questions a "Custom Specify" division asks for, as the rectangle base (WeltaRia.GrillePattern) does: the type,
     ''' the direction where the joinery leaves it open, and one position a bar.
     ''' </summary>
     Private Sub SetSpecifyVisibility(ByVal oGlass As Glass)
@@ -100,7 +100,7 @@ Partial Public Class GP25
         Next
     End Sub
 
-    ''' <summary>The joint's offsets of 218's DrawSurroundRoutines.GetSettings, over GP25's comp segments and settings.</summary>
+    ''' <summary>The joint's offsets of DrawSurroundRoutines.GetSettings, over GP25's comp segments and settings.</summary>
     Private Function GetSettings(ByRef oCompSeg1 As CompSegment, ByRef oCompSeg2 As CompSegment, ByVal CSettings As CompSettings, Optional ByVal oCompSeg1First As Boolean = True) As Single()
         Dim Seg1 As DrawSurroundRoutines.CompSegment = SameMembers(oCompSeg1, GetType(DrawSurroundRoutines.CompSegment))
         Dim Seg2 As DrawSurroundRoutines.CompSegment = SameMembers(oCompSeg2, GetType(DrawSurroundRoutines.CompSegment))
@@ -109,7 +109,7 @@ Partial Public Class GP25
         oCompSeg2 = SameMembers(Seg2, GetType(CompSegment))
     End Function
 
-    ''' <summary>218's GrillePatternHelperFunctions.GetCutLengthGlass, over GP25's grille structure.</summary>
+    ''' <summary>GrillePatternHelperFunctions.GetCutLengthGlass, over GP25's grille structure.</summary>
     Private Sub GetCutLengthGlass(ByVal oGlass As Glass, ByRef GBStructure As baseGrilleStructure)
         Dim LibraryStructure As BasePatternLibrary.BaseGrilleStructure = SameMembers(GBStructure, GetType(BasePatternLibrary.BaseGrilleStructure))
         GrillePatternHelperFunctions.GetCutLengthGlass(oGlass, LibraryStructure)

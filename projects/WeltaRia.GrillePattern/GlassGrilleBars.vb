@@ -3,8 +3,8 @@ Imports System.Runtime.CompilerServices
 Namespace GlassBars
 
     ''' <summary>
-    ''' The glass's bar builders as 147's GP25 calls them (oGlass.GetLineGrilleBar(x, y, angle, thickness...)):
-    ''' each hands on to 218's GetGrilleBarRoutines, which holds them as shared functions taking the glass first.
+    ''' The glass's bar builders as GP25 calls them (oGlass.GetLineGrilleBar(x, y, angle, thickness...)):
+    ''' each hands on to GetGrilleBarRoutines, which holds them as shared functions taking the glass first.
     ''' </summary>
     Public Module GlassGrilleBars
 
@@ -68,7 +68,7 @@ Namespace GlassBars
             Return GetGrilleBarRoutines.GetGothicGrilleBar(glass, pointX, pointY, centerX, centerY, barThickness, dDirection, gType, sprLineBar)
         End Function
 
-        ' The generic line and the full circle are drawn whole, not cut to a glass: 218's builders take none.
+        ' The generic line and the full circle are drawn whole, not cut to a glass: the builders take none.
         <Extension()> Public Function GetGenericLineGrilleBar(ByVal glass As Glass, ByVal startX As Single, ByVal startY As Single, ByVal endX As Single, ByVal endY As Single, ByVal barThickness As Single) As GrilleBar
             Return GetGrilleBarRoutines.GetGenericLineGrilleBar(startX, startY, endX, endY, barThickness)
         End Function

@@ -1,4 +1,4 @@
-''' <summary>The grille applications a pattern compares a window's grille app number (GAI) with (061's GP1303).</summary>
+''' <summary>The grille applications a pattern compares a window's grille app number (GAI) with (GP1303).</summary>
 Public Class GrilleApplication
     Public Enum ApplicationType
         NarrowEdgeLadder = 1

@@ -1,7 +1,7 @@
 Partial Public MustInherit Class SunburstBasePattern
 
     ''' <summary>
-    ''' Lays the pane's spokes out (222's layout calls it after the hub, before the scallops, and
+    ''' Lays the pane's spokes out (the layout calls it after the hub, before the scallops, and
     ''' reads SpokeBarList): "Number of Spokes" bars from the center of the radius bars (the middle
     ''' of the daylight opening's bottom edge when there is none) out to the glass, at the
     ''' joinery's specified angles (degrees above the horizontal) or at equal angles over the half

@@ -1,4 +1,4 @@
-' What 262's grille rating script (PK 210) calls and no part holds, written from its callers.
+' What the grille rating script (run by the WeltaRia PK library) calls and no part holds, written from its callers.
 Partial Public Class GrilleRatingScript
 
     ''' <summary>
@@ -34,8 +34,8 @@ Partial Public Class GrilleRatingScript
 End Class
 
 ''' <summary>
-''' PK 210's window question filtering, as the dimension logic runs it by name (its mull filtering
-''' and forced mull breaks): 262's grille rating script, which holds those members.
+''' WeltaRia's window question filtering, as the dimension logic runs it by name (its mull filtering
+''' and forced mull breaks): the grille rating script, which holds those members.
 ''' </summary>
 Public Class WindowQuestionFiltering
     Inherits GrilleRatingScript

@@ -1,9 +1,9 @@
 Partial Public Class WindowDimensionLogic
     Inherits NonCS_DimensionLogic
 
-    ' The questions 263's piece 13 reads, as the brand's data names them: the window type is the
-    ' unit's "Model" (its "Replacement : 1 7/16"" Sash" answer, as pieces 3 and 5 read it), and a
-    ' component screen's product is the "Component Product" of its "Component Parts" (piece 5).
+    ' The questions StandardGlassSubUnitDimenesionFiltering reads, as the brand's data names them: the window type is the
+    ' unit's "Model" (its "Replacement : 1 7/16"" Sash" answer, as the side offsets and the loose component dimensions read it), and a
+    ' component screen's product is the "Component Product" of its "Component Parts" (as the loose component dimensions read it).
     Private Const QUESTION_TYPE_UNIVERSAL_WINDOW As String = "Model"
     Private Const QUESTION_TYPE_OF_WINDOW_EXTERIOR_UNITS As String = "Model"
     Private Const QUESTION_PART_CATEGORY As String = "Component Parts"
@@ -12,7 +12,7 @@ Partial Public Class WindowDimensionLogic
     ''' <summary>
     ''' The unit's next larger standard size: the smallest visible call width and call height whose
     ''' box size (the call size plus the frame add-on to standard) holds the unit's box size. Its
-    ''' nominal size names the two call sizes ("2-6x5-0", as 250's pricing reads "2-8x6-8"), or is "Oversized" when no call size
+    ''' nominal size names the two call sizes ("2-6x5-0", as WeltaRia.PKLibrary's pricing reads "2-8x6-8"), or is "Oversized" when no call size
     ''' holds the unit, which then keeps its own size. Each glass grows with the box, sharing the
     ''' growth with the glass beside it (width) or above and below it (height); index 0 is the top.
     ''' </summary>

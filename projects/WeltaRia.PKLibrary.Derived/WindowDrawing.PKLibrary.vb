@@ -1,4 +1,4 @@
-' The quadrants 264's WindowDrawing (piece 23) numbers a segment's ends by, in no part.
+' The quadrants WindowDrawing's casing drawing (DrawCasingForWindows) numbers a segment's ends by, in no part.
 Partial Public Class WindowDrawing
 
     Public Const QUADRANT_I As Integer = 1

@@ -8,8 +8,8 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from 118's ThreadManager (the calls it makes on each of its threads); in no part. The
-    /// cycle the message manager's threads share, in the way of 202's MessageThread: the thread does
+    /// Written from WeltaRia.ThreadManager's ThreadManager (the calls it makes on each of its threads); in no part. The
+    /// cycle the message manager's threads share, in the way of ZALDETIA.MessageManagement's MessageThread: the thread does
     /// its job, then waits its interval or a ForceRun; Stop ends it after the job at hand, Abort at
     /// once. A job that fails is written to the thread's log in the application folder, and the
     /// thread goes on to its next interval.

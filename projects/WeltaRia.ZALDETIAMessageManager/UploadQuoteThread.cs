@@ -10,7 +10,7 @@ namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
     /// Sends the user's changed local quotes to the server: one quote when asked (DoProcessQuote,
-    /// the vendor host's and the copy's), and, as the client's thread (118's ThreadManager), each
+    /// the vendor host's and the copy's), and, as the client's thread (WeltaRia.ThreadManager's ThreadManager), each
     /// interval every local quote the user changed but the one open, telling the client of each
     /// (RecieveMessage). The upload runs through the quote web service.
     /// </summary>

@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationPrefs
 {
-    /// <summary>The preferences the configurator bridge (016's CallConfigurator) hands to a configurator.</summary>
+    /// <summary>The preferences the configurator bridge (ZALDETIA.CallOldParadigm's CallConfigurator) hands to a configurator.</summary>
     public partial class ApplicationPrefs
     {
         /// <summary>Whether the configurator rates design pressure.</summary>

@@ -12,8 +12,8 @@ namespace ZALDETIA.ApplicationPrefs
         private const string FILENAME = "ApplicationPrefs.xml";
 
         /// <summary>
-        /// The folder the preferences file (and 016's PKCacheMRU.dat) is kept in, with its trailing separator: the
-        /// program's folder, where the local database is, unless a terminal-server login sets the user's profile folder (020).
+        /// The folder the preferences file (and ZALDETIA.CallOldParadigm's PKCacheMRU.dat) is kept in, with its trailing separator: the
+        /// program's folder, where the local database is, unless a terminal-server login sets the user's profile folder (ZALDETIA.ApplicationObject).
         /// </summary>
         public static string PreferencesDirectory { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
 

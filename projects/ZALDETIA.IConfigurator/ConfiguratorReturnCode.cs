@@ -11,14 +11,14 @@ namespace WeltaRia
         UserClosed,
         DoLineItemMaster = 7,
         FailureOrCanceled,
-        // A configuration the user accepted: 172 sets Accepted or Success and reads ReturnData or Success for it.
+        // A configuration the user accepted: WeltaRia.Client sets Accepted or Success and reads ReturnData or Success for it.
         Finished = Success,
         ReturnData = Success,
         Accept = Finished,
         Accepted = Finished,
         Cancel = Cancelled,
         Fail = Error,
-        // 172 asks its caller for another configurator with Switch (a new line) or SwitchConfigurators (an edit); 016 reads that as ReturnToCaller.
+        // WeltaRia.Client asks its caller for another configurator with Switch (a new line) or SwitchConfigurators (an edit); ZALDETIA.CallOldParadigm reads that as ReturnToCaller.
         Switch = ReturnToCaller,
         SwitchConfigurators = Switch,
     }

@@ -5,7 +5,7 @@ namespace TormeVex.ABTesting
 {
     /// <summary>
     /// A configurator that takes the quote's A/B test codes and definitions and a query broker as objects
-    /// (in the caller's domain), and gives back the codes it evaluated (016's CallConfigurator; 172
+    /// (in the caller's domain), and gives back the codes it evaluated (ZALDETIA.CallOldParadigm's CallConfigurator; WeltaRia.Client
     /// implements it).
     /// </summary>
     public interface IABTestConsumer

@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-    /// <summary>The assessment configurator's control while sited in the host; the host cancels it when it closes (272).</summary>
+    /// <summary>The assessment configurator's control while sited in the host; the host cancels it when it closes (WeltaRia.PKTestHarness).</summary>
     public interface IAssessmentConfigurator
     {
         void DoCancel();

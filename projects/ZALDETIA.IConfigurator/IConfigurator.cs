@@ -17,7 +17,7 @@ using ZALDETIA.LocalDataAccess;
 namespace WeltaRia
 {
     /// <summary>
-    /// The window-and-door configurator (172's WindowAndDoorConfigurator), the configurator as a caller in another AppDomain sees it: line items, lists and settings cross as serialized strings.
+    /// The window-and-door configurator (WeltaRia.Client's WindowAndDoorConfigurator), the configurator as a caller in another AppDomain sees it: line items, lists and settings cross as serialized strings.
     /// </summary>
     public interface IConfigurator
     {
@@ -149,7 +149,7 @@ namespace WeltaRia
     }
 
     /// <summary>
-    /// The window-and-door configurator (172's WindowAndDoorConfigurator), the configurator as a caller in its own AppDomain sees it: line items, lists and settings as objects.
+    /// The window-and-door configurator (WeltaRia.Client's WindowAndDoorConfigurator), the configurator as a caller in its own AppDomain sees it: line items, lists and settings as objects.
     /// </summary>
     public interface IConfiguratorNoDomain
     {
@@ -310,7 +310,7 @@ namespace WeltaRia
 
     /// <summary>
     /// What a configurator in another AppDomain may also take as objects: the programming points, the
-    /// application object and a clone of the quote. 172's configurator does not implement it; the
+    /// application object and a clone of the quote. WeltaRia.Client's configurator does not implement it; the
     /// caller casts with `as` and skips it then.
     /// </summary>
     public interface IConfiguratorNoDomainExtentions
@@ -320,7 +320,7 @@ namespace WeltaRia
         clsQuotation Quote { set; }
     }
 
-    /// <summary>The window-and-door configurator as its own type: 016 calls it only through the two interfaces above.</summary>
+    /// <summary>The window-and-door configurator as its own type: ZALDETIA.CallOldParadigm calls it only through the two interfaces above.</summary>
     public interface IWindowAndDoorConfigurator
     {
     }

@@ -6,8 +6,8 @@ namespace WeltaRia
         ADONET,
         OLEDB,
         PPDataAccess,
-        // The callers' other names of the local file database (036's unit test template: MSAccess, SqlLite;
-        // 232's charges and PK: DataAccess, SQLite).
+        // The callers' other names of the local file database (RunUnitTestTemplate's unit test template: MSAccess, SqlLite;
+        // CydeTro's charges and PK: DataAccess, SQLite).
         MSAccess = OLEDB,
         SqlLite = OLEDB,
         DataAccess = OLEDB,

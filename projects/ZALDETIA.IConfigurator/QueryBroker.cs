@@ -6,12 +6,12 @@ using ZALDETIA.ApplicationObject;
 
 namespace ApplicationQuery.Broker
 {
-    /// <summary>What answers the A/B tests' queries for a configurator (016 hands one on; 172 takes it).</summary>
+    /// <summary>What answers the A/B tests' queries for a configurator (ZALDETIA.CallOldParadigm hands one on; WeltaRia.Client takes it).</summary>
     public interface IQueryBroker
     {
     }
 
-    /// <summary>The broker over the application object, the quote and the programming points (016 creates it).</summary>
+    /// <summary>The broker over the application object, the quote and the programming points (ZALDETIA.CallOldParadigm creates it).</summary>
     public class CachingBraberenQueryBroker : IQueryBroker
     {
         public clsApplicationObject ApplicationObject { get; }

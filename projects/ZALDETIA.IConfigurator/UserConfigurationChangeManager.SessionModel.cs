@@ -3,7 +3,7 @@ using System.Linq;
 
 namespace WeltaRia
 {
-    /// <summary>The workflows whose configuration changes are tracked (293 combines them).</summary>
+    /// <summary>The workflows whose configuration changes are tracked (ZALDETIA.UpdatePK combines them).</summary>
     [System.Flags]
     public enum UserConfigurationChangeWorkflows
     {
@@ -21,7 +21,7 @@ namespace WeltaRia
         DecMode = 256,
         DecStepsMode = 512,
         SubconfiguratorMulling = 1024,
-        /// <summary>The answers of a touch quote assessment that may be applied to the quote's other checked lines (272).</summary>
+        /// <summary>The answers of a touch quote assessment that may be applied to the quote's other checked lines (WeltaRia.PKTestHarness).</summary>
         TouchQuoteForWindowsAssessment = 2048,
     }
 
@@ -59,7 +59,7 @@ namespace WeltaRia
         /// <summary>The changes each workflow kept (serialized with the manager).</summary>
         public UserConfigurationChangeList SuggestedChanges { get; set; } = new UserConfigurationChangeList();
 
-        /// <summary>The workflows being tracked (the flags the caller set up, 293's preference updates and global changes, and those started since), or None when nothing is.</summary>
+        /// <summary>The workflows being tracked (the flags the caller set up, ZALDETIA.UpdatePK's preference updates and global changes, and those started since), or None when nothing is.</summary>
         public UserConfigurationChangeWorkflows TrackedWorkflow { get; set; }
         public bool Paused { get; set; }
 

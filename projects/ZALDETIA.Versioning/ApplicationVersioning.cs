@@ -65,7 +65,7 @@ namespace ZALDETIA.Versioning
 		}
 
 		/// <summary>
-		/// "3.5.1015.4" gives that version; of a longer one ("1035.2.1.114.5", as 271's drawing
+		/// "3.5.1015.4" gives that version; of a longer one ("1035.2.1.114.5", as WeltaRiaEditor.PKScriptGenerator's drawing
 		/// generator names its ranges) the first four parts; text that is no version gives 0.0.0.0.
 		/// </summary>
 		public static Version CreateVersionFromText(string text)

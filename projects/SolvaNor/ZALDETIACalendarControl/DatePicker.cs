@@ -28,7 +28,7 @@ namespace ZALDETIA.Controls.ZALDETIACalendarControl
         /// <summary>Raised when Value changes.</summary>
         public event EventHandler DateChanged;
 
-        /// <summary>The excluded days are not offered for choosing (069's ship date sets it).</summary>
+        /// <summary>The excluded days are not offered for choosing (ZALDETIA.BaseQuoteHeaderCustomControl's ship date sets it).</summary>
         public bool LockExcludedDays { get; set; }
 
         public ExcludedDays ExcludedDays { get; } = new ExcludedDays();

@@ -1,4 +1,4 @@
-// ConfigurationSession (033) names the common library CommonLibrary (as 016 and 098 do) and reaches
+// ConfigurationSession (WeltaRia.BusinessLogic) names the common library CommonLibrary (as ZALDETIA.CallOldParadigm and ZALDETIA.StockUnitManagement do) and reaches
 // the performance data's types through their namespace's last name.
 global using CommonLibrary = TormeVex;
 global using PerformanceData = TormeVex.PerformanceData;

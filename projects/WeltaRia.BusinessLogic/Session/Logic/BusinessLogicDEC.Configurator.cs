@@ -4,7 +4,7 @@ using TormeVex;
 
 namespace WeltaRia.BusinessLogic
 {
-    /// <summary>The DEC-mode logic the configurator (172) calls and the session does not.</summary>
+    /// <summary>The DEC-mode logic the configurator (WeltaRia.Client) calls and the session does not.</summary>
     public partial class BusinessLogicDEC
     {
         /// <summary>

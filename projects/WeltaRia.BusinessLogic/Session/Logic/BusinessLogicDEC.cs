@@ -389,9 +389,9 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// The step set the configuration is walked through: the one the first window's PK picks
-        /// (the GetStepsForWindow hook of PK library 210's transform logic, WindowQuestionFiltering,
+        /// (the GetStepsForWindow hook of WeltaRia's transform logic, WindowQuestionFiltering,
         /// where the PK's other question and transform hooks run), loaded by ID through the group's
-        /// data access; else, and when the brand has no PK library 210, the current one. The state,
+        /// data access; else, and when the brand has no WeltaRia PK library, the current one. The state,
         /// null at every call, is not read.
         /// </summary>
         public static AvailableStepSetInformation GetStepsForConfiguration(AWindowGroup windowGroup, AvailableStepSetInformation currentSteps, object state)

@@ -8,7 +8,7 @@ using WeltaRia.CommonQAManagement;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>
-    /// The Q&amp;A logic the configuration session (033) calls to apply a typed or chosen answer
+    /// The Q&amp;A logic the configuration session (WeltaRia.BusinessLogic) calls to apply a typed or chosen answer
     /// and to list the units the user can select.
     /// </summary>
     public partial class BusinessLogicQandA

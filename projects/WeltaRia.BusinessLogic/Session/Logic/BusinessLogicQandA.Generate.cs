@@ -4,7 +4,7 @@ using System.Linq;
 
 namespace WeltaRia.BusinessLogic
 {
-    /// <summary>The questions the configuration session (033) shows in DEC mode.</summary>
+    /// <summary>The questions the configuration session (WeltaRia.BusinessLogic) shows in DEC mode.</summary>
     public partial class BusinessLogicQandA
     {
         /// <summary>

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia.BusinessLogic
 {
-    /// <summary>The Q&amp;A logic the configuration session (033) calls: its selected objects and questions.</summary>
+    /// <summary>The Q&amp;A logic the configuration session (WeltaRia.BusinessLogic) calls: its selected objects and questions.</summary>
     public partial class BusinessLogicQandA
     {
         /// <summary>The unique identifier of the product selection section's top question (the product tree's root).</summary>

@@ -165,7 +165,7 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Runs a hook of the brand's window set set-up, PK library 205's WindowsetInitialSetup, as
+        /// Runs a hook of the brand's window set set-up, WeltaRia.PKLibrary's WindowsetInitialSetup, as
         /// the window group runs its additional line items there; a group with no library loaded runs none.
         /// </summary>
         internal static void RunWindowsetInitialSetup(AWindowGroup windowGroup, string hook, object parameters)

@@ -7,7 +7,7 @@ using TormeVex;
 
 namespace WeltaRia.BusinessLogic
 {
-    // Members 023's DEC graphic steps call on the business logic and the session's types.
+    // Members WeltaRia.DECGraphic.Steps's DEC graphic steps call on the business logic and the session's types.
 
     /// <summary>The cultures of the thread that starts background work, for the worker thread to take.</summary>
     public class ThreadCultureParameters

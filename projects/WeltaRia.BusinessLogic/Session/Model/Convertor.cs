@@ -46,7 +46,7 @@ namespace WeltaRia.BusinessLogic
             return windowGroup;
         }
 
-        /// <summary>A new line in place of the shell line (its ID, number and room; with no shell, as 172's GenerateLineItemMaster passes, a new line numbered as the group), with the mulled groups worked out again when asked.</summary>
+        /// <summary>A new line in place of the shell line (its ID, number and room; with no shell, as WeltaRia.Client's GenerateLineItemMaster passes, a new line numbered as the group), with the mulled groups worked out again when asked.</summary>
         public clsLineItemMaster ConvertWGToLIMForNewLine(clsLineItemMaster shellLIM, AWindowGroup windowGroup, ConfigurationStatus status,
             clsApplicationConfiguration applicationConfiguration, bool isDealerQuoteLine, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
             ConfiguratorVersionInfo versionInfo, Action<clsLineItemMaster> showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
@@ -179,13 +179,13 @@ namespace WeltaRia.BusinessLogic
                 {
                     item.Number = nextMinorLineNumber++;
                 }
-                // Each item is the line's quantity of units (a one-item line takes its quantity from its item, as 293 and 272 read it),
-                // its extended dealer price its price times that quantity, as 240's conversion sets it (the harness and the quote totals add it up).
+                // Each item is the line's quantity of units (a one-item line takes its quantity from its item, as ZALDETIA.UpdatePK and WeltaRia.PKTestHarness read it),
+                // its extended dealer price its price times that quantity, as the older part conversion's Convertor sets it (the harness and the quote totals add it up).
                 item.Quantity = line.Quantity;
                 item.DealerExtendedPrice = item.DealerPrice * item.Quantity;
                 line.LineItems.Add(item);
             }
-            // The line's drawing is the whole group's, as 172's new line draws it (the harness's drawing and DXF views read it).
+            // The line's drawing is the whole group's, as WeltaRia.Client's new line draws it (the harness's drawing and DXF views read it).
             line.SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(windowGroup.GetPrimeContainers());
 
             string description = string.IsNullOrEmpty(windowGroup.ShortDescription)
@@ -209,7 +209,7 @@ namespace WeltaRia.BusinessLogic
             AVSACommon common = group.CommonDLL;
             if (common != null)
             {
-                // The unit is drawn, described and priced first, as 172's new line runs it.
+                // The unit is drawn, described and priced first, as WeltaRia.Client's new line runs it.
                 group.WrappingDLL?.DrawMe();
                 common.DrawMe();
                 common.GenerateDescriptions();
@@ -232,7 +232,7 @@ namespace WeltaRia.BusinessLogic
                 item.Canceled = common.Cancelled;
                 item.CanHaveServiceCharge = common.CanHaveServiceCharge;
                 item.ServiceCharge = common.ServiceCharge;
-                // Glass count and window count travel in extra-field slots 9 and 8, as 172 puts them.
+                // Glass count and window count travel in extra-field slots 9 and 8, as WeltaRia.Client puts them.
                 item.ExtraFields[9] = common.GlassCount.ToString();
                 item.ExtraFields[8] = common.Windows.Count.ToString();
                 foreach (clsNameValueVisible modifier in common.PricingModifiers)
@@ -249,7 +249,7 @@ namespace WeltaRia.BusinessLogic
                     item.Discounts.Add(new clsNameValueVisible(discount.Name, discount.Value, discount.Visible));
                 }
                 item.ManufacturerFreight = common.ManufacturerFreight;
-                // The dealer price as 172's CalculatePrice works it: the base price and the price modifiers, less the discounts.
+                // The dealer price as WeltaRia.Client's CalculatePrice works it: the base price and the price modifiers, less the discounts.
                 item.DealerPrice = common.BasePrice + item.PricingModifiers.Sum(m => (float)m.ValueD) - item.Discounts.Sum(d => (float)d.ValueD);
             }
             return item;

@@ -5,7 +5,7 @@ namespace WeltaRia.BusinessLogic
     {
         public int BrandID { get; set; }
         public int ID { get; set; }
-        /// <summary>What the node held: a unit (its window set) or a room (172's configurator reads it back).</summary>
+        /// <summary>What the node held: a unit (its window set) or a room (WeltaRia.Client's configurator reads it back).</summary>
         public TreeNodeDataTypes TreeNodeDataType { get; set; }
     }
 }
