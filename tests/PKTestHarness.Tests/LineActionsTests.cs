@@ -206,7 +206,7 @@ namespace PKTestHarness.Tests
             Assert.StartsWith("<leadtime version=\"1.0\"><LI ID=\"" + Lines()[0].LineItems[0].ID + "\"", Click("menuItemViewLeadTime").Single());
         }
 
-        /// <summary>The line's e-mail messages, one list per mulled group (172 reads them off its first window's grille engine, which the data access hands each window it loads).</summary>
+        /// <summary>The line's e-mail messages, one list per mulled group (WeltaRia.Client reads them off its first window's grille engine, which the data access hands each window it loads).</summary>
         [Fact]
         public void ViewEmailXmlShowsTheLinesEmailMessages()
         {
@@ -229,7 +229,7 @@ namespace PKTestHarness.Tests
         {
             List<string> said = Click("actionsBomGenerateToolStripMenuItem");
             Assert.StartsWith("Generate BOM: ", said[0]);
-            // PK testing (132) reads a BOM of several lines, as the harness shows a test case's, under the root's LineItemBOMs.
+            // PK testing (ZALDETIA.PKTesting) reads a BOM of several lines, as the harness shows a test case's, under the root's LineItemBOMs.
             Assert.True(ZALDETIA.PKTesting.BomHelpers.IsMultiLevelBom(TormeVex.Zip.ZipData(said[1])));
             Assert.StartsWith("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + Lines()[0].LineItems[0].ID + "\"", said[1]);
         }

@@ -15,7 +15,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace PKTestHarness.Tests
 {
-    /// <summary>The PK Test Harness as its program starts it: 272's PKTestHarnessMain.Main through the PK tools' start.</summary>
+    /// <summary>The PK Test Harness as its program starts it: WeltaRia.PKTestHarness's PKTestHarnessMain.Main through the PK tools' start.</summary>
     public class PKTestHarnessMainTests : IDisposable
     {
         private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
@@ -263,7 +263,7 @@ namespace PKTestHarness.Tests
             using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
             {
                 form.Show();
-                // 132 takes a quote line's drawing into its test as text, and 272 hands the test's drawing to the line it loads.
+                // ZALDETIA.PKTesting takes a quote line's drawing into its test as text, and WeltaRia.PKTestHarness hands the test's drawing to the line it loads.
                 var drawing = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
                 drawing.AddPrime(new ZALDETIA.Controls.RenderControl.Primes.DrawLine(0, 0, 900.5f, 1500.25f));
                 var quoteLine = new TormeVex.Quotation.clsLineItemMaster { NumberForDisplay = 1 };

@@ -102,7 +102,7 @@ namespace SolvaNor.Tests
             CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
             try
             {
-                // As 044 does on opening a saved quote: the header's date is the current one.
+                // As GarvaFen does on opening a saved quote: the header's date is the current one.
                 System.Threading.Thread.CurrentThread.CurrentCulture = new CultureInfo("en-GB");
                 SolvaNor.CalculateShipDate(quote, new ExcludedDatesList(), new List<ClientDeliveryZone> { WednesdayZone() }, Monday.AddDays(17), SolvaNor.GetEstimatedShipDateFromQuoteHeader(quote), null);
             }

@@ -111,7 +111,7 @@ namespace TormeVex.Tests
         [Fact]
         public void ModGroupSplit_PutsDiscountsWithTheirGroupsModsAndKeepsTheWholePriceOverrideOut()
         {
-            // As the invoice creators (011, 043) split a line's price mods and discounts.
+            // As the invoice creators (BaseInvoiceCreator, ElnoDex) split a line's price mods and discounts.
             var mods = new clsNameValueVisibleList { new clsNameValueVisible("Base", "100", true) { Grouper = "G" } };
             var overridden = new clsNameValueVisible("Whole", "5", true, false, true);
             var discounts = new clsNameValueVisibleList

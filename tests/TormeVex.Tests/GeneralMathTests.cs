@@ -7,7 +7,7 @@ namespace TormeVex.Tests
         [Fact]
         public void Round_Away_MovesAwayFromZero()
         {
-            // 268's cut stock: overall 10 in 3 pieces of 3.333 is stored as 3.375, and a
+            // WeltaRia.PKLibrary's cut stock: overall 10 in 3 pieces of 3.333 is stored as 3.375, and a
             // tongue-and-groove width of 3.703125 as 3.75.
             Assert.Equal(3.375f, GeneralMath.Round(10f / 3f, 0.0625f, GeneralMath.RoundDirection.Away));
             Assert.Equal(3.75f, GeneralMath.Round(3.703125f, 0.0625f, GeneralMath.RoundDirection.Away));
@@ -29,7 +29,7 @@ namespace TormeVex.Tests
         [Fact]
         public void AnAnswerShownToTheUserReadsBackAsTheSameBackendValue()
         {
-            // 019's question and dimension answers: shown with DoFrontEndConversion, typed back
+            // WeltaRia.BusinessLogic's question and dimension answers: shown with DoFrontEndConversion, typed back
             // through ParseFreeNumeric (inches at 1/8, or millimetres for a metric user).
             string inches = GeneralMath.DoFrontEndConversion(false, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, true, 0.125f, 36.5f);
             string millimetres = GeneralMath.DoFrontEndConversion(true, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Metric, true, 0.125f, 36f);

@@ -18,7 +18,7 @@ namespace TormeVex.Tests
                     + "<value Value=\"Oak door\" /></clsnamevalue></clsnamevaluelist>]]></extrafields></extradata>"
             });
 
-            // As 016's CallConfigurator takes a line back from the configurator's domain: a new line loaded from its serialization.
+            // As ZALDETIA.CallOldParadigm's CallConfigurator takes a line back from the configurator's domain: a new line loaded from its serialization.
             clsLineItemMaster back = new clsLineItemMaster();
             back.LoadSerialization(line.GetSerialization());
 

@@ -15,7 +15,7 @@ namespace TormeVex.Tests
             line.DealerPrice = 100.5;
             line.BOMXML = "<BOM />";
 
-            // As 016's UpdateLineItem takes the line back from the configurator's domain: a new line loaded from its serialization.
+            // As ZALDETIA.CallOldParadigm's UpdateLineItem takes the line back from the configurator's domain: a new line loaded from its serialization.
             clsLineItem back = new clsLineItem();
             back.LoadSerialization(line.GetSerialization());
 
@@ -31,8 +31,8 @@ namespace TormeVex.Tests
         [Fact]
         public void AConfiguratorSwitchKeepsTheTypeItAsksForOnItsWayBack()
         {
-            // 172 asks for another configurator by clearing the line's ConfiguratorID and setting its first
-            // line item's ConfiguratorType; 016's DoSwitchConfigurators reads that type from the lines its
+            // WeltaRia.Client asks for another configurator by clearing the line's ConfiguratorID and setting its first
+            // line item's ConfiguratorType; ZALDETIA.CallOldParadigm's DoSwitchConfigurators reads that type from the lines its
             // configurator parameters bring back from the configurator's domain.
             clsLineItemMaster line = new clsLineItemMaster();
             line.AddLineItem(new clsLineItem { ConfiguratorType = ConfiguratorTypes.Catalog });
@@ -45,8 +45,8 @@ namespace TormeVex.Tests
         [Fact]
         public void ALineItemBackFromItsUnitConfiguratorKeepsWhatTheConfiguratorMadeIt()
         {
-            // 016's UpdateLI replaces the line item with the one its unit configurator hands back; the next
-            // update finds its configurator by the item's ConfiguratorID, and 293 tells a special order unit
+            // ZALDETIA.CallOldParadigm's UpdateLI replaces the line item with the one its unit configurator hands back; the next
+            // update finds its configurator by the item's ConfiguratorID, and ZALDETIA.UpdatePK tells a special order unit
             // by its flag. The configurator sets them with the product and category codes (WeltaRia.BusinessLogic).
             var line = new clsLineItem { ConfiguratorID = System.Guid.NewGuid(), SpecialOrderUnit = true, ProductCode = "DH-3624", CategoryCode = "DH" };
             clsLineItem back = new clsLineItem();

@@ -50,8 +50,8 @@ namespace TormeVex.Tests
         [Fact]
         public void LineBom_TheBomsOfItsLineItemsReadBackAsTheirAssemblies()
         {
-            // 016's GenerateBOM writes a line's BOM with GetMultiLevelBomXml; 044's BOM cost export and
-            // 272's BOM viewer read it with GetMultilevelBillOfMaterialsForLine. Each line item's BOMXML
+            // ZALDETIA.CallOldParadigm's GenerateBOM writes a line's BOM with GetMultiLevelBomXml; GarvaFen's BOM cost export and
+            // WeltaRia.PKTestHarness's BOM viewer read it with GetMultilevelBillOfMaterialsForLine. Each line item's BOMXML
             // is its LineItemBOM (Value = the line item's ID), as the server stores it.
             var line = new TormeVex.Quotation.clsLineItemMaster();
             line.LineItems.Add(new TormeVex.Quotation.clsLineItem { LineItemID = Id1, BOMXML = "<LineItemBOM Value=\"" + Id1 + "\" Multi=\"True\">"
@@ -69,7 +69,7 @@ namespace TormeVex.Tests
         [Fact]
         public void HistorySnapshot_ReadBackKeysEachFieldByItsBackendName()
         {
-            // 276 compares the snapshot stored at check-out, read back from its XML, with a new one,
+            // ZALDETIA.RemoteDataAccessSQL compares the snapshot stored at check-out, read back from its XML, with a new one,
             // finding each old field by the new field's backend name (a quote note by its field, a
             // discount by its ID, the room by "Comment").
             var history = new QuoteHistory();

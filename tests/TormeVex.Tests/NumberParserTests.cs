@@ -7,7 +7,7 @@ namespace TormeVex.Tests
         [Fact]
         public void ParseToInches_ReadsAFractionOfTwoDigitsWhole()
         {
-            // 124's grille wizard reads a numeric answer this way.
+            // WeltaRia.Grille's grille wizard reads a numeric answer this way.
             NumberParser parser = new NumberParser();
 
             Assert.Equal(0.9375f, parser.ParseToInches("15/16"));

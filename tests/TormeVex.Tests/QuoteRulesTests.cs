@@ -18,7 +18,7 @@ namespace TormeVex.Tests
             master.LineItems.Add(new clsLineItem { Quantity = 1, ListPrice = 70, DealerExtendedPrice = 40, Canceled = CanceledStatus.Canceled });
             quote.AddLineItemMaster(master);
 
-            // As 043's invoice package and 293's edit copy the quote; a line crosses the configurator's domain the same way.
+            // As ElnoDex's invoice package and ZALDETIA.UpdatePK's edit copy the quote; a line crosses the configurator's domain the same way.
             QuotePricingTotals totals = Pricing.GetQuoteTotals(quote.SmartClone(true, true), new QuotePricingParams());
 
             Assert.Equal(150, totals.TotalListPrice, 6);
@@ -41,8 +41,8 @@ namespace TormeVex.Tests
         [Fact]
         public void HarnessTotals_DealerAndSetupChargeTaxesOnlyWhereTheyAreTaxed()
         {
-            // 272's quote totals add each line's dealer taxes and the setup charges' taxes: the
-            // dealer's at the Tax3 and Tax4 percents, as 283's invoice takes them; the customer's at Tax1 and Tax2.
+            // WeltaRia.PKTestHarness's quote totals add each line's dealer taxes and the setup charges' taxes: the
+            // dealer's at the Tax3 and Tax4 percents, as ZALDETIA.SchedulerNET's invoice takes them; the customer's at Tax1 and Tax2.
             clsLineItem taxed = new clsLineItem { DealerIsTaxable = true, Tax1 = 0.08, Tax2 = 0.03, Tax3 = 5, Tax4 = 2, DealerExtendedPrice = 200 };
             clsLineItem untaxed = new clsLineItem { Tax1 = 0.08, Tax2 = 0.03, Tax3 = 5, Tax4 = 2, DealerExtendedPrice = 200 };
             SetupChargeList charges = new SetupChargeList
@@ -61,7 +61,7 @@ namespace TormeVex.Tests
         [Fact]
         public void Renumbering_ALineInsertedAtALockedNumberKeepsIt()
         {
-            // As 293's incremental insert: a new line between 3 and the locked 6 takes 4, locked, then the quote is renumbered.
+            // As ZALDETIA.UpdatePK's incremental insert: a new line between 3 and the locked 6 takes 4, locked, then the quote is renumbered.
             clsQuotation quote = new clsQuotation();
             foreach (int number in new[] { 1, 2, 3, 6 })
                 quote.LineItemMasters.Add(new clsLineItemMaster(number) { NumberLocked = number == 6 });
@@ -75,7 +75,7 @@ namespace TormeVex.Tests
         [Fact]
         public void LineSerialization_KeepsTheLinesPKVersionAndBrand()
         {
-            // 016's transformation release check on an edit reads both from a line read back from the local store.
+            // ZALDETIA.CallOldParadigm's transformation release check on an edit reads both from a line read back from the local store.
             clsLineItemMaster line = new clsLineItemMaster(1) { ProductKnowledgeVer = 101, BrandID = 3 };
             clsLineItemMaster read = new clsLineItemMaster();
             read.LoadSerialization(line.GetSerialization());
@@ -86,7 +86,7 @@ namespace TormeVex.Tests
         [Fact]
         public void AlternateCopy_RemovesTheSpecialOrderApprovalAndBOMAsAskedAndKeepsThePrices()
         {
-            // As 071's alternate calls it: (remove the approval, the PK sets special order prices, changed attributes, remove the BOM).
+            // As ParadigmPlus's alternate calls it: (remove the approval, the PK sets special order prices, changed attributes, remove the BOM).
             clsQuotation quote = new clsQuotation();
             quote.LineItemMasters.Add(new clsLineItemMaster(1) { IsLocked = true });
             clsLineItem line = new clsLineItem { IsLocked = true, SpecialOrderApproval = true, SpecialOrderBOM = "<bom />", CustomerPrice = 50 };
@@ -100,7 +100,7 @@ namespace TormeVex.Tests
         [Fact]
         public void ConfiguratorPKInformation_EachOf173sRequestFlagsAsksForItsOwnData()
         {
-            // 173's GetCurrentConfiguratorPKInformation tests each wish with a bitwise and.
+            // ZALDETIA.RemoteDataAccessSQL's GetCurrentConfiguratorPKInformation tests each wish with a bitwise and.
             CurrentConfiguratorVersionData versions = CurrentConfiguratorVersionData.ConfiguratorVersion | CurrentConfiguratorVersionData.PKVersion | CurrentConfiguratorVersionData.BrandFilteredPKVersion;
 
             Assert.NotEqual(0, (int)(CurrentConfiguratorVersionData.ConfiguratorVersion & CurrentConfiguratorVersionData.ConfiguratorVersion));
@@ -111,7 +111,7 @@ namespace TormeVex.Tests
         [Fact]
         public void BrandConnection_SwapsOnlyTheDatabaseFieldForTheBrandsDatabase()
         {
-            // As BrandList.SetSqlConnectionFromParadigmConnection points each brand at its own database (036, 045).
+            // As BrandList.SetSqlConnectionFromParadigmConnection points each brand at its own database (RunUnitTestTemplate, PKTestAutomation).
             var brand = new TormeVex.Brands.Brand { DatabaseName = "PKDoors" };
 
             brand.SetSqlConnectionFromParadigmConnection("Server=PK;Database=PK;User ID=PK");

@@ -9,7 +9,7 @@ namespace TormeVex.Tests
         public void AQuoteBackFromTheServerKeepsItsExtraFieldsAndItsLinesExtraFields()
         {
             // The upload sends the quote's serialization, the download (DaltaRix's DownloadQuote) loads it again and
-            // saves it locally: 057 reads the original submission time from the quote's field 10, 166 and 044 the
+            // saves it locally: SolvaNor reads the original submission time from the quote's field 10, BrataTec and GarvaFen the
             // delayed release flags from its field 6 and the deferred screen marker from a line item's field 11.
             clsQuotation quote = new clsQuotation { QuotationID = System.Guid.NewGuid() };
             quote.ExtraFields[(int)clsQuotation.QuoteExtraFieldsIndexes.QuoteExcludesDelayedScreenLineItems] = "4";
@@ -29,8 +29,8 @@ namespace TormeVex.Tests
         [Fact]
         public void AServiceOrderReopenedKeepsItsSpecialHeaderData()
         {
-            // 166 dates a service order by its special header data "EffectiveDate" and saves it (the local store and
-            // the order send its serialization); 016 configures its lines at that date when it is opened again.
+            // BrataTec dates a service order by its special header data "EffectiveDate" and saves it (the local store and
+            // the order send its serialization); ZALDETIA.CallOldParadigm configures its lines at that date when it is opened again.
             clsQuotation serviceOrder = new clsQuotation { QuotationID = System.Guid.NewGuid() };
             serviceOrder.SetSpecialHeaderDataDate("EffectiveDate", new System.DateTime(2026, 3, 2));
             serviceOrder.SetSpecialHeaderData("Delay", "Screen only");
@@ -44,7 +44,7 @@ namespace TormeVex.Tests
         [Fact]
         public void ALineInsertedAtALockedNumberKeepsItWhenTheReopenedQuoteIsRenumbered()
         {
-            // 293's incremental insert locks the number it gives a line (6 after 3); the quote is saved, opened again
+            // ZALDETIA.UpdatePK's incremental insert locks the number it gives a line (6 after 3); the quote is saved, opened again
             // and renumbered at the next edit, which keeps a locked number.
             clsQuotation quote = new clsQuotation { QuotationID = System.Guid.NewGuid() };
             foreach (int number in new[] { 1, 2, 3, 6 })
@@ -60,7 +60,7 @@ namespace TormeVex.Tests
         [Fact]
         public void ALineItemKeepsItsPlaceInItsUnitGroupThroughTheLocalStore()
         {
-            // The configurator numbers each line item by its unit's place in the group (LineItemOrder); 166 makes a
+            // The configurator numbers each line item by its unit's place in the group (LineItemOrder); BrataTec makes a
             // deferred screen service order line only from the item at place 1 of a quote loaded from the local store.
             clsQuotation quote = new clsQuotation { QuotationID = System.Guid.NewGuid() };
             clsLineItemMaster line = new clsLineItemMaster();
@@ -77,7 +77,7 @@ namespace TormeVex.Tests
         [Fact]
         public void AReturnLineOfAReopenedServiceOrderStillPointsAtTheLineItReturns()
         {
-            // A service order's line points at its parent's line (CreateChildQuote); 293 marks it a return line when its
+            // A service order's line points at its parent's line (CreateChildQuote); ZALDETIA.UpdatePK marks it a return line when its
             // quantity is negative, and on deleting it from the reopened quote clears the parent line's return flag
             // only for a return line that names its source line and line items.
             clsQuotation parent = new clsQuotation { QuotationID = System.Guid.NewGuid() };

@@ -8,7 +8,7 @@ namespace TormeVex.Tests
         [Fact]
         public void GrilleWizard_AQuestionResetToNoStopIsNotHighlighted()
         {
-            // 190's limitations reset each grille question's stop type to None; 124's wizard colors its row by it.
+            // WeltaRia.PKLibrary's limitations reset each grille question's stop type to None; WeltaRia.Grille's wizard colors its row by it.
             Assert.Equal(SystemColors.Window, CommonFunctions.GetBackgroundColorForStopType(StopTypeEnum.None, false));
             Assert.Equal(SystemColors.Window, CommonFunctions.GetBackgroundColorForStopType(StopTypeEnum.DON_T_STOP, false));
             Assert.Equal(Color.LightYellow, CommonFunctions.GetBackgroundColorForStopType(StopTypeEnum.StopHere, false));

@@ -10,7 +10,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The quick codes, favorites and product tree images the configuration session (033) takes from the add form logic.</summary>
+    /// <summary>The quick codes, favorites and product tree images the configuration session (WeltaRia.BusinessLogic) takes from the add form logic.</summary>
     public class AddFormBusinessLogicQuickCodeTests
     {
         /// <summary>Brand 3's data access: window set 5 (two or three wide), the window set images of tree node 9.</summary>

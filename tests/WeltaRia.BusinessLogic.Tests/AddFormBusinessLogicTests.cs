@@ -3,7 +3,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The adding and changing of units the configuration session (033) drives.</summary>
+    /// <summary>The adding and changing of units the configuration session (WeltaRia.BusinessLogic) drives.</summary>
     public class AddFormBusinessLogicTests
     {
         [Fact]

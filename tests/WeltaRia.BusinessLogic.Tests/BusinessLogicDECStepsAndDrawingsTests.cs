@@ -75,8 +75,8 @@ namespace WeltaRia.BusinessLogic.Tests
         }
 
         /// <summary>
-        /// The step set the brand's PK 210 transform logic picks for the group's configurator (5 for the
-        /// 5 series part configurator) is loaded from the brand; a brand without PK 210 keeps the current steps.
+        /// The step set the brand's WeltaRia PK library's transform logic picks for the group's configurator (5 for the
+        /// 5 series part configurator) is loaded from the brand; a brand without that PK library keeps the current steps.
         /// </summary>
         [Fact]
         public void StepsComeFromThePKsChoice()

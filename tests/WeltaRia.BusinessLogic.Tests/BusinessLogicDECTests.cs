@@ -10,7 +10,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The DEC mode logic the configuration session (033) drives.</summary>
+    /// <summary>The DEC mode logic the configuration session (WeltaRia.BusinessLogic) drives.</summary>
     public class BusinessLogicDECTests
     {
         /// <summary>A brand's data access that knows only its brand ID.</summary>
@@ -209,7 +209,7 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(("Frame", "P-100", 4d), (common.Name, ((MultilevelBomPart)common.Parts[0]).ID, ((MultilevelBomPart)common.Parts[0]).Value));
             var sash = (MultilevelBom)Assert.Single(Assert.Single(line.WindowAssemblies));
             Assert.Equal(("Sash", BomAssemblyTypes.Sash, InstructionTypes.CutLength), (sash.Name, sash.BomAssemblyType, sash.Instructions["Width"].InstructionType));
-            // 087 stores an assembly's type as the number it parses.
+            // WeltaRia.LineItemOptions stores an assembly's type as the number it parses.
             Assert.Equal("5", XElement.Parse(xml).Element("LineItemBOMs").Element("LineItemBOM").Element("Windows").Element("Window").Element("BOMS").Element("BOM").Element("multilevelbom").Element("bomassemblytype").Value);
         }
 

@@ -11,7 +11,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>A configuration session (033) on a line of the quote, as the configurator (172) edits one.</summary>
+    /// <summary>A configuration session (WeltaRia.BusinessLogic) on a line of the quote, as the configurator (WeltaRia.Client) edits one.</summary>
     public class ConfigurationSessionEditTests
     {
         private static readonly ParadigmPlusAppConfig AppConfig = new ParadigmPlusAppConfig(string.Empty, System.IO.Path.GetTempPath());
@@ -101,7 +101,7 @@ namespace WeltaRia.BusinessLogic.Tests
             // A line item that is no special order has none (it had Test, and the top text named it a special order).
             Assert.Equal(SpecialOrderStatus.None, plain.SpecialOrderStatus);
 
-            // An ordered special order line, handed to the configurator in its serialization as 016 hands it.
+            // An ordered special order line, handed to the configurator in its serialization as ZALDETIA.CallOldParadigm hands it.
             parameters = EditParameters();
             parameters.EditedLIM.LineItems.Add(new clsLineItem { OrderDate = DateTime.Today, specialOrderStatus = SpecialOrderStatus.Approved });
             var handed = new clsLineItemMaster();
@@ -153,7 +153,7 @@ namespace WeltaRia.BusinessLogic.Tests
             var group = new QuestionGroup { BackendName = "Unit" };
             group.Questions.AddRange(new[] { glass, grid });
             session.WindowGroup.WindowSets[0].Windows[0].QuestionGroups.Add(group);
-            // 016 calls the configurator with no web context, one that shows conflict notifications.
+            // ZALDETIA.CallOldParadigm calls the configurator with no web context, one that shows conflict notifications.
             session.WindowGroup.WebContext = WebConfiguratorContext.None;
             var gridInfo = new QuestionInformation { Question = grid, QuestionClass = QuestionClass.WindowQuestion };
             var allMessages = typeof(ConfigurationSession).GetProperty("AllMessages", BindingFlags.NonPublic | BindingFlags.Instance);
@@ -205,13 +205,13 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(2, line.Quantity);
             Assert.Equal(ConfiguratorReturnCode.Finished, session.Parameters.ReturnCode);
             Assert.True(session.HasEnded);
-            // The line's item is the line's quantity of units (a one-item line takes its quantity from its item, as 293 reads it), its dealer price extended by it.
+            // The line's item is the line's quantity of units (a one-item line takes its quantity from its item, as ZALDETIA.UpdatePK reads it), its dealer price extended by it.
             clsLineItem item = Assert.Single(line.LineItems);
             Assert.Equal(new[] { 2.0, 400.0 }, new[] { item.Quantity, item.DealerExtendedPrice });
         }
     
 
-        /// <summary>A line of brand 2 finishes as brand 2's line, at the configurator's PK version (016 and 293 read both to open and check it again).</summary>
+        /// <summary>A line of brand 2 finishes as brand 2's line, at the configurator's PK version (ZALDETIA.CallOldParadigm and ZALDETIA.UpdatePK read both to open and check it again).</summary>
         [Fact]
         public void AnEditedLineKeepsItsBrandAndTakesTheConfiguratorsPKVersion()
         {
@@ -225,7 +225,7 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(new[] { 2, 5 }, new[] { line.BrandID, line.ProductKnowledgeVer });
         }
 
-        /// <summary>The finished line's item carries what its unit worked out, as 172's conversion sets it: limitations, lead time, colors, charges, notes, glass count, modifiers and discounts, and a dealer price of the base price and modifiers less the discounts.</summary>
+        /// <summary>The finished line's item carries what its unit worked out, as WeltaRia.Client's conversion sets it: limitations, lead time, colors, charges, notes, glass count, modifiers and discounts, and a dealer price of the base price and modifiers less the discounts.</summary>
         [Fact]
         public void AFinishedLineItemCarriesWhatItsUnitWorkedOut()
         {
@@ -252,7 +252,7 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.NotNull(item.SerializedDrawingPrimes);
         }
 
-        /// <summary>Build more (172's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
+        /// <summary>Build more (WeltaRia.Client's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
         [Fact]
         public void BuildMoreMakesACopyOfTheEditedLineForEachLineAskedFor()
         {
@@ -311,7 +311,7 @@ namespace WeltaRia.BusinessLogic.Tests
         }
     
 
-        /// <summary>The finish check (172's NewQuickProject asks it): a line passes until a limitation above a data message stands on it.</summary>
+        /// <summary>The finish check (WeltaRia.Client's NewQuickProject asks it): a line passes until a limitation above a data message stands on it.</summary>
         [Fact]
         public void AHardLimitationStopsTheLineFromFinishing()
         {

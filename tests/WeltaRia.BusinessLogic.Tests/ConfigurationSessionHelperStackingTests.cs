@@ -2,7 +2,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The side-by-side stacking the configuration session (033) runs when a unit is mulled beside another.</summary>
+    /// <summary>The side-by-side stacking the configuration session (WeltaRia.BusinessLogic) runs when a unit is mulled beside another.</summary>
     public class ConfigurationSessionHelperStackingTests
     {
         private static Windowset OneWide(float width)

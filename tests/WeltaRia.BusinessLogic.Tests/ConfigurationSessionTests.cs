@@ -10,7 +10,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>A configuration session (033) as the configurator (172) starts one.</summary>
+    /// <summary>A configuration session (WeltaRia.BusinessLogic) as the configurator (WeltaRia.Client) starts one.</summary>
     public class ConfigurationSessionTests
     {
         /// <summary>Brand 3's data access: its product tree is two categories, the first offering window set 5.</summary>

@@ -4,7 +4,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The business logic members the configurator (172) calls: answering what is unanswered, a window set question changed, the layout questions left.</summary>
+    /// <summary>The business logic members the configurator (WeltaRia.Client) calls: answering what is unanswered, a window set question changed, the layout questions left.</summary>
     public class ConfiguratorMembersTests
     {
         private static Question QuestionOf(string name, params string[] answers)

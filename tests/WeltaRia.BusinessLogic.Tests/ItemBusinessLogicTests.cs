@@ -5,7 +5,7 @@ using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The product tree logic the configuration session (033) drives.</summary>
+    /// <summary>The product tree logic the configuration session (WeltaRia.BusinessLogic) drives.</summary>
     public class ItemBusinessLogicTests
     {
         [Fact]

@@ -5,7 +5,7 @@ using ZALDETIA.User;
 
 namespace WeltaRia.BusinessLogic.Tests
 {
-    /// <summary>The business logic the configuration session (033) drives.</summary>
+    /// <summary>The business logic the configuration session (WeltaRia.BusinessLogic) drives.</summary>
     public class SessionLogicTests
     {
         [Fact]

@@ -10,7 +10,7 @@ using Xunit;
 namespace WeltaRia.BusinessLogic.Tests
 {
     /// <summary>
-    /// The brand's window set set-up (PK library 205's WindowsetInitialSetup, from the build) run by
+    /// The brand's window set set-up (WeltaRia.PKLibrary's WindowsetInitialSetup, from the build) run by
     /// the session's stacking and sync, through the group's library as a loaded brand has it.
     /// </summary>
     public class StackingWindowsetSetupTests

@@ -10,7 +10,7 @@ namespace WeltaRia.BusinessLogic.Tests
         [Fact]
         public void AnAnswerInAnEditBecomesTheQuotesPreferenceAndAGlobalChangeSuggestion()
         {
-            // As 293's edit sets the changes up, 172 starts tracking its configuration and the session keeps the answer.
+            // As ZALDETIA.UpdatePK's edit sets the changes up, WeltaRia.Client starts tracking its configuration and the session keeps the answer.
             var changes = UserConfigurationChangesSessionData.InitializeUserConfigurationChanges(
                 UserConfigurationChangeWorkflows.PreferenceUpdates | UserConfigurationChangeWorkflows.GlobalChanges, null, null);
             changes.StartTracking();

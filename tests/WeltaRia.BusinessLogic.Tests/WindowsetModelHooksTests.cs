@@ -11,7 +11,7 @@ namespace WeltaRia.BusinessLogic.Tests
 {
     /// <summary>
     /// The model's own points that run the brand's PK library (from the build): a window set's
-    /// initialize and layout wraps run PK 205's WindowsetInitialSetup, and a group's combined grille
+    /// initialize and layout wraps run WeltaRia.PKLibrary's WindowsetInitialSetup, and a group's combined grille
     /// gives the lite count of PK 1008's grid filter.
     /// </summary>
     public class WindowsetModelHooksTests
@@ -68,7 +68,7 @@ namespace WeltaRia.BusinessLogic.Tests
 
             windowset.InitializeWrap();
 
-            // PK 205 hides a Number Wide that offers one answer.
+            // WeltaRia.PKLibrary hides a Number Wide that offers one answer.
             Assert.False(numberWide.Visible);
 
             string emptyClient = Path.Combine(Path.GetTempPath(), "NoPK205_" + Guid.NewGuid().ToString("N"));

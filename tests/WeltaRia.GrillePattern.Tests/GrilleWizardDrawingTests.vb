@@ -8,16 +8,16 @@ Imports ZALDETIA.Controls.RenderControl.Primes
 Imports Xunit
 
 ''' <summary>
-''' The grille wizard (124's GrilleWizard.DoGrilles, its GrilleForm and drawing control) over a window group whose unit has a
+''' The grille wizard (WeltaRia.Grille's GrilleWizard.DoGrilles, its GrilleForm and drawing control) over a window group whose unit has a
 ''' pattern loaded through the class factory and laid out: the group draws its unit through PK
-''' library 220's WindowDrawing, which draws each of the pattern's bars.
+''' WeltaRia.GrillePattern's WindowDrawing, which draws each of the pattern's bars.
 ''' </summary>
 Public Class GrilleWizardDrawingTests
 
     Private Shared ReadOnly BuildOutput As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
 
     ''' <summary>
-    ''' The PK library the unit runs in: library 220's class from the build output through the class
+    ''' The PK library the unit runs in: WeltaRia.GrillePattern's class from the build output through the class
     ''' factory, handed this library and its query cache (the unit's product tree node); no other library answers.
     ''' </summary>
     Private Class DrawingLibrary

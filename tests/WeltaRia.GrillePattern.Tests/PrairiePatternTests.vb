@@ -50,8 +50,8 @@ Public Class PrairiePatternTests
 
     <Fact>
     Public Sub ARoundPaneIsFilteredThroughTheGrillePatternsOwnSurroundRoutines()
-        ' 220's question filtering imports 218's DrawSurroundRoutines for its comp segments; bound to the PK library's
-        ' (027), a one-arc circle threw NullReferenceException in its GetSettings and the pattern never loaded.
+        ' WeltaRia.GrillePattern's question filtering imports its DrawSurroundRoutines for its comp segments; bound to the PK library's
+        ' (WeltaRia.PKLibrary), a one-arc circle threw NullReferenceException in its GetSettings and the pattern never loaded.
         Dim pane As New Glass With {.DOWidth = 24, .DOHeight = 24, .Width = 24, .Height = 24, .GlassShape = WindowTypes.Circle}
         pane.DOSegments.AddRadiusSegment(12, 12, 12, 0, CSng(2 * Math.PI))
         Dim pattern = RectanglePatternTests.LoadPattern("1302", pane, PrairieQuestions("Top Only", "None"))

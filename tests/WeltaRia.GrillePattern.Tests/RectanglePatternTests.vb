@@ -238,7 +238,7 @@ Public Class RectanglePatternTests
     ''' <summary>A one-pane window of the given daylight opening, with pattern n loaded through the class factory.</summary>
     Friend Shared Function LoadPattern(id As String, width As Single, height As Single, ParamArray otherQuestions() As String) As AGrillePattern
         Dim pane As New Glass With {.DOWidth = width, .DOHeight = height, .Width = width, .Height = height, .GlassShape = WindowTypes.Rectangle}
-        ' The opening's sides as the glass parametric (027) lays them: left side, head, right side, sill.
+        ' The opening's sides as the glass parametric (WeltaRia.PKLibrary) lays them: left side, head, right side, sill.
         pane.DOSegments.AddLineSegment(0, 0, 0, height)
         pane.DOSegments.AddLineSegment(0, height, width, height)
         pane.DOSegments.AddLineSegment(width, height, width, 0)
@@ -262,7 +262,7 @@ Public Class RectanglePatternTests
         pattern.DataAccess = pattern.LibraryObject.DataAccess
         window.DataAccess = pattern.DataAccess
         window.LibraryObject = pattern.LibraryObject
-        ' As the data load applies a window's grille preferences (140's ApplyGrillePreferences).
+        ' As the data load applies a window's grille preferences (WeltaRia.Data's ApplyGrillePreferences).
         engine.ApplyGrilleAppToWindow(window, app)
         engine.ApplyGrillePatternToWindow(window, pattern)
         pattern.Questions.Add(NewQuestion("Grille Division Type", QuestionTypes.PickList, "Custom", "Typical", "Custom Specify", "None", "Typical Perimeter"))
@@ -336,7 +336,7 @@ Public Class RectanglePatternTests
         Dim filter = DirectCast(NewFactory().GetObject("pklibrary", "1008", "GrilleAppQuestionFiltering_Grids", 0), WeltaRia.PKLibrary.GrilleAppQuestionFiltering_Grids)
         Dim total, rectangles, shapes As Integer
 
-        ' As PK 235's pricing asks it: the unit's total, rectangle (A) and shaped (B) lites.
+        ' As WeltaRia.GrillePattern.CS's pricing asks it: the unit's total, rectangle (A) and shaped (B) lites.
         filter.GetABLiteCountInformation(DirectCast(pattern.window, Window), total, rectangles, shapes)
 
         ' One bar each way through the middle: four rectangle lites.
@@ -389,13 +389,13 @@ Public Class RectanglePatternTests
         Dim pattern = LoadPattern("1325", 36, 48)
         Dim numberWide = pattern.glass(0).Questions("Number Wide")
 
-        ' As the grille wizard (124) answers a pattern's pick list on a pane, then lays the pattern out again.
+        ' As the grille wizard (WeltaRia.Grille) answers a pattern's pick list on a pane, then lays the pattern out again.
         pattern.TrackQuestionChange(numberWide, numberWide.Answers("3"))
         pattern.ApplyLayout()
 
         Assert.Equal(2, pattern.GrilleBars.Cast(Of GrilleBar).Count(Function(b) Math.Abs(b.DrawStartX - b.DrawEndX) < 0.001))
 
-        ' And as the configurator answers it (019's answer applier, 172's first unanswered), recording who answered.
+        ' And as the configurator answers it (WeltaRia.BusinessLogic's answer applier, WeltaRia.Client's first unanswered), recording who answered.
         pattern.TrackQuestionChange(numberWide, numberWide.Answers("1"), TormeVex.AnsweredBy.User)
         pattern.ApplyLayout()
 
@@ -403,7 +403,7 @@ Public Class RectanglePatternTests
         Assert.Equal(TormeVex.AnsweredBy.User, numberWide.AnsweredBy)
     End Sub
 
-    ''' <summary>A brand's library whose custom conditions (library 200's CustomCondition) hold for a vinyl double hung.</summary>
+    ''' <summary>A brand's library whose custom conditions (WeltaRia.UI's CustomCondition) hold for a vinyl double hung.</summary>
     Private Class VinylDoubleHungLibrary
         Inherits TestLibrary
 

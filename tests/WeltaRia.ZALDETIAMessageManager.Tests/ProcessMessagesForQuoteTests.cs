@@ -42,7 +42,7 @@ namespace WeltaRia.ZALDETIAMessageManager.Tests
             Directory.Delete(folder, true);
         }
 
-        /// <summary>The server's message (173's updatequote), downloaded as the vendor host asks for the quote, updates the local quote.</summary>
+        /// <summary>The server's message (ZALDETIA.RemoteDataAccessSQL's updatequote), downloaded as the vendor host asks for the quote, updates the local quote.</summary>
         [Fact]
         public void TheServersUpdateQuoteMessageIsDownloadedAndChangesTheLocalQuote()
         {

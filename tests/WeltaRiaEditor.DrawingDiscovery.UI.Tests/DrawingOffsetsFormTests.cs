@@ -123,7 +123,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI.Tests
             typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
 
             var offsets = listing.Controls.Find("pnlOffsets", true).Single().Controls.Cast<DrawingOffsetListingControl>();
-            // The group control titled 273's glass and daylight opening categories by another version's names (Glass, DLO).
+            // The group control titled WeltaRiaEditor's glass and daylight opening categories by another version's names (Glass, DLO).
             Assert.Equal(new[] { "Glass offsets", "Daylight opening offsets", "Prefit offsets" }, offsets.Select(o => o.ListingHeader));
             Assert.Equal(new[] { glass, daylight, prefit }, offsets.Select(o => Assert.Single(o.DataContext).OffsetType));
             form.Close();

@@ -9,7 +9,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.WorkflowProject.Tests
 {
-    /// <summary>A workflow as 173's server data access stores and loads it, then run by the engine.</summary>
+    /// <summary>A workflow as ZALDETIA.RemoteDataAccessSQL's server data access stores and loads it, then run by the engine.</summary>
     public class LoadedWorkflowTests
     {
         private static readonly DateTime Today = DateTime.Today;

@@ -62,7 +62,7 @@ namespace ZALDETIA.WorkflowProject.Tests
             Assert.Null(Helper().StartWorkflow(quote, null));
 
             // Build, the last task, is due on the workflow's last day (4), two days past its end;
-            // 173 saves the deadline as those buffer days.
+            // ZALDETIA.RemoteDataAccessSQL saves the deadline as those buffer days.
             QuoteTask build = m_oServer.Saved[quote.QuotationID].Tasks[2];
             Assert.Equal(new[] { 2, 4, 2 }, new[] { build.EndDay, build.DeadlineDay, build.BufferDays });
         }
