@@ -1,7 +1,7 @@
-// The members of the server data access that RemoteDataAccessSQL (parts 173, 276) overrides,
+// The members of the server data access that RemoteDataAccessSQL overrides,
 // piece by piece, each block with its piece's usings so that every type name is read as there.
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.10.cs
+// RemoteDataAccessSQL.10.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -38,7 +38,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.11.cs
+// RemoteDataAccessSQL.11.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -74,7 +74,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.12.cs
+// RemoteDataAccessSQL.12.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -111,7 +111,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.14.cs
+// RemoteDataAccessSQL.14.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -139,7 +139,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.15.cs
+// RemoteDataAccessSQL.15.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -167,7 +167,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.16.cs
+// RemoteDataAccessSQL.16.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -202,7 +202,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.17.cs
+// RemoteDataAccessSQL.17.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -234,7 +234,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.18.cs
+// RemoteDataAccessSQL.18.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -263,7 +263,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.19.cs
+// RemoteDataAccessSQL.19.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -311,7 +311,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.2.2.cs
+// RemoteDataAccessSQL.2.2.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -357,7 +357,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.2.3.cs
+// RemoteDataAccessSQL.2.3.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -374,7 +374,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.2.cs
+// RemoteDataAccessSQL.2.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -409,7 +409,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.20.cs
+// RemoteDataAccessSQL.20.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -443,7 +443,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.21.cs
+// RemoteDataAccessSQL.21.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -479,7 +479,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.22.cs
+// RemoteDataAccessSQL.22.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -517,7 +517,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.23.cs
+// RemoteDataAccessSQL.23.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -545,7 +545,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.24.cs
+// RemoteDataAccessSQL.24.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Quotation;
@@ -578,7 +578,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.25.cs
+// RemoteDataAccessSQL.25.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -609,7 +609,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.26.cs
+// RemoteDataAccessSQL.26.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -650,7 +650,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.27.cs
+// RemoteDataAccessSQL.27.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -685,7 +685,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.28.cs
+// RemoteDataAccessSQL.28.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -706,7 +706,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.29.cs
+// RemoteDataAccessSQL.29.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -745,7 +745,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.3.3.cs
+// RemoteDataAccessSQL.3.3.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -774,7 +774,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.3.cs
+// RemoteDataAccessSQL.3.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -829,7 +829,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.30.cs
+// RemoteDataAccessSQL.30.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -864,7 +864,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.31.cs
+// RemoteDataAccessSQL.31.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -889,7 +889,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.32.cs
+// RemoteDataAccessSQL.32.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Quotation;
@@ -909,7 +909,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.33.cs
+// RemoteDataAccessSQL.33.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -933,7 +933,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.34.cs
+// RemoteDataAccessSQL.34.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -959,7 +959,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.35.cs
+// RemoteDataAccessSQL.35.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -996,7 +996,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.36.cs
+// RemoteDataAccessSQL.36.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1027,7 +1027,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.37.cs
+// RemoteDataAccessSQL.37.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1077,7 +1077,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.38.cs
+// RemoteDataAccessSQL.38.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1105,7 +1105,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.39.cs
+// RemoteDataAccessSQL.39.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1122,7 +1122,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.4.cs
+// RemoteDataAccessSQL.4.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1174,7 +1174,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.40.cs
+// RemoteDataAccessSQL.40.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1199,7 +1199,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.41.cs
+// RemoteDataAccessSQL.41.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1225,7 +1225,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.42.cs
+// RemoteDataAccessSQL.42.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1259,7 +1259,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.43.cs
+// RemoteDataAccessSQL.43.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1278,7 +1278,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.44.cs
+// RemoteDataAccessSQL.44.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1305,7 +1305,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.45.cs
+// RemoteDataAccessSQL.45.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1329,7 +1329,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.46.cs
+// RemoteDataAccessSQL.46.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1357,7 +1357,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.47.cs
+// RemoteDataAccessSQL.47.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -1383,7 +1383,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.48.cs
+// RemoteDataAccessSQL.48.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -1415,7 +1415,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.49.cs
+// RemoteDataAccessSQL.49.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1447,7 +1447,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.5.cs
+// RemoteDataAccessSQL.5.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1480,7 +1480,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.50.cs
+// RemoteDataAccessSQL.50.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1522,7 +1522,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.51.cs
+// RemoteDataAccessSQL.51.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1544,7 +1544,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.52.cs
+// RemoteDataAccessSQL.52.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1572,7 +1572,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.53.cs
+// RemoteDataAccessSQL.53.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1591,7 +1591,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.54.cs
+// RemoteDataAccessSQL.54.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1622,7 +1622,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.55.cs
+// RemoteDataAccessSQL.55.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1654,7 +1654,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.56.cs
+// RemoteDataAccessSQL.56.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1684,7 +1684,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.57.cs
+// RemoteDataAccessSQL.57.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1711,7 +1711,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.58.cs
+// RemoteDataAccessSQL.58.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1733,7 +1733,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.59.cs
+// RemoteDataAccessSQL.59.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1764,7 +1764,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.6.cs
+// RemoteDataAccessSQL.6.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1789,7 +1789,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.60.cs
+// RemoteDataAccessSQL.60.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1821,7 +1821,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.61.cs
+// RemoteDataAccessSQL.61.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1855,7 +1855,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.62.cs
+// RemoteDataAccessSQL.62.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1878,7 +1878,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.63.cs
+// RemoteDataAccessSQL.63.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1910,7 +1910,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.64.cs
+// RemoteDataAccessSQL.64.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -1939,7 +1939,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.7.cs
+// RemoteDataAccessSQL.7.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1975,7 +1975,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.70.cs
+// RemoteDataAccessSQL.70.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1996,7 +1996,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.71.cs
+// RemoteDataAccessSQL.71.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2023,7 +2023,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.73.cs
+// RemoteDataAccessSQL.73.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2048,7 +2048,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.74.cs
+// RemoteDataAccessSQL.74.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2083,7 +2083,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.75.cs
+// RemoteDataAccessSQL.75.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2124,7 +2124,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.76.cs
+// RemoteDataAccessSQL.76.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2145,7 +2145,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.77.cs
+// RemoteDataAccessSQL.77.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2174,7 +2174,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.78.cs
+// RemoteDataAccessSQL.78.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2191,7 +2191,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.79.cs
+// RemoteDataAccessSQL.79.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2232,7 +2232,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.8.cs
+// RemoteDataAccessSQL.8.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Quotation;
@@ -2269,7 +2269,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.80.cs
+// RemoteDataAccessSQL.80.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2302,7 +2302,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.81.cs
+// RemoteDataAccessSQL.81.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2343,7 +2343,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.82.cs
+// RemoteDataAccessSQL.82.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2377,7 +2377,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.83.cs
+// RemoteDataAccessSQL.83.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2460,7 +2460,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.84.cs
+// RemoteDataAccessSQL.84.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2503,7 +2503,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.85.cs
+// RemoteDataAccessSQL.85.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2533,7 +2533,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.86.cs
+// RemoteDataAccessSQL.86.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2565,7 +2565,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.87.cs
+// RemoteDataAccessSQL.87.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2604,7 +2604,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.88.cs
+// RemoteDataAccessSQL.88.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2637,7 +2637,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.89.cs
+// RemoteDataAccessSQL.89.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2672,7 +2672,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.9.cs
+// RemoteDataAccessSQL.9.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -2707,7 +2707,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.90.cs
+// RemoteDataAccessSQL.90.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -2740,7 +2740,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.91.cs
+// RemoteDataAccessSQL.91.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2783,7 +2783,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.92.cs
+// RemoteDataAccessSQL.92.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2805,7 +2805,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.Project.cs
+// RemoteDataAccessSQL.Project.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Constants;
@@ -2841,7 +2841,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.Quote.cs
+// RemoteDataAccessSQL.Quote.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.NameValue;
@@ -2862,7 +2862,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL1.cs
+// RemoteDataAccessSQL1.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2893,7 +2893,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQLCatalogVersionsControl.cs
+// RemoteDataAccessSQLCatalogVersionsControl.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2917,7 +2917,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQLInstallChargeMethods.cs
+// RemoteDataAccessSQLInstallChargeMethods.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2934,7 +2934,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQLTouchTimes.cs
+// RemoteDataAccessSQLTouchTimes.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2972,7 +2972,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL_Old_Implementations.cs
+// RemoteDataAccessSQL_Old_Implementations.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -3011,7 +3011,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.13.cs
+// RemoteDataAccessSQL.13.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -3031,7 +3031,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 276_ZALDETIARemoteDataAccessSQL HistoryXMLCreation.cs: the history reads its names on the
+// HistoryXMLCreation.cs: the history reads its names on the
 // save's connection and transaction; the lookups built here open their own connection.
 namespace ZALDETIA.IDataAccess
 {
