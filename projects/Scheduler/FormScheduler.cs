@@ -74,7 +74,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Purchasing", "Free On Board", () => new FormFreeOnBoard(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
             AddScreen("Purchasing", "PO Shipping Methods", () => new FormPOShippingMethod(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
-            // 082's thresholds security, where the configuration uses receiving thresholds (as 082's search shows their filter).
+            // ZALDETIA.SchedulerNET's thresholds security, where the configuration uses receiving thresholds (as its search shows their filter).
             if (m_oConfig.EnablePurchaseOrderReceivingThresholds)
                 AddScreen("Purchasing", "Receiving Thresholds Security", () => { FormReceivingThresholdsSecurity form = new FormReceivingThresholdsSecurity(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Invoicing", "Invoices", () => { StandardInvoiceControl control = new StandardInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
@@ -134,7 +134,7 @@ namespace ZALDETIA.SchedulerNET
             });
             AddScreen("Shipping", "Shipping Schedule", () =>
             {
-                // 287's form changes dates and methods only for a host that hands it 153's work order manager's handlers.
+                // FormShippingSchedule changes dates and methods only for a host that hands it the WorkOrderManager's handlers.
                 WorkOrderManager manager = new WorkOrderManager(m_oDataAccess, m_oConfig);
                 FormShippingSchedule form = new FormShippingSchedule(m_oDataAccess, m_oConfig, m_oAppObject);
                 form.ChangeShipDate += manager.ChangeShipDate;
@@ -161,7 +161,7 @@ namespace ZALDETIA.SchedulerNET
                 };
                 return control;
             });
-            // As the inventory manager's menu (226) shows it: only when configured and for a user with the right.
+            // As the inventory manager's menu (MasterControlInventory) shows it: only when configured and for a user with the right.
             if (m_oConfig.TrackPointMassMaintenance && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPTrackPointMassMaintenance"))
                 AddScreen("Inventory", "TrackPoint Mass Maintenance", () => new TrackPointMaintenance.FormMaintenanceMain(m_oConfig, Icon, m_oAppObject.User,
                     BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPEditPartTreeInfo"), m_oAppObject.AppConfig));

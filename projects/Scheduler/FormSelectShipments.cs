@@ -6,7 +6,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The shipments the shipping report selection (013) prints for, picked as the shipping screen that
+    /// The shipments the shipping report selection (ShippingReportSelection) prints for, picked as the shipping screen that
     /// hands them (in no part) would: every shipment, one a line; OK hands back those checked.
     /// </summary>
     public class FormSelectShipments : Form

@@ -45,7 +45,7 @@ namespace ZALDETIA.SchedulerNET
         public static string Start(string[] args, string folder, out FormScheduler mainWindow)
         {
             mainWindow = null;
-            // The client folder is the current one, where the scheduler's parts read their settings by name (159's, 203's MilenixSettings.config.enc).
+            // The client folder is the current one, where the scheduler's parts read their settings by name (ScheduleBinLogic's, VelveRel's MilenixSettings.config.enc).
             Directory.SetCurrentDirectory(folder);
             AlternateMPLoginProcessData loginData = new AlternateMPLoginProcessData(args);
             try
@@ -96,7 +96,7 @@ namespace ZALDETIA.SchedulerNET
             }
             if (signIn != ReturnCodes.SUCCESSFUL)
                 return "The user name or password is not valid (" + signIn + ").";
-            // The user's own settings are kept as its differences from its group's (029), so its rights are its group's with its own merged over them (as 155 signs in).
+            // The user's own settings are kept as its differences from its group's (ZALDETIA.UserManagement), so its rights are its group's with its own merged over them (as WeltaRia.BaseCampDealerIntegration signs in).
             if (groups.Count > 0)
                 appObject.User.SecurityXML = new TormeVex.XMLMerger(groups[0].SecurityXML, appObject.User.SecurityXML).MergeXML();
             // The machine ID the Autoloader has just read or made in the folder's local database, which the user's history and transactions carry.

@@ -6,7 +6,7 @@ using System.Linq;
 namespace WeltaRia.Data
 {
     /// <summary>
-    /// The rows a RaptorDB attribute store keeps under one key (274's RaptorAttributeTableUtils
+    /// The rows a RaptorDB attribute store keeps under one key (the editor's RaptorAttributeTableUtils
     /// writes them, RaptorDataAccessStatic reads them), stored as a count and then each row's
     /// effective date (ticks) and value.
     /// </summary>

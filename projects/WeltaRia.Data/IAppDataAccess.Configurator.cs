@@ -7,12 +7,12 @@ using TormeVex.ProductGroups;
 namespace WeltaRia.Data
 {
     /// <summary>
-    /// What the configurator (172) calls on the brand's data access; LocalDataAccess and RemoteDataAccess hold them.
+    /// What the configurator (WeltaRia.Client) calls on the brand's data access; LocalDataAccess and RemoteDataAccess hold them.
     /// </summary>
     public partial interface IAppDataAccess : IDisposable, IWindowDataAccess
     {
         DBSchemaVersions CurrentSchemaVersion { get; }
-        /// <summary>ParadigmPlusAppConfig under 172's name for it.</summary>
+        /// <summary>ParadigmPlusAppConfig under the configurator's name for it.</summary>
         ParadigmPlusAppConfig SeldaVexAppConfig { get; }
         bool IsNomenclatureBrand { get; }
         IDictionary<string, clsProductGroup> ProductGroupsByName { get; }

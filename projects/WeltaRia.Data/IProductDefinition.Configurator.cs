@@ -1,6 +1,6 @@
 namespace WeltaRia.Data
 {
-    /// <summary>What the configurator's data broker (172) reads of a product: the model's window set and window hold the same properties.</summary>
+    /// <summary>What the configurator's data broker (WeltaRia.Client) reads of a product: the model's window set and window hold the same properties.</summary>
     public partial interface IProductDefinition
     {
         int SeriesID { get; }

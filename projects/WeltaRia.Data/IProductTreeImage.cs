@@ -5,7 +5,7 @@ namespace WeltaRia.BusinessLogic
     {
         ProductTreeImageType Type { get; }
 
-        /// <summary>Its picture: the file at ImageRelativePath under ImageBasePath, else ImageStream (200's image load).</summary>
+        /// <summary>Its picture: the file at ImageRelativePath under ImageBasePath, else ImageStream (ProductTreeAndImagesControl's image load).</summary>
         string ImageBasePath { get; }
         string ImageRelativePath { get; }
         System.IO.Stream ImageStream { get; }

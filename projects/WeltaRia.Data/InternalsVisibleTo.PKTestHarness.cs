@@ -1,2 +1,2 @@
-// 272's test harness views and purges the FENMERO object cache (140's internal FENMEROObjectCache).
+// WeltaRia.PKTestHarness views and purges the FENMERO object cache (the internal FENMEROObjectCache).
 [assembly: System.Runtime.CompilerServices.InternalsVisibleTo("PKTestHarness")]

@@ -9,7 +9,7 @@ namespace WeltaRia.Data
             get { return ParadigmPlusAppConfig; }
         }
 
-        /// <summary>An EDI window set kept for an integration database: the local store keeps none (as part 021's local data access has it).</summary>
+        /// <summary>An EDI window set kept for an integration database: the local store keeps none (as WeltaRia.Data's other local data access has it).</summary>
         public Guid AddEDIWindowset(Guid ID, string Desc, string Serialization, int WSID, string EDICode, string IntegrationDBConnectionString, string CustomerItemNumber, Guid ConfiguratorVersion)
         {
             throw new NotImplementedException("AddEDIWindowset");

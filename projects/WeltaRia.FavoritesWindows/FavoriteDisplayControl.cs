@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace WeltaRia
 {
-    /// <summary>Shows one favorite in the favorites window (163 hands it the favorite to show): its name, client, description and last update.</summary>
+    /// <summary>Shows one favorite in the favorites window (FavoritesWindows hands it the favorite to show): its name, client, description and last update.</summary>
     public class FavoriteDisplayControl : UserControl
     {
         private readonly TextBlock text = new TextBlock { Margin = new System.Windows.Thickness(5), TextWrapping = System.Windows.TextWrapping.Wrap };

@@ -8,7 +8,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia
 {
     /// <summary>
-    /// The favorites list of the favorites window (163): the user's favorites, the selection it reports (MyFavoriteSelected),
+    /// The favorites list of the favorites window (FavoritesWindows): the user's favorites, the selection it reports (MyFavoriteSelected),
     /// and the deletion of the selected ones through the user's data access. A double click edits the favorite, unless disabled.
     /// </summary>
     public class FavoriteListDisplayControl : UserControl
@@ -86,7 +86,7 @@ namespace WeltaRia
                 window.InitializedEditFavorite(edited);
                 UIHelper.SetWPFWindowWithWinFormsParentWindow(window, parentForm);
                 window.ShowDialog();
-                // A saved edit shows in the list, as 163's Edit button lists the favorites again.
+                // A saved edit shows in the list, as FavoritesWindows' Edit button lists the favorites again.
                 if (window.SaveFavoriteCompleted)
                 {
                     favorites[favorites.IndexOf(selected)] = edited;

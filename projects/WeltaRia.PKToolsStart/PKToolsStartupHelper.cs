@@ -72,12 +72,12 @@ namespace WeltaRiaEditor
             if (!user.LocalMode)
             {
                 appObject.CreateRemoteDataAccessSQL(true);
-                // The user's details and rights (its group's, its own over them), as the unattended PK tools read theirs (045, 036): the
+                // The user's details and rights (its group's, its own over them), as the unattended PK tools read theirs (PKTestAutomation, RunUnitTestTemplate): the
                 // sign-in gives only its ID, so the user held no right (a test-only user edited freely, the discount editor was refused).
                 ((ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL)appObject.RemoteDataAccessSQL).FillUserAndSecurity(user, null);
             }
             // The user's brands, which the tools' brand filters read: the server's, as user management
-            // (029) loads a user's, else the local store's, every brand where it lists none for the user.
+            // (ZALDETIA.UserManagement) loads a user's, else the local store's, every brand where it lists none for the user.
             if (config.EnableBrands && config.EnableBrandFiltering)
                 user.BrandIDs = user.LocalMode ? LocalBrandIDs(appObject.LocalDataAccess, user.UserID) : appObject.RemoteDataAccessSQL.GetUsersToBrands(user.UserID);
 

@@ -4,8 +4,8 @@ using TormeVex.Brands;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The PK tools' check that a brand's catalog fits the client (015's brand selection, 239's
-    /// pricing profiles, 272's test harness). No part says where the catalog's or the client's
+    /// The PK tools' check that a brand's catalog fits the client (the BOM Generator's brand selection, the
+    /// editor's pricing profiles, the PK test harness). No part says where the catalog's or the client's
     /// PKTools version stands, so no catalog is found out of step: every brand passes. The
     /// error message is the caller's, filled with the brand's name and database.
     /// </summary>

@@ -24,7 +24,7 @@ namespace ZALDETIA.ActiveReports
         }
 
         /// <summary>
-        /// The purchase order's special-order lines as 285's editor writes them (PO/LINES/LINE) for
+        /// The purchase order's special-order lines as the purchase order editor (CreatePurchaseOrderXML) writes them (PO/LINES/LINE) for
         /// its RTF export: the PO number over one line per work order (line, sales order, work order,
         /// quantity, customer, instructions).
         /// </summary>

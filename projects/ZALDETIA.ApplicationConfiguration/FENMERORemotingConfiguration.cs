@@ -18,7 +18,7 @@ namespace ZALDETIA.ApplicationConfiguration
 
         public string ServerName { get; }
 
-        /// <summary>Whether the client works through this server (118's threads slow down under it).</summary>
+        /// <summary>Whether the client works through this server (the ThreadManager's threads slow down under it).</summary>
         public bool Enabled { get; set; }
     }
 }

@@ -1,7 +1,7 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
     /// <summary>
-    /// The application settings the local data access reads (030's clsDataAccess m_oAppConfig).
+    /// The application settings the local data access reads (ZALDETIA.LocalDataAccess's clsDataAccess m_oAppConfig).
     /// clsApplicationConfiguration is one, read from the configuration files.
     /// </summary>
     public class LocalDataAccessConfiguration

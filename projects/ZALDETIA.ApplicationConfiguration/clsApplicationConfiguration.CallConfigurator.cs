@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings the configurator bridge (016's CallConfigurator) reads.</summary>
+    /// <summary>The settings the configurator bridge (ZALDETIA.CallOldParadigm's CallConfigurator) reads.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>The unit system the manufacturer's data is kept in.</summary>

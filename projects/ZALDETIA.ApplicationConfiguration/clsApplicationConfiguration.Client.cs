@@ -6,7 +6,7 @@ namespace ZALDETIA.ApplicationConfiguration
     /// <summary>The settings the quoting client (ParadigmPlus) reads, from the same files as the others.</summary>
     public partial class clsApplicationConfiguration
     {
-        /// <summary>What the system calls a retail quote (049's Strings name it when no file does), and a quote template.</summary>
+        /// <summary>What the system calls a retail quote (the Strings name it when no file does), and a quote template.</summary>
         public string SystemNameRetailQuoteSingular { get; private set; } = Strings.SystemNameRetailQuoteSingular;
         public string SystemNameTemplateSingular { get; private set; } = string.Empty;
         /// <summary>The name a new quote is given.</summary>

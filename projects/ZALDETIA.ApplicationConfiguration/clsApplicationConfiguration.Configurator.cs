@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings the window and door configurator (172) reads.</summary>
+    /// <summary>The settings the window and door configurator (WeltaRia.Client) reads.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>The text a new line's comment/room field starts with, and the field's length.</summary>
@@ -8,7 +8,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public int CommentRoomFieldLength { get; private set; }
         /// <summary>The image drawn behind a unit's rendering.</summary>
         public string CustomRenderBackgroundImage { get; private set; } = string.Empty;
-        /// <summary>The step between line numbers; the quote's numbering, which 016 and the session read, takes it.</summary>
+        /// <summary>The step between line numbers; the quote's numbering, which CallConfigurator and the session read, takes it.</summary>
         public int LineNumberSeed
         {
             get { return m_iLineNumberSeed; }

@@ -4,7 +4,7 @@ using TormeVex;
 
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings the contact tabs (194's ContactsControl) read, from the same files as the others.</summary>
+    /// <summary>The settings the contact tabs (ZALDETIA.Contacts' ContactsControl) read, from the same files as the others.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>What the system calls the shipping address, a contact's integration ID and a project owner.</summary>
@@ -31,7 +31,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool ShowSoldToCommentsTab { get; private set; } = true;
         public bool HideSoldToBillingTab { get; private set; }
         public List<string> SoldToAddressesTabOrder { get; private set; } = new List<string>();
-        /// <summary>The brands (comma separated names) whose lines, once a quote has any, show its job site delivery (069's header).</summary>
+        /// <summary>The brands (comma separated names) whose lines, once a quote has any, show its job site delivery (BrileLinControl's header).</summary>
         public List<string> DisplayJobSiteDeliveryByBrandWhenExistLineItems { get; private set; } = new List<string>();
         public ControlStateEnum SoldToTabShowName { get; private set; }
         public ControlStateEnum SoldToTabShowPhone { get; private set; }

@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings 163's favorites window reads.</summary>
+    /// <summary>The settings the favorites window (FavoritesWindows) reads.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>What the system calls the favorites, and how many a user may keep.</summary>

@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings the scheduler's invoicing (283) reads.</summary>
+    /// <summary>The settings the scheduler's invoicing (ZALDETIA.SchedulerNET) reads.</summary>
     public partial class clsApplicationConfiguration
     {
         public bool AllowQuoteDiscounts { get; private set; }
@@ -8,7 +8,7 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>What the system calls cash deposits, and a tax exemption.</summary>
         public string CashDepositsDisplayNamePlural { get; private set; } = string.Empty;
         public string TaxExemptDisplayName { get; private set; } = string.Empty;
-        /// <summary>What the system calls one favorite (the configuration session's messages name it); 049's Strings name it when no file does.</summary>
+        /// <summary>What the system calls one favorite (the configuration session's messages name it); the Strings name it when no file does.</summary>
         public string MyFavoritesNameSingular { get; private set; } = Strings.MyFavoritesNameSingular;
 
         private void ProcessInvoicingSetting(string Name, string sValue, bool bValue)

@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace ZALDETIA.ApplicationConfiguration
 {
     /// <summary>
-    /// The settings 032's client form reads (written from its callers), from the same files as the others, each by its
+    /// The settings the client form (formNewClient) reads (written from its callers), from the same files as the others, each by its
     /// own name; a list is comma separated.
     /// </summary>
     public partial class clsApplicationConfiguration

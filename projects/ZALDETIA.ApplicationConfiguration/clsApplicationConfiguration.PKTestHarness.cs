@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings 272's PK test harness reads (its quote's line items, pricing and tools).</summary>
+    /// <summary>The settings the PK test harness (WeltaRia.PKTestHarness) reads (its quote's line items, pricing and tools).</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>The touch quote button's text; null keeps the form's own.</summary>

@@ -49,7 +49,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool GenerateBOMOnClientMachine { get; set; }
         public bool GenerateBOMOnClientMachineForExternalUsers { get; set; }
 
-        /// <summary>The end of the settings' chain: these members, the user management's (029) and the unit-test run's (036), each by its own name.</summary>
+        /// <summary>The end of the settings' chain: these members, the user management's (ZALDETIA.UserManagement) and the unit-test run's (RunUnitTestTemplate), each by its own name.</summary>
         private void ProcessServerSetting(string Name, string sValue, bool bValue)
         {
             int iValue;

@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings the stock unit update (098) reads.</summary>
+    /// <summary>The settings the stock unit update (ZALDETIA.StockUnitManagement) reads.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>Warnings from rerunning the configurator on a stock unit do not stop its update.</summary>

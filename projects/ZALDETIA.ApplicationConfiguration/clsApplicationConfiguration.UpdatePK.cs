@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The settings 293's EditItemShared reads when it adds, edits, copies and deletes lines.</summary>
+    /// <summary>The settings ZALDETIA.UpdatePK's EditItemShared reads when it adds, edits, copies and deletes lines.</summary>
     public partial class clsApplicationConfiguration
     {
         public bool AllowIncrementalInsert { get; private set; }

@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The members the user management data access (029) reads.</summary>
+    /// <summary>The members the user management data access (ZALDETIA.UserManagement) reads.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>Length of the dealer prefix of user names; 0: no prefix.</summary>

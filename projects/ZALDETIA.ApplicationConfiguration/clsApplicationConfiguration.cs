@@ -13,8 +13,8 @@ namespace ZALDETIA.ApplicationConfiguration
     /// override it. Every attribute of an element is a setting by its name; the sections
     /// TouchTimeConfiguration, ResourceSchedulingConfiguration and QuoteNotes (one element a note,
     /// named Note1 to Note6) are read by their own classes. A setting that no file gives keeps its
-    /// default: the one other parts give the same setting (096's comment texts and minimum PK version,
-    /// 276's "Installation"), else empty, false or 0. Only the members the built files call are here.
+    /// default: the one other parts give the same setting (ParadigmPlusAppConfig's comment texts and minimum PK version,
+    /// HistoryXMLCreation's "Installation"), else empty, false or 0. Only the members the built files call are here.
     /// </summary>
     public partial class clsApplicationConfiguration : LocalDataAccessConfiguration
     {
@@ -121,7 +121,7 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>How many days from today a ship date may be chosen.</summary>
         public int ShipDateRestrictionMaxShipDateFromTodayDays { get; private set; }
         /// <summary>
-        /// The user's own folder in a terminal session, as 040's and 058's readers of the setting give it: the
+        /// The user's own folder in a terminal session, as PKToolsConfig and PartsAppConfig read the setting: the
         /// user's subfolder (USERNAME) of the configured folder, without a trailing backslash; the user's profile
         /// (USERPROFILE) when no file sets it.
         /// </summary>
@@ -192,7 +192,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public int ActiveReportsTimeout { get; private set; }
         /// <summary>Whether the report viewer shows the buttons that e-mail the report and print the special order contract.</summary>
         public bool DisplaySpecialReportButtons { get; private set; }
-        /// <summary>Whether a manufacturer's users are offered every report (178's PDF export hands it to the local store's report list).</summary>
+        /// <summary>Whether a manufacturer's users are offered every report (TalsaVel's PDF export hands it to the local store's report list).</summary>
         public bool ManufacturerSeeAllReports { get; private set; }
         /// <summary>What the system calls a retail quote, and a contact.</summary>
         public string SystemNameRetailQuoteSingularCaps { get; private set; } = string.Empty;
@@ -319,7 +319,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "QuoteService": QuoteService = sValue; break;
                 case "AutoloaderService": AutoloaderService = sValue; break;
                 case "WebAuthenticationKey": WebAuthenticationKey = sValue; break;
-                // The other configurations' readers (040, 058, 096, 126) spell it so, with 040's, 058's and 096's misspelling.
+                // The other configurations' readers (PKToolsConfig, PartsAppConfig, ParadigmPlusAppConfig, ApplicationConfiguration) spell it so, the first three with the misspelling.
                 case "SQLServerConnectionString":
                 case "SqlServerConnectionString":
                 case "SqlSeverConnectionString":
@@ -358,7 +358,7 @@ namespace ZALDETIA.ApplicationConfiguration
                     }
                     break;
                 case "UseSharedAppFolderForTerminalServices": UseSharedAppFolderForTerminalServices = bValue; break;
-                // The client's background threads (118's ThreadManager).
+                // The client's background threads (WeltaRia.ThreadManager).
                 case "PreLoadConfiguratorData": PreLoadConfiguratorData = bValue; break;
                 case "PKCacheEnabled": PKCacheEnabled = bValue; break;
                 case "AutoUploadQuotes": AutoUploadQuotes = bValue; break;

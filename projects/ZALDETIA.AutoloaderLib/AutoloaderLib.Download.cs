@@ -6,7 +6,7 @@ using ZALDETIA.Autoloader;
 
 namespace ZALDETIA.AutoloaderLib
 {
-    /// <summary>The members of AutoloaderLib that the Autoloader's download code (part 005) calls.</summary>
+    /// <summary>The members of AutoloaderLib that the Autoloader's download code (Autoloader) calls.</summary>
     public partial class AutoloaderLib
     {
         /// <summary>Logs a message; a failure also goes out by the failure email where the config sets one up.</summary>

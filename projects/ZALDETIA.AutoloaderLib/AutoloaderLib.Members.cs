@@ -17,7 +17,7 @@ namespace ZALDETIA.AutoloaderLib
         /// <summary>Skips the cache checks of the manifest comparison (not set by the config: false).</summary>
         private bool SkipManifestCacheCheck { get; set; }
 
-        /// <summary>The user is an internal one (005's Autoloader reads it by this name before the global data cache checks).</summary>
+        /// <summary>The user is an internal one (the Autoloader reads it by this name before the global data cache checks).</summary>
         public bool IsInternalUser
         {
             get { return InternalUser; }

@@ -5,7 +5,7 @@ namespace ZALDETIA.AutoloaderLib.sAutoloader {
 
     /// <summary>
     /// The web methods of the later AutoloaderServices that DataAccessManager calls and the
-    /// proxy of part 007 lacks, in the style of the generated ones. The server can't be had
+    /// proxy of AutoloaderLib lacks, in the style of the generated ones. The server can't be had
     /// here: Url comes from the Autoloader's config file.
     /// </summary>
     public partial class AutoloaderServices {

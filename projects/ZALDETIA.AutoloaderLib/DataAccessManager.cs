@@ -256,7 +256,7 @@ namespace ZALDETIA.Autoloader
         }
         #endregion
 
-        #region AutoloaderServices of part 007
+        #region AutoloaderServices of AutoloaderLib
         public bool IsLoggedInRemotely(string updateServer, string sessionID)
         {
             return Service(updateServer, sessionID).IsLoggedInRemotely();

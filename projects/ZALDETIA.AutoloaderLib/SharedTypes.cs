@@ -81,7 +81,7 @@ namespace ZALDETIA.AutoloaderLib
         }
     }
 
-    /// <summary>Names and images the Autoloader's windows show (config: branding); a config that names none keeps 007's defaults.</summary>
+    /// <summary>Names and images the Autoloader's windows show (config: branding); a config that names none keeps the config reader's defaults.</summary>
     public class BrandingConfiguration
     {
         public string ApplicationName { get; set; } = "Paradigm+";
@@ -164,7 +164,7 @@ namespace ZALDETIA.AutoloaderLib
 
     /// <summary>
     /// A set of Braberen schema versions: the highest one published and the local one (-1: none), the next
-    /// version to apply (008 records the highest applied plus 1 and applies the local one to the highest).
+    /// version to apply (AutoloaderLib records the highest applied plus 1 and applies the local one to the highest).
     /// </summary>
     public class VersionsSet
     {

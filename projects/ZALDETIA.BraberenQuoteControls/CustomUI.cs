@@ -8,7 +8,7 @@ using ZALDETIA.CustomUIFramework.Views;
 namespace ZALDETIA.BraberenQuoteControls.CustomUI
 {
     /// <summary>
-    /// What the quote's master control hands its toolstrip region (078's quote toolstrip); the
+    /// What the quote's master control hands its toolstrip region (TorraTo's quote toolstrip); the
     /// module hands its toolstrip back in CustomToolstrip.
     /// </summary>
     public class CustomToolStripParameters

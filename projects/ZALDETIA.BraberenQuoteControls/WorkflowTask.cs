@@ -8,7 +8,7 @@ using ZALDETIA.WorkflowProject;
 namespace ZALDETIA.BraberenQuoteControls.CustomUI
 {
     /// <summary>
-    /// What the workflow tab hands its tasks region (078's workflow tasks tab): the module puts its
+    /// What the workflow tab hands its tasks region (TorraTo's workflow tasks tab): the module puts its
     /// page first in WorkflowTabControl.
     /// </summary>
     public class CustomWorkflowTaskParameters

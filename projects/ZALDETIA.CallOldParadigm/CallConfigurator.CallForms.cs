@@ -7,7 +7,7 @@ using WeltaRia;
 namespace ZALDETIA.CallOldParadigm
 {
     /// <summary>
-    /// The shorter forms in which 016's pieces call CallConfigurator's own steps: what a call leaves out is
+    /// The shorter forms in which the CallConfigurator pieces call CallConfigurator's own steps: what a call leaves out is
     /// false (no prices kept, no copy, no forced special order approval) or no preferences.
     /// </summary>
     public partial class CallConfigurator

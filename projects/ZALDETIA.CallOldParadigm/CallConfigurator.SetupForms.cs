@@ -40,7 +40,7 @@ namespace ZALDETIA.CallOldParadigm
                 UnitConfigLastModified, BrandID, isDealerQuote, false, null, LIMParams, false);
         }
 
-        /// <summary>The no-domain setup of 016's new-line calls that name allowAddPartsInXml (CallConfigurator.2.cs).</summary>
+        /// <summary>The no-domain setup of the new-line calls that name allowAddPartsInXml (CallConfigurator.2.cs).</summary>
         private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices,
             bool KeepCustomerPrices, bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool forCaching, int? PKVendorID,
             clsLineItemMaster lineItemMaster, bool allowAddPartsInXml, bool runNomenclaturePKTest = false, bool loadImageOverlayRepository = false)

@@ -5,7 +5,7 @@ using TormeVex.Quotation;
 namespace ZALDETIA.CallOldParadigm
 {
     /// <summary>
-    /// Hands the quote's managed accessories to a line item master the configurator returned (016's
+    /// Hands the quote's managed accessories to a line item master the configurator returned (CallConfigurator's
     /// CallConfigurator, after each new or edited line when the quote has any).
     /// </summary>
     public static partial class ManagedAccessoryHelpers

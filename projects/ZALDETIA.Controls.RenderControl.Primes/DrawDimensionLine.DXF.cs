@@ -6,7 +6,7 @@ using ZALDETIA.Controls.RenderControl.DrawDXF.Autocad;
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
     /// <summary>
-    /// The dimension line as a DXF writer sees it (178's AlveVioDrawDimensionLine derives from it): its
+    /// The dimension line as a DXF writer sees it (TalsaVel's AlveVioDrawDimensionLine derives from it): its
     /// points, text and size under the names the writer reads, its DXF entity and a binary copy.
     /// </summary>
     public partial class DrawDimensionLine

@@ -44,7 +44,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
                 this.Item = Item;
             }
 
-            /// <summary>Item and Type under the names 264's window drawing reads.</summary>
+            /// <summary>Item and Type under the names the PK library's WindowDrawing reads.</summary>
             public object oItem { get { return Item; } set { Item = value; } }
 
             public RegionType eType { get { return Type; } set { Type = value; } }

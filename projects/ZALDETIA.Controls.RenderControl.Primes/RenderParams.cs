@@ -1,5 +1,5 @@
 // The renderer's drawing settings (ZALDETIA.Controls.RenderControl.Primes), which no part holds: the
-// members 178's PDF export sets. RenderDrawing's stand-in keeps them and draws nothing.
+// members TalsaVel's PDF export sets. RenderDrawing's stand-in keeps them and draws nothing.
 using System.Drawing;
 
 namespace ZALDETIA.Controls.RenderControl.Primes

@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace ZALDETIA.IDataAccess
 {
-    /// <summary>The two members of IDataAccess that 016's CallConfigurator calls and the server data access did not declare.</summary>
+    /// <summary>The two members of IDataAccess that ZALDETIA.CallOldParadigm's CallConfigurator calls and the server data access did not declare.</summary>
     public abstract partial class ARemoteDataAccessSQL
     {
         /// <summary>The version with its primary configurator class.</summary>

@@ -8,7 +8,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
-    // Written from their callers, 012's capacity screen (MainCapacityControl); in no part. They share the tracking dialogs'
+    // Written from their callers, the capacity screen (MainCapacityControl); in no part. They share the tracking dialogs'
     // OK/Cancel base (ZALDETIA.SchedulerNET's TrackingDialog).
 
     /// <summary>The screen's view list hands the newly chosen view on.</summary>

@@ -8,8 +8,8 @@ using ZALDETIA.View;
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
     /// <summary>
-    /// Written from its caller, 012's schedules screen (MainSchedulesControl, its Complete tab), shaped as 012's AllControl;
-    /// 281's CompleteControl is the older model's (ZALDETIA.SchedulerNET, string schedule IDs, an ArrayList list and the
+    /// Written from its caller, the schedules screen (MainSchedulesControl, its Complete tab), shaped as AllControl;
+    /// the other CompleteControl is the older model's (ZALDETIA.SchedulerNET, string schedule IDs, an ArrayList list and the
     /// inventory application object) and stays out (README). The completed items: the schedule list (status Complete)
     /// under the tool bar, whose Refresh refreshes the screen and whose reports and list events are handed on.
     /// </summary>

@@ -1,5 +1,5 @@
-// Written from its caller, 012's schedules screen (MainSchedulesControl, which subscribes it); in no part: 108's
-// BatchControl, built, has no run machines event; 012's older copy declares it and raises it nowhere either.
+// Written from its caller, the schedules screen (MainSchedulesControl, which subscribes it); in no part: the
+// BatchControl built has no run machines event; its older copy declares it and raises it nowhere either.
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
     public partial class BatchControl

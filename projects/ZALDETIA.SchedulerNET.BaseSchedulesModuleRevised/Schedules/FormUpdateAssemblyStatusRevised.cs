@@ -1,5 +1,5 @@
-// Written from its caller, 012's schedules screen (its Scan Barcode button); in no part: the scan that marks what is
-// scanned complete, on 283's work order status scan (whose work order, assembly and sales order options it keeps).
+// Written from its caller, the schedules screen (its Scan Barcode button); in no part: the scan that marks what is
+// scanned complete, on ZALDETIA.SchedulerNET's work order status scan (whose work order, assembly and sales order options it keeps).
 using TormeVex.Scheduling;
 using ZALDETIA.ApplicationObject;
 

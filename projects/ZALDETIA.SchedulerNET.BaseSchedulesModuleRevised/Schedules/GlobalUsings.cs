@@ -1,2 +1,2 @@
-// 012's release screen names 065's ReportingHelper without its namespace (ReportingShared), as 082's status report does.
+// The release screen (ReleaseToWIPControl) names ReportingHelper without its namespace (ReportingShared), as FormStatusReport does.
 global using ReportingHelper = ReportingShared.ReportingHelper;

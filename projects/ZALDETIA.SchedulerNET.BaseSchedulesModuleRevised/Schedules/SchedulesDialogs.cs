@@ -1,4 +1,4 @@
-// Written from their caller, 012's schedules screen (MainSchedulesControl); in no part: its dialogs, its two refresh delegates
+// Written from their caller, the schedules screen (MainSchedulesControl); in no part: its dialogs, its two refresh delegates
 // and MyUtilities. The dialogs share the tracking dialogs' OK/Cancel base (ZALDETIA.SchedulerNET's TrackingDialog), as the
 // capacity screen's do.
 using System;
@@ -148,7 +148,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         }
     }
 
-    /// <summary>The release of the selected items of related schedules: one release page (012's FormRelease) a schedule,
+    /// <summary>The release of the selected items of related schedules: one release page (FormRelease) a schedule,
     /// each with its reports, machines and labels; the start date, shift and notes of the first page apply to the batch.</summary>
     public class FormReleaseRelatedSchedules : Form
     {

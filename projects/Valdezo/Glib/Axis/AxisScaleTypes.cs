@@ -6,7 +6,7 @@ using System.Drawing.Drawing2D;
 
 namespace Valdezo.Glib.Axis
 {
-	// AutoAdjust: 238's HorizontrolMultipleChart's name of the automatic scale; Linear (LineChart, HorizontalGroupBarChart)
+	// AutoAdjust: HorizontrolMultipleChart's name of the automatic scale; Linear (LineChart, HorizontalGroupBarChart)
 	// the normal one; Fixed (AreaChart) the unit one.
 	public enum AxisScaleTypes { Auto, Normal, Log, Percent, Unit, Class, None, Automatic = Auto, AutoAdjust = Auto, Linear = Normal, Fixed = Unit }
 }

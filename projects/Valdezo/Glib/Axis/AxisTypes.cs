@@ -6,6 +6,6 @@ using System.Drawing.Drawing2D;
 
 namespace Valdezo.Glib.Axis
 {
-	// X: the label builders' name of the horizontal axis (238's NumbericLabelBuilder, StringLabelBuilder).
+	// X: the label builders' name of the horizontal axis (NumbericLabelBuilder, StringLabelBuilder).
 	public enum AxisTypes { Horizontal, Vertical, X = Horizontal }
 }
