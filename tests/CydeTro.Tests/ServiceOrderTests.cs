@@ -12,9 +12,9 @@ namespace CydeTro.Tests
         [Fact]
         public void AServiceOrderOfANumberedQuoteStartsWithNoNumberNamesItsParentsAndIsResetBeforeItsSave()
         {
-            // Numbered as the server's load and save number a quote (173's LoadQuoteSchemaVersionTwo, SaveQuote).
+            // Numbered as the server's load and save number a quote (RemoteDataAccessSQL's LoadQuoteSchemaVersionTwo, SaveQuote).
             clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "Q-100", Custom2Tiny = 1 };
-            // As 166's CreateChildServiceOrders makes it, and as ZALDETIA.UpdatePK's QuoteHelper asks before saving it.
+            // As BrataTec's CreateChildServiceOrders makes it, and as ZALDETIA.UpdatePK's QuoteHelper asks before saving it.
             clsQuotation oServiceOrder = oQuote.CreateChildQuote(ChildQuoteTypes.ServiceOrderWithOpenQuantities, false);
             Assert.True(new ProgrammingPoints().BeforeServiceOrderSave(new CreateServiceOrderInfo(new clsApplicationObject(), oServiceOrder) { ParentQuote = oQuote }));
 

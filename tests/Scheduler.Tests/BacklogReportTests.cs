@@ -3,7 +3,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>The backlog report (082's FormBacklogReport).</summary>
+    /// <summary>The backlog report (FormBacklogReport).</summary>
     public partial class ScreenTests
     {
         [Fact]

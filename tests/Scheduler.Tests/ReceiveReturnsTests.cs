@@ -45,7 +45,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Bar Coding's receive returns scan (283's FormScanReceiveReturns).</summary>
+    /// <summary>Bar Coding's receive returns scan (FormScanReceiveReturns).</summary>
     public partial class ScreenTests
     {
         [Fact]

@@ -37,7 +37,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Bar Coding's rework scan (283's FormReworkOrder).</summary>
+    /// <summary>Bar Coding's rework scan (FormReworkOrder).</summary>
     public partial class ScreenTests
     {
         [Fact]

@@ -61,7 +61,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Setup's rework codes (082's ReworkCodeSelectEditControl in Edit mode).</summary>
+    /// <summary>Setup's rework codes (ReworkCodeSelectEditControl in Edit mode).</summary>
     public partial class ScreenTests
     {
         [Fact]

@@ -44,7 +44,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>The view setup (082's FormSetupView).</summary>
+    /// <summary>The view setup (FormSetupView).</summary>
     public partial class ScreenTests
     {
         private FormSetupView OpenSetupView(params ViewField[] fields)

@@ -47,7 +47,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Shipping's shipment editor (013's AddEditShipmentControl over ShipmentDetails, in the add/edit shipment window).</summary>
+    /// <summary>Shipping's shipment editor (AddEditShipmentControl over ShipmentDetails, in the add/edit shipment window).</summary>
     public partial class ScreenTests
     {
         private Form NewShipmentWithPickedWorkOrders()

@@ -7,7 +7,7 @@ using ZALDETIA.SchedulerNET.ShippingRevised;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>Shipping's report selection, its shipping manifest (286's ReportingShared).</summary>
+    /// <summary>Shipping's report selection, its shipping manifest (ZALDETIA.SchedulerNET's ReportingShared).</summary>
     public partial class ScreenTests
     {
         [Fact]

@@ -49,7 +49,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Shipping's report selection (013's ShippingReportSelection) and its packing slip (013's Paperwork).</summary>
+    /// <summary>Shipping's report selection (ShippingReportSelection) and its packing slip (Paperwork).</summary>
     public partial class ScreenTests
     {
         [Fact]

@@ -13,7 +13,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>The shipping schedule (287's FormShippingSchedule).</summary>
+    /// <summary>The shipping schedule (FormShippingSchedule).</summary>
     public partial class ScreenTests
     {
         [Fact]
@@ -24,7 +24,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             rows.Rows.Add("5002");
             m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
             Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
-            // The filled list paints through user32 (113's VirtualListView), which Mono lacks: the search button is clicked with the window hidden.
+            // The filled list paints through user32 (ZALDETIA.Controls.VirtualListView), which Mono lacks: the search button is clicked with the window hidden.
             schedule.Hide();
 
             Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
@@ -220,8 +220,8 @@ namespace ZALDETIA.SchedulerNET.Tests
             MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
             m_oData.Writes.Clear();
 
-            // The Reports item hands the chosen orders' tags (ShippingScheduleControl.SelectedOrders) to 286's ViewReporting;
-            // Mono's list holds no rows to select (113's virtual list), so the schedule's listed tags are handed as 287 hands them.
+            // The Reports item hands the chosen orders' tags (ShippingScheduleControl.SelectedOrders) to ViewReporting;
+            // Mono's list holds no rows to select (VirtualListView), so the schedule's listed tags are handed as FormShippingSchedule hands them.
             ViewReporting reporting = new ViewReporting(m_oData, Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1").View,
                 Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1").GetAllItems, false, m_oData.SchedulerConfiguration, "planner");
             reporting.AdvancedPrintReportsForView(new System.Collections.ArrayList { new SchedulerActiveReport { Name = "Orders", GenerateDataSourceOnly = true } });
@@ -233,7 +233,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void TheShippingSchedulesRowsKeepTheListsTextColour()
         {
-            // 287 passes -1, the "no start date column" of the schedules' GetFontColor, as the rows' font colour.
+            // FormShippingSchedule passes -1, the "no start date column" of the schedules' GetFontColor, as the rows' font colour.
             System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber");
             rows.Rows.Add("5001");
             m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;

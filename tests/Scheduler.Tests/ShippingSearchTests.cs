@@ -38,7 +38,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Shipping's work order shipping search and summary (209, with 282's BaseShippingModule).</summary>
+    /// <summary>Shipping's work order shipping search and summary (ZALDETIA.SchedulerNET.Shipping, with its BaseShippingModule).</summary>
     public partial class ScreenTests
     {
         [Fact]

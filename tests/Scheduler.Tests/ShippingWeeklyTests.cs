@@ -23,7 +23,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Shipping's weekly shipment editor (013's AddWeeklyShipmentControl over WeeklyShipmentDetails and ShipmentTrailer).</summary>
+    /// <summary>Shipping's weekly shipment editor (AddWeeklyShipmentControl over WeeklyShipmentDetails and ShipmentTrailer).</summary>
     public partial class ScreenTests
     {
         [Fact]

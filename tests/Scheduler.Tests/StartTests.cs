@@ -48,7 +48,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Null(error);
             using (window)
                 Assert.Contains("Schedules/Work Calendar", window.Screens);
-            // Started from another folder, the bin logic reads the Milenix settings of the client folder by name (159).
+            // Started from another folder, the bin logic reads the Milenix settings of the client folder by name (ScheduleBinLogic).
             new Encryption().Encrypt("<CONFIGURATION><GlobalSettings /><Applications><Application Key=\"FensaZa\"><Settings Debug=\"true\" /></Application></Applications></CONFIGURATION>",
                 Path.Combine(m_sFolder, "MilenixSettings.config.enc"));
             FensaZa.loadConfig();

@@ -66,7 +66,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Reports' status report (082's FormStatusReport).</summary>
+    /// <summary>Reports' status report (FormStatusReport).</summary>
     public partial class ScreenTests
     {
         [Fact]

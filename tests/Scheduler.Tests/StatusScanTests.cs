@@ -124,7 +124,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Bar Coding's work order status and label scans (283's FormUpdateWorkOrderStatusRevised and FormScanLabelReportRevised).</summary>
+    /// <summary>Bar Coding's work order status and label scans (FormUpdateWorkOrderStatusRevised and FormScanLabelReportRevised).</summary>
     public partial class ScreenTests
     {
         [Fact]

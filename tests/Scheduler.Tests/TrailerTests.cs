@@ -53,7 +53,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>Shipping's trailer screen (013's TrailerControl) and its add/edit dialog.</summary>
+    /// <summary>Shipping's trailer screen (TrailerControl) and its add/edit dialog.</summary>
     public partial class ScreenTests
     {
         [Fact]

@@ -13,7 +13,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.PKToolsStart.Tests
 {
     /// <summary>
-    /// The PK tools' shared start as its callers (239's editor, 015's BOM Generator, 272's test
+    /// The PK tools' shared start as its callers (WeltaRiaEditor, the BOM Generator, the PK test
     /// harness) call it: the program's folder is this test's folder, a client folder once it holds
     /// a local Braberen database; its secure service is a local stand-in of the SOAP service.
     /// </summary>

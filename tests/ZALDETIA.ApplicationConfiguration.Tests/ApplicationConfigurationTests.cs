@@ -80,7 +80,7 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             Assert.Equal(2, config.GrossMarginRoundingPrecision);
         }
 
-        /// <summary>The configured step between line numbers is the one a quote numbers its new lines by (016 reads clsQuotation's).</summary>
+        /// <summary>The configured step between line numbers is the one a quote numbers its new lines by (CallConfigurator reads clsQuotation's).</summary>
         [Fact]
         public void Constructor_GivesTheLineNumberSeedToTheQuotesNumbering()
         {

@@ -39,7 +39,7 @@ namespace ZALDETIA.AutoloaderLib.Tests
         }
 
         /// <summary>
-        /// A config that names no branding keeps the defaults of 007's config reader: the status window
+        /// A config that names no branding keeps the defaults of AutoloaderLib's config reader: the status window
         /// names Paradigm+ and shows application.jpg from its image folder.
         /// </summary>
         [Fact]

@@ -21,7 +21,7 @@ namespace ZALDETIA.AutoloaderLib.Tests
 
         /// <summary>
         /// A new PK whose source version is unknown (0) takes its local PK database from the newest
-        /// lower PK version the local database records for the configurator (008's "select top (1)",
+        /// lower PK version the local database records for the configurator (AutoloaderLib's "select top (1)",
         /// SQL Server Compact's row limit, which the local database's stand-in runs).
         /// </summary>
         [Fact]

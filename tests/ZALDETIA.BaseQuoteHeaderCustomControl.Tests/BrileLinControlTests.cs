@@ -19,7 +19,7 @@ namespace ZALDETIA.BaseQuoteHeaderCustomControl.Tests
 
         public void Dispose() { db.Dispose(); }
 
-        /// <summary>044's programming points, as the client loads them, noting the header hook they hear.</summary>
+        /// <summary>GarvaFen's programming points, as the client loads them, noting the header hook they hear.</summary>
         private class Points : GarvaFen.ProgrammingPoints
         {
             public AfterQuoteHeaderFieldValueChangeParam Heard;

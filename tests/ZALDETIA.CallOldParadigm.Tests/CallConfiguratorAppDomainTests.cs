@@ -55,7 +55,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
         {
             WithANewLine((callConfigurator, parameters, folder) =>
             {
-                // The PK's brand versions are gone: the configurator's start refuses in its domain, and 016 ends the copy with its message.
+                // The PK's brand versions are gone: the configurator's start refuses in its domain, and CallConfigurator ends the copy with its message.
                 using (DbConnection connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + folder + "BrabeRen.db3"))
                 using (DbCommand command = connection.CreateCommand())
                 {

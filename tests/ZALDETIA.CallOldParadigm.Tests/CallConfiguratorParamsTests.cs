@@ -26,7 +26,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             Assert.Equal(Guid.Empty, CallConfigurator.GetQuoteClientShippingID(quote));
         }
 
-        /// <summary>016 hands the configurator the promotions the quote's other lines use under their brand's PK vendor, the base pricing's under String.Empty.</summary>
+        /// <summary>CallConfigurator hands the configurator the promotions the quote's other lines use under their brand's PK vendor, the base pricing's under String.Empty.</summary>
         [Fact]
         public void TheConfiguratorCountsThePromotionsOfTheOtherLinesOfItsOwnPricing()
         {

@@ -41,7 +41,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.Equal(101, newest.PKVersion);
 
                 CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
-                // The bridge loads 172's configurator from its assembly and starts it; with no brand versions for the
+                // The bridge loads WeltaRia.Client's configurator from its assembly and starts it; with no brand versions for the
                 // PK version the configurator's own start refuses.
                 MissingPKException error = Assert.Throws<MissingPKException>(() => callConfigurator.CreateCustomUseConfiguratorNoDomain(Guid.Empty, 5, null, null));
                 Assert.Equal("There are no PK versions.", error.Message);
@@ -152,7 +152,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 // The unit is described and priced by the brand's common.
                 Assert.Equal("Double Hung, White", line.LineItems[0].Description);
                 Assert.Equal(100f, line.LineItems[0].DealerPrice);
-                // The unit's comment/room starts as 096's default when no configuration names one.
+                // The unit's comment/room starts as ParadigmPlusAppConfig's default when no configuration names one.
                 Assert.Equal("Not Assigned", line.LineItems[0].PKNotes);
 
                 // A window set the brand lacks makes no line.
@@ -257,7 +257,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
-        /// <summary>A copied line run through its configurator (016's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's, and its unit's saved group name, product code and special order flags.</summary>
+        /// <summary>A copied line run through its configurator (CallConfigurator's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's, and its unit's saved group name, product code and special order flags.</summary>
         [Fact]
         public void ACopiedLineUpdatedForTheCopyKeepsNewLineItemIDsAndItsUnitsGroupNameAndSpecialOrderMark()
         {
@@ -271,7 +271,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid source = parameters.LineItemMaster.LineItems[0].LineItemID;
                 WeltaRia.CallConfiguratorCopyParams copy = new WeltaRia.CallConfiguratorCopyParams { LineItemMaster = parameters.LineItemMaster.SmartClone(2) };
-                // The unit's group name, product code and special order flags, as 112's save writes them after the unit's wrap ID.
+                // The unit's group name, product code and special order flags, as WeltaRia.WindowClassLibrary's save writes them after the unit's wrap ID.
                 copy.LineItemMaster.UnitConfiguration = System.Text.RegularExpressions.Regex.Replace(copy.LineItemMaster.UnitConfiguration,
                     "(<windowgrouping>.*?<wrapid [^>]*/>)", "$1<groupname Value=\"Casements\" /><productcode Value=\"MC-2\" /><customprocess Value=\"True\" /><userselectedcustomprocess Value=\"True\" />",
                     System.Text.RegularExpressions.RegexOptions.Singleline);
@@ -291,7 +291,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
-        /// <summary>A service order's line re-priced with EditServiceLinesWithOriginalPK takes its service charge from the latest PK (016's AcquireDataFromLatestPK).</summary>
+        /// <summary>A service order's line re-priced with EditServiceLinesWithOriginalPK takes its service charge from the latest PK (CallConfigurator's AcquireDataFromLatestPK).</summary>
         [Fact]
         public void AServiceOrdersRepricedLineTakesItsServiceChargeFromTheLatestPK()
         {
@@ -478,7 +478,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int)",
                 "CREATE TABLE WrapToQuestions (WrapID int, QuestionID text, DefaultAnswer text)");
 
-            // The brand's PK scripts, compiled over the model's generic classes; its window group class is 074's, from the build.
+            // The brand's PK scripts, compiled over the model's generic classes; its window group class is WeltaRia.VSAWindowGroup's, from the build.
             CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } " +
                 "public override void ApplyLayoutChangesWrap() { if (Windows.Count == 0) Windows.Add((WeltaRia.AWindow)((WeltaRia.Data.LocalDataAccess)DataAccess).GetWindow(12)); } } }");
             CompilePK(Path.Combine(pkFolder, "w", "W12.dll"), "namespace WeltaRia.LoadedWindows { public class WID12 : WeltaRia.Window { } }");

@@ -9,7 +9,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
 {
     public class EditThroughTheDECFormTests
     {
-        /// <summary>A user without the combined dialog edits a line in 172's classic DEC: the answer chosen there is the edited line's.</summary>
+        /// <summary>A user without the combined dialog edits a line in WeltaRia.Client's classic DEC: the answer chosen there is the edited line's.</summary>
         [Fact]
         public void AnAnswerChosenInTheClassicDECIsTheEditedLines()
         {

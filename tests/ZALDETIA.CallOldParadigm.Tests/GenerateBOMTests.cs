@@ -46,7 +46,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
 
-                // Asked twice, the bill is made anew each time; each line item's bill is its LineItemBOM, read as 044's cost export reads it.
+                // Asked twice, the bill is made anew each time; each line item's bill is its LineItemBOM, read as GarvaFen's cost export reads it.
                 callConfigurator.GenerateBOM(parameters.LineItemMaster);
                 TormeVex.MultilevelBomWrapper line = Assert.Single(TormeVex.MultilevelBom.GetMultilevelBillOfMaterialsForLine(callConfigurator.GenerateBOM(parameters.LineItemMaster)));
                 Assert.Equal(unit.ToString(), line.LineItemID);

@@ -11,7 +11,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
     public class QuickCodeThroughTheDECFormTests
     {
         /// <summary>
-        /// A fully configured quick code in the classic DEC: 172 loads the code's saved unit on a new group and edits it
+        /// A fully configured quick code in the classic DEC: the configurator loads the code's saved unit on a new group and edits it
         /// with no line (NewLineItemMasterFromQuickCode's EditWindowGroupDEC(wg, null, false)); the dialog opens as for a
         /// new line (it threw on the null line, which the quick code's catch swallowed, so no line was made).
         /// </summary>

@@ -21,7 +21,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
             try
             {
-                // 172's configurator over the brand, with its quick code DH1, installed as another type (1), which runs in a domain of its own.
+                // WeltaRia.Client's configurator over the brand, with its quick code DH1, installed as another type (1), which runs in a domain of its own.
                 typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
                 Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")), new object[] { "@ID", Guid.NewGuid().ToString() },
                     "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
@@ -59,7 +59,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
     }
 
     /// <summary>
-    /// 172's configurator whose product selection asks for the configurator of type 1 with quick code DH1, as its new
+    /// WeltaRia.Client's configurator whose product selection asks for the configurator of type 1 with quick code DH1, as its new
     /// line (CreateNewLIM) hands such a request back: the code, the type on line item 0, and false.
     /// </summary>
     public class SwitchingConfigurator : WindowAndDoorConfigurator

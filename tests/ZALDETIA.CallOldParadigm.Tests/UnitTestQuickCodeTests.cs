@@ -10,8 +10,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
     public class UnitTestQuickCodeTests
     {
         /// <summary>
-        /// A unit-test template's quick code case (036's run) is configured by the test PK's configurator
-        /// from its code: the request hands 172 the new line it builds its group on (it had none, so every
+        /// A unit-test template's quick code case (RunUnitTestTemplate's run) is configured by the test PK's configurator
+        /// from its code: the request hands the configurator the new line it builds its group on (it had none, so every
         /// quick code case failed).
         /// </summary>
         [Fact]
@@ -44,7 +44,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                     .Invoke(new RunUnitTestLogic(new UnitTestOptions(), null, toolsConfig), arguments);
                 Assert.True(configured, (string)arguments[2]);
 
-                // A window set case (the template's WSID and number wide): 172 sets up and applies each window's
+                // A window set case (the template's WSID and number wide): the configurator sets up and applies each window's
                 // grilles through its engine, which the data access hands the window it loads (it had none).
                 DataRowInfo windowSetCase = new DataRowInfo { WindowSetID = 7, NumberWide = 1 };
                 arguments = new object[] { configurator, windowSetCase, null };

@@ -9,7 +9,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 {
-    /// <summary>108's batch list, as 012's schedules screen sets it up: Initialize, the current master schedule, RefreshControl.</summary>
+    /// <summary>The batch list (BatchControl), as the schedules screen sets it up: Initialize, the current master schedule, RefreshControl.</summary>
     public class BatchControlTests
     {
         /// <summary>The scheduler database's answer to the batch procedures, for master schedule 7 only.</summary>

@@ -14,7 +14,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 {
-    /// <summary>012's capacity screen as the main window sets it up (Initialize), on the labor pools and capacity rows handed in.</summary>
+    /// <summary>The capacity screen (MainCapacityControl) as the main window sets it up (Initialize), on the labor pools and capacity rows handed in.</summary>
     public class CapacityScreenTests
     {
         /// <summary>The scheduler database's answer to the capacity procedures: two labor pools, one stored capacity view, three assemblies.</summary>
@@ -108,7 +108,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 {
-    /// <summary>012's change start dialog, as the capacity screen sets it up for a work order line, with the start date warning on.</summary>
+    /// <summary>The change start dialog (FormChangeStart), as the capacity screen sets it up for a work order line, with the start date warning on.</summary>
     public class ChangeStartTests
     {
         private class WorkOrderData : BaseDataAccess

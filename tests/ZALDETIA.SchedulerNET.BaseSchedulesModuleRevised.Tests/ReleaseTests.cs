@@ -13,7 +13,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 {
-    /// <summary>012's release to WIP: the batch dialog (FormRelease) and the release screen (ReleaseToWIPControl), on what the schedules screen hands them.</summary>
+    /// <summary>The release to WIP: the batch dialog (FormRelease) and the release screen (ReleaseToWIPControl), on what the schedules screen hands them.</summary>
     public class ReleaseTests
     {
         private static SchedulerConfiguration Configuration(string settings)

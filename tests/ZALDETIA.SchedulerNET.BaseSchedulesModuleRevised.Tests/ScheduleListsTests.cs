@@ -11,7 +11,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 {
-    /// <summary>012's schedule lists (AllControl, PendingControl) over the written list, as the schedules screen sets them up
+    /// <summary>The schedule lists (AllControl, PendingControl) over the written list, as the schedules screen sets them up
     /// (Initialize, GetViewPreference, RefreshListView), on the stored view and items handed in.</summary>
     public class ScheduleListsTests
     {

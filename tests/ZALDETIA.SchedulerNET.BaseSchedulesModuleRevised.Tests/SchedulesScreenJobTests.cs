@@ -13,7 +13,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 {
-    /// <summary>012's schedules screen as the main window sets it up (Initialize, RefreshControl), on the scheduler database's answers handed in.</summary>
+    /// <summary>The schedules screen (MainSchedulesControl) as the main window sets it up (Initialize, RefreshControl), on the scheduler database's answers handed in.</summary>
     public class SchedulesScreenJobTests
     {
         /// <summary>Two work order schedules, one stored work order view, and the pending work orders of the schedule asked for.</summary>
