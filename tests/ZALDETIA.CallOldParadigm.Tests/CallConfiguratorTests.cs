@@ -167,7 +167,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
-        /// <summary>A new line's units are numbered on from the units of the quote's lines (016 hands the configurator the quote's next line item number).</summary>
+        /// <summary>A new line's units are numbered on from the units of the quote's lines (CallConfigurator hands the configurator the quote's next line item number).</summary>
         [Fact]
         public void ANewLinesUnitsAreNumberedAfterTheQuotesUnits()
         {
