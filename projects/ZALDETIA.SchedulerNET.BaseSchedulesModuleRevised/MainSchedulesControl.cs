@@ -1247,9 +1247,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         private bool GetOutputFileMachineIntegration(ref ICreateMachineIntegrationFile oMachineIntegration, TormeVex.Scheduling.Machine oM, string sBatchName, string sCounter)
         {
             string fullFilePath = string.Empty;
-            bool flag = false;
-            string text = string.Empty;
-            string text2 = string.Empty;
+            bool saveMachine = false;
+            string fileName = string.Empty;
+            string fileExtension = string.Empty;
             string defaultFilePath = string.Empty;
             char separator = System.Convert.ToChar(".");
             // A counter of "0" means the first schedule in a related release, and it adds no
@@ -1258,7 +1258,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 sCounter = string.Empty;
             }
-            string[] array = oMachineIntegration.DefaultFileName1.Split(new char[]
+            string[] defaultFileNameParts = oMachineIntegration.DefaultFileName1.Split(new char[]
             {
                 separator
             });
@@ -1266,35 +1266,35 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // its own, the machine is flagged to be saved.
             if (sBatchName != string.Empty)
             {
-                text2 = sBatchName.Trim();
+                fileExtension = sBatchName.Trim();
                 if (oM.FileExt1 == string.Empty)
                 {
-                    flag = true;
+                    saveMachine = true;
                 }
             }
             else if (oM.OverrideExt1 != string.Empty)
             {
-                text2 = oM.OverrideExt1;
+                fileExtension = oM.OverrideExt1;
             }
             else if (oM.FileExt1 != string.Empty)
             {
-                text2 = oM.FileExt1;
+                fileExtension = oM.FileExt1;
             }
-            else if (array.Length > 1)
+            else if (defaultFileNameParts.Length > 1)
             {
-                text2 = array[1].Trim();
-                oM.FileExt1 = text2;
-                flag = true;
+                fileExtension = defaultFileNameParts[1].Trim();
+                oM.FileExt1 = fileExtension;
+                saveMachine = true;
             }
             if (oM.FileName1 != string.Empty)
             {
-                text = oM.FileName1;
+                fileName = oM.FileName1;
             }
-            else if (array.Length != 0)
+            else if (defaultFileNameParts.Length != 0)
             {
-                text = array[0].Trim();
-                oM.FileName1 = text;
-                flag = true;
+                fileName = defaultFileNameParts[0].Trim();
+                oM.FileName1 = fileName;
+                saveMachine = true;
             }
             if (oM.FilePath != string.Empty)
             {
@@ -1310,12 +1310,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 else
                 {
-                    flag = true;
+                    saveMachine = true;
                 }
             }
             else
             {
-                flag = true;
+                saveMachine = true;
                 if (oMachineIntegration.OutputFilePath1 != string.Empty && System.IO.Directory.Exists(oMachineIntegration.OutputFilePath1))
                 {
                     defaultFilePath = oMachineIntegration.OutputFilePath1;
@@ -1327,21 +1327,21 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // C:\out\cut1.txt.
             if (defaultFilePath.Trim() != string.Empty && oM.FileName1.Trim() != string.Empty && (oM.FileExt1.Trim() != string.Empty || oM.OverrideExt1.Trim() != string.Empty))
             {
-                fullFilePath = defaultFilePath.Trim() + text.Trim() + sCounter.Trim() + "." + text2;
+                fullFilePath = defaultFilePath.Trim() + fileName.Trim() + sCounter.Trim() + "." + fileExtension;
             }
             else
             {
                 System.Windows.Forms.SaveFileDialog saveFileDialog = new System.Windows.Forms.SaveFileDialog();
-                if (text2 != string.Empty)
+                if (fileExtension != string.Empty)
                 {
-                    saveFileDialog.DefaultExt = text2;
+                    saveFileDialog.DefaultExt = fileExtension;
                     saveFileDialog.Filter = string.Concat(new string[]
                     {
-                        text2,
+                        fileExtension,
                         " Files(*.",
-                        text2,
+                        fileExtension,
                         ")|*.",
-                        text2,
+                        fileExtension,
                         "|All files (*.*)|*.*"
                     });
                 }
@@ -1350,10 +1350,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     saveFileDialog.Filter = "All files (*.*)|*.*";
                 }
                 saveFileDialog.Title = "Save File As";
-                saveFileDialog.FileName = text + sCounter.Trim();
-                if (text2.Trim() != string.Empty)
+                saveFileDialog.FileName = fileName + sCounter.Trim();
+                if (fileExtension.Trim() != string.Empty)
                 {
-                    saveFileDialog.FileName = text.Trim() + sCounter.Trim() + "." + text2;
+                    saveFileDialog.FileName = fileName.Trim() + sCounter.Trim() + "." + fileExtension;
                 }
                 if (defaultFilePath.Trim() != string.Empty)
                 {
@@ -1373,24 +1373,24 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // The chosen path is split at the last backslash. The name is the part before the
                 // first dot, and the extension is the part after it.
                 defaultFilePath = fullFilePath.Substring(0, fullFilePath.LastIndexOf("\\") + 1);
-                string[] array2 = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
+                string[] chosenFileNameParts = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
                 {
                     separator
                 });
-                text = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
-                text2 = string.Empty;
-                if (array2.Length > 1)
+                fileName = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
+                fileExtension = string.Empty;
+                if (chosenFileNameParts.Length > 1)
                 {
-                    text = array2[0];
-                    text2 = array2[1];
+                    fileName = chosenFileNameParts[0];
+                    fileExtension = chosenFileNameParts[1];
                 }
-                if (text.Length > 100)
+                if (fileName.Length > 100)
                 {
-                    text = text.Substring(0, 100);
+                    fileName = fileName.Substring(0, 100);
                 }
-                if (text2.Length > 100)
+                if (fileExtension.Length > 100)
                 {
-                    text2 = text2.Substring(0, 5);
+                    fileExtension = fileExtension.Substring(0, 5);
                 }
             }
             oMachineIntegration.OutputFilePath1 = fullFilePath;
@@ -1405,44 +1405,44 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // ending in 2.
             if (oMachineIntegration.DefaultFileName2 != string.Empty || oM.FileExt2 != string.Empty || oM.FileName2 != string.Empty || oM.FilePath2 != string.Empty)
             {
-                text = string.Empty;
-                text2 = string.Empty;
+                fileName = string.Empty;
+                fileExtension = string.Empty;
                 defaultFilePath = string.Empty;
-                array = oMachineIntegration.DefaultFileName2.Split(new char[]
+                defaultFileNameParts = oMachineIntegration.DefaultFileName2.Split(new char[]
                 {
                     separator
                 });
                 if (sBatchName != string.Empty)
                 {
-                    text2 = sBatchName.Trim();
+                    fileExtension = sBatchName.Trim();
                     if (oM.FileExt2 == string.Empty)
                     {
-                        flag = true;
+                        saveMachine = true;
                     }
                 }
                 else if (oM.OverrideExt2 != string.Empty)
                 {
-                    text2 = oM.OverrideExt2;
+                    fileExtension = oM.OverrideExt2;
                 }
                 else if (oM.FileExt2 != string.Empty)
                 {
-                    text2 = oM.FileExt2;
+                    fileExtension = oM.FileExt2;
                 }
-                else if (array.Length > 1)
+                else if (defaultFileNameParts.Length > 1)
                 {
-                    text2 = array[1].Trim();
-                    oM.FileExt2 = text2;
-                    flag = true;
+                    fileExtension = defaultFileNameParts[1].Trim();
+                    oM.FileExt2 = fileExtension;
+                    saveMachine = true;
                 }
                 if (oM.FileName2 != string.Empty)
                 {
-                    text = oM.FileName2;
+                    fileName = oM.FileName2;
                 }
-                else if (array.Length != 0)
+                else if (defaultFileNameParts.Length != 0)
                 {
-                    text = array[0].Trim();
-                    oM.FileName2 = text;
-                    flag = true;
+                    fileName = defaultFileNameParts[0].Trim();
+                    oM.FileName2 = fileName;
+                    saveMachine = true;
                 }
                 if (oM.FilePath2 != string.Empty)
                 {
@@ -1456,30 +1456,30 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     else
                     {
-                        flag = true;
+                        saveMachine = true;
                     }
                 }
                 else
                 {
-                    flag = true;
+                    saveMachine = true;
                 }
                 if (defaultFilePath.Trim() != string.Empty && oM.FileName2.Trim() != string.Empty && (oM.FileExt2.Trim() != string.Empty || oM.OverrideExt2 != string.Empty))
                 {
-                    fullFilePath = defaultFilePath.Trim() + text.Trim() + sCounter.Trim() + "." + text2;
+                    fullFilePath = defaultFilePath.Trim() + fileName.Trim() + sCounter.Trim() + "." + fileExtension;
                 }
                 else
                 {
                     System.Windows.Forms.SaveFileDialog saveFileDialog2 = new System.Windows.Forms.SaveFileDialog();
-                    if (text2 != string.Empty)
+                    if (fileExtension != string.Empty)
                     {
-                        saveFileDialog2.DefaultExt = text2;
+                        saveFileDialog2.DefaultExt = fileExtension;
                         saveFileDialog2.Filter = string.Concat(new string[]
                         {
-                            text2,
+                            fileExtension,
                             " Files(*.",
-                            text2,
+                            fileExtension,
                             ")|*.",
-                            text2,
+                            fileExtension,
                             "|All files (*.*)|*.*"
                         });
                     }
@@ -1488,10 +1488,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         saveFileDialog2.Filter = "All files (*.*)|*.*";
                     }
                     saveFileDialog2.Title = "Save File As";
-                    saveFileDialog2.FileName = text + sCounter.Trim();
-                    if (text2.Trim() != string.Empty)
+                    saveFileDialog2.FileName = fileName + sCounter.Trim();
+                    if (fileExtension.Trim() != string.Empty)
                     {
-                        saveFileDialog2.FileName = text.Trim() + sCounter.Trim() + "." + text2;
+                        saveFileDialog2.FileName = fileName.Trim() + sCounter.Trim() + "." + fileExtension;
                     }
                     if (defaultFilePath.Trim() != string.Empty)
                     {
@@ -1507,24 +1507,24 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     fullFilePath = saveFileDialog2.FileName;
                     defaultFilePath = fullFilePath.Substring(0, fullFilePath.LastIndexOf("\\") + 1);
-                    string[] array3 = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
+                    string[] chosenFileNameParts = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
                     {
                         separator
                     });
-                    text = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
-                    text2 = string.Empty;
-                    if (array3.Length > 1)
+                    fileName = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
+                    fileExtension = string.Empty;
+                    if (chosenFileNameParts.Length > 1)
                     {
-                        text = array3[0];
-                        text2 = array3[1];
+                        fileName = chosenFileNameParts[0];
+                        fileExtension = chosenFileNameParts[1];
                     }
-                    if (text.Length > 100)
+                    if (fileName.Length > 100)
                     {
-                        text = text.Substring(0, 100);
+                        fileName = fileName.Substring(0, 100);
                     }
-                    if (text2.Length > 100)
+                    if (fileExtension.Length > 100)
                     {
-                        text2 = text2.Substring(0, 5);
+                        fileExtension = fileExtension.Substring(0, 5);
                     }
                 }
                 oMachineIntegration.OutputFilePath2 = fullFilePath;
@@ -1535,7 +1535,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             // The machine is saved only when a default was applied, or when a configured folder
             // was missing. Otherwise the stored setup is left unchanged.
-            if (flag)
+            if (saveMachine)
             {
                 this.m_oDataAccess.SaveMachine(oM);
             }
@@ -1550,44 +1550,44 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         private bool GetOutputFileMachineIntegration(ref ICreateMachineIntegrationFile2 oMachineIntegration, TormeVex.Scheduling.Machine oM, string sBatchName, string sCounter)
         {
             string fullFilePath = string.Empty;
-            bool flag = false;
-            string text = string.Empty;
-            string text2 = string.Empty;
+            bool saveMachine = false;
+            string fileName = string.Empty;
+            string fileExtension = string.Empty;
             string defaultFilePath = string.Empty;
             char separator = System.Convert.ToChar(".");
             if (sCounter == "0")
             {
                 sCounter = string.Empty;
             }
-            string[] array = oMachineIntegration.DefaultFileName1.Split(new char[]
+            string[] defaultFileNameParts = oMachineIntegration.DefaultFileName1.Split(new char[]
             {
                 separator
             });
             if (sBatchName != string.Empty)
             {
-                text2 = sBatchName.Trim();
+                fileExtension = sBatchName.Trim();
                 if (oM.FileExt1 == string.Empty)
                 {
-                    flag = true;
+                    saveMachine = true;
                 }
             }
             else if (oM.FileExt1 != string.Empty)
             {
-                text2 = oM.FileExt1;
+                fileExtension = oM.FileExt1;
             }
-            else if (array.Length > 1)
+            else if (defaultFileNameParts.Length > 1)
             {
-                text2 = array[1].Trim();
-                flag = true;
+                fileExtension = defaultFileNameParts[1].Trim();
+                saveMachine = true;
             }
             if (oM.FileName1 != string.Empty)
             {
-                text = oM.FileName1;
+                fileName = oM.FileName1;
             }
-            else if (array.Length != 0)
+            else if (defaultFileNameParts.Length != 0)
             {
-                text = array[0].Trim();
-                flag = true;
+                fileName = defaultFileNameParts[0].Trim();
+                saveMachine = true;
             }
             if (oM.FilePath != string.Empty)
             {
@@ -1601,12 +1601,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 else
                 {
-                    flag = true;
+                    saveMachine = true;
                 }
             }
             else
             {
-                flag = true;
+                saveMachine = true;
                 if (oMachineIntegration.OutputFilePath1 != string.Empty && System.IO.Directory.Exists(oMachineIntegration.OutputFilePath1))
                 {
                     defaultFilePath = oMachineIntegration.OutputFilePath1;
@@ -1616,21 +1616,21 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // avoid the save dialog.
             if (defaultFilePath.Trim() != string.Empty && oM.FileName1.Trim() != string.Empty && oM.FileExt1.Trim() != string.Empty)
             {
-                fullFilePath = defaultFilePath.Trim() + text.Trim() + sCounter.Trim() + "." + text2;
+                fullFilePath = defaultFilePath.Trim() + fileName.Trim() + sCounter.Trim() + "." + fileExtension;
             }
             else
             {
                 System.Windows.Forms.SaveFileDialog saveFileDialog = new System.Windows.Forms.SaveFileDialog();
-                if (text2 != string.Empty)
+                if (fileExtension != string.Empty)
                 {
-                    saveFileDialog.DefaultExt = text2;
+                    saveFileDialog.DefaultExt = fileExtension;
                     saveFileDialog.Filter = string.Concat(new string[]
                     {
-                        text2,
+                        fileExtension,
                         " Files(*.",
-                        text2,
+                        fileExtension,
                         ")|*.",
-                        text2,
+                        fileExtension,
                         "|All files (*.*)|*.*"
                     });
                 }
@@ -1639,10 +1639,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     saveFileDialog.Filter = "All files (*.*)|*.*";
                 }
                 saveFileDialog.Title = "Save File As";
-                saveFileDialog.FileName = text + sCounter.Trim();
-                if (text2.Trim() != string.Empty)
+                saveFileDialog.FileName = fileName + sCounter.Trim();
+                if (fileExtension.Trim() != string.Empty)
                 {
-                    saveFileDialog.FileName = text.Trim() + sCounter.Trim() + "." + text2;
+                    saveFileDialog.FileName = fileName.Trim() + sCounter.Trim() + "." + fileExtension;
                 }
                 if (defaultFilePath.Trim() != string.Empty)
                 {
@@ -1658,31 +1658,31 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 fullFilePath = saveFileDialog.FileName;
                 defaultFilePath = fullFilePath.Substring(0, fullFilePath.LastIndexOf("\\") + 1);
-                string[] array2 = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
+                string[] chosenFileNameParts = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
                 {
                     separator
                 });
-                text = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
-                text2 = string.Empty;
-                if (array2.Length > 1)
+                fileName = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
+                fileExtension = string.Empty;
+                if (chosenFileNameParts.Length > 1)
                 {
-                    text = array2[0];
-                    text2 = array2[1];
+                    fileName = chosenFileNameParts[0];
+                    fileExtension = chosenFileNameParts[1];
                 }
-                if (text.Length > 100)
+                if (fileName.Length > 100)
                 {
-                    text = text.Substring(0, 100);
+                    fileName = fileName.Substring(0, 100);
                 }
-                if (text2.Length > 100)
+                if (fileExtension.Length > 100)
                 {
-                    text2 = text2.Substring(0, 5);
+                    fileExtension = fileExtension.Substring(0, 5);
                 }
             }
             // The folder, name and extension that were used are stored on the machine, so the next
             // run can build the path without a dialog if the machine is saved.
             oM.FilePath = defaultFilePath;
-            oM.FileName1 = text;
-            oM.FileExt1 = text2;
+            oM.FileName1 = fileName;
+            oM.FileExt1 = fileExtension;
             oMachineIntegration.OutputFilePath1 = fullFilePath;
             if (System.IO.File.Exists(fullFilePath))
             {
@@ -1690,38 +1690,38 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             if (oMachineIntegration.DefaultFileName2 != string.Empty || oM.FileExt2 != string.Empty || oM.FileName2 != string.Empty || oM.FilePath2 != string.Empty)
             {
-                text = string.Empty;
-                text2 = string.Empty;
+                fileName = string.Empty;
+                fileExtension = string.Empty;
                 defaultFilePath = string.Empty;
-                array = oMachineIntegration.DefaultFileName2.Split(new char[]
+                defaultFileNameParts = oMachineIntegration.DefaultFileName2.Split(new char[]
                 {
                     separator
                 });
                 if (sBatchName != string.Empty)
                 {
-                    text2 = sBatchName.Trim();
+                    fileExtension = sBatchName.Trim();
                     if (oM.FileExt2 == string.Empty)
                     {
-                        flag = true;
+                        saveMachine = true;
                     }
                 }
                 else if (oM.FileExt2 != string.Empty)
                 {
-                    text2 = oM.FileExt2;
+                    fileExtension = oM.FileExt2;
                 }
-                else if (array.Length > 1)
+                else if (defaultFileNameParts.Length > 1)
                 {
-                    text2 = array[1].Trim();
-                    flag = true;
+                    fileExtension = defaultFileNameParts[1].Trim();
+                    saveMachine = true;
                 }
                 if (oM.FileName2 != string.Empty)
                 {
-                    text = oM.FileName2;
+                    fileName = oM.FileName2;
                 }
-                else if (array.Length != 0)
+                else if (defaultFileNameParts.Length != 0)
                 {
-                    text = array[0].Trim();
-                    flag = true;
+                    fileName = defaultFileNameParts[0].Trim();
+                    saveMachine = true;
                 }
                 if (oM.FilePath2 != string.Empty)
                 {
@@ -1735,30 +1735,30 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     else
                     {
-                        flag = true;
+                        saveMachine = true;
                     }
                 }
                 else
                 {
-                    flag = true;
+                    saveMachine = true;
                 }
                 if (defaultFilePath.Trim() != string.Empty && oM.FileName2.Trim() != string.Empty && oM.FileExt2.Trim() != string.Empty)
                 {
-                    fullFilePath = defaultFilePath.Trim() + text.Trim() + sCounter.Trim() + "." + text2;
+                    fullFilePath = defaultFilePath.Trim() + fileName.Trim() + sCounter.Trim() + "." + fileExtension;
                 }
                 else
                 {
                     System.Windows.Forms.SaveFileDialog saveFileDialog2 = new System.Windows.Forms.SaveFileDialog();
-                    if (text2 != string.Empty)
+                    if (fileExtension != string.Empty)
                     {
-                        saveFileDialog2.DefaultExt = text2;
+                        saveFileDialog2.DefaultExt = fileExtension;
                         saveFileDialog2.Filter = string.Concat(new string[]
                         {
-                            text2,
+                            fileExtension,
                             " Files(*.",
-                            text2,
+                            fileExtension,
                             ")|*.",
-                            text2,
+                            fileExtension,
                             "|All files (*.*)|*.*"
                         });
                     }
@@ -1767,10 +1767,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         saveFileDialog2.Filter = "All files (*.*)|*.*";
                     }
                     saveFileDialog2.Title = "Save File As";
-                    saveFileDialog2.FileName = text + sCounter.Trim();
-                    if (text2.Trim() != string.Empty)
+                    saveFileDialog2.FileName = fileName + sCounter.Trim();
+                    if (fileExtension.Trim() != string.Empty)
                     {
-                        saveFileDialog2.FileName = text.Trim() + sCounter.Trim() + "." + text2;
+                        saveFileDialog2.FileName = fileName.Trim() + sCounter.Trim() + "." + fileExtension;
                     }
                     if (defaultFilePath.Trim() != string.Empty)
                     {
@@ -1786,36 +1786,36 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     fullFilePath = saveFileDialog2.FileName;
                     defaultFilePath = fullFilePath.Substring(0, fullFilePath.LastIndexOf("\\") + 1);
-                    string[] array2 = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
+                    string[] chosenFileNameParts = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1).Split(new char[]
                     {
                         separator
                     });
-                    text = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
-                    text2 = string.Empty;
-                    if (array2.Length > 1)
+                    fileName = fullFilePath.Substring(fullFilePath.LastIndexOf("\\") + 1);
+                    fileExtension = string.Empty;
+                    if (chosenFileNameParts.Length > 1)
                     {
-                        text = array2[0];
-                        text2 = array2[1];
+                        fileName = chosenFileNameParts[0];
+                        fileExtension = chosenFileNameParts[1];
                     }
-                    if (text.Length > 100)
+                    if (fileName.Length > 100)
                     {
-                        text = text.Substring(0, 100);
+                        fileName = fileName.Substring(0, 100);
                     }
-                    if (text2.Length > 100)
+                    if (fileExtension.Length > 100)
                     {
-                        text2 = text2.Substring(0, 5);
+                        fileExtension = fileExtension.Substring(0, 5);
                     }
                 }
                 oM.FilePath2 = defaultFilePath;
-                oM.FileName2 = text;
-                oM.FileExt2 = text2;
+                oM.FileName2 = fileName;
+                oM.FileExt2 = fileExtension;
                 oMachineIntegration.OutputFilePath2 = fullFilePath;
                 if (System.IO.File.Exists(fullFilePath))
                 {
                     System.IO.File.Delete(fullFilePath);
                 }
             }
-            if (flag)
+            if (saveMachine)
             {
                 this.m_oDataAccess.SaveMachine(oM);
             }
