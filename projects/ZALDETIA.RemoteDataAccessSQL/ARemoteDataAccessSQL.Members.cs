@@ -1,7 +1,7 @@
 // The members of the server data access that RemoteDataAccessSQL overrides,
 // piece by piece, each block with its piece's usings so that every type name is read as there.
 
-// RemoteDataAccessSQL.10.cs
+// RemoteDataAccessSQL.LoadQuoteDisplayInfo.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -38,7 +38,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.11.cs
+// RemoteDataAccessSQL.GetQuoteChildren.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -74,7 +74,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.12.cs
+// RemoteDataAccessSQL.GetClientShipData.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -111,7 +111,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.14.cs
+// RemoteDataAccessSQL.CheckForDuplicateClients.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -139,7 +139,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.15.cs
+// RemoteDataAccessSQL.SaveClientShipping.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -167,7 +167,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.16.cs
+// RemoteDataAccessSQL.GetUserEmailForOriginalUserOnQuote.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -202,7 +202,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.17.cs
+// RemoteDataAccessSQL.SetLastUpdateTime.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -234,7 +234,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.18.cs
+// RemoteDataAccessSQL.GetPresetDiscountEffectiveDates.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -263,7 +263,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.19.cs
+// RemoteDataAccessSQL.GetShippingZone.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -374,7 +374,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.2.cs
+// RemoteDataAccessSQL.Constructor.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -409,7 +409,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.20.cs
+// RemoteDataAccessSQL.DeleteBusinessSegment.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -443,7 +443,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.21.cs
+// RemoteDataAccessSQL.SaveClientToSalesRep.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -479,7 +479,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.22.cs
+// RemoteDataAccessSQL.GetSalesPerson.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -517,7 +517,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.23.cs
+// RemoteDataAccessSQL.SaveShippingZone.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -545,7 +545,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.24.cs
+// RemoteDataAccessSQL.SaveCustomOrderVerificationFields.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Quotation;
@@ -578,7 +578,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.25.cs
+// RemoteDataAccessSQL.GetClientsForUser.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -609,7 +609,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.26.cs
+// RemoteDataAccessSQL.GetSystemMarginSettings.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -650,7 +650,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.27.cs
+// RemoteDataAccessSQL.GetChildClientIDs.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -685,7 +685,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.28.cs
+// RemoteDataAccessSQL.GetSpecialOrderLinesDynamic.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -706,7 +706,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.29.cs
+// RemoteDataAccessSQL.GetQuoteIDs.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -774,7 +774,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.3.cs
+// RemoteDataAccessSQL.GetAllDealerVendors.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -829,7 +829,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.30.cs
+// RemoteDataAccessSQL.GetQuoteNumber.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -864,7 +864,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.31.cs
+// RemoteDataAccessSQL.LoadSetupCharges.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -889,7 +889,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.32.cs
+// RemoteDataAccessSQL.UpdateOrderHolds.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Quotation;
@@ -909,7 +909,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.33.cs
+// RemoteDataAccessSQL.SearchForQuote.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -933,7 +933,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.34.cs
+// RemoteDataAccessSQL.GetOrderDate.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -959,7 +959,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.35.cs
+// RemoteDataAccessSQL.GetAllDiscounts.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -996,7 +996,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.36.cs
+// RemoteDataAccessSQL.SetCatalogVersionFilteringRulesEnabled.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1027,7 +1027,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.37.cs
+// RemoteDataAccessSQL.GetNewestVersion.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1077,7 +1077,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.38.cs
+// RemoteDataAccessSQL.SaveQuote.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1105,7 +1105,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.39.cs
+// RemoteDataAccessSQL.LoadLineItemMasterTouchQuoteTabletInformation.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1122,7 +1122,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.4.cs
+// RemoteDataAccessSQL.UpdateQuoteVerificationStatus.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1174,7 +1174,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.40.cs
+// RemoteDataAccessSQL.SaveQuoteAttachments.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1199,7 +1199,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.41.cs
+// RemoteDataAccessSQL.SaveWorkflowGroupStatuses.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1225,7 +1225,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.42.cs
+// RemoteDataAccessSQL.DeleteWorkflow.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1259,7 +1259,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.43.cs
+// RemoteDataAccessSQL.SaveQuoteTasks.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1278,7 +1278,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.44.cs
+// RemoteDataAccessSQL.GetNotificationsForUser.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1305,7 +1305,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.45.cs
+// RemoteDataAccessSQL.LoadEnvironmentInfo.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1329,7 +1329,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.46.cs
+// RemoteDataAccessSQL.LoadLineLevelInstallationCharges.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1357,7 +1357,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.47.cs
+// RemoteDataAccessSQL.AddQuoteToUserAndMachine.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -1383,7 +1383,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.48.cs
+// RemoteDataAccessSQL.UpdatePricingMods.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -1415,7 +1415,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.49.cs
+// RemoteDataAccessSQL.FillSetupChargeRow.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1447,7 +1447,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.5.cs
+// RemoteDataAccessSQL.GetAllClientGroupings.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1480,7 +1480,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.50.cs
+// RemoteDataAccessSQL.CreateQuoteVerificationCompleteMessage.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1522,7 +1522,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.51.cs
+// RemoteDataAccessSQL.GetFavorite.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1544,7 +1544,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.52.cs
+// RemoteDataAccessSQL.UpdateLineItemMasterSentToBackendSystem.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1572,7 +1572,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.53.cs
+// RemoteDataAccessSQL.SaveGroupsToApps.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1591,7 +1591,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.54.cs
+// RemoteDataAccessSQL.FillClientRow.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1622,7 +1622,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.55.cs
+// RemoteDataAccessSQL.FillJobSite.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1654,7 +1654,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.56.cs
+// RemoteDataAccessSQL.DeletePKTestPriceMods.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1684,7 +1684,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.57.cs
+// RemoteDataAccessSQL.SavePKTestResultInformation.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1711,7 +1711,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.58.cs
+// RemoteDataAccessSQL.PKTestTemplateNameUnique.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1733,7 +1733,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.59.cs
+// RemoteDataAccessSQL.AddContactPreferenceRow.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1764,7 +1764,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.6.cs
+// RemoteDataAccessSQL.SyncBrandFilteringToUsers.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1789,7 +1789,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.60.cs
+// RemoteDataAccessSQL.GetAllIntegrationLogEntries.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1821,7 +1821,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.61.cs
+// RemoteDataAccessSQL.UpdateSecuritySettings.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1855,7 +1855,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.62.cs
+// RemoteDataAccessSQL.LineItemMasterHasChildren.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1878,7 +1878,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.63.cs
+// RemoteDataAccessSQL.GenerateRestorationStoredProcedure.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1910,7 +1910,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.64.cs
+// RemoteDataAccessSQL.GetVendorEmail.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -1939,7 +1939,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.7.cs
+// RemoteDataAccessSQL.ImportClientGroupings.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1975,7 +1975,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.70.cs
+// RemoteDataAccessSQL.HaveDescriptionColumn.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -1996,7 +1996,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.71.cs
+// RemoteDataAccessSQL.DeleteQuoteTotalLinePKAttributes.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2023,7 +2023,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.73.cs
+// RemoteDataAccessSQL.SaveLineItemsTaxes.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2048,7 +2048,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.74.cs
+// RemoteDataAccessSQL.SavePOLineItem.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2083,7 +2083,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.75.cs
+// RemoteDataAccessSQL.SaveReasonCodes.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2124,7 +2124,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.76.cs
+// RemoteDataAccessSQL.GetServiceOrders.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2145,7 +2145,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.77.cs
+// RemoteDataAccessSQL.GetClientsToBrands.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2174,7 +2174,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.78.cs
+// RemoteDataAccessSQL.SaveCentralizedProductFilterRule.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2191,7 +2191,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.79.cs
+// RemoteDataAccessSQL.UpdateClientLastPricingUpdate.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2232,7 +2232,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.8.cs
+// RemoteDataAccessSQL.UpdateUserLastUpdatedForClientGrouping.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex.Quotation;
@@ -2269,7 +2269,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.80.cs
+// RemoteDataAccessSQL.GetAllWarrantyLengths.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2302,7 +2302,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.81.cs
+// RemoteDataAccessSQL.GetQBMSAccounts.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2343,7 +2343,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.82.cs
+// RemoteDataAccessSQL.GetLocalizations.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2377,7 +2377,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.83.cs
+// RemoteDataAccessSQL.UpdateCustomTrainingArea.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2460,7 +2460,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.84.cs
+// RemoteDataAccessSQL.UpdateConfirmedByForAppointments.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2503,7 +2503,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.85.cs
+// RemoteDataAccessSQL.LoadLineItemAppliedCustomerPromotions.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2533,7 +2533,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.86.cs
+// RemoteDataAccessSQL.LineItemMasterReorderLinesLoad.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2565,7 +2565,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.87.cs
+// RemoteDataAccessSQL.SaveQuotePrintHeaders.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2604,7 +2604,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.88.cs
+// RemoteDataAccessSQL.LoadShippingCalendarAssociationByClientShipAddress.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2637,7 +2637,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.89.cs
+// RemoteDataAccessSQL.SaveTranslationData.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2672,7 +2672,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.9.cs
+// RemoteDataAccessSQL.IsLIMOnATwoStepQuote.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -2707,7 +2707,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.90.cs
+// RemoteDataAccessSQL.GetProductTreeImageOverlay.cs
 namespace ZALDETIA.IDataAccess
 {
     using TormeVex;
@@ -2740,7 +2740,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.91.cs
+// RemoteDataAccessSQL.GetDefaultTwoStepCompanyID.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -2783,7 +2783,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.92.cs
+// RemoteDataAccessSQL.PostUpdateQuoteFieldsMessage.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -3011,7 +3011,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.13.cs
+// RemoteDataAccessSQL.GetClientContacts.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
