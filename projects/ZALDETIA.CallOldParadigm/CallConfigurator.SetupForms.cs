@@ -7,9 +7,9 @@ namespace ZALDETIA.CallOldParadigm
 {
     /// <summary>
     /// The configurator setup in the forms that CallConfigurator.cs (the EDI, standard size, frame size and
-    /// custom dimension lines) and CallConfigurator.9.cs (multiple lines from one) call it, with their own
+    /// custom dimension lines) and CallConfigurator.MakeMultipleLinesFromOneLIM.cs (multiple lines from one) call it, with their own
     /// argument names (named arguments, so their order here is free). Each passes its values, in their places, to the setup in CallConfigurator320.cs and
-    /// CallConfigurator.7.cs; what that setup has no place for (the quote option mode, the residential view)
+    /// CallConfigurator.SetupConfigurator.cs; what that setup has no place for (the quote option mode, the residential view)
     /// is not passed on.
     /// </summary>
     public partial class CallConfigurator
@@ -40,7 +40,7 @@ namespace ZALDETIA.CallOldParadigm
                 UnitConfigLastModified, BrandID, isDealerQuote, false, null, LIMParams, false);
         }
 
-        /// <summary>The no-domain setup of the new-line calls that name allowAddPartsInXml (CallConfigurator.2.cs).</summary>
+        /// <summary>The no-domain setup of the new-line calls that name allowAddPartsInXml (CallConfigurator.NewLineItemMasterMulti.cs).</summary>
         private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices,
             bool KeepCustomerPrices, bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool forCaching, int? PKVendorID,
             clsLineItemMaster lineItemMaster, bool allowAddPartsInXml, bool runNomenclaturePKTest = false, bool loadImageOverlayRepository = false)
@@ -50,7 +50,7 @@ namespace ZALDETIA.CallOldParadigm
                 IsDealerQuoteLine, forCaching, PKVendorID, lineItemMaster, runNomenclaturePKTest, loadImageOverlayRepository);
         }
 
-        /// <summary>The setups of CallConfigurator.8.cs's line from unit configuration, which name the line oIM.</summary>
+        /// <summary>The setups of CallConfigurator.UpdateStateAfterConfigurator.cs's line from unit configuration, which name the line oIM.</summary>
         private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices,
             bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool InAppDomain, clsLineItemMaster oIM)
         {

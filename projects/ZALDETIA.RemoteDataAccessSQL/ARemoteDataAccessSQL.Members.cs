@@ -311,7 +311,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.2.2.cs
+// RemoteDataAccessSQL.GetQuoteClientInfo.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -357,7 +357,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.2.3.cs
+// RemoteDataAccessSQL.AddLock.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;
@@ -745,7 +745,7 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// RemoteDataAccessSQL.3.3.cs
+// RemoteDataAccessSQL.GetPromotions.cs
 namespace ZALDETIA.IDataAccess
 {
     using System;

@@ -1,5 +1,5 @@
 // The pieces name namespaces by older names too: the shared business types both as TormeVex.X and
-// as CommonLibrary.X (RemoteDataAccessSQL.9.cs with this alias), the client model's WebCommon and
+// as CommonLibrary.X (RemoteDataAccessSQL.IsLIMOnATwoStepQuote.cs with this alias), the client model's WebCommon and
 // DetermineI18NStatus as ParadigmPlus.X (WeltaRia.X), and TormeVex's NameValue and Quotation
 // namespaces by their last names alone. One namespace under two names each.
 global using CommonLibrary = TormeVex;

@@ -369,13 +369,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
             return AddSmartLineItemMaster(quoteID, lineItemMaster, Guid.Empty, false, null, null, null);
         }
 
-        /// <summary>The users' last update outside a transaction (RemoteDataAccessSQL.75.cs, .84.cs).</summary>
+        /// <summary>The users' last update outside a transaction (RemoteDataAccessSQL.SaveReasonCodes.cs, .UpdateConfirmedByForAppointments.cs).</summary>
         private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly)
         {
             UpdateUsersLastServerUpdate(conn, externalOnly, null);
         }
 
-        /// <summary>The quote's project, loaded only when the quote names one (RemoteDataAccessSQL.30.cs).</summary>
+        /// <summary>The quote's project, loaded only when the quote names one (RemoteDataAccessSQL.GetQuoteNumber.cs).</summary>
         private void LoadProjectData(clsQuotation oQD, SqlConnection oPPlusConn)
         {
             LoadProjectData(oQD, oPPlusConn, false);
