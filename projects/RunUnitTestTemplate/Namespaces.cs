@@ -1,2 +1,2 @@
-// Namespaces that 036 imports and that no built project declares publicly: nothing is taken from them.
+// Namespaces that RunUnitTestTemplate imports and that no built project declares publicly: nothing is taken from them.
 namespace ZALDETIA.EDMLModelMap { }

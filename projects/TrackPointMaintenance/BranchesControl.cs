@@ -63,7 +63,7 @@ namespace TrackPointMaintenance
             return branchErrors.Rows.Count == 0;
         }
 
-        /// <summary>Raises AddItemLocations with the IDs of the active branches whose cells are selected (291's item locations offer only active branches).</summary>
+        /// <summary>Raises AddItemLocations with the IDs of the active branches whose cells are selected (the maintenance's item locations offer only active branches).</summary>
         private void OnAddItemLocations()
         {
             List<int> branchIDs = new List<int>();

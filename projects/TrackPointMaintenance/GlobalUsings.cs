@@ -1,2 +1,2 @@
-// 291's VendorPartLocationsControl calls the scheduler's PurchaseLib without naming its namespace, which the project imported.
+// VendorPartLocationsControl calls the scheduler's PurchaseLib without naming its namespace, which the project imported.
 global using ZALDETIA.SchedulerNET;

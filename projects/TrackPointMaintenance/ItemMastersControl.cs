@@ -94,7 +94,7 @@ namespace TrackPointMaintenance
             }
         }
 
-        /// <summary>Gives each selected item master that is not deleted (291's tabs hide deleted ones) an item location at each branch it has none at.</summary>
+        /// <summary>Gives each selected item master that is not deleted (the maintenance's tabs hide deleted ones) an item location at each branch it has none at.</summary>
         public void AddNewItemLocationsToSelectedItemMasters(List<int> BranchIDs)
         {
             DataTable itemLocations = m_dsTrackPoint.Tables["ItemLocations"];

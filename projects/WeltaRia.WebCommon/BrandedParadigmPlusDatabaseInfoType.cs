@@ -29,7 +29,7 @@ namespace WeltaRia.WebCommon
         LoadMullValueDisplayName = MullValues,
         LoadQnA_MullValue = MullAnswers,
 
-        // The names the dealer integration (part 155) reads the same lookups by, as it treats each
+        // The names the dealer integration reads the same lookups by, as it treats each
         // kind: the template's and the display names fill the row's answer (a display name the
         // server lacks drops its row, as a local lookup adds none), the question-and-answer lookups
         // its backend names, the mull answer (an integer ID) its answer's backend name.

@@ -39,7 +39,7 @@ namespace WeltaRia.Log
             m_bUseBlockLock = useBlockLock;
         }
 
-        /// <summary>118's thread logs: daysToKeep is how many days a log keeps (not used here).</summary>
+        /// <summary>The thread manager's logs: daysToKeep is how many days a log keeps (not used here).</summary>
         public LogUtility(string logDirectory, string logFileName, bool useBlockLock, int daysToKeep) : this(logDirectory, logFileName, useBlockLock)
         {
         }

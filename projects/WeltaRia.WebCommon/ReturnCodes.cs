@@ -2,7 +2,7 @@ namespace WeltaRia.WebCommon
 {
     /// <summary>
     /// Outcome of a call to the web services. The names are those of the services' generated
-    /// proxies (part 007's sAutoloader.ReturnCodes); a key exchange that succeeds answers Success,
+    /// proxies (AutoloaderLib's sAutoloader.ReturnCodes); a key exchange that succeeds answers Success,
     /// which its callers also name KeyExchangeSuccess.
     /// </summary>
     public enum ReturnCodes
@@ -42,7 +42,7 @@ namespace WeltaRia.WebCommon
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
         Succeeded = Success,
-        // 166's service order form's name of a successful hash code check.
+        // BrataTec's service order form's name of a successful hash code check.
         Satisfactory = Success,
     }
 }

@@ -1,7 +1,7 @@
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// An entry of a screen's combo box (239's window and window set pickers): the text it shows
+    /// An entry of a screen's combo box (the editor's window and window set pickers): the text it shows
     /// and the value it stands for; the screens key their id tables on the entry itself.
     /// </summary>
     public class ComboBoxItem

@@ -1,4 +1,4 @@
-// Namespaces that 239's screens import and that no built project declares (an empty namespace of
+// Namespaces that the editor's screens import and that no built project declares (an empty namespace of
 // another assembly is not seen here): nothing in these files is taken from them.
 namespace ZALDETIA.Administrative { }
 namespace ApplicationObject { }

@@ -1,7 +1,7 @@
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// A client's alternate name for a product tree node or a window set (239's alternate
+    /// A client's alternate name for a product tree node or a window set (the editor's alternate
     /// descriptions screen: one row of TreeToClient; -1 stands for no tree node or no window set).
     /// </summary>
     public class clsAlternateDescriptions

@@ -2,8 +2,8 @@ namespace WeltaRiaEditor
 {
     /// <summary>
     /// The editor's start-up texts the BOM Generator's start hands to PKToolsStartupHelper, read as
-    /// WeltaRiaEditor.Strings (the editor screens' Strings, which 239's start reads, is internal
-    /// to them). No part holds their wording.
+    /// WeltaRiaEditor.Strings (the editor screens' Strings, which the editor's start reads, is internal
+    /// to them). No given file holds their wording.
     /// </summary>
     internal static class Strings
     {

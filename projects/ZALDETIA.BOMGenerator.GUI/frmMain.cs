@@ -6,7 +6,7 @@ using ZALDETIA.BOMGenerator.Logic;
 namespace ZALDETIA.BOMGenerator.GUI
 {
     /// <summary>
-    /// The BOM Generator's main window (015's start opens it with the editor's app object and the
+    /// The BOM Generator's main window (its start opens it with the editor's app object and the
     /// helper set to the chosen brand): it loads the brand's BOM tables into the helper and opens
     /// the tool's views on them, the grid of BOM items by product (frmGridView), the preview
     /// of a base unit's BOM (frmPreview), the search and replace over BOM rules and lookup

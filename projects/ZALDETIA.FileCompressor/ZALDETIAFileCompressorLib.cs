@@ -5,8 +5,8 @@ using Ionic.Zip;
 namespace ZALDETIA.FileCompressor
 {
     /// <summary>
-    /// Password-protected zip archives of files, as the user import/export form (part 192) uses
-    /// them; no part declares the namespace, and DotNetZip does the work. Only the members its
+    /// Password-protected zip archives of files, as the user import/export form uses
+    /// them; no given file declares the namespace, and DotNetZip does the work. Only the members its
     /// callers use are here.
     /// </summary>
     public class ZALDETIAFileCompressorLib

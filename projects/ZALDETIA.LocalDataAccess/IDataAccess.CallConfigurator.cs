@@ -6,7 +6,7 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.IDataAccess
 {
-    /// <summary>What 016's CallConfigurator asks of either store: PK versions, brands, PK vendors and the client's configurator data.</summary>
+    /// <summary>What CallConfigurator asks of either store: PK versions, brands, PK vendors and the client's configurator data.</summary>
     public partial interface IDataAccess
     {
         ConfiguratorStruct GetVersionInfo(Guid VersionID);

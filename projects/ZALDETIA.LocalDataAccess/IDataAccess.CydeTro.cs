@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace ZALDETIA.IDataAccess
 {
-    /// <summary>What the customer's programming points (232) ask of the quote store: a client's billing, discounts, shipping methods and sales people.</summary>
+    /// <summary>What the customer's programming points (CydeTro) ask of the quote store: a client's billing, discounts, shipping methods and sales people.</summary>
     public partial interface IDataAccess
     {
         Clients GetClientBilling(Guid ClientID);

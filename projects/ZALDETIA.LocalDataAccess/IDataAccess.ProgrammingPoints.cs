@@ -5,12 +5,12 @@ using TormeVex;
 
 namespace ZALDETIA.IDataAccess
 {
-    /// <summary>What the customer's programming points (044) ask of the quote store: a client's shipping and integration ID, shipping branches, setup charges and discount dates.</summary>
+    /// <summary>What the customer's programming points (GarvaFen) ask of the quote store: a client's shipping and integration ID, shipping branches, setup charges and discount dates.</summary>
     public partial interface IDataAccess
     {
         DataSet GetClientShipping(Guid ClientID);
         string GetClientIntegrationID(Guid ClientID);
-        /// <summary>The client's name (106's bid sheet units step hands it to the PK library).</summary>
+        /// <summary>The client's name (ValmeVo's bid sheet units step hands it to the PK library).</summary>
         string GetClientName(Guid ClientID);
         ShippingBranch GetShippingBranch(Guid ID);
         CustomSetupChargeList GetCustomSetupCharges(bool bIncludeDeleted);

@@ -1,6 +1,6 @@
 namespace ZALDETIA.IDataAccess
 {
-    /// <summary>What 292's PreloadedUserClientQuote asks of the quote store: the user's security settings.</summary>
+    /// <summary>What PreloadedUserClientQuote asks of the quote store: the user's security settings.</summary>
     public partial interface IDataAccess
     {
         string GetUserSecurity();

@@ -3,8 +3,8 @@ using System;
 namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
-    /// IDataAccess.GetClientName for 106's bid sheet units step, written from its callers (in no
-    /// part): the client's name as GetClientBilling reads it from the local Clients table.
+    /// IDataAccess.GetClientName for ValmeVo's bid sheet units step, written from its callers:
+    /// the client's name as GetClientBilling reads it from the local Clients table.
     /// </summary>
     public partial class clsDataAccess
     {

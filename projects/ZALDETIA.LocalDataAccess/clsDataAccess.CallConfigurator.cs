@@ -9,7 +9,7 @@ using WeltaRia.WebCommon;
 namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
-    /// What 016's CallConfigurator asks of the local store: the PK versions installed on this machine
+    /// What CallConfigurator asks of the local store: the PK versions installed on this machine
     /// (the Configurators and Versions tables; each version's folder is its WorkingPath, its local database type and compiled PK type), their brands (BrandVersions), the PK vendors and the clients.
     /// </summary>
     public partial class clsDataAccess
@@ -60,7 +60,7 @@ namespace ZALDETIA.LocalDataAccess
 
         /// <summary>
         /// The installed version with the ID; when it is not on this machine an empty one (no version or
-        /// configurator ID), as the server gives it and 016's and 132's callers read it.
+        /// configurator ID), as the server gives it and CallConfigurator's and PK testing's callers read it.
         /// </summary>
         public ConfiguratorStruct GetVersionInfo(Guid VersionID)
         {
@@ -85,7 +85,7 @@ namespace ZALDETIA.LocalDataAccess
             return newest;
         }
 
-        /// <summary>The form 036 and 045 call; as with GetAllConfigurators, the local store's released versions are all there is.</summary>
+        /// <summary>The form RunUnitTestTemplate and PKTestAutomation call; as with GetAllConfigurators, the local store's released versions are all there is.</summary>
         public ConfiguratorStruct GetNewestVersion(Guid ConfiguratorID, bool IncludeTestPK, bool IncludeOtherVendors)
         {
             return GetNewestVersion(ConfiguratorID);

@@ -23,7 +23,7 @@ namespace ZALDETIA.LocalDataAccess
         /// <summary>
         /// The user's clients (NameGUID) by name; a manufacturer's are all clients. A client with
         /// no name reads "No Name"; with DisplayIntegrationID a non-empty integration ID follows it
-        /// (precedes it with PrependClientIDToClientNameInSearch, as 173's server list).
+        /// (precedes it with PrependClientIDToClientNameInSearch, as the server data access's list).
         /// </summary>
         public ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID)
         {

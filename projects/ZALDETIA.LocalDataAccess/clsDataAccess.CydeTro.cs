@@ -6,7 +6,7 @@ using TormeVex;
 namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
-    /// What the customer's programming points (232) ask of the local store. It keeps the clients'
+    /// What the customer's programming points (CydeTro) ask of the local store. It keeps the clients'
     /// names; billing addresses, discounts, shipping methods, zones, branches, ship addresses and
     /// sales people are kept on the server.
     /// </summary>

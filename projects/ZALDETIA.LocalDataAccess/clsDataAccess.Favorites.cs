@@ -6,7 +6,7 @@ using TormeVex.Quotation;
 
 namespace ZALDETIA.LocalDataAccess
 {
-    /// <summary>The local copy of the user's favorites (163's favorites window), kept under the IDs the server gave them.</summary>
+    /// <summary>The local copy of the user's favorites (the favorites window), kept under the IDs the server gave them.</summary>
     public partial class clsDataAccess
     {
         private const string cFavoritesTable = "CREATE TABLE IF NOT EXISTS Favorites (FavoriteID INT PRIMARY KEY, UserID GUID, ClientID GUID, BrandID INT, Name TEXT, Description TEXT, LastUpdated DATETIME, " +
@@ -105,7 +105,7 @@ namespace ZALDETIA.LocalDataAccess
             return hasAllBrandAccess ? null : brandsAllowed;
         }
 
-        /// <summary>The form 163 and 272 call; as with GetAllConfigurators, the local store's released versions are all there is (the flags are not read).</summary>
+        /// <summary>The form the favorites window and the PK test harness call; as with GetAllConfigurators, the local store's released versions are all there is (the flags are not read).</summary>
         public ConfiguratorStructList GetAllConfigurators(bool IncludeTestPK, bool IncludeOtherVendors, bool flag3)
         {
             return GetAllConfigurators(IncludeTestPK);

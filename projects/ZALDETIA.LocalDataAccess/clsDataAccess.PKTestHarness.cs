@@ -2,7 +2,7 @@ using System.Data.Common;
 
 namespace ZALDETIA.LocalDataAccess
 {
-    /// <summary>What 272's test harness asks of the local store beside 016's calls.</summary>
+    /// <summary>What the PK test harness asks of the local store beside CallConfigurator's calls.</summary>
     public partial class clsDataAccess
     {
         /// <summary>The autoloader's DLL lists of the PK versions; created on the first read when missing, as the reports' table.</summary>

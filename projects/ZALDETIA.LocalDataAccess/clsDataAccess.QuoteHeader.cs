@@ -5,8 +5,8 @@ using TormeVex;
 namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
-    /// The brand and configurator lookups 069's quote header makes (written from its calls; the server's are 173's):
-    /// the BrandVersions and Configurators tables of the local database (the brand names as 008's and 173's reads take them).
+    /// The brand and configurator lookups the base quote header makes (written from its calls; the server's are RemoteDataAccessSQL's):
+    /// the BrandVersions and Configurators tables of the local database (the brand names as the autoloader's and the server data access's reads take them).
     /// </summary>
     public partial class clsDataAccess
     {

@@ -6,7 +6,7 @@ using TormeVex;
 namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
-    /// The reports in the local database (178's PDF export runs one over each line's data): the
+    /// The reports in the local database (TalsaVel's PDF export runs one over each line's data): the
     /// ActiveReports table, with the columns a report reads itself from (TormeVex.ActiveReport).
     /// </summary>
     public partial class clsDataAccess

@@ -1,6 +1,6 @@
 namespace ZALDETIA.LocalDataAccess
 {
-    /// <summary>Written from 118's ThreadManager; in no part.</summary>
+    /// <summary>Written from the ThreadManager's calls.</summary>
     public partial class clsDataAccess : System.IDisposable
     {
         /// <summary>Readies the data access for the user's database (the threads' connection); the options are not used.</summary>

@@ -5,7 +5,7 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccess
 {
-    /// <summary>The quote service calls 166's delayed release makes to order a service order.</summary>
+    /// <summary>The quote service calls BrataTec's delayed release makes to order a service order.</summary>
     public partial class RemoteDataAccess
     {
         /// <summary>The server's hash codes of the quote's lines, which the order sends back to show what the client saw.</summary>

@@ -4,7 +4,7 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccess
 {
-    /// <summary>The quote service calls a customer's programming points (232) make.</summary>
+    /// <summary>The quote service calls a customer's programming points (CydeTro) make.</summary>
     public partial class RemoteDataAccess
     {
         /// <summary>The client's notes (the one note when NoteID is set) into ClientNotes.</summary>

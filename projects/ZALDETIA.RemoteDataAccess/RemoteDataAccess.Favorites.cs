@@ -8,7 +8,7 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccess
 {
-    /// <summary>The quote service calls of 163's favorites window. A favorite travels as XML: its fields as attributes, its line as the line's serialization.</summary>
+    /// <summary>The quote service calls of the favorites window. A favorite travels as XML: its fields as attributes, its line as the line's serialization.</summary>
     public partial class RemoteDataAccess
     {
         /// <summary>Fills the list handed in with the user's favorites, each with its line when loadUnitConfiguration is set.</summary>

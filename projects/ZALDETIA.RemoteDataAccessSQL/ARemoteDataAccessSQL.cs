@@ -11,7 +11,7 @@ using WeltaRia.WebCommon;
 namespace ZALDETIA.IDataAccess
 {
     /// <summary>
-    /// The server database's data access: what RemoteDataAccessSQL (part 173) does, as its callers
+    /// The server database's data access: what RemoteDataAccessSQL does, as its callers
     /// reach it through the app object. Initialize sets the connection string that every call uses.
     /// </summary>
     public abstract partial class ARemoteDataAccessSQL : IDataAccess, IMessagesDataAccess, System.IDisposable
@@ -22,7 +22,7 @@ namespace ZALDETIA.IDataAccess
         /// <summary>The application configuration handed to Initialize (may be null).</summary>
         public clsApplicationConfiguration AppConfig { get; private set; }
 
-        /// <summary>The settings of this data access's database read so far, by name (a PK vendor's client database keeps its own, 173).</summary>
+        /// <summary>The settings of this data access's database read so far, by name (a PK vendor's client database keeps its own, as RemoteDataAccessSQL reads them).</summary>
         protected GlobalSettings GlobalSettings { get; } = new GlobalSettings();
 
         /// <summary>Whether quotes are saved in the latest database schema version.</summary>

@@ -7,7 +7,7 @@ using WeltaRia.WebCommon;
 namespace ZALDETIA.RemoteDataAccessSQL
 {
     /// <summary>
-    /// The forms in which 173's saves and the history tests call the history without a connection of their
+    /// The forms in which RemoteDataAccessSQL's saves and the history tests call the history without a connection of their
     /// own: the names are then read on the data access's own connection.
     /// </summary>
     public partial class HistoryXMLCreation

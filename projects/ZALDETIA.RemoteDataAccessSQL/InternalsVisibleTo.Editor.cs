@@ -1,2 +1,2 @@
-// 274's editor data access (WeltaRiaEditor.Data.EditorRemoteDataAccess) calls 274's own internal DiscountCodeDataAccess.
+// The editor data access (WeltaRiaEditor.Data.EditorRemoteDataAccess) calls the internal DiscountCodeDataAccess, which the editor's files give this assembly.
 [assembly: System.Runtime.CompilerServices.InternalsVisibleTo("WeltaRiaEditor")]

@@ -2,7 +2,7 @@ namespace ZALDETIA.IDataAccess
 {
     /// <summary>
     /// Why a quote can or cannot be changed by the user, as the server tells it. The older names
-    /// that 142 and 173's project save test stand for the values the server's lock checks give:
+    /// that ZALDETIA.Reporting and RemoteDataAccessSQL's project save test stand for the values the server's lock checks give:
     /// NotLocked and Unknown (no holder) for Available, CheckedOut for ForMe.
     /// </summary>
     public enum LockReason

@@ -12,7 +12,7 @@ using ZALDETIA.IDataAccess;
 namespace ZALDETIA.RemoteDataAccessSQL
 {
     /// <summary>
-    /// The members of the server data access that its pieces (parts 173, 276) call and that no
+    /// The members of the server data access that its pieces call and that no
     /// piece holds: the loaders of the tables beside a quote's and a line's rows, the parameter
     /// fillers of the quote and line saves (one parameter per column, named as the object's
     /// field), and the line item master save the managers call.
@@ -302,7 +302,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         /// <summary>
         /// Replaces the line's applied promotions with its current ones, keyed by the line's integer ID
-        /// (as 173's LoadLineItemPromotions reads them back, with their unit counts); as 276's version
+        /// (as LoadLineItemPromotions reads them back, with their unit counts); as the left-out copy
         /// of this member does it, within the connection.
         /// </summary>
         private void UpdateLineItemPromotions(clsLineItem lineItem, SqlConnection conn, long? lineItemIDInt)
@@ -329,7 +329,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>Writes the line's EDI string, which LoadEDIString reads back (dbo.SaveLineItemEDIString, as 276's version of this member); none leaves the stored one.</summary>
+        /// <summary>Writes the line's EDI string, which LoadEDIString reads back (dbo.SaveLineItemEDIString, as the left-out copy of this member); none leaves the stored one.</summary>
         private void UpdateLineItemCustomerIntegrationData(clsLineItem lineItem, SqlConnection conn, DateTime quoteLastModified)
         {
             if (lineItem == null || string.IsNullOrEmpty(lineItem.EDIString))

@@ -4,7 +4,7 @@ using System.Data.SqlClient;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-    /// <summary>The client discount deletes 032's client form calls (written from its callers), on the tables the discount reads use.</summary>
+    /// <summary>The client discount deletes the administrative UI's client form calls (written from its callers), on the tables the discount reads use.</summary>
     public partial class RemoteDataAccessSQL
     {
         public override void DeleteClientDiscount(Guid clientID, Guid discountID)

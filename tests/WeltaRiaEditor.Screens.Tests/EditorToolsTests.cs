@@ -11,7 +11,7 @@ using Xunit;
 
 namespace WeltaRiaEditor.Screens.Tests
 {
-    /// <summary>239's screens that no menu item opens: the EDML compression and the nomenclature mapping report.</summary>
+    /// <summary>The editor's screens that no menu item opens: the EDML compression and the nomenclature mapping report.</summary>
     public class EditorToolsTests
     {
         private static object FieldOf(object form, string name)

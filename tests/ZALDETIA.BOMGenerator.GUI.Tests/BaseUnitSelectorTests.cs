@@ -6,7 +6,7 @@ using ZALDETIA.BOMGenerator.Logic.BaseObjects;
 
 namespace ZALDETIA.BOMGenerator.GUI.Tests
 {
-    /// <summary>The base unit selector (015) the grid view's properties and the main window pick products with.</summary>
+    /// <summary>The base unit selector the grid view's properties and the main window pick products with.</summary>
     public class BaseUnitSelectorTests
     {
         /// <summary>

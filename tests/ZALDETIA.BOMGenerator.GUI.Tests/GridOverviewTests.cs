@@ -7,7 +7,7 @@ using ZALDETIA.BOMGenerator.Logic.BaseObjects;
 
 namespace ZALDETIA.BOMGenerator.GUI.Tests
 {
-    /// <summary>The grid view's overview (015's GridOverview): BOM items down, products across, as frmGridView hands them in.</summary>
+    /// <summary>The grid view's overview (GridOverview): BOM items down, products across, as frmGridView hands them in.</summary>
     public class GridOverviewTests
     {
         [Fact]

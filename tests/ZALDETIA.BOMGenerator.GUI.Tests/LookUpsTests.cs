@@ -38,7 +38,7 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                     result = new List<NameID> { new NameID { ID = 5, Name = "Glass" } };
                 else if (call.MethodName == "GetRuleLookupAttributeRecordList" && (int)call.Args[0] == 5)
                     result = new RuleLookupAttrRecordList { ParentLookup = new RuleLookup { ID = 5, Name = "Glass", TableNotes = "Tempered only" } };
-                // 274 reads a stored BOM table (BOM_LookupTables) under BillOfMaterials alone; it saves and deletes it under BOMLookups.
+                // The editor data access reads a stored BOM table (BOM_LookupTables) under BillOfMaterials alone; it saves and deletes it under BOMLookups.
                 else if (call.MethodName == "GetRuleLookupTable" && (RuleLookupUseTypes)call.Args[0] == RuleLookupUseTypes.BillOfMaterials && (int)call.Args[1] == 5)
                     result = new RuleLookup { ID = 5, Name = "Glass", UseType = RuleLookupUseTypes.BillOfMaterials, LookupType = RuleLookupTypes.NonDimensional };
                 return new ReturnMessage(result, call.Args, call.ArgCount, call.LogicalCallContext, call);

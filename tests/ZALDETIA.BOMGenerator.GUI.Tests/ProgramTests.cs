@@ -11,7 +11,7 @@ using ZALDETIA.BOMGenerator.GUI;
 namespace ZALDETIA.BOMGenerator.GUI.Tests
 {
     /// <summary>
-    /// The BOM Generator's start (015's Program.Main) in this test's folder: a client folder once
+    /// The BOM Generator's start (Program.Main) in this test's folder: a client folder once
     /// it holds a local Braberen database; its secure service is a local stand-in of the SOAP service.
     /// </summary>
     public class ProgramTests : IDisposable

@@ -53,7 +53,7 @@ namespace ZALDETIA.LocalDataAccess.Tests
             db.Execute("CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)");
             db.Execute("INSERT INTO TransformationPKInfo VALUES (101, 3, 1, '2024-05-01'), (102, 3, 0, '2024-06-01')");
 
-            // 016's edit and PK update take each listed row as a transformation release of its brand.
+            // CallOldParadigm's edit and PK update take each listed row as a transformation release of its brand.
             TormeVex.Brands.TransformationPKInfo release = Assert.Single(db.Open().GetTransformationPKInfo());
             Assert.Equal(101, release.PKVersion);
             Assert.Equal(new DateTime(2024, 5, 1), release.DateReleased);

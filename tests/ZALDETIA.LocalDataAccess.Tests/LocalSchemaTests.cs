@@ -16,21 +16,21 @@ namespace ZALDETIA.LocalDataAccess.Tests
         [Fact]
         public void ANewDatabaseHasNoTransformationReleases()
         {
-            // 016's edit and PK update.
+            // CallOldParadigm's edit and PK update.
             Assert.Empty(db.Open().GetTransformationPKInfo());
         }
 
         [Fact]
         public void ANewDatabaseHasNoDLLListOfAPKVersion()
         {
-            // 272's PK version choice.
+            // The PK test harness's PK version choice.
             Assert.Equal(string.Empty, db.Open().GetPKVersionXML(1, 100));
         }
 
         [Fact]
         public void ANewDatabaseHasNoPKVendorsNorSQLiteDatabasesToShare()
         {
-            // 016's configurator calls and 020's terminal services login.
+            // CallConfigurator's calls and the terminal services login.
             Assert.Empty(db.Open().GetActivePKVendors(true));
             Assert.Empty(clsDataAccessStatic.GetSqlToAccessDatabaseInfoPaths(db.DatabaseFile));
         }

@@ -4,7 +4,7 @@ using Xunit;
 
 namespace ZALDETIA.LocalDataAccess.Tests
 {
-    /// <summary>The installed versions and discount translations 272's test harness reads from the local store at its start.</summary>
+    /// <summary>The installed versions and discount translations the PK test harness reads from the local store at its start.</summary>
     public class PKTestHarnessVersionsTests : IDisposable
     {
         private readonly LocalDatabase db = new LocalDatabase();

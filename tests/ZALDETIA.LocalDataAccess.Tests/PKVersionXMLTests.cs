@@ -3,7 +3,7 @@ using Xunit;
 
 namespace ZALDETIA.LocalDataAccess.Tests
 {
-    /// <summary>The PK version's DLL list that 272's test harness reads from the local store before it builds a configurator.</summary>
+    /// <summary>The PK version's DLL list that the PK test harness reads from the local store before it builds a configurator.</summary>
     public class PKVersionXMLTests : IDisposable
     {
         private readonly LocalDatabase db = new LocalDatabase();
@@ -25,7 +25,7 @@ namespace ZALDETIA.LocalDataAccess.Tests
 
         /// <summary>
         /// The table the harness's read makes where the local database has none takes the lists the
-        /// Autoloader records later (008's UpdateConfiguratorPKDLLList, keyed by ID), a PK version's second list
+        /// Autoloader records later (AutoloaderLib's UpdateConfiguratorPKDLLList, keyed by ID), a PK version's second list
         /// replacing its first.
         /// </summary>
         [Fact]

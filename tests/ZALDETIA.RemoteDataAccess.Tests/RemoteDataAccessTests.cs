@@ -47,7 +47,7 @@ namespace ZALDETIA.RemoteDataAccess.Tests
             Assert.Equal(oSaved.QuoteHeader.QuoteHeaderXML, oQuote.QuoteHeader.QuoteHeaderXML);
         }
 
-        /// <summary>155's legacy line options: the brand's lookups go to the server and come back filled, with the version's backend and display names.</summary>
+        /// <summary>The dealer integration's legacy line options: the brand's lookups go to the server and come back filled, with the version's backend and display names.</summary>
         [Fact]
         public void ABrandsLookupsComeBackWithItsBackendAndDisplayNames()
         {
@@ -72,7 +72,7 @@ namespace ZALDETIA.RemoteDataAccess.Tests
             Assert.False(m_oRemote.HaveServerConnection("/SecureService.asmx"));
         }
 
-        /// <summary>232's shipping notes: the client's notes the service sends, for the signed-in user.</summary>
+        /// <summary>CydeTro's shipping notes: the client's notes the service sends, for the signed-in user.</summary>
         [Fact]
         public void AClientsNotesAreReadForTheUser()
         {

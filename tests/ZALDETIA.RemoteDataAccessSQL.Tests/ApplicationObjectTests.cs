@@ -39,7 +39,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
         }
 
         /// <summary>
-        /// The tools' start (045, 036): the application object over the client folder's local database
+        /// The tools' start (PKTestAutomation, RunUnitTestTemplate): the application object over the client folder's local database
         /// takes the machine ID the Autoloader keeps there, and its server data access writes it on history rows and locks.
         /// </summary>
         [Fact]

@@ -9,7 +9,7 @@ using ZALDETIA.ApplicationConfiguration;
 namespace ZALDETIA.RemoteDataAccessSQL.Tests
 {
     /// <summary>
-    /// A saved quote's history entry (276's HistoryXMLCreation): what happened to the quote, and
+    /// A saved quote's history entry (HistoryXMLCreation): what happened to the quote, and
     /// which header fields changed from the snapshot taken when it was checked out.
     /// </summary>
     public class HistoryTests
@@ -160,7 +160,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
 
         /// <summary>
         /// A saved line's changed comment and installation charge are recorded under the names the
-        /// configuration gives them, 096's "Comment/Room" and 276's own "Installation" when none does.
+        /// configuration gives them, WeltaRia.Grille's "Comment/Room" and HistoryXMLCreation's own "Installation" when none does.
         /// </summary>
         [Fact]
         public void ChangedLineRecordsItsCommentAndInstallationChargeUnderTheirDefaultNames()

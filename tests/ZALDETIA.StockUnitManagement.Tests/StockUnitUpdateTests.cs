@@ -41,7 +41,7 @@ namespace ZALDETIA.StockUnitManagement.Tests
             var errors = new PricingErrorList();
             try
             {
-                // A decimal comma culture; the stored modifiers as 054's GetPricingModifiers writes them.
+                // A decimal comma culture; the stored modifiers as the stock unit data access's GetPricingModifiers writes them.
                 System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
                 errors.AddDifferences(Mods("Base", 10.0.ToString()), Mods("Base", 12.5.ToString()));
             }

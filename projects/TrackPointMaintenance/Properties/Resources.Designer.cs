@@ -1,6 +1,6 @@
 namespace TrackPointMaintenance.Properties
 {
-    /// <summary>291's images (Resources.resx), which Visual Studio's generator would write.</summary>
+    /// <summary>TrackPointMaintenance's images (Resources.resx), which Visual Studio's generator would write.</summary>
     internal class Resources
     {
         private static global::System.Resources.ResourceManager s_oResourceManager;

@@ -4,7 +4,7 @@ using System.Data.SqlClient;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The PK tools' table listing that 239's export and import screens call.
+    /// The PK tools' table listing that the editor's export and import screens call.
     /// </summary>
     public static class PKToolsDataAccess
     {

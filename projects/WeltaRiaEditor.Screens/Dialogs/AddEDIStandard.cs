@@ -3,9 +3,9 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The EDI standard dialog that 239's EDIIntegration opens to add or edit a mapping: it starts
+    /// The EDI standard dialog that the editor's EDIIntegration opens to add or edit a mapping: it starts
     /// with the code, description and customer item number handed in (empty for a new one), and on
-    /// OK the caller reads them back. In no part; written from its caller.
+    /// OK the caller reads them back. Written from its caller.
     /// </summary>
     public class AddEDIStandard : Form
     {

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The lead time code dialog that 239's LeadTimeCodes opens to add or edit a code: the caller
+    /// The lead time code dialog that the editor's LeadTimeCodes opens to add or edit a code: the caller
     /// sets the code's fields, shows it, and on OK writes the fields back to its row.
     /// </summary>
     public class AddLeadTimeCode : Form

@@ -7,8 +7,8 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// A quick code's fields, which 239's QuickCode screen hands in and reads back (in no part;
-    /// written from its calls): the code, description and product tree image, and for a single
+    /// A quick code's fields, which the editor's QuickCode screen hands in and reads back (written
+    /// from its calls): the code, description and product tree image, and for a single
     /// window set code its window set (the brand's window sets), number wide and stop at layout;
     /// a fully configured code keeps the unit XML and drawing it was handed, so only a code that
     /// holds a unit can be fully configured. OK needs a code, and a window set for a single

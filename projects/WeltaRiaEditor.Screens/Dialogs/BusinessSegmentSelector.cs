@@ -4,7 +4,7 @@ using TormeVex;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The business segment picker that 239's PricingCodes opens from a row's segment cell: it
+    /// The business segment picker that the editor's PricingCodes opens from a row's segment cell: it
     /// lists the segments, starts on the one named, and on OK hands back the chosen one (none
     /// when the blank entry is chosen).
     /// </summary>
@@ -36,7 +36,7 @@ namespace WeltaRiaEditor
     }
 
     /// <summary>
-    /// The product group picker that 239's PricingCodes opens from a row's group cell: on OK it
+    /// The product group picker that the editor's PricingCodes opens from a row's group cell: on OK it
     /// hands back the chosen group's name and ID (an empty name and 0 for the blank entry).
     /// </summary>
     public class ProductGroupSelector : Form

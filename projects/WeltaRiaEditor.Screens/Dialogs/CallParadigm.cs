@@ -6,12 +6,12 @@ using WeltaRia;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// Starts the configurator for the editor's window standards, as 239's frmWindowStandards calls
-    /// it: 172's `WindowAndDoorConfigurator` over the catalog (remote, debug mode, the editor's user,
+    /// Starts the configurator for the editor's window standards, as the editor's frmWindowStandards calls
+    /// it: the client's `WindowAndDoorConfigurator` over the catalog (remote, debug mode, the editor's user,
     /// brand, client folder and icon), whose `NewWindowStandard`/`EditWindowStandard` show the product
-    /// selection and drawing and save the standard; 239's EDIIntegration's `NewEDIStandard`/`EditEDIStandard`
-    /// go to its `NewWindowsetStandardEDI`/`EditWindowsetStandardEDI` the same way. In no part; written
-    /// from its callers.
+    /// selection and drawing and save the standard; the editor's EDIIntegration's `NewEDIStandard`/`EditEDIStandard`
+    /// go to its `NewWindowsetStandardEDI`/`EditWindowsetStandardEDI` the same way. Written from its
+    /// callers.
     /// </summary>
     public class CallParadigm
     {

@@ -3,8 +3,8 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// A lookup table's notes, as the lookup screens show and save them (015's frmLookUps and
-    /// FormEditRangeLookups, 239's FormDrawingParameterLookUps; in no part: written from their
+    /// A lookup table's notes, as the lookup screens show and save them (the BOM Generator's frmLookUps and
+    /// FormEditRangeLookups, the editor's FormDrawingParameterLookUps; written from their
     /// calls, the notes dialog frmTableNotes as the pricing codes screen opens it).
     /// </summary>
     public static class DimensionalLookupsControl

@@ -7,11 +7,11 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// A window standard group's rules, which 239's FormWindowStandardGroups opens after adding a
+    /// A window standard group's rules, which the editor's FormWindowStandardGroups opens after adding a
     /// group and on Edit: the window's questions and dimensions, ticked where the group holds them
-    /// (`WindowStandardGroupToQuestion`, `WindowStandardGroupToDimension`, the tables 140 reads for
+    /// (`WindowStandardGroupToQuestion`, `WindowStandardGroupToDimension`, the tables WeltaRia.Data reads for
     /// the group), OK saving the ticked set over the brand's catalog connection; Wrapping Questions
-    /// opens 239's frmWindowStandardWrappingQuestions for the group's wrap ID. In no part; written
+    /// opens the editor's frmWindowStandardWrappingQuestions for the group's wrap ID. Written
     /// from its callers and the tables beside it.
     /// </summary>
     public class FormAddWindowStandardGroup : Form

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The chooser that 239's NFRC extra code rule opens for its manufacturer codes or its product
+    /// The chooser that the editor's NFRC extra code rule opens for its manufacturer codes or its product
     /// lines: the values the database holds, with the rule's current ones checked; on OK,
     /// SelectedItems holds the checked values. Product lines are offered for the chosen
     /// manufacturers only, by the prefix rule the rule's screen filters them with.

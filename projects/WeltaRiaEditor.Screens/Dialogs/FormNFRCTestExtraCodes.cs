@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The tester that 239's NFRC configuration opens on its extra code rules: the user picks a
+    /// The tester that the editor's NFRC configuration opens on its extra code rules: the user picks a
     /// product line of the database's ratings and types a manufacturer product code; Test runs the
     /// rules that apply to that line on the code, as NFRCHelper does when it rates the lines (with
     /// the configured custom logic), and lists the code that remains and the extra codes found.

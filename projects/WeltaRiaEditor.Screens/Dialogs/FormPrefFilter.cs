@@ -3,7 +3,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The preference screen's filter settings (239's frmPreferences, Filter, where the configuration
+    /// The preference screen's filter settings (the editor's frmPreferences, Filter, where the configuration
     /// shows it): each answer of the group's headers, ticked when it is shown (the answer's Visible
     /// flag, which the preference XML keeps). OK writes the ticks back.
     /// </summary>

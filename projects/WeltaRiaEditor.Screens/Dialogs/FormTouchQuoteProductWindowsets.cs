@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The window set chooser that 239's touch quote product screen opens: the brand's window sets
+    /// The window set chooser that the editor's touch quote product screen opens: the brand's window sets
     /// (read as the inclusion screens read them), the product's own checked; on OK, Windowsets
     /// holds the IDs of the checked ones.
     /// </summary>

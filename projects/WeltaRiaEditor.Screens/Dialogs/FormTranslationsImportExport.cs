@@ -6,8 +6,8 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The translations screen's import or export dialog: the tables and cultures it is handed, to be ticked. No part
-    /// says what it reads or writes, so it moves nothing (README, row 239).
+    /// The translations screen's import or export dialog: the tables and cultures it is handed, to be ticked. No given file
+    /// says what it reads or writes, so it moves nothing (README).
     /// </summary>
     public class FormTranslationsImportExport : Form
     {

@@ -6,9 +6,9 @@ namespace WeltaRiaEditor
 {
     /// <summary>
     /// The window set editor that FormMain's window set toolbar opens (Add, and Edit or a double
-    /// click for the selected set): a window set as 273's FullWindowSet holds it for "the custom
+    /// click for the selected set): a window set as WeltaRiaEditor's FullWindowSet holds it for "the custom
     /// editor", read through the data access's `GetFullWindowSet` (a new one for Add), its fields
-    /// edited in a property grid and saved through `SaveFullWindowSet`. In no part; written from
+    /// edited in a property grid and saved through `SaveFullWindowSet`. Written from
     /// FullWindowSet and those data access members.
     /// </summary>
     public class FormWindowSet : Form

@@ -5,10 +5,10 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The grille apps (grille types), which FormMain's Grille Apps item and 239's window to grille
+    /// The grille apps (grille types), which FormMain's Grille Apps item and the editor's window to grille
     /// app screen open: the data access's grille app records listed, the selected one's fields
     /// edited and saved (`AddEditGrilleApp`; a new one has GAI -1), deleted (`DeleteGrilleApp`),
-    /// and its questions opened in 239's `GrilleAppToQuestions`. In no part; written from its callers.
+    /// and its questions opened in the editor's `GrilleAppToQuestions`. Written from its callers.
     /// </summary>
     public class GrilleApps : Form
     {

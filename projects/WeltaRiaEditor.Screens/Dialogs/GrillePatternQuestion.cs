@@ -8,11 +8,11 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The answers of a grille pattern's question, which 239's GrillePatternToQuestions opens for the
-    /// selected question (or a new one): the pattern counterpart of 239's GrilleAppQToAs, over the
-    /// tables 273's grille pattern question level names (GrillePatternAnswer, and
+    /// The answers of a grille pattern's question, which the editor's GrillePatternToQuestions opens for the
+    /// selected question (or a new one): the pattern counterpart of the editor's GrilleAppQToAs, over the
+    /// tables WeltaRiaEditor's grille pattern question level names (GrillePatternAnswer, and
     /// GrillePatternQuestionToAnswer keyed by GPI and question). Save replaces the question's
-    /// assigned answers on the brand's database. In no part; written from its callers.
+    /// assigned answers on the brand's database. Written from its callers.
     /// </summary>
     public class GrillePatternQuestion : Form
     {

@@ -5,10 +5,10 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The grille patterns, which FormMain's Grille Patterns item and 239's window to grille
+    /// The grille patterns, which FormMain's Grille Patterns item and the editor's window to grille
     /// pattern screen open: the data access's grille pattern records listed, the selected one's
     /// fields edited and saved (`AddEditGrillePatternRecord`; a new one has GPI -1) and deleted
-    /// with its relations (`DeleteGrillePatternAndRelations`). In no part; written from its callers.
+    /// with its relations (`DeleteGrillePatternAndRelations`). Written from its callers.
     /// </summary>
     public class GrillePatterns : Form
     {

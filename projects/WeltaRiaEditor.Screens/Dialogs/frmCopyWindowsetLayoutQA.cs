@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The copy dialog of 239's window set layout questions screen: the user picks another window
+    /// The copy dialog of the editor's window set layout questions screen: the user picks another window
     /// set, and on OK its layout questions and their answers replace this window set's, over the
     /// tables the layout screens read and write; the dialog then reports OK so the screen reloads.
     /// </summary>

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The mull value dialog that 239's mull list opens for a window set: a new value, or the value of
+    /// The mull value dialog that the editor's mull list opens for a window set: a new value, or the value of
     /// the given ID, edited field by field (the MullValues columns) and saved through the editor's data
     /// access (SaveMullValue), which gives a new value its ID.
     /// </summary>

@@ -5,10 +5,10 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The mull option dialog that 239's window set mulls opens: a new mull option (ID 0), or the given
+    /// The mull option dialog that the editor's window set mulls opens: a new mull option (ID 0), or the given
     /// one, edited field by field and saved through the editor's data access (AddEditMullOption, which
     /// adds an option without an ID and returns its new ID); Values opens a saved option's mull values
-    /// (239's frmMullOptionsToValues, for its orientation).
+    /// (the editor's frmMullOptionsToValues, for its orientation).
     /// </summary>
     public class frmMulls : Form
     {

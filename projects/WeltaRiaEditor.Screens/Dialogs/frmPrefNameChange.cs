@@ -5,7 +5,7 @@ using WeltaRia.Data;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The preference screen's group name dialog (239's frmPreferences, adding or renaming a tab): the
+    /// The preference screen's group name dialog (the editor's frmPreferences, adding or renaming a tab): the
     /// group's name and, where the editor uses brands, the brand its questions load for (none, 0, or one
     /// of the app object's brands). OK writes both into the group it was handed, which PrefGroup returns.
     /// </summary>

@@ -6,8 +6,8 @@ using ZALDETIA.ZalnoTix;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The questions of a preference header (239's frmPreferences, Questions): the header's questions,
-    /// added by name and type, removed, and their answers chosen in 239's frmPrefAnswers over the
+    /// The questions of a preference header (the editor's frmPreferences, Questions): the header's questions,
+    /// added by name and type, removed, and their answers chosen in the editor's frmPrefAnswers over the
     /// catalog of the group's brand, else the main catalog (every answer of the catalog, as no question ID is handed). OK hands
     /// the edited list back as Questions.
     /// </summary>

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The window group's dimensions, which 239's window group screen opens for its group: the
+    /// The window group's dimensions, which the editor's window group screen opens for its group: the
     /// dimensions of the WindowGroupDimensions table (read as the window dimension list reads its
     /// own), each opened in the window group dimension answers screen for this group.
     /// </summary>

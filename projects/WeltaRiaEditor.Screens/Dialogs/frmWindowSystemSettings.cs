@@ -7,10 +7,10 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// A window's system settings, which 239's frmWindow opens (its System Settings button): the
-    /// window's `WindowSystemSettings` rows (ID, WindowID, Name, SysValue, as 140 reads them)
+    /// A window's system settings, which the editor's frmWindow opens (its System Settings button): the
+    /// window's `WindowSystemSettings` rows (ID, WindowID, Name, SysValue, as WeltaRia.Data reads them)
     /// listed by name and value, added, changed and deleted, and saved over the brand's catalog
-    /// connection as frmWindow saves its window. In no part; written from its caller and 140's reads.
+    /// connection as frmWindow saves its window. Written from its caller and WeltaRia.Data's reads.
     /// </summary>
     public class frmWindowSystemSettings : Form
     {

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The preference screen's XML editor (239's frmPreferences, Edit XML): the preference or global
+    /// The preference screen's XML editor (the editor's frmPreferences, Edit XML): the preference or global
     /// change XML the screen wrote, edited as text. Save stores it through the editor's data access
     /// (UpdatePreferences or UpdateGlobalChanges, as the screen's own save), since the screen reads its
     /// groups again from the database once the editor closes with OK; XML holds the saved text.

@@ -4,9 +4,9 @@ using System.Linq;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// Looks Setup's base looks page (239's frmLooksSetup): the base looks of a configuration with the
+    /// Looks Setup's base looks page (the editor's frmLooksSetup): the base looks of a configuration with the
     /// configuration's ratios they allow checked, added and saved through the data access (SaveBaseLooks,
-    /// UpdateBaseLooks). In no part; written from the form's calls. NeedToCheckedID names the base look to
+    /// UpdateBaseLooks). Written from the form's calls. NeedToCheckedID names the base look to
     /// select when the page is loaded (-1: the first); a new base look raises OnBaseLookCountChanged.
     /// </summary>
     public class UCBaseLooks : UCLookSetupBase

@@ -6,8 +6,8 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The pages of 239's Looks Setup (frmLooksSetup): ratio answers, base looks and looks. In no part;
-    /// written from the form's calls. Each page lists its rows of one ratio configuration from the data
+    /// The pages of the editor's Looks Setup (frmLooksSetup): ratio answers, base looks and looks. Written
+    /// from the form's calls. Each page lists its rows of one ratio configuration from the data
     /// access, shows the selected row's fields to edit and, where it has them, the rows it links to as a
     /// checked list, and saves it (Save, or ForceSave when the form asks). An edit or a new row marks the
     /// page as needing to save (IsNeedToSave) until it is saved or reloaded; meanwhile the list is held.

@@ -5,10 +5,10 @@ using System.Linq;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// Looks Setup's looks page (239's frmLooksSetup): the looks of a configuration with the configuration's
+    /// Looks Setup's looks page (the editor's frmLooksSetup): the looks of a configuration with the configuration's
     /// ratios and base looks they take checked (the base looks numbered in their order), added and saved
     /// through the data access (SaveLooks with a new layout answer of the look's texts in the next answer
-    /// order, UpdateLooks). In no part; written from the form's calls. NeedToCheckedLookID names the look to
+    /// order, UpdateLooks). Written from the form's calls. NeedToCheckedLookID names the look to
     /// select when the page is loaded (-1: the first).
     /// </summary>
     public class UCLooks : UCLookSetupBase

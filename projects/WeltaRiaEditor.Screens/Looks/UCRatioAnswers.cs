@@ -7,9 +7,9 @@ using System.Linq;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// Looks Setup's ratio answers page (239's frmLooksSetup): the ratios of a configuration, each with its
+    /// Looks Setup's ratio answers page (the editor's frmLooksSetup): the ratios of a configuration, each with its
     /// dimension answer and its values (typed as a list, "1, 2, 1"), added and saved through the data
-    /// access (SaveRatios, UpdateRatios); a new one takes the next answer order. In no part; written from the
+    /// access (SaveRatios, UpdateRatios); a new one takes the next answer order. Written from the
     /// form's calls. A new ratio raises OnRatioCountChanged.
     /// </summary>
     public class UCRatioAnswers : UCLookSetupBase

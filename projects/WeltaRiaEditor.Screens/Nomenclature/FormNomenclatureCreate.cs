@@ -7,7 +7,7 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The create nomenclature dialog that 239's FormNomenclatureEntryPoint opens (in no part, written from its
+    /// The create nomenclature dialog that the editor's FormNomenclatureEntryPoint opens (written from its
     /// calls and the data access's nomenclature members): a backend and display name, a role among the allowed
     /// ones and the product tree node the nomenclature starts at, saved through the data access and logged
     /// through the change control.

@@ -12,8 +12,8 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The progress window that 239's FormNomenclatureEntryPoint shows to back up or restore the nomenclature data
-    /// (in no part, written from its calls and the data access's two nomenclature table members): a backup reads
+    /// The progress window that the editor's FormNomenclatureEntryPoint shows to back up or restore the nomenclature data
+    /// (written from its calls and the data access's two nomenclature table members): a backup reads
     /// the nomenclature tables through the data access and writes each as a CSV file into the zip file chosen; a
     /// restore reads the zip's CSV files back and hands them to the data access to import, and raises
     /// NomenclatureMappingDataRestoredSuccessfully when the import succeeds. The data access's messages are listed

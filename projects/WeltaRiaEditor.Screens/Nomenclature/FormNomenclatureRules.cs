@@ -7,10 +7,10 @@ using System.Windows.Forms;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The mapping rules dialog that 239's FormNomenclatureEntryPoint opens for the chosen version (its list entry,
-    /// "ID-name"; in no part, written from its call and the data access's rule members): the version's rules in
+    /// The mapping rules dialog that the editor's FormNomenclatureEntryPoint opens for the chosen version (its list entry,
+    /// "ID-name"; written from its call and the data access's rule members): the version's rules in
     /// their order, each with its nomenclature question and answer and what it maps to; rules moved up or down or
-    /// deleted, saved through the data access and logged through the change control; Exceptions opens 239's
+    /// deleted, saved through the data access and logged through the change control; Exceptions opens the editor's
     /// mapping exception report on the version.
     /// </summary>
     public class FormNomenclatureRules : Form

@@ -8,8 +8,8 @@ using TormeVex.NameValue;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The window sets dialog that 239's FormNomenclatureEntryPoint opens for the chosen version (its list entry,
-    /// "ID-name"; in no part, written from its call and the data access's members): the nomenclature window sets,
+    /// The window sets dialog that the editor's FormNomenclatureEntryPoint opens for the chosen version (its list entry,
+    /// "ID-name"; written from its call and the data access's members): the nomenclature window sets,
     /// those of the version ticked with their product description; the ticks and descriptions are saved through
     /// the data access and logged through the change control.
     /// </summary>

@@ -3,7 +3,7 @@ using System.Drawing;
 namespace WeltaRiaEditor.Properties
 {
     /// <summary>
-    /// The toolbar images 239's screens read (their .resx is in no part): each a blank placeholder
+    /// The toolbar images the editor's screens read (their .resx is not given): each a blank placeholder
     /// of the toolbar's size.
     /// </summary>
     internal static class Resources

@@ -1,6 +1,6 @@
 namespace WeltaRiaEditor
 {
-    /// <summary>The editor screens' own texts (239 reads them as WeltaRiaEditor.Strings; no part holds them).</summary>
+    /// <summary>The editor screens' own texts (the editor reads them as WeltaRiaEditor.Strings; no given file holds them).</summary>
     internal static class Strings
     {
         private static global::System.Resources.ResourceManager resourceMan;

@@ -4,7 +4,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuoteService
     using System.Web.Services.Protocols;
     using WeltaRia.WebCommon;
 
-    /// <summary>The QuoteService calls of a customer's programming points (232): a client's notes and the server's time.</summary>
+    /// <summary>The QuoteService calls of a customer's programming points (CydeTro): a client's notes and the server's time.</summary>
     public partial class QuoteService
     {
         [SoapDocumentMethod("http://tempuri.org/FillClientNotes", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]

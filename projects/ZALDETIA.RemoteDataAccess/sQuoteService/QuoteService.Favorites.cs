@@ -4,7 +4,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuoteService
     using System.Web.Services.Protocols;
     using WeltaRia.WebCommon;
 
-    /// <summary>The QuoteService calls of 163's favorites window: the user's favorites (as serializations, as quotes travel), the user's clients and a client's name.</summary>
+    /// <summary>The QuoteService calls of the favorites window: the user's favorites (as serializations, as quotes travel), the user's clients and a client's name.</summary>
     public partial class QuoteService
     {
         [SoapDocumentMethod("http://tempuri.org/GetAllUserFavorites", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
