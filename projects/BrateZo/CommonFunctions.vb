@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.Xml
 
 ''' <summary>
-''' What the vendor purchase order plug-ins share, which no part holds: written from their calls.
+''' What the vendor purchase order plug-ins share, which no given file holds: written from their calls.
 ''' The settings come from MilenixSettings.config.enc in the current folder (the encrypted site
 ''' settings the other Milenix integrations read): GlobalSettings, the BrateZo application (its
 ''' CredentialKey and one User element per user name with that user's settings, e.g.

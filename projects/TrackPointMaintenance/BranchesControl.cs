@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace TrackPointMaintenance
 {
     /// <summary>
-    /// The branches tab (no part holds it): the Branches table in a grid, as the parent branches
+    /// The branches tab (no given file holds it): the Branches table in a grid, as the parent branches
     /// tab shows its own, with copy and paste, the name of each active branch required before
     /// export, and Add Item Locations, which hands the selected branches to the item masters tab.
     /// </summary>

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace TrackPointMaintenance
 {
     /// <summary>
-    /// The item masters tab (no part holds it): the ItemMasters table in a grid, as the other tabs
+    /// The item masters tab (no given file holds it): the ItemMasters table in a grid, as the other tabs
     /// show theirs, with copy and paste, the edits logged to the item's change list, the required
     /// code checked before export, and item locations added for the branches the branches tab picks.
     /// </summary>

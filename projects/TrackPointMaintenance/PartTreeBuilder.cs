@@ -4,7 +4,7 @@ using System.Data.SqlClient;
 namespace TrackPointMaintenance
 {
     /// <summary>
-    /// Rebuilds the parts database's part tree after parts changed (no part holds it). As with the
+    /// Rebuilds the parts database's part tree after parts changed (no given file holds it). As with the
     /// scheduler's data access, the server's stored procedure of the call's name holds the work;
     /// it runs on the caller's connection and transaction.
     /// </summary>

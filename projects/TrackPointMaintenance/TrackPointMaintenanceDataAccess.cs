@@ -7,7 +7,7 @@ using ZALDETIA.User;
 namespace TrackPointMaintenance
 {
     /// <summary>
-    /// The mass maintenance screen's data access (no part holds it), over the scheduler's data
+    /// The mass maintenance screen's data access (no given file holds it), over the scheduler's data
     /// access: loads the TrackPoint tables the tabs edit into one data set, with the schema the
     /// database gives them and the relations the tabs bind through, and saves the changed rows back.
     /// The part tree tables come from the ParadigmPlus parts database, only for a user with access

@@ -17,7 +17,7 @@ namespace ZALDETIA.LocalDataAccess
         /// <summary>
         /// Every report, by name (the report run looks its subreports up in them). The clients, user
         /// type and quote kinds are handed to choose by, but the table keeps no client associations
-        /// and no part shows how the others choose, so none is left out.
+        /// and no given file shows how the others choose, so none is left out.
         /// </summary>
         public ActiveReportList GetAllActiveReports(List<Guid> ClientIDs, bool ManufacturerUser, bool ManufacturerSeeAllReports, List<ReportQuoteNum?> ReportQuoteNumbers)
         {

@@ -3,8 +3,8 @@ using System.Drawing;
 namespace WeltaRiaEditor.Properties
 {
     /// <summary>
-    /// The editor's notes images the lookup screens show on their notes button (their .resx is in
-    /// no part): blank placeholders of the toolbar's size, as the editor's screens have them.
+    /// The editor's notes images the lookup screens show on their notes button (their .resx is not
+    /// given): blank placeholders of the toolbar's size, as the editor's screens have them.
     /// </summary>
     internal static class Resources
     {
