@@ -232,14 +232,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 sqlConnection.ConnectionString = sDataBaseLocation;
                 sqlConnection.Open();
-                string str1 = "SELECT ClientID FROM Clients WHERE ";
+                string selectClientIDs = "SELECT ClientID FROM Clients WHERE ";
                 var stringLiteralPrefix = DetermineI18NStatus.GetStringLiteralPrefix(this.sDataBaseLocation);
-                string str2;
+                string commandText;
                 if (CommonLibrary.SQLHelper.NeedsLikeClause(SearchText))
-                    str2 = str1 + "UPPER(Clients.ClientName) LIKE " + stringLiteralPrefix + "'" + CommonLibrary.SQLHelper.MakeSQLStatementForWildCardSearch(CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(SearchText)).ToUpper().Trim() + "'";
+                    commandText = selectClientIDs + "UPPER(Clients.ClientName) LIKE " + stringLiteralPrefix + "'" + CommonLibrary.SQLHelper.MakeSQLStatementForWildCardSearch(CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(SearchText)).ToUpper().Trim() + "'";
                 else
-                    str2 = str1 + "UPPER(Clients.ClientName) = " + stringLiteralPrefix + "'" + CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(SearchText).ToUpper().Trim() + "'";
-                using (var sqlCommand = new SqlCommand(str2, sqlConnection))
+                    commandText = selectClientIDs + "UPPER(Clients.ClientName) = " + stringLiteralPrefix + "'" + CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(SearchText).ToUpper().Trim() + "'";
+                using (var sqlCommand = new SqlCommand(commandText, sqlConnection))
                 {
                     sqlCommand.CommandTimeout = CommandTimeOut;
                     sqlCommand.CommandType = CommandType.Text;
@@ -262,9 +262,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 sqlConnection.ConnectionString = sDataBaseLocation;
                 sqlConnection.Open();
-                string str2 = "SELECT ClientID FROM Clients WHERE ";
-                string str1 = CommonLibrary.SQLHelper.NeedsLikeClause(IntegrationID) ? str2 + "UPPER(Clients.IntegrationID) LIKE N'" + CommonLibrary.SQLHelper.MakeSQLStatementForWildCardSearch(CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(IntegrationID)).ToUpper().Trim() + "'" : str2 + "UPPER(Clients.IntegrationID) = N'" + CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(IntegrationID).ToUpper().Trim() + "'";
-                using (var sqlCommand = new SqlCommand(str1, sqlConnection))
+                string selectClientIDs = "SELECT ClientID FROM Clients WHERE ";
+                string commandText = CommonLibrary.SQLHelper.NeedsLikeClause(IntegrationID) ? selectClientIDs + "UPPER(Clients.IntegrationID) LIKE N'" + CommonLibrary.SQLHelper.MakeSQLStatementForWildCardSearch(CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(IntegrationID)).ToUpper().Trim() + "'" : selectClientIDs + "UPPER(Clients.IntegrationID) = N'" + CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(IntegrationID).ToUpper().Trim() + "'";
+                using (var sqlCommand = new SqlCommand(commandText, sqlConnection))
                 {
                     sqlCommand.CommandTimeout = CommandTimeOut;
                     sqlCommand.CommandType = CommandType.Text;
