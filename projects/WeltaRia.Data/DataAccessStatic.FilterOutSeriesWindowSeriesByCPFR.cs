@@ -544,12 +544,12 @@ namespace WeltaRia.Data
                 }
                 else
                 {
-                    ((WindowSetTreeNode)child).ActiveProductGroup = null;
+                    child.ActiveProductGroup = null;
                     // Without product-group dates every node shows as Display with no active
                     // product group.
                     userWindowSetType = FilteringTypes.Display;
                 }
-                ((WindowSetTreeNode)child).FilterType = userWindowSetType;
+                child.FilterType = userWindowSetType;
                 parent.Children.Add(child);
             }
 
@@ -561,7 +561,7 @@ namespace WeltaRia.Data
                 {
                     // filteredWindowsCache is passed by ref down the recursion, so the filtered
                     // list is built once for the whole tree.
-                    AddWindowSets((NormalTreeNode)(TreeNode)child, restrictToWindowSetIDs, appConfig, usedProductGroupObjectFilterTypes, BrandID, productGroupHelper, productGroups, client, user, currentContext,
+                    AddWindowSets((NormalTreeNode)child, restrictToWindowSetIDs, appConfig, usedProductGroupObjectFilterTypes, BrandID, productGroupHelper, productGroups, client, user, currentContext,
                         businessSegmentCode, securityXML, localDataProviderType, connection, enableTranslator, translator, dbSchema, ref filteredWindowsCache, cpfrSet, cache, cacheSettings);
                 }
             }

@@ -595,10 +595,10 @@ namespace WeltaRia.Data
 
                     // Zero in any filter column is a wildcard row that applies to all values. Base
                     // product type reuses the product-type wildcard.
-                    string xAllSeriesID = ((int)0).ToString();
-                    string xAllPTypeID = ((int)0).ToString();
-                    string xAllShapeID = ((int)0).ToString();
-                    string xAllPConfID = ((int)0).ToString();
+                    string xAllSeriesID = 0.ToString();
+                    string xAllPTypeID = 0.ToString();
+                    string xAllShapeID = 0.ToString();
+                    string xAllPConfID = 0.ToString();
 
                     string cmdString = "SELECT lv.*, lim.BackendName, lim.LimitationType "
                         + "FROM LimitationValues as lv INNER JOIN Limitations as lim on lv.LimitationID = lim.ID "

@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_Pricing
                 fTempPriceModValue *= TempPMC.GetPriceModValue("Base Price")
                 ' Example: a factor of 1.1 on a Base Price of 123.4 gives 135.74, stored as 135.7.
                 fTempPriceModValue = Round(fTempPriceModValue, 1, RoundingDirections.Nearest)
-                TempPMC.SetPriceModValue("Base Price", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Base Price", fTempPriceModValue)
                 ' The operator passed ("x", "+" or "=") matches what the section did to the value,
                 ' and each section passes its own number after it.
                 AddPricingHistory("Base Price", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "x", 87255, dMultiplyBy, False)
@@ -162,7 +162,7 @@ Partial Public Class GeneratedScript_Pricing
                 dMultiplyBy = fTempPriceModValue
                 fTempPriceModValue *= TempPMC.GetPriceModValue("Base Price")
                 fTempPriceModValue = Round(fTempPriceModValue, 1, RoundingDirections.Nearest)
-                TempPMC.SetPriceModValue("Base Price", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Base Price", fTempPriceModValue)
                 AddPricingHistory("Base Price", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "x", 87256, dMultiplyBy, False)
             End If
 
@@ -208,7 +208,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' The charge is added to whatever Non-Standard Size already held, without
                 ' rounding, unlike the multiplier sections.
                 fTempPriceModValue += TempPMC.GetPriceModValue("Non-Standard Size")
-                TempPMC.SetPriceModValue("Non-Standard Size", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Non-Standard Size", fTempPriceModValue)
                 AddPricingHistory("Non-Standard Size", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "+", 87257, dMultiplyBy, False)
             End If
 
@@ -334,7 +334,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' The non-standard size and screen sections below only run for units that also
                 ' pass this condition, so they always add onto this fresh copy. Moving them above
                 ' this line would lose their amounts.
-                TempPMC.SetPriceModValue("Casement Unit Multiplier", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Casement Unit Multiplier", fTempPriceModValue)
                 AddPricingHistory("Casement Unit Multiplier", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "=", 87258, dMultiplyBy, False)
             End If
 
@@ -392,7 +392,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' the charge added there for this window, so that section has to stay before this
                 ' one. The amount added is what dMultiplyBy records.
                 fTempPriceModValue += TempPMC.GetPriceModValue("Casement Unit Multiplier")
-                TempPMC.SetPriceModValue("Casement Unit Multiplier", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Casement Unit Multiplier", fTempPriceModValue)
                 AddPricingHistory("Casement Unit Multiplier", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "+", 87259, dMultiplyBy, False)
             End If
 
@@ -434,7 +434,7 @@ Partial Public Class GeneratedScript_Pricing
                 fTempPriceModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(sPricingAttrName, "0", sDerivedItemTypeValue, sDerivedSubUnitTypeValue, m_iPriceBookID)
                 dMultiplyBy = fTempPriceModValue
                 fTempPriceModValue += TempPMC.GetPriceModValue("Casement Unit Multiplier")
-                TempPMC.SetPriceModValue("Casement Unit Multiplier", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Casement Unit Multiplier", fTempPriceModValue)
                 AddPricingHistory("Casement Unit Multiplier", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "+", 87260, dMultiplyBy, False)
             End If
 
@@ -558,7 +558,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' looked-up 1.15 that gives 635.375, stored as 635.4.
                 fTempPriceModValue *= TempPMC.GetPriceModValue("Casement Unit Multiplier")
                 fTempPriceModValue = Round(fTempPriceModValue, 1, RoundingDirections.Nearest)
-                TempPMC.SetPriceModValue("Casement Unit Multiplier", CSng(fTempPriceModValue))
+                TempPMC.SetPriceModValue("Casement Unit Multiplier", fTempPriceModValue)
                 AddPricingHistory("Casement Unit Multiplier", fTempPriceModValue, i, -1, SubUnitTypes.None, -1, "x", 87261, dMultiplyBy, False)
             End If
         Next

@@ -87,7 +87,7 @@ Partial Public Class GeneratedScript_Pricing
                 sVisAttr = oWindow.QV107_HardwareAccessories_HardwareColorAnswer
                 sGrdAttr = "Hardware - Vinyl Swing Door Hardware Color 2014"
 
-                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", CStr(sPBValueName), CStr(sVisAttr), m_iPriceBookID)
+                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", sPBValueName, sVisAttr, m_iPriceBookID)
 
                 dHoldVal = dNewVal
                 ' This adds to the existing Hardware value: with 10 already held and a lookup of
@@ -97,7 +97,7 @@ Partial Public Class GeneratedScript_Pricing
                 oMod.SetPriceModValue("Hardware", dNewVal)
                 ' The operator string passed to AddPricingHistory matches the arithmetic just
                 ' done: "+" here, "x" after multiplying, "=" after a plain assignment.
-                AddPricingHistory("Hardware", CSng(dNewVal), w, -1, -1, CSng(-1), "+", 87346, CSng(dHoldVal), False)
+                AddPricingHistory("Hardware", dNewVal, w, -1, -1, CSng(-1), "+", 87346, dHoldVal, False)
             End If
             ' Unlike the chains above, this evaluation is not gated by bDoPrc. IsExteriorDoor is
             ' therefore resolved for every window here, and later rules only read the cached
@@ -122,7 +122,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' after the addition at 85 so the added lookup is scaled with the rest.
                 dNewVal *= oMod.GetPriceModValue("Hardware")
                 oMod.SetPriceModValue("Hardware", dNewVal)
-                AddPricingHistory("Hardware", CSng(dNewVal), w, -1, -1, CSng(-1), "x", 87347, CSng(dHoldVal), False)
+                AddPricingHistory("Hardware", dNewVal, w, -1, -1, CSng(-1), "x", 87347, dHoldVal, False)
             End If
             ' The rules from here to 157 form one OR. Each If Not bDoPrc block tries another
             ' pairing of hardware answer, handle type answer and door traits, and the first that
@@ -197,7 +197,7 @@ Partial Public Class GeneratedScript_Pricing
                 sVisAttr = CStr(String.Empty)
                 sGrdAttr = "Hardware - Swing Door M-pt Guts Only 2017"
 
-                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", CStr(sPBValueName), CStr(sVisAttr), m_iPriceBookID)
+                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", sPBValueName, sVisAttr, m_iPriceBookID)
 
                 ' The lookup is negated before it is logged and stored, so the history and the
                 ' price mod both hold the negative figure; a book value of 75 becomes -75. The
@@ -205,7 +205,7 @@ Partial Public Class GeneratedScript_Pricing
                 dNewVal *= -1
                 dHoldVal = dNewVal
                 oMod.SetPriceModValue("Guts Only", dNewVal)
-                AddPricingHistory("Guts Only", CSng(dNewVal), w, -1, -1, CSng(-1), "=", 87348, CSng(dHoldVal), False)
+                AddPricingHistory("Guts Only", dNewVal, w, -1, -1, CSng(-1), "=", 87348, dHoldVal, False)
             End If
             ' Single-point counterpart of the group at 105. It uses the same OR of alternatives
             ' and ends in a deduction from a separate price book attribute at 246.
@@ -280,7 +280,7 @@ Partial Public Class GeneratedScript_Pricing
                 sVisAttr = CStr(String.Empty)
                 sGrdAttr = "Hardware - Swing Door Sgl-pt Guts Only 2017"
 
-                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", CStr(sPBValueName), CStr(sVisAttr), m_iPriceBookID)
+                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", sPBValueName, sVisAttr, m_iPriceBookID)
 
                 ' Same negation as 166. A window has only one hardware answer, and the two groups
                 ' test different answers, so at most one of the multi-point and single-point
@@ -288,7 +288,7 @@ Partial Public Class GeneratedScript_Pricing
                 dNewVal *= -1
                 dHoldVal = dNewVal
                 oMod.SetPriceModValue("Guts Only", dNewVal)
-                AddPricingHistory("Guts Only", CSng(dNewVal), w, -1, -1, CSng(-1), "=", 87349, CSng(dHoldVal), False)
+                AddPricingHistory("Guts Only", dNewVal, w, -1, -1, CSng(-1), "=", 87349, dHoldVal, False)
             End If
             ' Scaling applies only to exterior Multi-Point Lock units, with or without the flush
             ' bolt, that have either Guts Only handle answer. Folding, pivot and electronic units
@@ -324,7 +324,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' negative: -75 with a count of 2 gives -150. A count of 0 removes the deduction.
                 dNewVal *= oMod.GetPriceModValue("Guts Only")
                 oMod.SetPriceModValue("Guts Only", dNewVal)
-                AddPricingHistory("Guts Only", CSng(dNewVal), w, -1, -1, CSng(-1), "x", 87350, CSng(dHoldVal), False)
+                AddPricingHistory("Guts Only", dNewVal, w, -1, -1, CSng(-1), "x", 87350, dHoldVal, False)
             End If
             ' An extra amount is added to Guts Only here for exterior units with a No Prep handle
             ' and either multi-point or single-point hardware, with or without a flush bolt.
@@ -355,12 +355,12 @@ Partial Public Class GeneratedScript_Pricing
                 sVisAttr = CStr(String.Empty)
                 sGrdAttr = "Hardware - Swing Door Guts Only No Prep Stat. Ap."
 
-                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", CStr(sPBValueName), CStr(sVisAttr), m_iPriceBookID)
+                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", sPBValueName, sVisAttr, m_iPriceBookID)
 
                 dHoldVal = dNewVal
                 dNewVal += oMod.GetPriceModValue("Guts Only")
                 oMod.SetPriceModValue("Guts Only", dNewVal)
-                AddPricingHistory("Guts Only", CSng(dNewVal), w, -1, -1, CSng(-1), "+", 87351, CSng(dHoldVal), False)
+                AddPricingHistory("Guts Only", dNewVal, w, -1, -1, CSng(-1), "+", 87351, dHoldVal, False)
             End If
             ' There are two alternatives: an exterior loose sash, or a loose sash that is a pivot
             ' door and not IsVistaLuxeAL. The second path does not require an exterior door.
@@ -383,14 +383,14 @@ Partial Public Class GeneratedScript_Pricing
                 sVisAttr = CStr(String.Empty)
                 sGrdAttr = "Hardware - Swing Dr Sash Sgl Pt Guts 2017"
 
-                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", CStr(sPBValueName), CStr(sVisAttr), m_iPriceBookID)
+                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", sPBValueName, sVisAttr, m_iPriceBookID)
 
                 dHoldVal = dNewVal
                 ' This overwrites Hardware rather than adding to it, so anything built up earlier,
                 ' including the product from 101, is discarded. Because it runs after the venting
                 ' multiply, the looked-up value is not scaled by the venting count.
                 oMod.SetPriceModValue("Hardware", dNewVal)
-                AddPricingHistory("Hardware", CSng(dNewVal), w, -1, -1, CSng(-1), "=", 87352, CSng(dHoldVal), False)
+                AddPricingHistory("Hardware", dNewVal, w, -1, -1, CSng(-1), "=", 87352, dHoldVal, False)
             End If
             ' Here the exterior path also excludes inactive sashes; the pivot path does not test
             ' that trait.
@@ -415,13 +415,13 @@ Partial Public Class GeneratedScript_Pricing
                 sVisAttr = CStr(String.Empty)
                 sGrdAttr = "Hardware - Swing Dr Sash Mpt Guts 2017"
 
-                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", CStr(sPBValueName), CStr(sVisAttr), m_iPriceBookID)
+                dNewVal = DataAccess.LookupPricingAttr(sGrdAttr, "0", sPBValueName, sVisAttr, m_iPriceBookID)
 
                 dHoldVal = dNewVal
                 ' Same overwrite as 335, for multi-point prep units: the earlier Hardware total is
                 ' replaced and the new value is not multiplied by venting.
                 oMod.SetPriceModValue("Hardware", dNewVal)
-                AddPricingHistory("Hardware", CSng(dNewVal), w, -1, -1, CSng(-1), "=", 87353, CSng(dHoldVal), False)
+                AddPricingHistory("Hardware", dNewVal, w, -1, -1, CSng(-1), "=", 87353, dHoldVal, False)
             End If
         Next
 

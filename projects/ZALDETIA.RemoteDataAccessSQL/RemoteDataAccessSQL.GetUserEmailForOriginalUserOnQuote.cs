@@ -484,7 +484,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 						if (discountCodes != null && discountCodes.Count > 0)
 						{
-							foreach (DiscountCode discountCode in (DiscountCodeList)discountCodes)
+							foreach (DiscountCode discountCode in discountCodes)
 							{
 								userRow = userDataSet.Tables[strTableName].NewRow();
 								userRow["UserID"] = UserID;
