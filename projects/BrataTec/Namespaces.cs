@@ -1,4 +1,4 @@
-// The namespace 166's MainForm imports (as 011's invoice creator does); no part declares a type in it.
+// The namespace BrataTec's MainForm imports (as the invoice creator BaseInvoiceCreator does); no project declares a type in it.
 namespace TormeVex.User
 {
 }

@@ -8,8 +8,8 @@ using PrineDex;
 namespace GarvaFen
 {
     /// <summary>
-    /// The Edit Discounts dialog the customer menu opens (written from its caller, in no part): the
-    /// discounts of the Braberen database, each added, renamed, deleted or its buckets edited (037's
+    /// The Edit Discounts dialog the customer menu opens (written from its caller, which no project holds): the
+    /// discounts of the Braberen database, each added, renamed, deleted or its buckets edited (ObbeLor's
     /// FormDiscountBuckets). A save or delete is also queued for the ERP when syncToERP is set.
     /// </summary>
     public class Discounts : Form

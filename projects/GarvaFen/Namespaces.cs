@@ -1,4 +1,4 @@
-// Namespaces 044's programming points import that no part declares: nothing of them is used.
+// Namespaces GarvaFen's programming points import that no project declares: nothing of them is used.
 namespace ZALDETIA.Callout { }
 namespace WeltaRia.ParagigmPlusLib.Functions { }
 namespace WeltaRia.PricingEngine { }

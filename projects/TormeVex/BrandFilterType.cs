@@ -8,7 +8,7 @@ namespace TormeVex
         UserAssociate,
         OEMOnly,
         OEMAndOwnerBrand,
-        /// <summary>Every brand the user may configure (106's bid sheet units step).</summary>
+        /// <summary>Every brand the user may configure (ValmeVo's bid sheet units step).</summary>
         btAll,
 
     }

@@ -9,7 +9,7 @@ namespace TormeVex
         public string IntegrationID { get; set; }
         public string IntegrationID2 { get; set; }
         public string GroupBackendName { get; set; }
-        /// <summary>The grouping's type, as 032's client form lists and sorts a client's groupings by it.</summary>
+        /// <summary>The grouping's type, as the administrative UI's client form lists and sorts a client's groupings by it.</summary>
         public string GroupType { get; set; }
     }
 }

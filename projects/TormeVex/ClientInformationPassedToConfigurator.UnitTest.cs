@@ -2,7 +2,7 @@ namespace TormeVex
 {
     public partial class ClientInformationPassedToConfigurator
     {
-        /// <summary>No client: an empty client, no discounts, promotions or warranties (292's PreloadedUserClientQuote).</summary>
+        /// <summary>No client: an empty client, no discounts, promotions or warranties (the unit-test tools' PreloadedUserClientQuote).</summary>
         public void CreateEmptyData()
         {
             ClientInfo = new ClientInfo();

@@ -6,7 +6,7 @@ namespace TormeVex
         {
         }
 
-        /// <summary>A copy of the parameters another call was made with (272 goes on from a name/value import's).</summary>
+        /// <summary>A copy of the parameters another call was made with (the PK test harness goes on from a name/value import's).</summary>
         public ConfiguratorLineItemMasterParams(ConfiguratorLineItemMasterParams source)
         {
             foreach (System.Reflection.PropertyInfo property in typeof(ConfiguratorLineItemMasterParams).GetProperties())

@@ -2,7 +2,7 @@ using System.Reflection;
 
 namespace TormeVex
 {
-    /// <summary>What 292's ConfiguratorStructPP (a configurator version as the unit-test tools show it) adds.</summary>
+    /// <summary>What the unit-test tools' ConfiguratorStructPP (a configurator version as the unit-test tools show it) adds.</summary>
     public partial class ConfiguratorStruct
     {
         public int PKType { get; set; }

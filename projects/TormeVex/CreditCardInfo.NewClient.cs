@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>
-    /// Written from its callers (in no part): the card a client pays by, as 032's client form keeps it, fills it from and
+    /// Written from its callers (no project holds it): the card a client pays by, as the administrative UI's client form keeps it, fills it from and
     /// saves it to the client's record and hands it to its card entry dialog. A value, so a client without a card has an
     /// empty one.
     /// </summary>

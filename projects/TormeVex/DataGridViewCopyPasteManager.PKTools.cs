@@ -7,7 +7,7 @@ namespace TormeVex
     /// <summary>
     /// Copies a DataGridView's selected cells to the clipboard as tab-separated lines and pastes
     /// such text back from the current cell (written from the lookup screens' and the editor's
-    /// calls; in no part).
+    /// calls; in no project).
     /// </summary>
     public class DataGridViewCopyPasteManager
     {

@@ -4,7 +4,7 @@ using System.Text.RegularExpressions;
 namespace TormeVex
 {
     /// <summary>
-    /// Written from its callers (in no part): a dealer client type as 032's client form lists it ("Property Owner") and
+    /// Written from its callers (no project holds it): a dealer client type as the administrative UI's client form lists it ("Property Owner") and
     /// the type a listed string stands for.
     /// </summary>
     public static class DealerClientTypeStatic

@@ -147,7 +147,7 @@ namespace TormeVex
         PPConfigurator_APIInvokation,
         SystemCommonLogic,
         TQCustomerWithSalesMan,
-        // 216's GP1
+        // GP1 of WeltaRia.GrillePattern.CS
         ProjectOverride,
         NoOne,
     }
@@ -506,7 +506,7 @@ namespace TormeVex
         SunRoom,
         SingleWindow,
         Stairs,
-        // Other versions' names of the window and door and the sun room classes (272 stamps its lines ccWindow and checks WindowAndDoor).
+        // Other versions' names of the window and door and the sun room classes (the PK test harness stamps its lines ccWindow and checks WindowAndDoor).
         Sunroom = SunRoom,
         ccWindow = WindowAndDoor,
         ccSunRoom = SunRoom,
@@ -601,22 +601,22 @@ namespace TormeVex
         ConfigureExisting,
         SeldaVex,
         Wood,
-        // 013's shipment editor loads sash orders one by one, as windows; Default is its starting value.
+        // The revised shipping's shipment editor loads sash orders one by one, as windows; Default is its starting value.
         Sash,
         Default,
         DEC,
         TouchQuoteForWindowsConfigurator,
         Izon_IC,
-        // 280's components search selects it.
+        // The scheduler's components search selects it.
         ShippedXP,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         // In this order, with CSharp below, Mono still prints WindowAndDoor and ServiceOrder for their values (GarvaFen compares the names).
         Services = ServiceOrder,
         Genesis2ConfigPaneWindowAndDoor = WindowAndDoor,
-        // 032's client form reads the quoting preferences from the main (window and door) configurator.
+        // The administrative UI's client form reads the quoting preferences from the main (window and door) configurator.
         Quoting = WindowAndDoor,
-        // 117's internal requisition quote makes its lines of this type.
+        // The inventory manager's internal requisition quote makes its lines of this type.
         CSharp = 82,
     }
 
@@ -635,7 +635,7 @@ namespace TormeVex
         VisibleAndEnabled,
         NotVisible,
         VisibleAndDisabled,
-        // 194's contacts control's name of the same state.
+        // The contacts control's name of the same state.
         VisibleDisabled = VisibleAndDisabled
     }
 
@@ -676,7 +676,7 @@ namespace TormeVex
         /// All = ~0 sets every bit (-1), so it also covers any flag added later.
         /// </summary>
         All = ~0, //~0 is complement of 0 (all bits set)
-        // 173's names of the flags above (unnumbered they were 0 to 3, so its configurator version was never asked for).
+        // The remote SQL data access's names of the flags above (unnumbered they were 0 to 3, so its configurator version was never asked for).
         ConfiguratorVersion = LatestConfiguratorVersion,
         PKVersion = LatestPKVersion,
         BrandFilteredPKVersion = LatestPKVersionForBrandList,
@@ -712,7 +712,7 @@ namespace TormeVex
         MySQL,
         Microsoft = OleDb,
         Sqlite = SQLite,
-        // 140's data access pieces' names of the same providers.
+        // WeltaRia.Data's data access names of the same providers.
         MSAccess = OleDb,
         MDB = OleDb,
         OLEDB = OleDb,
@@ -787,7 +787,7 @@ namespace TormeVex
         CustomerList,
         DiscountCode,
         DiscountCodesAndPriceMatrixCodes,
-        // 029's user management's names of the discount and customer list price codes.
+        // The user management's names of the discount and customer list price codes.
         Normal = DiscountCodes,
         MAS = CustomerListPriceCodes,
     }
@@ -836,7 +836,7 @@ namespace TormeVex
         High,
         Low,
         Normal,
-        // 173's report e-mails queue NORMAL where its older form queues Normal: one priority.
+        // The remote SQL data access's report e-mails queue NORMAL where its older form queues Normal: one priority.
         NORMAL = Normal,
         Medium = Normal,
     }
@@ -936,7 +936,7 @@ namespace TormeVex
         Delete,
         Add,
         Update,
-        // 163's favorites window's names of the same actions.
+        // The favorites window's names of the same actions.
         MyFavorites = MyFavorite,
         AddFavorite = AddNewFavorite,
         SaveFavorite = SaveAsFavorite,

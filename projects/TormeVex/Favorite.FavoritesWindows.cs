@@ -2,7 +2,7 @@ namespace TormeVex
 {
     public partial class Favorite
     {
-        /// <summary>The favorite with a copy of its line (163 edits a clone, so a cancelled edit leaves the listed favorite as it was).</summary>
+        /// <summary>The favorite with a copy of its line (the favorites window edits a clone, so a cancelled edit leaves the listed favorite as it was).</summary>
         public Favorite Clone()
         {
             Favorite clone = (Favorite)MemberwiseClone();
@@ -14,7 +14,7 @@ namespace TormeVex
             return clone;
         }
 
-        /// <summary>A new favorite made from this one (163's Copy: saved as a new favorite, so it has no ID yet).</summary>
+        /// <summary>A new favorite made from this one (the favorites window's Copy: saved as a new favorite, so it has no ID yet).</summary>
         public Favorite Copy()
         {
             Favorite copy = Clone();
@@ -22,7 +22,7 @@ namespace TormeVex
             return copy;
         }
 
-        /// <summary>Takes the brand and description of the favorite's line, once the line was configured or updated (163).</summary>
+        /// <summary>Takes the brand and description of the favorite's line, once the line was configured or updated (in the favorites window).</summary>
         public void UpdateFavorite()
         {
             if (LineItemMaster == null)

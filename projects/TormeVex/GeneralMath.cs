@@ -9,8 +9,8 @@ namespace TormeVex
         /// <summary>
         /// Which way Round moves a value that is not a whole multiple of its tolerance: Nearest
         /// (halves away from zero), Up or Down; the other names the PK libraries use round to the
-        /// nearest, save those that say up or down, and Away, which moves away from zero (268's cut
-        /// stock: "3 pieces of 3.333, stored as 3.375"). As a number, 1 is down and 2 up, as 253's
+        /// nearest, save those that say up or down, and Away, which moves away from zero (the bill of materials' cut
+        /// stock: "3 pieces of 3.333, stored as 3.375"). As a number, 1 is down and 2 up, as Pricing_RH_2021's
         /// rounding samples pair them (the PK classes' bare Round reads the number).
         /// </summary>
         public enum RoundDirection

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace TormeVex
 {
-    /// <summary>The results read one by one (272's assessments list the lines a change was tried on).</summary>
+    /// <summary>The results read one by one (the PK test harness's assessments list the lines a change was tried on).</summary>
     public partial class GlobalChangesResultInfoList : IEnumerable<GlobalChangesResultInfo>
     {
         /// <summary>Adds a result (as its XML is read back).</summary>

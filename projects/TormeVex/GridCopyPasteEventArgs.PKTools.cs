@@ -5,7 +5,7 @@ namespace TormeVex
 {
     /// <summary>
     /// A copy or paste asked of a grid: the grid, its kind and the operation (written from the
-    /// lookup screens' and the editor's calls; in no part).
+    /// lookup screens' and the editor's calls; in no project).
     /// </summary>
     public class GridCopyPasteEventArgs : EventArgs
     {

@@ -14,12 +14,12 @@ namespace TormeVex
         FIDIGIV = 6,
         FIDIGROW = 7,
         WINDOWSET = WindowSet,
-        // 239's marketing text names: its rows are saved, and the configurator reads their texts, under the tree objects' types
+        // The editor's marketing text names: its rows are saved, and the configurator reads their texts, under the tree objects' types
         WindowSetInTree = WindowSet,
         ProductTreeNode = TreeNode,
         RetailProductCategoryAnswer = RetailProductCategory,
         SeriesFamilyAnswer = SeriesFamily,
-        // 140's server tree load's name of the retail categories' root.
+        // WeltaRia.Data's server tree load's name of the retail categories' root.
         RetailCategories = RetailProductCategory,
     }
 }

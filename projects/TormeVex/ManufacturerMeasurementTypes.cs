@@ -4,9 +4,9 @@ namespace TormeVex
     public enum ManufacturerMeasurementTypes
     {
         Undefined = 0,
-        // The inch backend under the versions' names: 016's default backend (it crosses to the configurator as its number,
-        // which the data access falls back to and 236 compares with Imperial), 140's remote and the editor's default of the
-        // stored MeasurementType (140's local default is Imperial); 272's harness takes backend 1 as inches. Imperial stands
+        // The inch backend under the versions' names: CallOldParadigm's default backend (it crosses to the configurator as its number,
+        // which the data access falls back to and the C# drawing logic compares with Imperial), WeltaRia.Data's remote and the editor's default of the
+        // stored MeasurementType (WeltaRia.Data's local default is Imperial); the PK test harness takes backend 1 as inches. Imperial stands
         // last of them, so Mono prints the value as Imperial.
         ImperialVeronaType = 1,
         United_States_Inches = 1,

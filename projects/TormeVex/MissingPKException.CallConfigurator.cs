@@ -3,7 +3,7 @@ using System.Runtime.Serialization;
 
 namespace TormeVex
 {
-    /// <summary>A configurator found no PK version (or none for the brand) to configure with; it crosses from the configurator's AppDomain to 016's catch.</summary>
+    /// <summary>A configurator found no PK version (or none for the brand) to configure with; it crosses from the configurator's AppDomain to CallOldParadigm's catch.</summary>
     [Serializable]
     public class MissingPKException : Exception
     {

@@ -20,7 +20,7 @@ namespace TormeVex
             this.Value = Value;
         }
 
-        /// <summary>An instruction known by its name alone (258's work centers and parts lists); its value is empty.</summary>
+        /// <summary>An instruction known by its name alone (the routings and assembly instructions' work centers and parts lists); its value is empty.</summary>
         public MultilevelBomInstruction(string Name) : this(Name, "")
         {
         }

@@ -8,8 +8,8 @@ namespace TormeVex
     {
         /// <summary>
         /// The instruction of that name in any case; Nothing when there is none: the bills name one
-        /// instruction in several cases (256 writes "Windows In Current Frame Summary", "Parts for Mull"
-        /// and "Cut length", which 268, 258 and the others read as "Windows in ...", "Parts For Mull", "Cut Length").
+        /// instruction in several cases (BillOfMaterials_Frame_Sash writes "Windows In Current Frame Summary", "Parts for Mull"
+        /// and "Cut length", which BillOfMaterials, the routings and the others read as "Windows in ...", "Parts For Mull", "Cut Length").
         /// </summary>
         public MultilevelBomInstruction this[string Name]
         {

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace TormeVex
 {
     /// <summary>
-    /// Written from its callers (229's item master editor names TormeVex.MultilevelBomViewer; in no part): the
+    /// Written from its callers (the item master editor names TormeVex.MultilevelBomViewer; no project holds it): the
     /// multilevel BOM viewer's window over MultilevelBomViewerControl, with a part name search the caller answers
     /// (SearchPartNamesButtonClick, then SearchPartNamesResult) and the bill's XML after an edit (GetBOMXml).
     /// </summary>

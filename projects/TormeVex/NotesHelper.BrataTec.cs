@@ -4,7 +4,7 @@ using TormeVex.Quotation;
 
 namespace TormeVex
 {
-    /// <summary>The notes members 166's delayed release calls: a user's note added to a quote.</summary>
+    /// <summary>The notes members BrataTec's delayed release calls: a user's note added to a quote.</summary>
     public static partial class NotesHelper
     {
         /// <summary>One note: its text, when and by whom it was written, and its kind.</summary>

@@ -4,10 +4,10 @@ namespace TormeVex
     public enum PartUnitOfMeasureSource : byte
     {
         Undefined,
-        // The stored byte 291's paste writes for "Resell Unit" (1) and "Cut Length Unit" (2).
+        // The stored byte the track point maintenance's paste writes for "Resell Unit" (1) and "Cut Length Unit" (2).
         ResellUnit,
         CutLengthUnit,
-        // 058's name for cut length pricing.
+        // The parts configurator's name for cut length pricing.
         PartCutUnitOfMeasure = CutLengthUnit,
         NotSpecified = 3
     }

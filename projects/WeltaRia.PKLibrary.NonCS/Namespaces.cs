@@ -1,4 +1,4 @@
-// Namespaces that the C# parts import and that no part declares: nothing in these files is taken
+// Namespaces that the C# files import and that no project declares: nothing in these files is taken
 // from them, so they stand empty, as the using lines need.
 namespace ZALDETIA.DataAccess.BusinessObjects { }
 namespace ZALDETIA.BusinessObjectInterfaces.ParadigmWindows { }

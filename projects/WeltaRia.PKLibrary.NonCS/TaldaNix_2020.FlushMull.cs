@@ -1,7 +1,7 @@
 namespace WeltaRia.PKLibrary
 {
 	// TaldaNix_2020's mull charge calls this helper, which none of its pieces holds; it is the one
-	// its 2021 successor (250's TaldaNix_2021) keeps.
+	// its 2021 successor (TaldaNix_2021) keeps.
 	public partial class TaldaNix_2020
 	{
 		/// <summary>

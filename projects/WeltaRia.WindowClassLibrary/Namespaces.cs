@@ -1,4 +1,4 @@
-// The namespaces part 112's files import that no project declares; the names they use from
+// The namespaces this project's window classes import that no project declares; the names they use from
 // them are declared where their callers find them.
 global using ObjectBaseConstants = TormeVex;
 global using WeltaRia.WebServicesCommon;

@@ -6,7 +6,7 @@ using TormeVex;
 namespace WeltaRia
 {
     /// <summary>
-    /// Reads back the elements part 112's GetSerialization methods write: each value stands in
+    /// Reads back the elements the window classes' GetSerialization methods write: each value stands in
     /// the Value attribute of an element named after it; an element left out keeps the default.
     /// </summary>
     internal static class SerializationReader

@@ -4,8 +4,8 @@ using TormeVex;
 namespace WeltaRia
 {
     /// <summary>
-    /// The window's main part as part 112's Window.Serialization names it: its fields stand for
-    /// the model's members under the names 112 reads, and the values no model member holds.
+    /// The window's main part as Window.Serialization names it: its fields stand for
+    /// the model's members under the names it reads, and the values no model member holds.
     /// </summary>
     public partial class Window
     {

@@ -2,7 +2,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// The quoting program's window: the model's AWindow as the configurator makes it. Its
-    /// serialization is part 112's Window.Serialization.cs.
+    /// serialization is Window.Serialization.cs.
     /// </summary>
     public partial class Window : AWindow
     {

@@ -4,8 +4,8 @@ namespace WeltaRia
 {
     /// <summary>
     /// The quoting program's window group: the hooks a product's window group class
-    /// (WeltaRia.VSAWindowGroup.WindowGroup) overrides. Its serialization and mulling are part
-    /// 112's WindowGroup.cs and WindowGroup.GenerateWindowGroupingXML.cs.
+    /// (WeltaRia.VSAWindowGroup.WindowGroup) overrides. Its serialization and mulling are
+    /// WindowGroup.cs and WindowGroup.GenerateWindowGroupingXML.cs.
     /// </summary>
     public partial class WindowGroup : AWindowGroup
     {

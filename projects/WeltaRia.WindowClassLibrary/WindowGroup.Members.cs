@@ -5,8 +5,8 @@ using TormeVex;
 namespace WeltaRia
 {
     /// <summary>
-    /// The window group's main part as part 112's pieces name it: its fields stand for the
-    /// model's members under the names 112 reads, and the values no model member holds.
+    /// The window group's main part as the class's other pieces name it: its fields stand for the
+    /// model's members under the names they read, and the values no model member holds.
     /// </summary>
     public partial class WindowGroup
     {

@@ -2,7 +2,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// The quoting program's window set (the one the data access makes when the PK has no class
-    /// for one). Its mulling and serialization are part 112's Windowset.cs and Windowset.GetSerialization.cs.
+    /// for one). Its mulling and serialization are Windowset.cs and Windowset.GetSerialization.cs.
     /// </summary>
     public partial class Windowset : AWindowset
     {

@@ -6,7 +6,7 @@ namespace WeltaRia
     public partial class PKDataCache
     {
         /// <summary>
-        /// Writes the cache's use records to a file (272's test harness saves them on closing, as PKCacheMRU.dat
+        /// Writes the cache's use records to a file (the PK test harness saves them on closing, as PKCacheMRU.dat
         /// beside the local database), in the layout PKCacheMRUInformation.LoadBinarySerializationFromFile reads:
         /// for windows, grille applications, grille patterns and PK libraries in turn, the count, then each
         /// record's ID, brand ID, MRU number and class name.

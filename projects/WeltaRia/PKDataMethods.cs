@@ -8,7 +8,7 @@ namespace WeltaRia
         SharedDB,
         PKDLLDataMethod,
         PKGeneratedQAMethod,
-        // 140's other pieces' names of the same two methods (GetWindow: DB and DLL; GetWindowGroup and
+        // WeltaRia.Data's other names of the same two methods (GetWindow: DB and DLL; GetWindowGroup and
         // GetMullWindowGroup: Dimensions and QuestionAnswer).
         DB = PKDLLDataMethod,
         DLL = PKGeneratedQAMethod,
@@ -21,20 +21,20 @@ namespace WeltaRia
         FENMERO,
         DBDriven = Database,
         Disabled = FENMERO + 1,
-        // The harness's names (272) for the values it hands on through UnitTestHelperRoutines.CreateConfigurator and
+        // The PK test harness's names for the values it hands on through UnitTestHelperRoutines.CreateConfigurator and
         // the configurator to the data access: its first entry reads the version's database tables, and with no entry
         // chosen the data access decides from the version's folder (DeterminePKVersionAccess).
         OLE = Unknown,
         Direct = PKDLLDataMethod,
         Messaging = Disabled + 1,
         XML,
-        // The grille pieces' names (140's GetGrilleApp, GetWindowGrilleApps, GetWindowGrillePatterns) for the two
+        // The grille pieces' names (WeltaRia.Data's GetGrilleApp, GetWindowGrilleApps, GetWindowGrillePatterns) for the two
         // methods the data access chooses (DeterminePKVersionAccess): the database tables, or the data injected into the
         // PK DLL (its Injected.bin, else the object's own database set-up).
         Database = PKDLLDataMethod,
         Injected = PKGeneratedQAMethod,
         InjectedWithDatabaseFallback = PKGeneratedQAMethod,
-        // 122's global preferences generator loads the translations for the preference XML under this method (every table).
+        // The editor's global preferences generator loads the translations for the preference XML under this method (every table).
         GlobalChangesPreferences = XML + 1,
     }
 }

@@ -3,7 +3,7 @@ namespace WeltaRia
     /// <summary>The kind of question whose extra fields are read.</summary>
     public enum QuestionExtraFieldType
     {
-        // numbered as the editor's copy (273's generated enums), under which it stores the fields
+        // numbered as the editor's copy (its generated enums), under which it stores the fields
         Undefined = 0,
         Window = 1,
         Wrapping = 2,

@@ -5,7 +5,7 @@ namespace WeltaRia
 {
     public partial class SimpleQuoteOperations
     {
-        /// <summary>The quote with this ID as LoadQuote(Guid, ref clsQuotation, ...) loads it; null when it can't be loaded (293's EditItemShared calls this form).</summary>
+        /// <summary>The quote with this ID as LoadQuote(Guid, ref clsQuotation, ...) loads it; null when it can't be loaded (UpdatePK's EditItemShared calls this form).</summary>
         public clsQuotation LoadQuote(Guid gQuoteID, bool CheckLocking, bool UseThread, string AppName, bool LoadUnitConfigurationsForAllLines)
         {
             clsQuotation quote = new clsQuotation();

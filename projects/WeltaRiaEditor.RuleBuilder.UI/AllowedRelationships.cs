@@ -2,7 +2,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 {
     /// <summary>
     /// Which relationships a condition row offers between its field and its value; the condition
-    /// control builds one list of relationships for each (no part holds the type).
+    /// control builds one list of relationships for each (no project holds the type).
     /// </summary>
     public enum AllowedRelationships
     {

@@ -1,6 +1,6 @@
 using System;
 
-// The marker attributes RuleDetailsControl carries (no part holds them): they tell a reader the
+// The marker attributes RuleDetailsControl carries (no project holds them): they tell a reader the
 // class's exception handling state and what is left to do, and change nothing at run time.
 namespace Disable
 {

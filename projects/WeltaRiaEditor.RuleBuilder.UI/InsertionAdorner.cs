@@ -6,7 +6,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 {
     /// <summary>
     /// The line the rule view draws while rules are dragged, on the top or bottom edge of the item
-    /// the drop goes before or after (RuleView makes one; no part holds it). It puts itself on the
+    /// the drop goes before or after (RuleView makes one; no project holds it). It puts itself on the
     /// adorner layer it is given, and Detach takes it off.
     /// </summary>
     public class InsertionAdorner : Adorner

@@ -5,7 +5,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 {
     /// <summary>
     /// Where the mouse is relative to a visual while a drag runs, when WPF's own mouse position
-    /// is not updated (the rule view's drag and drop; no part holds it): the screen position of
+    /// is not updated (the rule view's drag and drop; no project holds it): the screen position of
     /// the cursor, turned into the visual's coordinates.
     /// </summary>
     public static class MouseUtilities

@@ -1,4 +1,4 @@
-// Namespaces that 278's files import and that no built project declares: nothing in these files
+// Namespaces that the rule builder's files import and that no built project declares: nothing in these files
 // is taken from them, so they stand empty, as the using lines need.
 namespace WeltaRiaEditor.Application { }
 namespace WeltaRiaEditor.ChangeControl { }

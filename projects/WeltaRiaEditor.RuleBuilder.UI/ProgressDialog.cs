@@ -6,7 +6,7 @@ using System.Windows.Controls;
 namespace WeltaRiaEditor.RuleBuilder.UI
 {
     /// <summary>
-    /// The rule view's progress dialog (no part holds it): in dialog mode, ShowDialog runs the work
+    /// The rule view's progress dialog (no project holds it): in dialog mode, ShowDialog runs the work
     /// handler on a background worker while the text and a progress bar show, the cancel button
     /// asks the worker to stop; the dialog ends true with the worker's result, or false with its
     /// error when it failed or was cancelled.

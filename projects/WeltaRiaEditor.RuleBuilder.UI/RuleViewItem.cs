@@ -4,7 +4,7 @@ using System.Windows.Controls;
 namespace WeltaRiaEditor.RuleBuilder.UI
 {
     /// <summary>
-    /// The container of a rule or group in the rule view (RuleView makes one for each item; no part
+    /// The container of a rule or group in the rule view (RuleView makes one for each item; no project
     /// holds it): a tree item whose own child items are rule view items too, so that the view finds
     /// the item under the pointer at any depth.
     /// </summary>

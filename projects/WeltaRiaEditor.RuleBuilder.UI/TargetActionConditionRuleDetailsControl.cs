@@ -88,7 +88,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             foreach (BaseControl control in _shown)
                 if (!(control is QnASettingActionControl))
                     control.ReloadCustomFunctions();
-            // Below them, the rule's conditions (278's condition control), with the custom condition
+            // Below them, the rule's conditions (the standard condition control), with the custom condition
             // functions of its rule type.
             var conditions = new StandardConditionControl { PriceBookID = rule.PriceBookID, CustomFunctionType = CustomFunction.GetCustomFunctionConditionType(rule.RuleType) };
             conditions.Initialize(_appObject);

@@ -24,7 +24,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         NFRC = 13,
         AnswerDisplayPropertyOverrides = 14,
         Steps = 15,
-        // 278, 271, 239: members of another version
+        // The rule builder's, script generator's and editor's members of another version
         AccuratePricing = 16,
         AccessoryPricing = 17,
         BarPricing = 18,

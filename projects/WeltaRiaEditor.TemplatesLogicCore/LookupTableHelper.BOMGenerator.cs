@@ -5,7 +5,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
     public static partial class LookupTableHelper
     {
         /// <summary>
-        /// Deletes a lookup table and logs the deletion, as a save logs its change (015's
+        /// Deletes a lookup table and logs the deletion, as a save logs its change (the BOM generator GUI's
         /// frmLookUps). The data access reads a BOM table under BillOfMaterials and deletes it under BOMLookups.
         /// </summary>
         public static void DeleteLookup(IEditorDataAccess dataAccess, PKChangeControl changeControl, int lookupID, RuleLookupUseTypes useType)
@@ -17,7 +17,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         }
 
         /// <summary>
-        /// Logs the lookup's change; a BOM Generator table (BOMLookups) as a BOM lookup, as 277's change
+        /// Logs the lookup's change; a BOM Generator table (BOMLookups) as a BOM lookup, as PKChangeControl's change
         /// control logs a BOM table (its BOM use type) and the BOM replace below logs it.
         /// </summary>
         private static void SaveLookupChange(PKChangeControl changeControl, RuleLookup lookup, RuleLookupUseTypes useType, ChangeControlActions action)

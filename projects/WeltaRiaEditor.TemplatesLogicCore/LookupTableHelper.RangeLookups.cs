@@ -5,7 +5,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
     public static partial class LookupTableHelper
     {
         /// <summary>
-        /// Whether saving the edited lookup leaves the rule scripts that read it to be updated (015's
+        /// Whether saving the edited lookup leaves the rule scripts that read it to be updated (the BOM generator GUI's
         /// range tables): its stored table, the one handed or else the one the data access reads by the
         /// lookup's ID, reads another dimension or lookup type. A table not stored yet needs none.
         /// The data access reads a BOM table under BillOfMaterials and saves it under BOMLookups.

@@ -6,7 +6,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
     {
         /// <summary>
         /// The type of a drawing parameter column's cells in a lookup grid: a number parameter holds
-        /// a float (as a drawing rule's value does), any other a text (278's LookupTableUiHelper).
+        /// a float (as a drawing rule's value does), any other a text (the rule builder's LookupTableUiHelper).
         /// </summary>
         public static Type GetDrawingParameterValueType(RuleLookupColumn lookupColumn)
         {

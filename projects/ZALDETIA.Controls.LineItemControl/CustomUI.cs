@@ -4,8 +4,8 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.ProgrammingPoints.LineItemControlSettings;
 using ZALDETIA.CustomUIFramework.Events;
 
-// Written from 078's line item container bottom module (in no part): the line item control's
-// custom region, LineItemContainerBottom in 044's bootstrapper. No part loads that region.
+// Written from TorraTo's line item container bottom module (no project holds it): the line item control's
+// custom region, LineItemContainerBottom in GarvaFen's bootstrapper. No project loads that region.
 namespace ZALDETIA.Controls.LineItemControl.CustomUI
 {
     /// <summary>What the line item control hands its custom region's modules; AppObject is the client's clsApplicationObject.</summary>

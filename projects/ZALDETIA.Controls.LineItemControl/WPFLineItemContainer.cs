@@ -12,7 +12,7 @@ namespace ZALDETIA.Controls.LineItemControl {
 
   /// <summary>
   /// The list of line item rows: a row for each line item master and, under it, one for each of its
-  /// line items (the first only when the settings say so). The rows' WPF controls (072's
+  /// line items (the first only when the settings say so). The rows' WPF controls (the
   /// WPFLineItemDisplayControl) are not built here: WPF does not run under Mono, so the list keeps
   /// the rows' data, the selection and the view.
   /// </summary>
@@ -77,7 +77,7 @@ namespace ZALDETIA.Controls.LineItemControl {
 
     /// <summary>
     /// A row of the list: its master, and its line item; a master's row holds the master's line item
-    /// when it has only one (072 shows no child lines under it: its row is the line's). 072's row
+    /// when it has only one (WPFLineItemDisplayControl shows no child lines under it: its row is the line's). The control's row
     /// data (LineItemDisplayData) holds WPF types, which Mono cannot load.
     /// </summary>
     public class LineItemRow {

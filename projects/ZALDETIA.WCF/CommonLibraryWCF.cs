@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace ZALDETIA.WCF
 {
     /// <summary>
-    /// Stand-in for the sign-in server's session table, which no part holds: the sign-in (not
+    /// Stand-in for the sign-in server's session table, which no project holds: the sign-in (not
     /// rebuilt) opens a session here for a time, and the web services accept a call only while
     /// its session is open.
     /// </summary>

@@ -30,7 +30,7 @@ namespace TormeVex.ConfiguratorAndEditor
 
         /// <summary>
         /// The BOMs the configurator wrote into the master's line items, at every level, in the form the readers of a BOM
-        /// of several lines take (132's PK testing, 261, 117): MultiLevelBillOfMaterials/LineItemBOMs, each line item's LineItemBOM.
+        /// of several lines take (the PK testing, the shared functions, the inventory manager): MultiLevelBillOfMaterials/LineItemBOMs, each line item's LineItemBOM.
         /// </summary>
         public static string GetMultiLevelBomXml(clsLineItemMaster lineItemMaster)
         {

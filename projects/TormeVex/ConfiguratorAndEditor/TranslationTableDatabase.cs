@@ -5,7 +5,7 @@ namespace TormeVex.ConfiguratorAndEditor
     {
         Main,
         Quoting,
-        // 239's translations screen: the catalog (ParadigmPlus) database, the main one
+        // The editor's translations screen: the catalog (ParadigmPlus) database, the main one
         PPlus = Main
     }
 }

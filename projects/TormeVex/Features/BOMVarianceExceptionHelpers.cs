@@ -1,6 +1,6 @@
 namespace TormeVex.Features
 {
-    /// <summary>Helpers for the BOM variance checks that compare bills of materials (132's PK testing).</summary>
+    /// <summary>Helpers for the BOM variance checks that compare bills of materials (the PK testing).</summary>
     public static class BOMVarianceExceptionHelpers
     {
         /// <summary>

@@ -1,6 +1,6 @@
 namespace TormeVex.Inventory
 {
-    /// <summary>A vendor as the inventory manager's vendor set-up (231) edits it: its address, payables address, terms, integration and auto purchase order defaults.</summary>
+    /// <summary>A vendor as the inventory manager's vendor set-up edits it: its address, payables address, terms, integration and auto purchase order defaults.</summary>
     public class Vendor
     {
         public int ID { get; set; }

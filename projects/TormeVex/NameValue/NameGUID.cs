@@ -8,7 +8,7 @@ namespace TormeVex.NameValue
         public Guid ID { get; set; }
         public string Name { get; set; }
 
-        /// <summary>The name, as a list or box shows the item (272's client box sets no display member).</summary>
+        /// <summary>The name, as a list or box shows the item (the PK test harness's client box sets no display member).</summary>
         public override string ToString() { return Name; }
     }
 }

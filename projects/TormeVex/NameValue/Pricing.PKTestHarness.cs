@@ -3,7 +3,7 @@ using TormeVex.Quotation;
 
 namespace TormeVex.NameValue
 {
-    /// <summary>The pricing the PK test harness (272) runs on a line's items and its quote totals.</summary>
+    /// <summary>The pricing the PK test harness runs on a line's items and its quote totals.</summary>
     public static partial class Pricing
     {
         /// <summary>
@@ -24,7 +24,7 @@ namespace TormeVex.NameValue
             }
         }
 
-        /// <summary>The dealer's first tax on the line item: its Tax3 rate (a percent, as 283's invoice taxes the dealer) on its extended dealer price and the amounts given, when the dealer is taxed.</summary>
+        /// <summary>The dealer's first tax on the line item: its Tax3 rate (a percent, as the scheduler's invoice taxes the dealer) on its extended dealer price and the amounts given, when the dealer is taxed.</summary>
         public static double CalculateDealerTax1(clsLineItem item, double freight, double handling, double misc, double other)
         {
             return item.DealerIsTaxable ? item.Tax3 / 100 * (item.DealerExtendedPrice + freight + handling + misc + other) : 0;

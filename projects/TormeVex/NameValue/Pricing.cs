@@ -36,12 +36,12 @@ namespace TormeVex.NameValue
         }
 
         /// <summary>
-        /// The quote's grand totals, as 272's harness adds them up, over the top-level lines of its line item
-        /// masters that are not canceled or deleted (as 044 and 083 take a live line) and its setup charges: dealer
+        /// The quote's grand totals, as the PK test harness adds them up, over the top-level lines of its line item
+        /// masters that are not canceled or deleted (as GarvaFen and PrineDex take a live line) and its setup charges: dealer
         /// extended prices with the quote's dealer taxes and charges; customer extended prices with the setup charges,
         /// the customer's labor (bucket percent of the customer price and amount, per unit), the quote's sales tax and
         /// freight and, with a tax code, its surtax (its rate, a percent, of the lines' customer total up to the surtax limit;
-        /// none without a limit, as 283's invoice charges it); list prices, the customer list prices when UseCustomerListPriceCodes.
+        /// none without a limit, as the scheduler's invoice charges it); list prices, the customer list prices when UseCustomerListPriceCodes.
         /// </summary>
         public static TormeVex.Quotation.QuotePricingTotals GetQuoteTotals(TormeVex.Quotation.clsQuotation Quote, TormeVex.Quotation.QuotePricingParams Params)
         {

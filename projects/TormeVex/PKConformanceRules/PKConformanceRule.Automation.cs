@@ -1,6 +1,6 @@
 namespace TormeVex.PKConformanceRules
 {
-    /// <summary>The rule's run class, which PKConformanceRulesStatic.CreateRunConformanceRule creates (045, 172, 239).</summary>
+    /// <summary>The rule's run class, which PKConformanceRulesStatic.CreateRunConformanceRule creates (PKTestAutomation, the conformance rules library, the editor).</summary>
     public partial class PKConformanceRule
     {
         public string Assembly { get; set; }

@@ -3,7 +3,7 @@ using System.Xml.Serialization;
 
 namespace TormeVex.PKConformanceRules
 {
-    /// <summary>292's unit-test template holds its rules as a PKConformanceRuleList element and reads them back from that node.</summary>
+    /// <summary>The unit-test tools' template holds its rules as a PKConformanceRuleList element and reads them back from that node.</summary>
     [XmlRoot("PKConformanceRuleList")]
     public partial class PKConformanceRuleList
     {

@@ -1,7 +1,7 @@
 namespace TormeVex.PKConformanceRules
 {
     /// <summary>
-    /// The system's own conformance rules, by rule ID (292's UnitTestStatic keeps only these). No
+    /// The system's own conformance rules, by rule ID (the unit-test tools' UnitTestStatic keeps only these). No
     /// part gives their IDs: they are numbered in the order the code names them.
     /// </summary>
     public enum PKConformanceRuleType

@@ -2,7 +2,7 @@ namespace WeltaRia.PKLibrary
 {
     /// <summary>
     /// CommonConstants' bow and bay angles and call size flags, which the brand's dimension logic
-    /// (263's WindowDimensionLogic) reads by their names alone: the same values, in CommonConstants;
+    /// (the brand's WindowDimensionLogic) reads by their names alone: the same values, in CommonConstants;
     /// and a unit's advanced drawing parametric, which it regenerates after a radius change.
     /// </summary>
     public partial class NonCS_DimensionLogic

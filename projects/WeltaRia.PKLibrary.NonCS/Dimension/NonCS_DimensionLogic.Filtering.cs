@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia.PKLibrary
 {
     /// <summary>
-    /// The steps of the standard windowset dimension filtering (260) that no piece of the class
+    /// The steps of the standard windowset dimension filtering (NonCS_DimensionLogic) that no piece of the class
     /// holds: the availability rule, the assignment check, the tip to tip measurement types, the
     /// call sizes, the corner unit sides and the workflow hooks a brand's library overrides.
     /// </summary>
@@ -204,7 +204,7 @@ namespace WeltaRia.PKLibrary
         }
 
         /// <summary>
-        /// A Kub unit's own windowset dimension rules, run after the generic shape rules. No part
+        /// A Kub unit's own windowset dimension rules, run after the generic shape rules. No project
         /// says what they are: the generic rules stand.
         /// </summary>
         public static class SkywallUnit

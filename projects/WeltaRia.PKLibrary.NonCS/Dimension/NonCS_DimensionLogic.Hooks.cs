@@ -1,7 +1,7 @@
 namespace WeltaRia.PKLibrary
 {
     /// <summary>
-    /// The dimension logic's hooks and steps that a brand's WindowDimensionLogic (PK 215, 204/263)
+    /// The dimension logic's hooks and steps that a brand's WindowDimensionLogic (PK 215)
     /// overrides and no piece of the class holds: the configurator's windowset and window events,
     /// the shapes' fills and dimension changes, the bay and bow calculations, the size syncs, the
     /// sub-unit filters and the mull merging rules. By itself a step (but the fill's) changes nothing; a question

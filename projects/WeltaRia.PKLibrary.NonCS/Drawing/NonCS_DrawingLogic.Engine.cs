@@ -5,7 +5,7 @@ using ZALDETIA.Controls.RenderControl.Primes;
 namespace WeltaRia.PKLibrary
 {
     /// <summary>
-    /// The drawing engine's steps that 264's WindowDrawing overrides, in no part: a unit is drawn
+    /// The drawing engine's steps that the brand's WindowDrawing overrides, which no project holds: a unit is drawn
     /// by WindowDrawMe (the unit's own hook, as WRAP1 hands its wrapping to WrappingDrawMe) between
     /// its before and after hooks: the drawing information's parameters, then the unit's outline
     /// and glass, then its grille pattern's bars. The cross-section, stile and rail and other

@@ -1,4 +1,4 @@
-' What 258's BillOfMaterials_Routings_AssemblyInstructions pieces name and no part holds.
+' What the BillOfMaterials_Routings_AssemblyInstructions pieces name and no project holds.
 Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
     ''' <summary>The product type of a plant-on unit, which keeps its series' production line.</summary>
@@ -15,7 +15,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     End Function
 
     ''' <summary>
-    ''' A condition of the unit's BOM conditions table. No part fills that table or gives its
+    ''' A condition of the unit's BOM conditions table. No project fills that table or gives its
     ''' layout, so no condition is found: "".
     ''' </summary>
     Private Function Retrieve_BOM_Condition_Value(ByVal Conditions As System.Data.DataTable, ByVal Model As String, ByVal Quantity As String,

@@ -1,4 +1,4 @@
-' Members of 257's BillOfMaterials_Wrapping (PK library 1028) that its pieces call and no part holds, written from their callers.
+' Members of BillOfMaterials_Wrapping (PK library 1028) that its pieces call and no project holds, written from their callers.
 
 Partial Public Class BillOfMaterials_Wrapping
 
@@ -17,7 +17,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
     ''' <summary>
     ''' The wood exterior casing parts of the new logic (WoodAddExteriorCasingParts_RunNewLogic
-    ''' chooses it). No part holds its rule, so in its plainest form it adds no parts.
+    ''' chooses it). No project holds its rule, so in its plainest form it adds no parts.
     ''' </summary>
     Private Sub WoodAddExteriorCasingParts(ByVal common As AVSACommon)
     End Sub

@@ -1,4 +1,4 @@
-' The shared functions' constants the unit filters name and no part holds, written from their callers.
+' The shared functions' constants the unit filters name and no project holds, written from their callers.
 Public NotInheritable Class CSSharedConsts
 
     ''' <summary>The myQ Pet Portal's question group, as the filters and the drawing script name it.</summary>

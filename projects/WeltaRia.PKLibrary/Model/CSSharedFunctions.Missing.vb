@@ -1,9 +1,9 @@
-' Members CSSharedFunctions calls and no part holds, written from their callers.
+' Members CSSharedFunctions calls and no project holds, written from their callers.
 
 Partial Public Class CSSharedFunctions
 
     ''' <summary>
-    ''' Whether a unit needs a drawing (CC_IsDrawingRequired). No part holds the rule, so it stays
+    ''' Whether a unit needs a drawing (CC_IsDrawingRequired). No project holds the rule, so it stays
     ''' plain: no unit asks for one.
     ''' </summary>
     Private Shared Function DrawingRequired(ByVal oWindow As Window) As Boolean
@@ -20,12 +20,12 @@ Partial Public Class CSSharedFunctions
         Return Date.UtcNow.Add(TimeZone)
     End Function
 
-    ''' <summary>The sub-units of that name (FindSubUnits), as 258 asks a unit's glass.</summary>
+    ''' <summary>The sub-units of that name (FindSubUnits), as the routings ask a unit's glass.</summary>
     Public Shared Function GetSubUnits(ByVal window As AWindow, ByVal name As String) As List(Of AWindow)
         Return FindSubUnits(window, name)
     End Function
 
-    ''' <summary>A unit's custom string with no common (258 asks the window's product name so).</summary>
+    ''' <summary>A unit's custom string with no common (the routings ask the window's product name so).</summary>
     Public Shared Function CustomString(ByVal FunctionName As String, ByVal oWindow As AWindow) As String
         Return CustomString(FunctionName, Nothing, oWindow)
     End Function

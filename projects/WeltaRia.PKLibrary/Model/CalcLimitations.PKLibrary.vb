@@ -1,8 +1,8 @@
-' The step of 265's limitations that no part gives.
+' The step of CalcLimitations that no project gives.
 Partial Public Class CalcLimitations
 
     ''' <summary>
-    ''' The window dimensions step: no part gives its rules, so it adds no limitation of its own;
+    ''' The window dimensions step: no project gives its rules, so it adds no limitation of its own;
     ''' the sizes are checked by the steps before it.
     ''' </summary>
     Private Sub CalculateLimitations_WindowDimensions(ByVal common As VSACommon, ByRef strOverrideSize As String)

@@ -1,5 +1,5 @@
 ' The question group and question backend names the PK libraries read through
-' CommonConstants.QuestionNames, which no part holds; each is the name the libraries use
+' CommonConstants.QuestionNames, which no project holds; each is the name the libraries use
 ' elsewhere for that group or question.
 Partial Public Class CommonConstants
 

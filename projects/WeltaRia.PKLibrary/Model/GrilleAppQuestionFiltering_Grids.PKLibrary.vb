@@ -1,4 +1,4 @@
-' What the grille filters call and no part holds, written from their callers.
+' What the grille filters call and no project holds, written from their callers.
 
 ''' <summary>Joins a pattern's grille bars for the CNC: the outline the bars make together.</summary>
 Public Class GrilleBarRemoval

@@ -1,4 +1,4 @@
-' What the description pieces read and no part declares: the library's data access as the
+' What the description pieces read and no project declares: the library's data access as the
 ' application's, the keys of the overall and condition table rows, and a description's static text.
 Partial Public Class NonCS_Description
 
@@ -14,7 +14,7 @@ Partial Public Class NonCS_Description
 
     ' The first keys (Attr1) of the overall table's rows that name another description to build
     ' and the field the description is copied to, and the prefixes of the condition table's
-    ' action rows for a section and for an item. No part gives their values: they are the
+    ' action rows for a section and for an item. No project gives their values: they are the
     ' constants' names, in the overall table's upper-case style.
     Protected Const FULL_DESC_ADDITIONAL_DESCRIPTION_TABLE_KEY As String = "ADDITIONALDESCRIPTION"
     Protected Const FULL_DESC_COPY_PARAMETERS_KEY As String = "COPYPARAMETERS"

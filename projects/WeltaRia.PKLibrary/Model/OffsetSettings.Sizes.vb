@@ -1,4 +1,4 @@
-' The offsets of OffsetSettings (027) taken together, as 263's WindowDimensionLogic reads them.
+' The offsets of OffsetSettings taken together, as the brand's WindowDimensionLogic reads them.
 Partial Public Class OffsetSettings
 
     ''' <summary>What the offsets add to a width: the left and right side offsets together.</summary>

@@ -1,4 +1,4 @@
-' A row of a PK attribute table as PKDataAccess hands it out, which no part holds: the row's
+' A row of a PK attribute table as PKDataAccess hands it out, which no project holds: the row's
 ' table, its three keys and its value, copied from the data access's record.
 Partial Public Class PKDataAccess
 

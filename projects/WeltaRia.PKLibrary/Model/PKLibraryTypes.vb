@@ -1,4 +1,4 @@
-' Types of the PK library that its classes use and no part holds, written from their callers.
+' Types of the PK library that its classes use and no project holds, written from their callers.
 
 ''' <summary>What an ADP is assigned to measure: the dimension and how it is read.</summary>
 Public Class ADPAssignedDimensionInfo

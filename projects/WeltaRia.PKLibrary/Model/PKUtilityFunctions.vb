@@ -1,4 +1,4 @@
-' The PK library's utility functions that the generated pricing script calls, which no part holds.
+' The PK library's utility functions that the generated pricing script calls, which no project holds.
 Public NotInheritable Class PKUtilityFunctions
 
     ''' <summary>A price rounded to a multiple of the tolerance in that direction (the model's AVSAPKLibrary.Round).</summary>

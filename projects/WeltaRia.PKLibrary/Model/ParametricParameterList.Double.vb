@@ -1,6 +1,6 @@
 ' The overloads the PK libraries call ParametricParameterList and MathHelpers with and 213/027
 ' do not declare: a parameter given as a Double, a rounding direction given as its number (0 none,
-' that is the nearest, 1 down, 2 up, as 253's rounding samples pair the numbers with the names).
+' that is the nearest, 1 down, 2 up, as Pricing_RH_2021's rounding samples pair the numbers with the names).
 Partial Public Class ParametricParameterList
 
     Public Overloads Function Add(ByVal ParameterName As String, ByVal ParameterValue As Double) As Integer

@@ -1,4 +1,4 @@
-' What the 2021 pricing calls and no part holds, written from its callers.
+' What the 2021 pricing calls and no project holds, written from its callers.
 Partial Public Class Pricing_MM_2021
 
     ''' <summary>The pricing's data layer: the class itself, whose data access prices its attributes, as its sibling pricing classes read it.</summary>
@@ -10,14 +10,14 @@ Partial Public Class Pricing_MM_2021
 
     ''' <summary>
     ''' A unit's wood species price for one of its parts (its stops, sash, glazing bead, extension
-    ''' jamb... material, named by AttributeName). No part gives its rules: in its plainest form
+    ''' jamb... material, named by AttributeName). No project gives its rules: in its plainest form
     ''' it prices nothing (0).
     ''' </summary>
     Private Function SpeciesNonFingerJointPrice(ByVal oCommon As VSACommon, ByVal oWindow As Window, ByVal AttributeName As String) As Single
         Return 0
     End Function
 
-    ''' <summary>A glass component's price (named by ComponentName). No part gives its rules: in its plainest form it prices nothing (0).</summary>
+    ''' <summary>A glass component's price (named by ComponentName). No project gives its rules: in its plainest form it prices nothing (0).</summary>
     Private Function GlassPrice(ByVal oCommon As VSACommon, ByVal oWindow As Window, ByVal ComponentName As String) As Single
         Return 0
     End Function

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The product info conditions of the description tables (WINDOWPRODUCTINFO, WINDOWSETPRODUCTINFO),
-''' which no part holds: "Name::Value", where Name is one of the product items the description lists
+''' which no project holds: "Name::Value", where Name is one of the product items the description lists
 ''' for a unit or window set (Series, ProductType, BaseType, Facing); the condition holds when that
 ''' item of the unit or window set equals Value, ignoring case.
 ''' </summary>

@@ -1,5 +1,5 @@
-' The shared library's dimension members that 260's NonCS_DimensionLogic and 236's
-' NonCS_DrawingLogic call and no part holds: the tip to tip type of a dimension list, the ADP sync
+' The shared library's dimension members that NonCS_DimensionLogic and
+' NonCS_DrawingLogic call and no project holds: the tip to tip type of a dimension list, the ADP sync
 ' check by level, the standard windowset dimensions, the windowset's call size check and the names
 ' of the tip to tip dimensions.
 Partial Public Class SharedLibrary

@@ -1,4 +1,4 @@
-' The limitation metadata of the shared library, which no part holds: what a PK's limitations
+' The limitation metadata of the shared library, which no project holds: what a PK's limitations
 ' script (CalcLimitations) reports it can check.
 Partial Public Class SharedLibrary
 

@@ -1,4 +1,4 @@
-' The shared library's members its callers use and no part holds: the QA script history the
+' The shared library's members its callers use and no project holds: the QA script history the
 ' generated question rules write, the nomenclature brand check, safe name and value setting, and
 ' the validation of a current answer shared by the rules.
 Partial Public Class SharedLibrary
@@ -10,7 +10,7 @@ Partial Public Class SharedLibrary
         MakeInVisible
         Hide
         ModifyQuestionAnswer
-        ' The entries the editor's script generator (271) writes into a PK's rules.
+        ' The entries the editor's script generator writes into a PK's rules.
         Show
         InitialSet
         SetDefaultAnswer

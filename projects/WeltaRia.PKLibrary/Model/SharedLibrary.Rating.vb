@@ -1,4 +1,4 @@
-' The shared question helper 262's grille rating script calls and no part holds.
+' The shared question helper the grille rating script calls and no project holds.
 Partial Public Class SharedLibrary
 
     Partial Public Class QnAHelpers

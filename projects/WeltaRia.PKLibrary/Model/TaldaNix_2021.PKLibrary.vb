@@ -1,4 +1,4 @@
-' What 250's TaldaNix_2021 pieces name and no part holds.
+' What the TaldaNix_2021 pieces name and no project holds.
 Partial Public Class TaldaNix_2021
 
     ''' <summary>The label a sub-unit is known by: its sub-unit name.</summary>

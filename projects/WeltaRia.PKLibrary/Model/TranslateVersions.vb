@@ -1,5 +1,5 @@
 ' The translation versions that QATranslate_IsTranslateAllowed compares with a unit's "Translate
-' Helper" release number, written from their callers: no part gives their release numbers, so each
+' Helper" release number, written from their callers: no project gives their release numbers, so each
 ' stands at 0 (a unit is translated by it only when its helper is below 0).
 
 ''' <summary>The species, finish and colour filters' translation versions.</summary>

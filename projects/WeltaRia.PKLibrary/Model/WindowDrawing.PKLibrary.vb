@@ -1,4 +1,4 @@
-' Members 264's WindowDrawing calls that no part declares.
+' Members WindowDrawing calls that no project declares.
 
 Partial Public Class ParametricParameterList
 

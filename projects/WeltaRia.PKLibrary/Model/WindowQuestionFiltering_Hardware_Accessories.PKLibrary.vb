@@ -1,4 +1,4 @@
-' What the hardware and accessories filters call and no part holds, written from their callers.
+' What the hardware and accessories filters call and no project holds, written from their callers.
 Partial Public Class WindowQuestionFiltering_Hardware_Accessories
 
     ''' <summary>The node a filter's test trace is written under.</summary>

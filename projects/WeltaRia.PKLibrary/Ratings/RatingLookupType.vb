@@ -4,7 +4,7 @@ Public Enum RatingLookupType
   Positive
   Negative
   Both
-  ' The names 262's grille rating script reads the same kinds by.
+  ' The names the grille rating script reads the same kinds by.
   OverallValue = Overall
   PositiveValue = Positive
   NegativeValue = Negative

@@ -3,7 +3,7 @@ using System.Globalization;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
 {
-    // What the condition control's pieces name and no part holds.
+    // What the condition control's pieces name and no project holds.
     public partial class StandardConditionControl
     {
         /// <summary>Separates the parts of a condition row's tag (path, column type, ID, name), as the rows write "^".</summary>

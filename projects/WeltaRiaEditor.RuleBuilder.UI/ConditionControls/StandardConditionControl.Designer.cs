@@ -3,7 +3,7 @@ using TenTec.Windows.iGridLib;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
 {
-    // The condition control's designer piece, which no part holds, in plainest form: the field
+    // The condition control's designer piece, which no project holds, in plainest form: the field
     // tree on the left with its label, the assign and unassign buttons between, the condition
     // grid on the right under its label and tool strip, the disable box at the top. The grid's
     // columns are added by the constructor.

@@ -6,7 +6,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Forms
 {
     /// <summary>
     /// Lists the user's most recent change control comments so that one can be used again
-    /// (FormChangeControlComments opens it; no part holds it). OK hands back the chosen comment.
+    /// (FormChangeControlComments opens it; no project holds it). OK hands back the chosen comment.
     /// </summary>
     public class FormRecentComments : Form
     {
