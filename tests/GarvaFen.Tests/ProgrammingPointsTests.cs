@@ -15,7 +15,7 @@ using ZALDETIA.User;
 
 namespace GarvaFen.Tests
 {
-    /// <summary>The rules 044's hooks apply to the data the client hands them.</summary>
+    /// <summary>The rules GarvaFen's hooks apply to the data the client hands them.</summary>
     public class ProgrammingPointsTests
     {
         readonly ProgrammingPoints m_oPoints = new ProgrammingPoints();
@@ -260,7 +260,7 @@ namespace GarvaFen.Tests
             Server oServer = new Server();
             clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
             oAppObject.DataAccess = oServer;
-            // The client opens a quote so: a quote of the user, into which 030's LoadQuote reads the saved one.
+            // The client opens a quote so: a quote of the user, into which the local data access's LoadQuote reads the saved one.
             clsQuotation oQuote = new clsQuotation(new PersonalInfoTag());
             oQuote.LoadSerialization(new clsQuotation { QuotationID = Guid.NewGuid() }.GetSerialization());
 

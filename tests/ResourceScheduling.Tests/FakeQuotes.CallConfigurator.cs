@@ -6,7 +6,7 @@ using WeltaRia.WebCommon;
 
 namespace ResourceScheduling.Tests
 {
-    /// <summary>The quote store's PK and client members (016's CallConfigurator asks for them); the scheduler's tests use none.</summary>
+    /// <summary>The quote store's PK and client members (CallOldParadigm's CallConfigurator asks for them); the scheduler's tests use none.</summary>
     internal partial class FakeQuotes
     {
         public ConfiguratorStruct GetVersionInfo(Guid VersionID) => throw new NotSupportedException();

@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace ResourceScheduling.Tests
 {
-    /// <summary>The quote store's members the customer's programming points (232) ask for; the scheduler's tests use none.</summary>
+    /// <summary>The quote store's members the customer's programming points (CydeTro) ask for; the scheduler's tests use none.</summary>
     internal partial class FakeQuotes
     {
         public Clients GetClientBilling(Guid ClientID) => throw new NotSupportedException();

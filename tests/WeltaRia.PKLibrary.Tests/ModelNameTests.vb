@@ -31,7 +31,7 @@ Public Class ModelNameTests
             DirectCast(glassUnit, AWindow).SubUnitName = "Glass"
             DirectCast(glassUnit, AWindow).ParentWindow = unit
             asUnit.SubUnits.Add(glassUnit)
-            ' The pane as 027's standard glass parametric makes it: a Rectangle.
+            ' The pane as the standard glass parametric makes it: a Rectangle.
             Dim pane As New Glass With {.GlassShape = WindowTypes.Rectangle}
             pane.Questions.Add(New Question With {.BackendName = "Grille Division Type", .CurrentAnswer = New Answer With {.BackendName = "Custom Specify"}})
             DirectCast(glassUnit, AWindow).glass.Add(pane)
@@ -42,7 +42,7 @@ Public Class ModelNameTests
 
             liteDivisions()
             Assert.DoesNotContain(common.LimitationErrors, Function(l) l.Message.Contains("non-rectagular"))
-            ' The grille patterns (084, 191) and the rating groups (051) read the shape by its name.
+            ' The grille patterns (GP1311, GP1310) and the rating groups (WindowQuestionFiltering_Performance) read the shape by its name.
             Assert.Equal("Rectangle", pane.GlassShape.ToString())
 
             ' A half round pane with bars placed by hand gets it.
@@ -55,7 +55,7 @@ Public Class ModelNameTests
 
     <Fact>
     Public Sub ACornerUnitWithACornerMullOnItsLeftHasItsCornerOnTheLeft()
-        ' A corner unit as the product database's configurations name it (and 236's drawing and 265's limitations read it).
+        ' A corner unit as the product database's configurations name it (and NonCS_DrawingLogic and CalcLimitations read it).
         Dim unit As New Window
         Dim asUnit As AWindow = unit
         asUnit.ProductConfiguration = ProductConfigurations.CornerUnit

@@ -21,7 +21,7 @@ Public Class MullGroupingTests
 
         group.CalcMullWindowGroups(False)
 
-        ' 261's shared functions read the display unit on the unit's wrapping.
+        ' The shared functions read the display unit on the unit's wrapping.
         Assert.True(CSSharedFunctions.CC_IsTabletopDisplayFromOption(unit))
         Assert.Same(data.MullWindowGroup.CommonDLL, DirectCast(unit, AWindow).ParentCommon)
         data.MullWindowGroup = New AMullWindowGroup With {.CommonDLL = New VSACommon, .WrappingDLL = New VSAWrapping}

@@ -6,7 +6,7 @@ Public Class PriceRoundingTests
 
     <Fact>
     Public Sub ARuleRoundsUpWithTwoDownWithOneAndToTheNearestWithZero()
-        ' As Pricing_JK_2021's rules call it (a wide blind stop's 13.53 to 0.05): 2 is Up, as 253's rounding samples pair them.
+        ' As Pricing_JK_2021's rules call it (a wide blind stop's 13.53 to 0.05): 2 is Up, as Pricing_RH_2021's rounding samples pair them.
         Assert.Equal(13.55, WeltaRia.PKLibrary.Pricing_JK_2021.Round(13.53, 0.05, 2), 6)
         Assert.Equal(13.5, WeltaRia.PKLibrary.Pricing_JK_2021.Round(13.53, 0.05, 1), 6)
         Assert.Equal(13.55, WeltaRia.PKLibrary.Pricing_JK_2021.Round(13.53, 0.05, 0), 6)
@@ -21,7 +21,7 @@ Public Class PriceRoundingTests
 
     <Fact>
     Public Sub ABillsRoundingAwayFromZeroRoundsAPositiveLengthUp()
-        ' As 268's rounded cut lengths call it: an angled end's 30.3 rounds to 31 (then adds 2); a radius end's 30.1 to 30.25.
+        ' As BillOfMaterials' rounded cut lengths call it: an angled end's 30.3 rounds to 31 (then adds 2); a radius end's 30.1 to 30.25.
         Assert.Equal(31.0, WeltaRia.PKLibrary.BillOfMaterials.Round(30.3, 1, RoundingDirections.Away_From_Zero), 6)
         Assert.Equal(30.25, WeltaRia.PKLibrary.BillOfMaterials.Round(30.1, 0.25, RoundingDirections.Away_From_Zero), 6)
     End Sub

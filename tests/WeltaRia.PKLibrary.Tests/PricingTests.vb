@@ -147,7 +147,7 @@ Public Class PricingTests
             Dim library As New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New System.Collections.Hashtable}
             Dim common As New VSACommon With {.LibraryObject = library, .DataAccess = library.DataAccess}
 
-            ' As 267's CustomValue hands a mull's pricing point on; no 2021 library claims this name.
+            ' As Pricing's CustomValue hands a mull's pricing point on; no 2021 library claims this name.
             Assert.Equal(0.0F, CSng(library.RunPKLibraryClassFunction(200, "CSSharedFunctions", "CustomMullValue", "NoSuchMullPricing", common, New Mull)))
         End Using
     End Sub
@@ -164,7 +164,7 @@ Public Class PricingTests
         Answer(glass, "Glass", "Glass Type", "Custom")
         glass.QuestionGroups("Glass").Questions.Add(New Question With {.BackendName = "Custom Glass Type Quoted Cost", .CurrentStringValue = "91"})
 
-        ' 91 / 0.5 / 0.45 is 404.44: the rule's Round(..., 1, 2) rounds up (2 is Up, as 253's rounding samples pair them), to 405.
+        ' 91 / 0.5 / 0.45 is 404.44: the rule's Round(..., 1, 2) rounds up (2 is Up, as Pricing_RH_2021's rounding samples pair them), to 405.
         Dim found As Boolean
         Assert.Equal(405.0F, pricing.CustomValue("ReturnCustomGlassTypeAddonPrice", New VSACommon, glass, found))
     End Sub

@@ -139,7 +139,7 @@ Public Class QuestionFilteringTests
             asUnit.Height = 60
             Dim hardware As New QuestionGroup With {.BackendName = "Hardware-Accessories"}
             Dim location As New Question With {.BackendName = "Window Handle Location", .QuestionType = QuestionTypes.Standard_Question}
-            ' The answers as the PK's own checks name them (261, 053: "... From Bottom of Sash").
+            ' The answers as the PK's own checks name them (CSSharedFunctions, WindowQuestionFiltering_Hardware_Accessories: "... From Bottom of Sash").
             location.Answers.Add(New Answer With {.BackendName = "Low - 18 1/2"" From Bottom of Sash"})
             location.Answers.Add(New Answer With {.BackendName = "Medium - 28 5/16"" From Bottom of Sash"})
             hardware.Questions.Add(location)
@@ -180,7 +180,7 @@ Public Class QuestionFilteringTests
             lock54.Answers.Add(New Answer With {.BackendName = "Yes", .Visible = True})
             lock54.CurrentAnswer = lock54.Answers(0)
             hardware.Questions.Add(lock54)
-            ' The answers as the PK's own checks name them (053, 255: "54"" Lock Height").
+            ' The answers as the PK's own checks name them (WindowQuestionFiltering_Hardware_Accessories, BillOfMaterials_Hardware_Misc: "54"" Lock Height").
             Dim lockHeight As New Question With {.BackendName = "Lock Height", .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
             lockHeight.Answers.Add(New Answer With {.BackendName = "Standard", .Visible = True})
             lockHeight.Answers.Add(New Answer With {.BackendName = "54"" Lock Height", .Visible = True})

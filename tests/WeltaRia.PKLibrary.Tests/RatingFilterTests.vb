@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports WeltaRia.PKLibrary
 Imports Xunit
 
-''' <summary>027's rating filter: rating rules read from their rows, ordered, and matched to a window's answers.</summary>
+''' <summary>The PK library's rating filter: rating rules read from their rows, ordered, and matched to a window's answers.</summary>
 Public Class RatingFilterTests
 
     Private Class SubUnit

@@ -4,7 +4,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>
-''' 258's routings and assembly instructions (PK library 1029), created by the class factory and
+''' The routings and assembly instructions (PK library 1029), created by the class factory and
 ''' run by name, as the bills of materials run them through the library.
 ''' </summary>
 Public Class RoutingTests

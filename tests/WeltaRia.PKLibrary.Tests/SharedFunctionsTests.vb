@@ -196,7 +196,7 @@ Public Class SharedFunctionsTests
             weights.Add(CSSharedFunctions.CustomValue("CalculateTopSashWeight", , oWindow))
         Next
 
-        ' With no sash split answer the top glass unit's height stays 0 (261's rule), so the upper glass unit's height is not read.
+        ' With no sash split answer the top glass unit's height stays 0 (the shared functions' rule), so the upper glass unit's height is not read.
         Assert.True(weights(0) > 30)
         Assert.Equal(weights(0), weights(1))
     End Sub

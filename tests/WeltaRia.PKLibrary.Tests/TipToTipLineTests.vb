@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports WeltaRia.PKLibrary
 Imports Xunit
 
-''' <summary>The C# drawing logic's tip to tip line (236), labelled by the type the shared library reads from a measurement's answer.</summary>
+''' <summary>The C# drawing logic's tip to tip line, labelled by the type the shared library reads from a measurement's answer.</summary>
 Public Class TipToTipLineTests
 
     <Theory>

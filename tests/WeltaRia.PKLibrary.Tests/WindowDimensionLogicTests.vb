@@ -4,7 +4,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>
-''' The brand's dimension logic (204/263's WindowDimensionLogic, PK library 215), created by the
+''' The brand's dimension logic (WindowDimensionLogic, PK library 215), created by the
 ''' class factory as the configurator does and run by name as the shared functions run it.
 ''' </summary>
 Public Class WindowDimensionLogicTests
@@ -41,7 +41,7 @@ Public Class WindowDimensionLogicTests
         asUnit.glass.Add(New Glass With {.StartX = 2, .StartY = 2, .Width = 25, .Height = 26})
         asUnit.glass.Add(New Glass With {.StartX = 2, .StartY = 30, .Width = 25, .Height = 26})
         Dim unitGroup As New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"}
-        ' The nominal sizes as the PK's own pricing and filters read them (250, 252, 243: "2-8x6-8", "Oversized").
+        ' The nominal sizes as the PK's own pricing and filters read them (TaldaNix_2021, Pricing_MM_2021, WindowQuestionFiltering_Glass: "2-8x6-8", "Oversized").
         Dim nominal As New Question With {.BackendName = "Nominal Size"}
         For Each size In {"2-6x5-0", "3-0x5-0", "Oversized"}
             nominal.Answers.Add(New Answer With {.BackendName = size, .DisplayName = size})

@@ -5,7 +5,7 @@ Imports ZALDETIA.Controls.RenderControl.Primes
 Imports Xunit
 
 ''' <summary>
-''' 264's WindowDrawing (PK library 220) drawing a window group's units as the configurator does:
+''' WindowDrawing (PK library 220) drawing a window group's units as the configurator does:
 ''' asked for its drawing, the group lays out and draws its units, each unit hands itself to the library class its data access loads
 ''' through the class factory, and the group returns what they drew.
 ''' </summary>

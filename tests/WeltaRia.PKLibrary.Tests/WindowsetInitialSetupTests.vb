@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>
-''' PK library 205's window set setup (114's WindowsetInitialSetup over 208's C# base), created by
+''' PK library 205's window set setup (WindowsetInitialSetup over its C# base NonCS_WindowsetInitialSetup), created by
 ''' the class factory as the configurator does: a window set's start, its sync from another, and the
 ''' stacking rules shown for a new unit.
 ''' </summary>
@@ -115,7 +115,7 @@ Public Class WindowsetInitialSetupTests
         unitGroup.Questions.Add(hinging)
         Dim parent As New Window
         parent.QuestionGroups.Add(unitGroup)
-        ' 180's rule 161: a historic unit on the left is hinged left; the sub-unit has no Unit group of its own.
+        ' GeneratedScript_Defaulting's rule 161: a historic unit on the left is hinged left; the sub-unit has no Unit group of its own.
         Dim subUnit As New Window With {.ParentWindow = parent, .BaseProductType = ProductTypes.Historic, .WindowLocation = StandardWindowLocations.Left}
 
         NewSetup().WindowQuestionDefaulting(subUnit)

@@ -3,7 +3,7 @@ using Xunit;
 
 namespace WeltaRia.Tests
 {
-    /// <summary>The PK cache's use records as 272's test harness saves them on closing and the configurator's limited cache reads them back.</summary>
+    /// <summary>The PK cache's use records as the PK test harness saves them on closing and the configurator's limited cache reads them back.</summary>
     public class PKDataCacheSaveTests
     {
         [Fact]

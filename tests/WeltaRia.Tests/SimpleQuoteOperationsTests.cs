@@ -31,7 +31,7 @@ public class SimpleQuoteOperationsTests
         Assert.Equal("This Retail Quote is being edited by the current user.", operations.LastErrorMessage);
     }
     /// <summary>
-    /// A save prices the quote as 272's totals add it up: the lines, the setup charges, the customer's
+    /// A save prices the quote as the PK test harness's totals add it up: the lines, the setup charges, the customer's
     /// labor (bucket percent of the customer price and amount, per unit), tax and freight, and the
     /// dealer's taxes and charges.
     /// </summary>

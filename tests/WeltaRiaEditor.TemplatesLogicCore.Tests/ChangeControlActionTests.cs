@@ -8,7 +8,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
 {
     public class ChangeControlActionTests
     {
-        /// <summary>The BOM generator's base unit selector (015) logs an edited base unit as Modified.</summary>
+        /// <summary>The BOM generator's base unit selector logs an edited base unit as Modified.</summary>
         [Fact]
         public void ABaseUnitLoggedAsModifiedIsLoggedAsAnAlterationWithItsNewDescription()
         {
@@ -22,7 +22,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
             Assert.Equal("The Window BOM Template Casement has been updated." + Environment.NewLine + "The new description is Casement XL.", logged.Args[5]);
         }
 
-        /// <summary>The rule builder (278's RuleView) logs a rule moved within its group with its prior order.</summary>
+        /// <summary>The rule builder (its RuleView) logs a rule moved within its group with its prior order.</summary>
         [Fact]
         public void ARuleMovedWithinItsGroupIsLoggedWithItsPriorOrder()
         {

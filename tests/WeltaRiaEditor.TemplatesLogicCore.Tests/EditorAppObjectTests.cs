@@ -12,7 +12,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         [Fact]
         public void TheEditorAppObjectIsNotCreatedWhenItsPKDatabaseServerIsUnreachable()
         {
-            // As 045's database tests create it: the PK tools config read from its folder, then the
+            // As PKTestAutomation's database tests create it: the PK tools config read from its folder, then the
             // shared instance for the signed-in user. The PK database points at this machine, on a
             // port no server listens on.
             string folder = Path.Combine(Path.GetTempPath(), "EditorAppObjectTests" + Guid.NewGuid().ToString("N"));

@@ -50,7 +50,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
                         result = m_Saved;
                         break;
                     case "GetRuleLookupAttributeRecordList":
-                        // a drawing parameter table as 274 loads it: that table has no lookup type column
+                        // a drawing parameter table as the editor loads it: that table has no lookup type column
                         var table = new RuleLookupAttrRecordList();
                         table.ParentLookup = new RuleLookup { ID = 4, Name = "Offsets", UseType = (RuleLookupUseTypes)args[1], LookupType = RuleLookupTypes.DatabaseLookup };
                         result = table;

@@ -2,7 +2,7 @@ using Xunit;
 
 namespace ZALDETIA.Controls.LineItemControl.Tests
 {
-    /// <summary>072's rows run on WPF, which Mono lacks; their edit and cancel switches are checked through the column names they match.</summary>
+    /// <summary>WPFLineItemDisplayControl's rows run on WPF, which Mono lacks; their edit and cancel switches are checked through the column names they match.</summary>
     public class LineItemDisplayColumnsTests
     {
         [Fact]

@@ -14,7 +14,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.Controls.LineItemControl.Tests
 {
-    /// <summary>The line list with its totals, in the PK Test Harness's window (272), which sets it up and answers its menu.</summary>
+    /// <summary>The line list with its totals, in the PK Test Harness's window, which sets it up and answers its menu.</summary>
     public class LineItemMasterContainerTests : IDisposable
     {
         private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);

@@ -9,7 +9,7 @@ namespace ZALDETIA.PartsConfigurator.Tests
         [Fact]
         public void CutPricedPartScalesUnitPriceByLength()
         {
-            // 291's paste stores "Cut Length Unit" (058's PartCutUnitOfMeasure) as 2 and "Resell Unit" as 1.
+            // The track point maintenance's paste stores "Cut Length Unit" (PartCutUnitOfMeasure) as 2 and "Resell Unit" as 1.
             Part part = new Part(0) { AllowsCutLength = true, ListPriceAdder = 5, ListPricePerUnit = 2.5f, CutLength = 12 };
             part.PricingUnitOfMeasureSource = (PartUnitOfMeasureSource)2;
             Assert.Equal(35f, part.CalculateListPrice());

@@ -14,7 +14,7 @@ namespace ZALDETIA.WCF.Tests
     public class SessionHeaderTests
     {
         /// <summary>
-        /// The client's programming points (044) reach the customer's web service beside QuoteService through a
+        /// The client's programming points (GarvaFen) reach the customer's web service beside QuoteService through a
         /// WcfClient whose calls carry the signed-in user's session ID in the header the service reads.
         /// </summary>
         [Fact]
