@@ -686,8 +686,7 @@ namespace WeltaRiaEditor
 			// that text.
 			if (index >= NUMBER_OF_MARKETING_COLUMNS_TO_DISPLAY) return null;
 			var columnKey = GetMarketingTextRowKeyByIndex(index);
-			var cell = row.Cells[columnKey];
-			return cell;
+			return row.Cells[columnKey];
 		}
 
 		private string GetMarketingTextRowKeyByIndex(int columnIndex)

@@ -119,9 +119,8 @@ namespace WeltaRiaEditor
         {
             System.IO.MemoryStream mStream = new System.IO.MemoryStream();
             byte[] pData = blob;
-            mStream.Write(pData, 0, Convert.ToInt32(pData.Length));
-            Bitmap bm = new Bitmap(mStream, false);
-            return bm;
+            mStream.Write(pData, 0, pData.Length);
+            return new Bitmap(mStream, false);
         }
 
         private void buttonSetImage_Click(object sender, EventArgs e)

@@ -770,8 +770,7 @@ namespace TormeVex.Brands
         public static string GetSqlConnectionFromParadigmConnection(string ConnectionString, string DBName, string ReplacementDBName)
         {
             // Only the value of the database field is swapped; other fields are left as they are.
-            string sqlConnectionString = Regex.Replace(ConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(DBName) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + ReplacementDBName);
-            return sqlConnectionString;
+            return Regex.Replace(ConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(DBName) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + ReplacementDBName);
         }
 
         public static BrandList GetBrands(string ClientDatabaseFolder, BrandStatus eBrandStatus, bool TopLevelOnly,

@@ -861,8 +861,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
         private int GetConditionVisibleColumnWidth()
         {
-            int iVisWidth = 90;
-            return iVisWidth;
+            return 90;
         }
 
         private int GetConditionTargetFilterColumnsCombinedWidth()
