@@ -68,7 +68,7 @@ namespace ZALDETIA.Autoloader
         /// Runs the update and returns the exit code BaseCamp's service reads
         /// (AutoLoaderCheckExistingRegistryReturnCode). Meanwhile the folder's Heartbeat is written
         /// each minute, and deleted at the end: BaseCamp's service stops a run whose Heartbeat is missing
-        /// or ten minutes old at its checks every two minutes, and 008's CheckForBackgroundDownload
+        /// or ten minutes old at its checks every two minutes, and ZALDETIA.AutoloaderLib's CheckForBackgroundDownload
         /// reads a fresh one as a download still running.
         /// </summary>
         public int Run()
@@ -287,7 +287,7 @@ namespace ZALDETIA.Autoloader
                     m_oDownloadInfo.StopTimer(data.Length / 1024d);
                     m_oDownloadInfo.AddToTotalFilesKB(fileInCache, data.Length / 1024d);
                     RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDUpdateProgressBar);
-                    // The figures each timed chunk shows, as 005's chunked downloads show them.
+                    // The figures each timed chunk shows, as Autoloader's chunked downloads show them.
                     RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetPercentCompleted, m_oDownloadInfo.PercentCompleted.ToString());
                     RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetEstTimeLeft, m_oDownloadInfo.EstTimeLeft);
                     RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetTransferRate, m_oDownloadInfo.CurrentAvgTransferRate.ToString("f2"));
@@ -365,7 +365,7 @@ namespace ZALDETIA.Autoloader
 
         /// <summary>
         /// Writes a manifest of files to download (status open) into the root folder, in the form of
-        /// AutoloaderManifest.xml's Files, which 005's UpdateFilesManifest closes them in.
+        /// AutoloaderManifest.xml's Files, which Autoloader's UpdateFilesManifest closes them in.
         /// </summary>
         private void SaveSecondaryManifest(string manifestName, FileStructList files)
         {
@@ -387,7 +387,7 @@ namespace ZALDETIA.Autoloader
         }
 
         /// <summary>
-        /// The PK section the manifest opened (Autoloader.GetPKData, which 005's messages name): the
+        /// The PK section the manifest opened (Autoloader.GetPKData, which Autoloader's messages name): the
         /// server's configurator version, working path and PK version for the user, the PK's brands
         /// and their files (PKManifest.xml), downloaded and unzipped by GetPKFilesNew, then recorded in
         /// the local database as its cache-only path does (with the version's DLL list and dependencies), and the section closed.
@@ -421,17 +421,17 @@ namespace ZALDETIA.Autoloader
                 oAutoloaderLib.IsPKExist(ConfiguratorPath, PKVersion, brands, out missingBrands, null);
                 ProcessBrandManifests(ConfiguratorID, ConfiguratorVersion, PKVersion, pkFiles, brands);
                 SaveSecondaryManifest("PKManifest.xml", pkFiles);
-                // 005 makes each PK file's Temp folder and sets it hidden, which Mono refuses on a folder it has
+                // The Autoloader makes each PK file's Temp folder and sets it hidden, which Mono refuses on a folder it has
                 // just made (its DirectoryInfo keeps the state read before Create): the folders are made first, for the brands' manual files too.
                 foreach (FileStruct file in pkFiles.Concat(brands.SelectMany(b => b.PkManualFiles.Concat(b.PkManualPatchFiles))))
                     Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
-                // The progress counts the PK's files, one step each, as 005's downloads set it up for theirs.
+                // The progress counts the PK's files, one step each, as Autoloader's downloads set it up for theirs.
                 InitializeProgressBar(pkFiles.Count, 1, false, threadHelper);
                 RunDelegateOnThreadedUI(threadHelper.oThreadedUI, new AutoloaderStatus.SetupTotalProgressBarDelegate(threadHelper.oTStatus.SetupTotalProgressBarByDelegateOnly), 0, pkFiles.Count, 1);
                 if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
                     || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
                     return false;
-                // The PK's DLL list and dependencies, as 005's cache path records them (a failure is only logged); the run recorded neither,
+                // The PK's DLL list and dependencies, as Autoloader's cache path records them (a failure is only logged); the run recorded neither,
                 // so the test harness read no DLL list for the PK.
                 if (!oAutoloaderLib.UpdateConfiguratorPKDLLList(resultsInfo, PKVersion) || !oAutoloaderLib.UpdatePKDependencies(pkDependencyList, PKVersion))
                     oAutoloaderLib.PostMessageToLogFile("Unable to update local pk dll tables.", "Autoloader.GetPKData", true);
@@ -447,7 +447,7 @@ namespace ZALDETIA.Autoloader
 
         /// <summary>
         /// The open Configurator section: each configurator the manifest lists as new is added to the local database
-        /// (008's AddNewConfigurator: its row, with its type, assembly and class, and its version), before its PK, whose
+        /// (ZALDETIA.AutoloaderLib's AddNewConfigurator: its row, with its type, assembly and class, and its version), before its PK, whose
         /// version row then takes the PK's details; the section is closed. Nothing added them, so the client programs
         /// found no configurator of the PK the run fetched.
         /// </summary>
@@ -467,8 +467,8 @@ namespace ZALDETIA.Autoloader
         private const string ConfiguratorTypes = "/AutoloaderManifest/Configurators/ConfiguratorType";
 
         /// <summary>
-        /// The manifest's other configurator actions, after the PK: an edited one takes the server's names (008's EditConfigurator),
-        /// the Autoloader's own configurator, updated, its Versions row of the new PK version as its current version (008's
+        /// The manifest's other configurator actions, after the PK: an edited one takes the server's names (ZALDETIA.AutoloaderLib's EditConfigurator),
+        /// the Autoloader's own configurator, updated, its Versions row of the new PK version as its current version (ZALDETIA.AutoloaderLib's
         /// UpdateConfiguratorPKVersion, which logs a version not installed). Nothing called them, so the local row kept its old name and version, and each run listed it again.
         /// </summary>
         private bool UpdateConfigurators(XmlDocument manifest)
@@ -480,7 +480,7 @@ namespace ZALDETIA.Autoloader
                     SecondaryClassName = configurator.GetAttribute("secondaryclassname"), PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) };
                 if (configurator.GetAttribute("action") == ConfiguratorAction.Edit.ToString() && !oAutoloaderLib.EditConfigurator(oCS))
                     return false;
-                // 008's member points the Autoloader's own configurator's row at the version found: it is called for that one alone
+                // ZALDETIA.AutoloaderLib's member points the Autoloader's own configurator's row at the version found: it is called for that one alone
                 // (another configurator's version took its place).
                 if (configurator.GetAttribute("action") == ConfiguratorAction.UpdateVersion.ToString() && oCS.ConfiguratorID == ConfiguratorID)
                     oAutoloaderLib.UpdateConfiguratorPKVersion(oCS);

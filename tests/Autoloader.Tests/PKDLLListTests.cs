@@ -10,7 +10,7 @@ namespace ZALDETIA.Autoloader.Tests
     {
         /// <summary>
         /// A PK from the cache records its DLL list, then its dependencies, in the local database made from the
-        /// blank (005's GetPKFilesNew: UpdateConfiguratorPKDLLList, then UpdatePKDependencies), each PK after the
+        /// blank (Autoloader's GetPKFilesNew: UpdateConfiguratorPKDLLList, then UpdatePKDependencies), each PK after the
         /// Versions row of the one before; a PK version's list recorded again replaces its first.
         /// </summary>
         [Fact]
@@ -31,7 +31,7 @@ namespace ZALDETIA.Autoloader.Tests
             {
                 PKDependencyList dependencies = new PKDependencyList { new PKDependency { ConfiguratorType = 22, PKVersion = pkVersion, BrandID = 3, PKDependentOn = 4 } };
                 Assert.True(lib.UpdateConfiguratorPKDLLList("<pk" + pkVersion + "/>", pkVersion) && lib.UpdatePKDependencies(dependencies, pkVersion));
-                // Then its Versions row and the configurator's current version, as 005 records them after the list.
+                // Then its Versions row and the configurator's current version, as the Autoloader records them after the list.
                 Guid versionID = Guid.NewGuid();
                 Assert.True(lib.UpdateLocalDatabaseNewPKVersion(versionID, 1, "W", pkVersion, 0, 0, 0, 0) && lib.UpdateConfiguratorPKVersion(versionID));
             }

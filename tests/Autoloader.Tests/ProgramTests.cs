@@ -69,7 +69,7 @@ namespace ZALDETIA.Autoloader.Tests
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
-            // 008's ParseConfigFile leaves its reader of autoloader.config open until it is finalized, and Mono refuses to rewrite an open file.
+            // ZALDETIA.AutoloaderLib's ParseConfigFile leaves its reader of autoloader.config open until it is finalized, and Mono refuses to rewrite an open file.
             GC.Collect();
             GC.WaitForPendingFinalizers();
             WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"" + settings);
@@ -160,7 +160,7 @@ namespace ZALDETIA.Autoloader.Tests
         [Fact]
         public void Run_WithAFileEmptiedOnTheServer_DownloadsItEmpty()
         {
-            // An empty file is one empty chunk, which 008's GetChunkedNCompressed asks for again and then takes as the file's data.
+            // An empty file is one empty chunk, which ZALDETIA.AutoloaderLib's GetChunkedNCompressed asks for again and then takes as the file's data.
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", string.Empty, false, 1));
             Assert.Equal(0, new FileInfo(Path.Combine(m_sRoot, "Temp", "a.txt")).Length);
@@ -336,7 +336,7 @@ namespace ZALDETIA.Autoloader.Tests
         [Fact]
         public void Run_WithABrandsManualPKInTheDataCache_UnzipsTheManualFilesForThatBrand()
         {
-            // The data cache holds manual files for Acme under the configurator's folder, as 008 reads them:
+            // The data cache holds manual files for Acme under the configurator's folder, as ZALDETIA.AutoloaderLib reads them:
             // <configurator>\pk12.manual\Acme with its manifest; they take the place of the server's Acme files.
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
             ServeConfigurator();
@@ -448,7 +448,7 @@ namespace ZALDETIA.Autoloader.Tests
         [Fact]
         public void Run_WithAFileOfThreeChunks_ShowsTheRateOfEachChunk_NotOfTheFileSoFar()
         {
-            // Each chunk is timed from its own start, as 005's downloads time theirs: the window held up for 2.5 s at the
+            // Each chunk is timed from its own start, as Autoloader's downloads time theirs: the window held up for 2.5 s at the
             // first chunk's rate is no chunk's time, so three 90 KB chunks, each under a second, average 78.75 KB/sec.
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             System.Threading.Thread holder = new System.Threading.Thread(() =>
@@ -488,7 +488,7 @@ namespace ZALDETIA.Autoloader.Tests
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             byte[] content = new byte[3000000];
             new Random(1).NextBytes(content);
-            // The window is closed by its box once the first chunk is on its way: that records Cancel as its result alone (116).
+            // The window is closed by its box once the first chunk is on its way: that records Cancel as its result alone (ZALDETIA.AutoloaderLib).
             System.Threading.Thread closer = new System.Threading.Thread(() =>
             {
                 for (int i = 0; i < 600 && (Status() == null || !Status().UICreated || !File.Exists(Path.Combine(m_sRoot, "Temp", "a.txt"))); i++)
@@ -506,7 +506,7 @@ namespace ZALDETIA.Autoloader.Tests
         public void Run_KeepsItsHeartbeatFreshWhileItDownloads_AsTheServiceAndAnotherRunReadIt()
         {
             // BaseCamp's service stops a run whose Heartbeat is missing at its first check, two minutes in; another run's
-            // CheckForBackgroundDownload (008) reads the same file: while the 33 chunks download, a download is running.
+            // CheckForBackgroundDownload (ZALDETIA.AutoloaderLib) reads the same file: while the 33 chunks download, a download is running.
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             byte[] content = new byte[3000000];
             new Random(1).NextBytes(content);
