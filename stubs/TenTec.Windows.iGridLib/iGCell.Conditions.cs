@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's cell (see iGrid.cs) that 278's condition control calls: kept in
+// Members of the iGrid stand-in's cell (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's condition control calls: kept in
 // the cell's own style, as Selectable is, and a read-only cell can't be edited.
 using System;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's cell (see iGrid.cs) that 278's grid helpers call. What iGrid
+// Members of the iGrid stand-in's cell (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's grid helpers call. What iGrid
 // keeps beside the value (own style, drop-down item, image) lives in the grid cell's tag.
 using System;
 using System.Drawing;

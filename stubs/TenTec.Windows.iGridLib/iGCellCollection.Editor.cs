@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's cells (see iGrid.cs) that 239's entry door question assignment calls.
+// Members of the iGrid stand-in's cells (see iGrid.cs) that WeltaRiaEditor.Screens's entry door question assignment calls.
 namespace TenTec.Windows.iGridLib
 {
     public partial class iGCellCollection

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's cell style (see iGrid.cs) that 278's grid helpers read: the
+// Members of the iGrid stand-in's cell style (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's grid helpers read: the
 // drop-down a cell's value is chosen from, the value's type and the type flags.
 using System;
 

@@ -10,7 +10,7 @@ namespace TenTec.Windows.iGridLib
         NotSet = 0,
         NoTextEdit = 1,
         ReadOnlyDropDownListControl = 2,
-        // 013's split of a work order into assemblies: a drop-down cell with no value until one is chosen.
+        // ZALDETIA.SchedulerNET.ShippingRevised's split of a work order into assemblies: a drop-down cell with no value until one is chosen.
         NoDefaultValue = 4,
         Unassigned = 8
     }

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's column (see iGrid.cs) that 078's workflow tasks tab uses: how
+// Members of the iGrid stand-in's column (see iGrid.cs) that TorraTo's workflow tasks tab uses: how
 // its rows are sorted and grouped.
 namespace TenTec.Windows.iGridLib
 {

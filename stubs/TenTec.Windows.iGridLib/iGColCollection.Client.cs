@@ -1,5 +1,5 @@
-// Members of the iGrid stand-in's column collection (see iGrid.cs) that 078's workflow tasks tab
-// and 278's rule condition grid call: a text column added by key and header text, whose cell
+// Members of the iGrid stand-in's column collection (see iGrid.cs) that TorraTo's workflow tasks tab
+// and WeltaRiaEditor.RuleBuilder.UI's rule condition grid call: a text column added by key and header text, whose cell
 // style then takes part in editing (see iGrid.Editor.cs); the frozen area holds it where its index falls.
 using System.Windows.Forms;
 

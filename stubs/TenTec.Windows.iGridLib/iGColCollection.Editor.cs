@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's columns (see iGrid.cs) that 239's entry door question assignment
+// Members of the iGrid stand-in's columns (see iGrid.cs) that WeltaRiaEditor.Screens's entry door question assignment
 // and nomenclature mapping report call.
 using System;
 using System.Windows.Forms;

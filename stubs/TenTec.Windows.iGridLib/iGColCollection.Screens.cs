@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's columns (see iGrid.cs) that 239's stacking breakout calls.
+// Members of the iGrid stand-in's columns (see iGrid.cs) that WeltaRiaEditor.Screens's stacking breakout calls.
 using System;
 using System.Windows.Forms;
 

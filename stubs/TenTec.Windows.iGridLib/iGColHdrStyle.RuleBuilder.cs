@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's column header style (see iGrid.cs) that 278's forms set.
+// Members of the iGrid stand-in's column header style (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's forms set.
 namespace TenTec.Windows.iGridLib
 {
     public partial class iGColHdrStyle

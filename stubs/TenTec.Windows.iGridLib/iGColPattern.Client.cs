@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's column pattern (see iGrid.cs) that 078's workflow tasks tab
+// Members of the iGrid stand-in's column pattern (see iGrid.cs) that TorraTo's workflow tasks tab
 // sets: how the column sorts and groups, and its header text.
 namespace TenTec.Windows.iGridLib
 {

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's column pattern (see iGrid.cs) that 239's entry door question
+// Members of the iGrid stand-in's column pattern (see iGrid.cs) that WeltaRiaEditor.Screens's entry door question
 // assignment and nomenclature mapping report set.
 namespace TenTec.Windows.iGridLib
 {

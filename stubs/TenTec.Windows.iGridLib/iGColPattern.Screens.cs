@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's column pattern (see iGrid.cs) that 239's stacking breakout calls.
+// Members of the iGrid stand-in's column pattern (see iGrid.cs) that WeltaRiaEditor.Screens's stacking breakout calls.
 namespace TenTec.Windows.iGridLib
 {
     public partial class iGColPattern

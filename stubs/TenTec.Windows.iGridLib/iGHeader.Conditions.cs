@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's header (see iGrid.cs) that 278's condition control calls: its
+// Members of the iGrid stand-in's header (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's condition control calls: its
 // rows of column headers (see iGrid.NomenclatureTreeMapping.cs), each as high as the header.
 namespace TenTec.Windows.iGridLib
 {

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's header (see iGrid.cs) that 239's entry door question assignment
+// Members of the iGrid stand-in's header (see iGrid.cs) that WeltaRiaEditor.Screens's entry door question assignment
 // sets: the lines of the header, kept as settings (the headers keep the grid's own look).
 using System.Drawing;
 using System.Drawing.Drawing2D;

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's header (see iGrid.cs) that 239's stacking breakout calls.
+// Members of the iGrid stand-in's header (see iGrid.cs) that WeltaRiaEditor.Screens's stacking breakout calls.
 namespace TenTec.Windows.iGridLib
 {
     /// <summary>The header's look settings and its cells (the columns' header cells, reached through the grid they are added to).</summary>

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's row (see iGrid.cs) that 078's workflow tasks tab uses: a group
+// Members of the iGrid stand-in's row (see iGrid.cs) that TorraTo's workflow tasks tab uses: a group
 // row made by iGrid.Group, its text and whether its group's rows are shown.
 using System.Windows.Forms;
 

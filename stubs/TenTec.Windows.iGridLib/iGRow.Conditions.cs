@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's row (see iGrid.cs) that 278's condition control calls.
+// Members of the iGrid stand-in's row (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's condition control calls.
 namespace TenTec.Windows.iGridLib
 {
     public partial class iGRow

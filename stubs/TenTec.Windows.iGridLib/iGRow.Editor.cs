@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's row (see iGrid.cs) that 239's nomenclature mapping report
+// Members of the iGrid stand-in's row (see iGrid.cs) that WeltaRiaEditor.Screens's nomenclature mapping report
 // reaches: a row's style's back colour colours its cells.
 namespace TenTec.Windows.iGridLib
 {

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's row (see iGrid.cs) that 278's grid helpers call: its place,
+// Members of the iGrid stand-in's row (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's grid helpers call: its place,
 // its level in a tree of rows, and moving it.
 using System.Collections.Generic;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
 // Stand-in for 10Tec iGrid's row (see iGrid.cs): its cells, its own style and the caller's tag.
-// Its style can be replaced (013's shipment completion gives rows a new style).
+// Its style can be replaced (ZALDETIA.SchedulerNET.ShippingRevised's shipment completion gives rows a new style).
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's cells of a row (see iGrid.cs) that 278's grid helpers call.
+// Members of the iGrid stand-in's cells of a row (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's grid helpers call.
 using System.Collections;
 using System.Collections.Generic;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's rows (see iGrid.cs) that 239's nomenclature mapping report calls:
+// Members of the iGrid stand-in's rows (see iGrid.cs) that WeltaRiaEditor.Screens's nomenclature mapping report calls:
 // rows made from a pattern, in a tree by their levels, expanded or collapsed all at once.
 namespace TenTec.Windows.iGridLib
 {

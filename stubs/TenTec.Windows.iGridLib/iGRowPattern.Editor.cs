@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's row pattern (see iGrid.cs) that 239's nomenclature mapping
+// Members of the iGrid stand-in's row pattern (see iGrid.cs) that WeltaRiaEditor.Screens's nomenclature mapping
 // report sets: the level in the tree of rows and the style a row made from it takes.
 namespace TenTec.Windows.iGridLib
 {

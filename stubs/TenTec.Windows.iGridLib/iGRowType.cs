@@ -5,7 +5,7 @@ namespace TenTec.Windows.iGridLib
     {
         Normal,
         AutoGroupRow,
-        // 278's condition control names a data row so.
+        // WeltaRiaEditor.RuleBuilder.UI's condition control names a data row so.
         Data = Normal
     }
 }

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in's selected rows (see iGrid.cs) that 278's grid helpers call: the
+// Members of the iGrid stand-in's selected rows (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's grid helpers call: the
 // rows that Count counts, in grid order.
 using System.Collections;
 using System.Collections.Generic;

@@ -6,7 +6,7 @@ namespace TenTec.Windows.iGridLib
         One,
         MultiSimple,
         MultiExtended,
-        // 013's split of a work order into assemblies selects rows in ranges.
+        // ZALDETIA.SchedulerNET.ShippingRevised's split of a work order into assemblies selects rows in ranges.
         MultiRange = MultiExtended
     }
 }

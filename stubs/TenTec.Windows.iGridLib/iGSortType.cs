@@ -6,7 +6,7 @@ namespace TenTec.Windows.iGridLib
         ByValue,
         ByAuxValue,
         None,
-        // 278's condition control names these; the stand-in sorts them by the cells' values, as ByValue.
+        // WeltaRiaEditor.RuleBuilder.UI's condition control names these; the stand-in sorts them by the cells' values, as ByValue.
         ByText,
         Custom
     }

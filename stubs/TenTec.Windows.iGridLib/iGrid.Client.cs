@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 078's workflow tasks tab calls: sorting the
+// Members of the iGrid stand-in (see iGrid.cs) that TorraTo's workflow tasks tab calls: sorting the
 // rows by the sort object's columns, grouping them under group rows by the group object's
 // columns, and the mouse clicks of the grid inside.
 using System;

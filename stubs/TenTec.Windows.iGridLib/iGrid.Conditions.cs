@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 278's condition control calls: the current
+// Members of the iGrid stand-in (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's condition control calls: the current
 // row, the group rows' styles and the click and commit events.
 using System.Windows.Forms;
 

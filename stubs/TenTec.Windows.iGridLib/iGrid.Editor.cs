@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 239's entry door question assignment and
+// Members of the iGrid stand-in (see iGrid.cs) that WeltaRiaEditor.Screens's entry door question assignment and
 // nomenclature mapping report call: the current cell's change, the row header, and the settings
 // of a column's cell style that a typed text meets (the drop-down's item of that text, the cell's
 // own drop-down first, the value type, what an empty text stands for); a drop-down value shows as

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 239's marketing text screen calls: a cell's double click and
+// Members of the iGrid stand-in (see iGrid.cs) that WeltaRiaEditor.Screens's marketing text screen calls: a cell's double click and
 // the event before a tree row is expanded or collapsed, which a click on a tree row's cell in the tree column raises.
 using System;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 239's NFRC ratings screen (frmNFRCRatings)
+// Members of the iGrid stand-in (see iGrid.cs) that WeltaRiaEditor.Screens's NFRC ratings screen (frmNFRCRatings)
 // calls: filling the grid from a data table, the event raised before its rows are sorted, and
 // settings the stand-in keeps but does not act on (search as you type, sorting by levels, the
 // vertical scroll bar's visibility).

@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 239's nomenclature product tree mapping calls:
+// Members of the iGrid stand-in (see iGrid.cs) that WeltaRiaEditor.Screens's nomenclature product tree mapping calls:
 // header rows added above the columns' own (row 0), their cells kept by the header and drawn over
 // the columns they span, the tree column's cells drawn indented by their row's level after the row's
 // tree button, cell text alignment and word wrap, columns made from a pattern and removed by index.

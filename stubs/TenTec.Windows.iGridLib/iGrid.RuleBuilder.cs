@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 278's grid helpers call: the current and
+// Members of the iGrid stand-in (see iGrid.cs) that WeltaRiaEditor.RuleBuilder.UI's grid helpers call: the current and
 // selected cells, the selection actions and the commit of a pending edit.
 using System;
 using System.Drawing;

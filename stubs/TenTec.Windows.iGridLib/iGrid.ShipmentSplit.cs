@@ -1,4 +1,4 @@
-// Members of the iGrid stand-in (see iGrid.cs) that 013's split of a work order into assemblies calls: rows in a tree
+// Members of the iGrid stand-in (see iGrid.cs) that ZALDETIA.SchedulerNET.ShippingRevised's split of a work order into assemblies calls: rows in a tree
 // (a row's key, its tree button, the tree column and lines), the even rows' colour, a drop-down list filled from a
 // table, and a column pattern's width.
 using System.Data;
