@@ -7,8 +7,8 @@ namespace TormeVex.Security
 {
     /// <summary>
     /// The encrypted settings and data files (*.enc) and encrypted columns: Rijndael with the
-    /// 16-character key as both key and IV, the format of ZALDETIA.AutoloaderLib.Encryption in
-    /// part 007 (same default key). The namespace TormeVex.Security is declared by no part; only
+    /// 16-character key as both key and IV, the format of ZALDETIA.AutoloaderLib.Encryption
+    /// (same default key). The namespace TormeVex.Security is declared by no part; only
     /// the members its callers use are here.
     /// </summary>
     public class Encryption
