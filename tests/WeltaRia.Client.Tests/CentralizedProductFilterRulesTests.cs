@@ -8,7 +8,7 @@ namespace WeltaRia.Client.Tests
         [Fact]
         public void ARuleSetsVersionCrossesToAConfiguratorInItsOwnAppDomain()
         {
-            // 016 hands a configurator in another AppDomain the rule sets as text; the line it makes records the set's version.
+            // ZALDETIA.CallOldParadigm hands a configurator in another AppDomain the rule sets as text; the line it makes records the set's version.
             CentralizedProductFilterRuleSet set = new CentralizedProductFilterRuleSet { BrandId = 3, VersionNumber = 5 };
             set.Add(new CentralizedProductFilterRule { RuleID = 11 });
             CentralizedProductFilterRuleSets sets = new CentralizedProductFilterRuleSets();

@@ -62,7 +62,7 @@ namespace WeltaRia.Client.Tests
             }
         }
 
-        /// <summary>The configuration 172 builds to edit a line of one window.</summary>
+        /// <summary>The configuration WindowAndDoorConfigurator builds to edit a line of one window.</summary>
         private static CombinedProductSelectionAndDECConfiguration EditConfiguration()
         {
             AWindowGroup configured = new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library };
@@ -100,7 +100,7 @@ namespace WeltaRia.Client.Tests
         }
 
         /// <summary>
-        /// The product list tile 172 hands its configuration reaches the session: the saved state keeps it and a restore
+        /// The product list tile WindowAndDoorConfigurator hands its configuration reaches the session: the saved state keeps it and a restore
         /// loads it again from the brand's lists (the configuration hid the session's selections under another type).
         /// </summary>
         [Fact]

@@ -5,7 +5,7 @@ using ZALDETIA.DEC;
 
 namespace WeltaRia.Client.Tests
 {
-    /// <summary>The classic editing dialog 172's CreateDec opens when the graphic one is not used.</summary>
+    /// <summary>The classic editing dialog WeltaRia.Client's CreateDec opens when the graphic one is not used.</summary>
     public class DECFormTests
     {
         [Fact]

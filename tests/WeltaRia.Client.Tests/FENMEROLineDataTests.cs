@@ -4,7 +4,7 @@ using Xunit;
 namespace WeltaRia.Client.Tests
 {
     /// <summary>
-    /// The line data 272's "my build" window hands the configurator as text
+    /// The line data WeltaRia.PKTestHarness's "my build" window hands the configurator as text
     /// (NewLineItemMasterFromNameValuePairs): read back, it keeps the line's pairs, each unit's
     /// pairs, the units mulled to it and where they mull.
     /// </summary>

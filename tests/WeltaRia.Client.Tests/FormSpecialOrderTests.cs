@@ -16,7 +16,7 @@ namespace WeltaRia.Client.Tests
         }
 
         /// <summary>
-        /// As 172's ShowSpecialOrderForm opens it on a new special order line (and keeps the line whatever the
+        /// As WeltaRia.Client's ShowSpecialOrderForm opens it on a new special order line (and keeps the line whatever the
         /// answer): a drawing file attached, then the answer; returns the line.
         /// </summary>
         private static clsLineItemMaster AttachDrawingThen(string file, string answer)

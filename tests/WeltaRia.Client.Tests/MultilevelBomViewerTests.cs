@@ -11,7 +11,7 @@ namespace WeltaRia.Client.Tests
         [Fact]
         public void TheConfiguratorsBomTreeShowsTheAssembliesInAnAssemblyUnderIt()
         {
-            // As 172's BOM view hands it a mulled unit's window bills: the unit's assembly with its RMA assembly in it.
+            // As WeltaRia.Client's BOM view hands it a mulled unit's window bills: the unit's assembly with its RMA assembly in it.
             var unit = new MultilevelBom("Unit");
             var rma = new MultilevelBom("RMA");
             rma.Parts.Add(new MultilevelBomPart("R-1", 1));
@@ -34,7 +34,7 @@ namespace WeltaRia.Client.Tests
         [Fact]
         public void EnterInTheBomEditorIsTypedIntoTheBomAndPressesNoOk()
         {
-            // 172's ModifyBom takes the editor's text as the unit's BOM once the dialog answers OK.
+            // WeltaRia.Client's ModifyBom takes the editor's text as the unit's BOM once the dialog answers OK.
             using (var form = new FormModifyBom(null, "<BOM>"))
             {
                 form.Show();

@@ -9,7 +9,7 @@ using Xunit;
 
 namespace WeltaRia.Client.Tests
 {
-    /// <summary>A window set standard loaded back by the configurator (172's UpdateWindowSetStandard).</summary>
+    /// <summary>A window set standard loaded back by the configurator (WeltaRia.Client's UpdateWindowSetStandard).</summary>
     public class WindowSetStandardTests
     {
         private static readonly ParadigmPlusAppConfig AppConfig = new ParadigmPlusAppConfig(string.Empty, System.IO.Path.GetTempPath());

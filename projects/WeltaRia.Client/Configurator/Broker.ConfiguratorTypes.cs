@@ -95,7 +95,7 @@ namespace ApplicationQuery.Broker
 
 namespace ApplicationQuery.Broker
 {
-    /// <summary>A query asked of any broker: a broker of this assembly answers it; another (016's) has no answer.</summary>
+    /// <summary>A query asked of any broker: a broker of this assembly answers it; another (ZALDETIA.CallOldParadigm's) has no answer.</summary>
     public static class QueryBrokerRequests
     {
         public static QueryFieldValue RequestData(this IQueryBroker broker, SingleValueQuery request, ContextQueryResultTree contextTree)

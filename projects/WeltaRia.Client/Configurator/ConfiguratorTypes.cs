@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-    /// <summary>Which configurator a window and door configurator is (172's WindowAndDoorConfiguratorType; the harness names Standard Single and Sunroom SunRoom).</summary>
+    /// <summary>Which configurator a window and door configurator is (WeltaRia.Client's WindowAndDoorConfiguratorType; the harness names Standard Single and Sunroom SunRoom).</summary>
     public enum WindowAndDoorConfiguratorTypes
     {
         Standard,

@@ -16,7 +16,7 @@ namespace ZALDETIA.DEC
         ChangeConfigType
     }
 
-    /// <summary>What 172 reads and sets on an editing dialog (the classic DEC form or the graphic one), which is
+    /// <summary>What WindowAndDoorConfigurator reads and sets on an editing dialog (the classic DEC form or the graphic one), which is
     /// also a Form.</summary>
     public partial interface IDecInterface
     {

@@ -8,7 +8,7 @@ using WeltaRia.Data;
 namespace WeltaRia
 {
     /// <summary>
-    /// A line given as units of name/value pairs (NewLineItemMasterFromNameValuePairs, 272's "my build"): a unit names
+    /// A line given as units of name/value pairs (NewLineItemMasterFromNameValuePairs, WeltaRia.PKTestHarness's "my build"): a unit names
     /// its window set by the pair WindowsetID, and its other pairs answer its questions.
     /// </summary>
     public class FENMEROLineData

@@ -1,4 +1,4 @@
-// Namespaces that 172's configurator pieces import and that no built project declares: no piece takes
+// Namespaces that WeltaRia.Client's configurator pieces import and that no built project declares: no piece takes
 // anything from them, so they stand empty, as the using lines need.
 namespace Configurator.Globalization.PP1 { }
 namespace DataAccess { }

@@ -3,7 +3,7 @@ using System.Xml.Serialization;
 
 namespace TormeVex.Serialization
 {
-    /// <summary>An object written as XML and read back (172 keeps the QA snapshots so).</summary>
+    /// <summary>An object written as XML and read back (WindowAndDoorConfigurator keeps the QA snapshots so).</summary>
     public static class SerializationExtensions
     {
         public static string SerializeObject<T>(this T value)

@@ -6,7 +6,7 @@ using WeltaRia.BusinessLogic;
 namespace WeltaRia
 {
     /// <summary>
-    /// The shorter forms in which 172's pieces call the configurator's own conversions and steps. Each
+    /// The shorter forms in which WeltaRia.Client's pieces call the configurator's own conversions and steps. Each
     /// hands on what the pieces' callers of the full form pass in its place.
     /// </summary>
     public partial class WindowAndDoorConfigurator

@@ -1,8 +1,8 @@
 namespace WeltaRia
 {
     /// <summary>
-    /// Members of IConfigurator/IConfiguratorNoDomain that CallConfigurator (016) calls and that none of 172's
-    /// pieces holds. The data access mode 016 hands on is the configurator's remote mode when it is Remote (016's
+    /// Members of IConfigurator/IConfiguratorNoDomain that CallConfigurator (ZALDETIA.CallOldParadigm) calls and that none of WeltaRia.Client's
+    /// pieces holds. The data access mode ZALDETIA.CallOldParadigm hands on is the configurator's remote mode when it is Remote (ZALDETIA.CallOldParadigm's
     /// mode for a user who runs configurators remotely, and its RemoteMode); nothing shows what the other
     /// settings do: they are kept, and the BOM item names of a kind (ConfiguratorBomItemTypes has no kinds yet)
     /// are none.

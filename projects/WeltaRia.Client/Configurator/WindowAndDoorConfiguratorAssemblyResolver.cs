@@ -7,7 +7,7 @@ using System.Reflection;
 namespace WeltaRia
 {
     /// <summary>
-    /// Created by CallConfigurator (016) in the configurator's own AppDomain before the configurator (its class name
+    /// Created by CallConfigurator (ZALDETIA.CallOldParadigm) in the configurator's own AppDomain before the configurator (its class name
     /// with "AssemblyResolver"): an assembly the domain's base (the version's working folder) lacks is loaded from the
     /// calling program's folder, else from the other configurators' working folders under it.
     /// </summary>

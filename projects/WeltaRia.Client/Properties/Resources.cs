@@ -1,6 +1,6 @@
 namespace WeltaRia.Properties
 {
-    /// <summary>292's toolbar images (Resources.resx), which Visual Studio's generator would write.</summary>
+    /// <summary>WeltaRia.Client's toolbar images (Resources.resx), which Visual Studio's generator would write.</summary>
     internal class Resources
     {
         private static global::System.Resources.ResourceManager s_oResourceManager;

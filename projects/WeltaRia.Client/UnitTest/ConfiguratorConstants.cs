@@ -2,7 +2,7 @@ using TormeVex;
 
 namespace WeltaRia
 {
-    /// <summary>The configurator's measurement constants (292's GetMeasurementTypes: inches when nothing sets the units).</summary>
+    /// <summary>The configurator's measurement constants (WeltaRia.Client's GetMeasurementTypes: inches when nothing sets the units).</summary>
     public static class ConfiguratorConstants
     {
         public static class RoutineConstants

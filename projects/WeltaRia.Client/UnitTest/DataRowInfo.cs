@@ -3,7 +3,7 @@ using TormeVex.PKConformanceRules;
 namespace WeltaRia
 {
     /// <summary>
-    /// One test case of a unit-test run (036, written from its calls): the configuration a
+    /// One test case of a unit-test run (RunUnitTestTemplate, written from its calls): the configuration a
     /// WindowSetData names, and, once RunUnitTestLogic has run it, its status and message.
     /// </summary>
     public class DataRowInfo

@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia
 {
     /// <summary>
-    /// Adds or edits a unit-test template (292's FormUnitTestTemplates): its name, what each run
+    /// Adds or edits a unit-test template (WeltaRia.Client's FormUnitTestTemplates): its name, what each run
     /// checks and reports, and where the automated report goes. OK writes the fields into the
     /// options; the caller saves them. The template's user and client are not edited here.
     /// </summary>

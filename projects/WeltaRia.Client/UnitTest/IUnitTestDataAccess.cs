@@ -7,7 +7,7 @@ using TormeVex.PKConformanceRules;
 namespace WeltaRia
 {
     /// <summary>
-    /// The unit-test tools' data access (292's FormQAMatrix and FormUnitTestTemplates): a brand's
+    /// The unit-test tools' data access (WeltaRia.Client's FormQAMatrix and FormUnitTestTemplates): a brand's
     /// window sets and the unit-test templates, over the local brand database
     /// (UnitTestLocalDataAccess) or the ParadigmPlus SQL Server database (UnitTestRemoteDataAccess).
     /// </summary>

@@ -1,4 +1,4 @@
-// Namespaces that 292's unit-test classes and forms import and that no built project declares
+// Namespaces that WeltaRia.Client's unit-test classes and forms import and that no built project declares
 // publicly: nothing is taken from them, so they stand empty, as the using lines need.
 namespace LibXL { }
 namespace PKParts.Core.UnitTests.PartsConfiguratorMode.Common { }

@@ -5,7 +5,7 @@ namespace WeltaRia
 {
     public delegate void RunUnitTestCaseStatusMessageHandler(object sender, RunUnitTestCaseStatusMessageEventArgs e);
 
-    /// <summary>A test case's status as RunUnitTestLogic reports it (036 writes it to the console).</summary>
+    /// <summary>A test case's status as RunUnitTestLogic reports it (RunUnitTestTemplate writes it to the console).</summary>
     public class RunUnitTestCaseStatusMessageEventArgs : EventArgs
     {
         public RunUnitTestCaseStatusMessageEventArgs(DataRowInfo row)

@@ -14,7 +14,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// Runs a unit-test template's configurations through the PK test version's configurator (written
-    /// from 036's calls): each window set is configured at its number wide with unit-test dimensions,
+    /// from RunUnitTestTemplate's calls): each window set is configured at its number wide with unit-test dimensions,
     /// each quick code from its code; the template's BOM and lead time checks follow. Each case's
     /// status is reported as it ends, and the report's parameters are the cases as XML.
     /// </summary>
@@ -95,7 +95,7 @@ namespace WeltaRia
             if (row.IsQuickCode)
             {
                 ConfiguratorLineItemMasterParams parameters = new ConfiguratorLineItemMasterParams();
-                // The new line the configurator fills, as 016 and 272 hand it one (172 builds its group on it).
+                // The new line the configurator fills, as ZALDETIA.CallOldParadigm and WeltaRia.PKTestHarness hand it one (WindowAndDoorConfigurator builds its group on it).
                 parameters.LineItemMaster = new clsLineItemMaster();
                 parameters.QuickCode = row.QuickCode;
                 string serialized = parameters.GetSerialization();

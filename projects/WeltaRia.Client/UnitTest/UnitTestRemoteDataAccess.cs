@@ -11,7 +11,7 @@ using TormeVex.PKConformanceRules;
 namespace WeltaRia
 {
     /// <summary>
-    /// The unit-test tools' data access over the ParadigmPlus SQL Server database (292's forms, 036):
+    /// The unit-test tools' data access over the ParadigmPlus SQL Server database (WeltaRia.Client's forms, RunUnitTestTemplate):
     /// the brand's window sets in tree order and the UnitTestTemplates table, whose row holds the
     /// columns FormUnitTestTemplates reads and the whole template, gzipped, in SerializedOptions.
     /// </summary>

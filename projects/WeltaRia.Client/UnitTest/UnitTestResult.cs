@@ -3,7 +3,7 @@ using System.Xml;
 namespace WeltaRia
 {
     /// <summary>
-    /// One result of a unit test run, as 292's UnitTestResultList holds them: it loads from its
+    /// One result of a unit test run, as WeltaRia.Client's UnitTestResultList holds them: it loads from its
     /// element and writes that element back (nothing shows its fields).
     /// </summary>
     public class UnitTestResult

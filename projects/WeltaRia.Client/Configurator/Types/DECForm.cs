@@ -13,7 +13,7 @@ namespace ZALDETIA.DEC
     /// <summary>
     /// The configurator's classic editing dialog (DEC): one row a visible question of each window of
     /// the group, whose answer is chosen from the question's visible answers (the window tracks the change as
-    /// the user's); OK, Accept New and Cancel end it with the result 172 reads. A read-only dialog
+    /// the user's); OK, Accept New and Cancel end it with the result WindowAndDoorConfigurator reads. A read-only dialog
     /// offers no choice.
     /// </summary>
     public class DECForm : Form, IDecInterface

@@ -1,12 +1,12 @@
 namespace WeltaRia.DECGraphic.DecGraphicResources
 {
-    /// <summary>The graphic DEC's texts: the configurator's and the DEC graphic steps' (023) display texts (DecGraphicResources.resx).</summary>
+    /// <summary>The graphic DEC's texts: the configurator's and the DEC graphic steps' (WeltaRia.DECGraphic.Steps) display texts (DecGraphicResources.resx).</summary>
     public class Strings
     {
         private static readonly System.Resources.ResourceManager ResourceManager =
             new System.Resources.ResourceManager("WeltaRia.DECGraphic.DecGraphicResources.Strings", typeof(Strings).Assembly);
 
-        /// <summary>The word put before a special order line's description ("Special " + description, as 240's sync and the session's resource give it).</summary>
+        /// <summary>The word put before a special order line's description ("Special " + description, as ZALDETIA.PartsConfigurator's sync and the session's resource give it).</summary>
         public const string SpecialDescription = "Special";
 
         public static string CustomAlignmentQuestion { get { return ResourceManager.GetString("CustomAlignmentQuestion"); } }
