@@ -56,7 +56,7 @@ namespace WeltaRia.Grille
             window.Grilleapp = grilleApp;
         }
 
-        /// <summary>Makes the grille pattern the window's current one, laid out over that window's glass (one list, as 218's ReorderGlass keeps them).</summary>
+        /// <summary>Makes the grille pattern the window's current one, laid out over that window's glass (one list, as WeltaRia.GrillePattern's ReorderGlass keeps them).</summary>
         public virtual void ApplyGrillePatternToWindow(AWindow window, AGrillePattern grillePattern)
         {
             window.Grillepattern = grillePattern;

@@ -38,7 +38,7 @@ namespace WeltaRia
             question.SetCurrentAnswerAndAnsweredBy(answer, question.AnsweredBy);
         }
 
-        /// <summary>The same, as the configurator answers a pattern's question (019, 172), recording who answered.</summary>
+        /// <summary>The same, as the configurator answers a pattern's question (WeltaRia.BusinessLogic, WindowAndDoorConfigurator), recording who answered.</summary>
         public override void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             question.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);

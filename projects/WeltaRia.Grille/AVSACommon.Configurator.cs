@@ -68,7 +68,7 @@ namespace WeltaRia
                     FrameDimensions[i].Value = TipToTipDimensions[i].Value;
         }
 
-        /// <summary>The client stock unit of the mulled unit's line (172 sets it by the line's number).</summary>
+        /// <summary>The client stock unit of the mulled unit's line (WindowAndDoorConfigurator sets it by the line's number).</summary>
         public int ClientStockUnitID { get; set; }
     }
 }

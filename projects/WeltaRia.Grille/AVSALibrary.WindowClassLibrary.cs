@@ -5,7 +5,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// The hooks a PK library overrides around the window classes' mulling and serialization
-    /// (part 112 calls them): the model itself changes and writes nothing more in them; a window's
+    /// (WeltaRia.WindowClassLibrary calls them): the model itself changes and writes nothing more in them; a window's
     /// PK serialization is the brand's window set set-up's (PK 205).
     /// </summary>
     public abstract partial class AVSALibrary

@@ -29,7 +29,7 @@ namespace WeltaRia
             get { return ParadigmPlusAppConfig; }
         }
 
-        /// <summary>The settings under 172's name for them.</summary>
+        /// <summary>The settings under WeltaRia.Client's name for them.</summary>
         public ParadigmPlusAppConfig SeldaVexAppConfig
         {
             get { return ParadigmPlusAppConfig; }

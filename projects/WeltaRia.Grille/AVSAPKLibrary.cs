@@ -12,7 +12,7 @@ namespace WeltaRia
         /// <summary>
         /// The value rounded to a multiple of tolerance (a tolerance of 0 or less rounds to a whole
         /// number): up or down when the direction says so, away from zero for Away and Away_From_Zero
-        /// (268's rounded cut lengths: "30.3 becomes 31"), else to the nearest, halves away from zero.
+        /// (WeltaRia.PKLibrary's rounded cut lengths: "30.3 becomes 31"), else to the nearest, halves away from zero.
         /// </summary>
         public static double Round(double Value, double Tolerance, RoundingDirections Direction)
         {

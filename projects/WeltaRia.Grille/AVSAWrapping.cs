@@ -14,7 +14,7 @@ namespace WeltaRia
         /// <summary>
         /// A copy of the wrapping for another data access, with question groups, window lists and
         /// drawing of its own: the data access hands out a copy of the PK cache's wrapping, which is
-        /// never changed itself (140).
+        /// never changed itself (WeltaRia.Data).
         /// </summary>
         public virtual AVSAWrapping Clone(WeltaRia.Data.IDataAccess dataAccess)
         {
@@ -36,7 +36,7 @@ namespace WeltaRia
 
         public int WrapID { get; set; }
 
-        /// <summary>The wrapping's width and height: its "Overall Frame Width" and "Overall Frame Height" questions, as 263's and 093's PK logic set them, 0 without one.</summary>
+        /// <summary>The wrapping's width and height: its "Overall Frame Width" and "Overall Frame Height" questions, as WeltaRia.PKLibrary.Derived's PK logic set them, 0 without one.</summary>
         public float GetWidth() => QuestionGroups?.FindQuestion("Overall Frame Width")?.CurrentFloatValue ?? 0;
         public float GetHeight() => QuestionGroups?.FindQuestion("Overall Frame Height")?.CurrentFloatValue ?? 0;
 

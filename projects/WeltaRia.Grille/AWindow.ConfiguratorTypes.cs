@@ -6,7 +6,7 @@ namespace WeltaRia
 {
     public abstract partial class AWindow
     {
-        /// <summary>The window's text on its own (172's two-argument form), written as a window set's serialization writes it.</summary>
+        /// <summary>The window's text on its own (WeltaRia.Client's two-argument form), written as a window set's serialization writes it.</summary>
         public string GetSerialization(bool ForStandard, bool ForHashCode)
         {
             StringBuilder xmlSB = new StringBuilder();

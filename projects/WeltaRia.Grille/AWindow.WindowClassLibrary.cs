@@ -6,7 +6,7 @@ namespace WeltaRia
 {
     public abstract partial class AWindow
     {
-        /// <summary>Writes the window into a window set's serialization (part 112's Window).</summary>
+        /// <summary>Writes the window into a window set's serialization (WeltaRia.WindowClassLibrary's Window).</summary>
         public virtual void GetSerialization(bool ForStandard, PKSerializationParams SerParams, XmlWriter myXmlTextWriter)
         {
         }

@@ -114,8 +114,8 @@ namespace WeltaRia
         /// <summary>
         /// A copy of the window for another data access, with answers, sizes, grilles, panes, sub-units,
         /// mulls and results of its own: the data access caches a copy of a window it read and hands out
-        /// copies of it (140), and the PK library makes a standard unit of a copy whose sizes it
-        /// replaces (027); deep is kept for the PK classes that copy more.
+        /// copies of it (WeltaRia.Data), and the PK library makes a standard unit of a copy whose sizes it
+        /// replaces (WeltaRia.PKLibrary); deep is kept for the PK classes that copy more.
         /// </summary>
         public virtual AWindow Clone(bool deep, WeltaRia.Data.IDataAccess dataAccess)
         {

@@ -5,7 +5,7 @@ namespace WeltaRia
 {
     public abstract partial class AWindowGroup
     {
-        /// <summary>The group's text (part 112's WindowGroup writes it).</summary>
+        /// <summary>The group's text (WeltaRia.WindowClassLibrary's WindowGroup writes it).</summary>
         public virtual string GetSerialization(bool LookAtWrapUnitSeparately, bool RecalculateGrouping, int PKVersion, PKSerializationParams SerParams)
         {
             return string.Empty;
@@ -48,7 +48,7 @@ namespace WeltaRia
                 return unit;
             }
 
-            // The sets leave the units made before (074, 258 and 263 detach the wrappings they attach for a while the same way).
+            // The sets leave the units made before (WeltaRia.VSAWindowGroup, WeltaRia.PKLibrary and WeltaRia.PKLibrary.Derived detach the wrappings they attach for a while the same way).
             foreach (AWindowset windowset in WindowSets)
             {
                 windowset.ParentCommon.RemoveAll(common => mullWindowGroups.Exists(unit => unit.CommonDLL == common));

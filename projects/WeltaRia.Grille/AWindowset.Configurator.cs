@@ -46,7 +46,7 @@ namespace WeltaRia
         /// the columns, its height less its horizontal mulls by the rows; between the brand's
         /// dimension logic's (PK 215) hooks, as its pieces log them ("BeforeWindowSetFillWindows -> ...").
         /// </summary>
-        /// <summary>172's form of FillWindowsWrap.</summary>
+        /// <summary>WeltaRia.Client's form of FillWindowsWrap.</summary>
         public void FillWindows()
         {
             FillWindowsWrap();

@@ -5,7 +5,7 @@ using WeltaRia.WebServicesCommon;
 
 namespace WeltaRia
 {
-    /// <summary>The window set's mulling and serialization members that part 112's Windowset overrides.</summary>
+    /// <summary>The window set's mulling and serialization members that WeltaRia.WindowClassLibrary's Windowset overrides.</summary>
     public partial class AWindowset
     {
         public virtual void SetVerticalMull(Guid MullID, float Value, MullTypes MullType, bool Mirror)

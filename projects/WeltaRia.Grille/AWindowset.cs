@@ -97,7 +97,7 @@ namespace WeltaRia
         /// <summary>
         /// A copy of the window set for another data access, with answers, units, mulls and commons of
         /// its own: the data access caches a copy of a set it read and hands out copies of it, so that
-        /// no set changes another (140).
+        /// no set changes another (WeltaRia.Data).
         /// </summary>
         public virtual AWindowset Clone(WeltaRia.Data.IDataAccess dataAccess)
         {

@@ -6,7 +6,7 @@ namespace WeltaRia
         {
         }
 
-        /// <summary>An answer of that backend and display name (147's GP25 builds its pane answers so).</summary>
+        /// <summary>An answer of that backend and display name (WeltaRia.GrillePattern's GP25 builds its pane answers so).</summary>
         public Answer(string Name)
         {
             BackendName = Name;

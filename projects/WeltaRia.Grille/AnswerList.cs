@@ -7,8 +7,8 @@ namespace WeltaRia
 
         /// <summary>
         /// The answer of that backend name in any case; Nothing when there is none: the pieces name
-        /// one answer in several cases (053's handle locations "... From Bottom Of Sash", which 261
-        /// and 053 compare as "... From Bottom of Sash").
+        /// one answer in several cases (WindowQuestionFiltering_Hardware_Accessories's handle locations "... From Bottom Of Sash", which
+        /// CSSharedFunctions and WindowQuestionFiltering_Hardware_Accessories compare as "... From Bottom of Sash").
         /// </summary>
         public Answer this[string BackendName]
         {

@@ -78,11 +78,11 @@ namespace WeltaRia
         WinSplit,
         Local,
         Hard,
-        // 216's GP1
+        // WeltaRia.GrillePattern.CS's GP1
         NoSelect,
-        // 115's GP3
+        // WeltaRia.GrillePattern.CS's GP3
         OnEdit,
-        // 182's GP2
+        // WeltaRia.GrillePattern.CS's GP2
         eCL_AlwaysLocked
     }
 }

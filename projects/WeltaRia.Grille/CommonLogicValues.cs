@@ -34,9 +34,9 @@ namespace WeltaRia
         Unlocked,
         Forced,
         CriteriaGroupLocked,
-        // 031's GP15
+        // WeltaRia.GrillePattern.CS's GP15
         SystemVisible,
-        // 182's GP2
+        // WeltaRia.GrillePattern.CS's GP2
         eCV_Visible
     }
 }

@@ -7,7 +7,7 @@ namespace WeltaRia.Data
     public class ConfigNameValue
     {
 
-        /// <summary>The settings of the user's configurator security XML: each ConfiguratorNameValues/ConfiguratorNameValue's Name and Value (the form 132, 032 and 239 keep).</summary>
+        /// <summary>The settings of the user's configurator security XML: each ConfiguratorNameValues/ConfiguratorNameValue's Name and Value (the form ZALDETIA.PKTesting, ZALDETIA.AdministrativeUI and WeltaRiaEditor.Screens keep).</summary>
         public ConfigNameValue(string configuratorSecurityXML)
         {
             if (string.IsNullOrWhiteSpace(configuratorSecurityXML))

@@ -86,7 +86,7 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// The names of the reserved dimensions as 027's drawing updates write them back and 260 names them: the words of
+        /// The names of the reserved dimensions as WeltaRia.PKLibrary's drawing updates write them back and WeltaRia.PKLibrary.NonCS names them: the words of
         /// the type ("Frame Short Side"), a head is its length ("Frame Head Length"), and tip to tip ones are "TipToTip Width".
         /// </summary>
         public static class ReservedDimensionNames

@@ -71,7 +71,7 @@ namespace WeltaRia.Data
         WinWidth,
         WOW,
         Main_With_Oversized,
-        // The editor's pricing variables' and dimensional lookups' dimensions (271's generator writes their names)
+        // The editor's pricing variables' and dimensional lookups' dimensions (WeltaRiaEditor.PKScriptGenerator's generator writes their names)
         OverallRoughOpening,
         WindowGroup,
         SubUnit,

@@ -70,10 +70,10 @@ namespace WeltaRia
         NotSupported,
         OUTSIDE_FACING,
         INSIDE_FACING,
-        // 115's GP3
+        // WeltaRia.GrillePattern.CS's GP3
         Inside,
         Outside,
-        // 182's GP2
+        // WeltaRia.GrillePattern.CS's GP2
         Facing_Left,
         Facing_Right,
         HasRightAndLeftFacing,

@@ -116,7 +116,7 @@ namespace WeltaRia
         Straight,
         SashOpeningLine,
         Precedence_Bar,
-        // 182's GP2
+        // WeltaRia.GrillePattern.CS's GP2
         AngledLine,
         HorizontalLine,
         Spoke,

@@ -16,7 +16,7 @@ namespace WeltaRia
 
         public int GroupOrder { get; set; }
 
-        /// <summary>A copy of the group with copies of its questions (140 hands each window a copy of the group it cached).</summary>
+        /// <summary>A copy of the group with copies of its questions (WeltaRia.Data hands each window a copy of the group it cached).</summary>
         public object Clone()
         {
             GrilleQuestionGroup copy = (GrilleQuestionGroup)MemberwiseClone();
@@ -25,7 +25,7 @@ namespace WeltaRia
             return copy;
         }
 
-        /// <summary>The group's two questions, made with it: 140 fills them on a new group.</summary>
+        /// <summary>The group's two questions, made with it: WeltaRia.Data fills them on a new group.</summary>
         public GrilleQuestion GrilleTypeQuestion { get; set; } = new GrilleQuestion();
 
         public GrilleQuestion GrillePatternQuestion { get; set; } = new GrilleQuestion();

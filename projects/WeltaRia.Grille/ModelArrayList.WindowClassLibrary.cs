@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>
-    /// A list of T that is an ArrayList, as part 112's window group reads a wrapping's window sets
+    /// A list of T that is an ArrayList, as WeltaRia.WindowClassLibrary's window group reads a wrapping's window sets
     /// and a common's additional lines ((ArrayList)mg.WrappingDLL.WindowSets), like WindowList.
     /// </summary>
     public class ModelArrayList<T> : ArrayList, IEnumerable<T>

@@ -2,7 +2,7 @@ using WeltaRia.BusinessLogic;
 
 namespace WeltaRia
 {
-    // The PK library hooks 023's DEC graphic steps run when a single window of a unit is copied and mulled in.
+    // The PK library hooks WeltaRia.DECGraphic.Steps's DEC graphic steps run when a single window of a unit is copied and mulled in.
 
     /// <summary>A window copied into mulling sites of the group: what the PK library is handed to set the copy up.</summary>
     public class MullCopyWindowParameters

@@ -9,7 +9,7 @@ namespace WeltaRia.Data
         None,
         eGuidedProductSelection,
         CommonAttributes,
-        // 122's global preferences generator makes a preference group for each nomenclature of this role
+        // WeltaRiaEditor's global preferences generator makes a preference group for each nomenclature of this role
         RulesEngine,
     }
 }

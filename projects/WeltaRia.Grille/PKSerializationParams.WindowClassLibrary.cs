@@ -5,7 +5,7 @@ namespace WeltaRia.WebServicesCommon
 {
     /// <summary>
     /// What a serialization of the model is for (saving, comparison hashing, stock-unit hashing),
-    /// as part 112's GetSerialization methods read it.
+    /// as WeltaRia.WindowClassLibrary's GetSerialization methods read it.
     /// </summary>
     public class PKSerializationParams
     {
@@ -53,8 +53,8 @@ namespace WeltaRia.WebServicesCommon
     }
 
     /// <summary>
-    /// How stock units are matched by hash: by the full configuration (what a save writes: 172's configurator saves
-    /// with the default, and 087 reads its windowgroupings), not at all, or by the shop's key.
+    /// How stock units are matched by hash: by the full configuration (what a save writes: WeltaRia.Client's configurator saves
+    /// with the default, and WeltaRia.LineItemOptions reads its windowgroupings), not at all, or by the shop's key.
     /// </summary>
     public enum ZensaVik
     {

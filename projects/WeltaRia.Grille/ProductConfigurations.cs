@@ -110,6 +110,6 @@ namespace WeltaRia
         Det,
         DetDet,
         NotApplicable,
-        None = Standard  // 021's and 140's checks of an unset configuration read None as 0
+        None = Standard  // WeltaRia.Data's checks of an unset configuration read None as 0
     }
 }

@@ -3,7 +3,7 @@ namespace WeltaRia
     /// <summary>The product type of a unit (the product database's numbering).</summary>
     public enum ProductTypes
     {
-        None = 0,  // 021's and 140's checks of an unset product type read None as 0; declared first, so that Mono prints NotSpecified
+        None = 0,  // WeltaRia.Data's checks of an unset product type read None as 0; declared first, so that Mono prints NotSpecified
         NotSpecified = 0,
         DirectSet,
         SashSet,

@@ -6,7 +6,7 @@ namespace WeltaRia
         {
         }
 
-        /// <summary>A question named and typed by its caller (147's GP25 builds its pane questions so, 267 its pricing-only ones):
+        /// <summary>A question named and typed by its caller (WeltaRia.GrillePattern's GP25 builds its pane questions so, WeltaRia.PKLibrary its pricing-only ones):
         /// a pattern's questions redraw and preview the drawing, a pricing-only one does neither.</summary>
         public Question(string Name, QuestionTypes QuestionType, bool Visible, bool CausesRedraw, bool AllowDrawingPreview)
         {

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>
-    /// What a question and a dimension have in common for the PK library's rating rules (262): the
+    /// What a question and a dimension have in common for the PK library's rating rules (WeltaRia.PKLibrary.Derived): the
     /// kind of question, its answers and its current answer.
     /// </summary>
     public interface ICommonQAndA

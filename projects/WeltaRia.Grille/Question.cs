@@ -40,7 +40,7 @@ namespace WeltaRia
             }
         }
 
-        /// <summary>The backend name of the current answer; null when there is none (261's and 263's callers test it for Nothing).</summary>
+        /// <summary>The backend name of the current answer; null when there is none (WeltaRia.PKLibrary's and WeltaRia.PKLibrary.Derived's callers test it for Nothing).</summary>
         public string CurrentAnswerBackendName
         {
             get { return CurrentAnswer == null ? null : CurrentAnswer.BackendName; }

@@ -12,7 +12,7 @@ namespace WeltaRia
     {
         /// <summary>
         /// The group with this back-end name in any case, or null, as the question list finds a
-        /// question: the pieces name one group in several cases (261's "Internal use", elsewhere "Internal Use").
+        /// question: the pieces name one group in several cases (WeltaRia.PKLibrary's "Internal use", elsewhere "Internal Use").
         /// </summary>
         public QuestionGroup this[string BackendName]
         {

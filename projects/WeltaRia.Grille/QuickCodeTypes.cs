@@ -13,7 +13,7 @@ namespace WeltaRia
         FullyConfigured1,
         MyPreset,
         // WeltaRia.Data's local quick codes (by their tables: a fully configured window, a window set standard, a
-        // standard of the second kind, a window set at a number wide) under the names that 172's configurator and
+        // standard of the second kind, a window set at a number wide) under the names that WeltaRia.Client's configurator and
         // the local GetQuickCodeXML read them by.
         FullyConfigured = Assembly,
         SerializedWindow = Assembly,

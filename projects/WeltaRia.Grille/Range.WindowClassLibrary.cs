@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-    /// <summary>The range a window set may be stacked over (part 112's Windowset.StackRange).</summary>
+    /// <summary>The range a window set may be stacked over (WeltaRia.WindowClassLibrary's Windowset.StackRange).</summary>
     public class Range
     {
     }

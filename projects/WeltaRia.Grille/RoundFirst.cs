@@ -59,13 +59,13 @@ namespace WeltaRia.Data
         W,
         Width_Wins,
         Yes,
-        // The orders the editor's pricing script generator writes (271's GetRoundFirstParams).
+        // The orders the editor's pricing script generator writes (WeltaRiaEditor.PKScriptGenerator's GetRoundFirstParams).
         WidthRoundAll,
         HeightRoundAll,
         InterpolateAll,
         /// <summary>The default of the local float lookups: width first, as the string and server lookups' default.</summary>
         FIT = Width,
-        /// <summary>140's float and string lookups' name of the width-first default (LookupDimAttr, LookupPricingDim).</summary>
+        /// <summary>WeltaRia.Data's float and string lookups' name of the width-first default (LookupDimAttr, LookupPricingDim).</summary>
         WIDTH = Width
     }
 }

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>Which way a PK library rounds a price or length (see AVSAPKLibrary.Round); as a number,
-    /// 0 is the nearest, 1 down and 2 up, as 253's rounding samples pair them.</summary>
+    /// 0 is the nearest, 1 down and 2 up, as WeltaRia.PKLibrary's rounding samples pair them.</summary>
     public enum RoundingDirections
     {
         Nearest,

@@ -4,7 +4,7 @@ namespace WeltaRia
     /// The kind of a segment of an outline: Line (the default) or Radius first, as the editor numbers
     /// them, then the other kinds. The PK libraries name a line and a radius also by other names
     /// (LineSeg, eLine, stLine..., RadSeg, eRadius, stRadius...): those are the same two kinds. Line and
-    /// Radius stand where Mono's ToString finds them (265's limitations compare a segment's kind with "Line").
+    /// Radius stand where Mono's ToString finds them (WeltaRia.PKLibrary's limitations compare a segment's kind with "Line").
     /// </summary>
     public enum SegmentTypes
     {

@@ -2,7 +2,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// Where a unit stands in its window set. The first eight are the editor's copy of this enum
-    /// (273's GeneratedAssemblyEnums, in its order); the others are the locations the PK libraries name.
+    /// (WeltaRiaEditor's GeneratedAssemblyEnums, in its order); the others are the locations the PK libraries name.
     /// </summary>
     public enum StandardWindowLocations
     {

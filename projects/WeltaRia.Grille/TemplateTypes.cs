@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-    /// <summary>What a template (series family) entry matches a window set by: the Type of a Templates row, as the editor (273) numbers it.</summary>
+    /// <summary>What a template (series family) entry matches a window set by: the Type of a Templates row, as the editor (WeltaRiaEditor) numbers it.</summary>
     public enum TemplateTypes
     {
         NotSpecified,
@@ -12,7 +12,7 @@ namespace WeltaRia
         SubUnitType,
         SeriesFamily,
         Product = 14,
-        // 140's names of the types 021 names Series, ProductType, ShapeType, Configuration, BaseProductType, SubUnitType
+        // WeltaRia.Data's names of the types WeltaRia.Data's TemplateTypes name Series, ProductType, ShapeType, Configuration, BaseProductType, SubUnitType
         WindowSeries = Series,
         ProductTypes = ProductType,
         ShapeIDs = Shape,

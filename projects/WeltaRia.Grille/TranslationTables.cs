@@ -148,7 +148,7 @@ namespace WeltaRia
         StandardPKLibraryMessages,
         UserSpecifiedLabels,
         DisplayMessages,
-        // the editor's own copy (273) joined here; its callers and 239's translations screen name these
+        // the editor's own copy (WeltaRiaEditor) joined here; its callers and WeltaRiaEditor.Screens's translations screen name these
         MullValues,
         Tree,
         WindowDimensionAnswers,
@@ -185,7 +185,7 @@ namespace WeltaRia
         MaterialDispName,
         DropObject,
         ConfiguratorSetting,
-        // 122's global preferences generator (GenerateGlobalPreferences) names these for the preference XML's headers, questions and answers
+        // WeltaRiaEditor's global preferences generator (GenerateGlobalPreferences) names these for the preference XML's headers, questions and answers
         GlobUIWindowGroups,
         GlobUIWrappingQuestionGroups,
         GlobUIWrappingQuestions,

@@ -4,7 +4,7 @@ using TormeVex;
 namespace WeltaRia
 {
     /// <summary>
-    /// The warranties the configurator takes: 016 hands it the server's TormeVex.WarrantyList, 172 keeps this
+    /// The warranties the configurator takes: ZALDETIA.CallOldParadigm hands it the server's TormeVex.WarrantyList, WindowAndDoorConfigurator keeps this
     /// copy of the class and reads and writes it serialized.
     /// </summary>
     public partial class WarrantyList : List<Warranty>

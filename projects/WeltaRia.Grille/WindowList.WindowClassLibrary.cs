@@ -3,7 +3,7 @@ namespace WeltaRia
     public partial class WindowList
     {
         /// <summary>
-        /// The flanker call-size values, as part 112's window set reaches them through its windows
+        /// The flanker call-size values, as WeltaRia.WindowClassLibrary's window set reaches them through its windows
         /// (Windows.FlankerCallSizeAvailability.CanCallSize).
         /// </summary>
         public FlankerCallSizeAvailabilityValues FlankerCallSizeAvailability { get; } = new FlankerCallSizeAvailabilityValues();

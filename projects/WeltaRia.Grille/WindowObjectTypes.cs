@@ -9,7 +9,7 @@ namespace WeltaRia
         ParadigmDefaults,
         Catalog,
         Wrap,
-        // 033's session start names a window set so; the value is never shown or stored by name.
+        // WeltaRia.BusinessLogic's session start names a window set so; the value is never shown or stored by name.
         WindowSet = Windowset
     }
 }

@@ -6,7 +6,7 @@ namespace WeltaRia
         // The aliases first (the product database's name Rectangle, then the daylight opening's): Mono prints an aliased value
         // by its place among the members, and so prints Rectangle.
         Rectangle = Rectangular,
-        DORectangleProfile = Rectangular,  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
+        DORectangleProfile = Rectangular,  // the rectangle's daylight opening, as WeltaRia.GrillePattern's gothic drawing names the shape its filtering takes as Rectangle
         NotSet = 0,
         None,
         AeroVue,
@@ -1516,9 +1516,9 @@ namespace WeltaRia
         SunburstExactRightTriangle,
         SunburstExactRightTriangle2,
         RectangleSunburstOnSill,
-        // 216's GP1
+        // WeltaRia.GrillePattern.CS's GP1
         ThreeLitesSixSections,
-        // 031's GP15
+        // WeltaRia.GrillePattern.CS's GP15
         SwtHrt,
         HalfEll,
         HalfCircl,
@@ -1535,7 +1535,7 @@ namespace WeltaRia
         Angled60Arch,
         FulFlorette,
         FloretteArch,
-        // 115's GP3
+        // WeltaRia.GrillePattern.CS's GP3
         Follow_Points,
         Follow_Points_with_Arch,
         Clipped_Corners,
@@ -1545,7 +1545,7 @@ namespace WeltaRia
         RectangleRadiusBoxed,
         Four_Point_Variable_Radius_Head,
         IOctagon_Tee_Shape,
-        // 182's GP2
+        // WeltaRia.GrillePattern.CS's GP2
         Arch_Frank_Design,
         Arch_Frank_Design_w_sidelights,
         Arch_Gothic_Head_Direct_Set,
@@ -1584,7 +1584,7 @@ namespace WeltaRia
         gtRoundTop,
         gtTriangleBottom,
         gtTriangleTop,
-        // 235's GP12
+        // WeltaRia.GrillePattern.CS's GP12
         WTNone,
         WTTrapezoidCircle,
     }

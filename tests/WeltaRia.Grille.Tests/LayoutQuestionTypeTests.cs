@@ -11,7 +11,7 @@ using Xunit;
 
 namespace WeltaRia.Grille.Tests
 {
-    /// <summary>A layout question's type as a brand's local database stores it, read by the data access (140).</summary>
+    /// <summary>A layout question's type as a brand's local database stores it, read by the data access (WeltaRia.Data).</summary>
     public class LayoutQuestionTypeTests : IDisposable
     {
         private readonly string _dir = Path.Combine(Path.GetTempPath(), "LayoutQuestionTypes" + Guid.NewGuid().ToString("N"));
@@ -83,7 +83,7 @@ namespace WeltaRia.Grille.Tests
             public object GetObject(string Type, int BrandID) { return null; }
         }
 
-        /// <summary>The session's quick code (033's PerformQuickCode) answers the stored number wide question as wide as the code says.</summary>
+        /// <summary>The session's quick code (WeltaRia.BusinessLogic's PerformQuickCode) answers the stored number wide question as wide as the code says.</summary>
         [Fact]
         public void AQuickCodeSetsTheNumberWideTheBrandDatabaseStores()
         {

@@ -3,7 +3,7 @@ using Xunit;
 
 namespace WeltaRia.Grille.Tests
 {
-    /// <summary>The wrapping the data access hands out for a unit: a copy of the PK cache's (140's GetMullWindowGroup).</summary>
+    /// <summary>The wrapping the data access hands out for a unit: a copy of the PK cache's (WeltaRia.Data's GetMullWindowGroup).</summary>
     public class WrappingCloneTests
     {
         private class Wrapping : AVSAWrapping { }
