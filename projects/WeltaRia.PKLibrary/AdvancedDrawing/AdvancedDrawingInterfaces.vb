@@ -1,5 +1,5 @@
 ' The advanced drawing engine's interfaces, which no part holds: each is written from the members
-' its implementing classes (027, 269) declare with Implements.
+' its implementing classes (in WeltaRia.PKLibrary) declare with Implements.
 Imports System.Drawing.Drawing2D
 Imports ZALDETIA.Controls.RenderControl.Primes
 

@@ -1,4 +1,4 @@
-' Members of 268's BillOfMaterials (PK library 240) that its pieces call and no part holds, written from their callers.
+' Members of WeltaRia.PKLibrary's BillOfMaterials (PK library 240) that its pieces call and no part holds, written from their callers.
 
 Partial Public Class BillOfMaterials
 

@@ -1,4 +1,4 @@
-' Members of 256's BillOfMaterials_Frame_Sash that its pieces call and no part holds, or call in a form no piece holds,
+' Members of WeltaRia.PKLibrary's BillOfMaterials_Frame_Sash that its pieces call and no part holds, or call in a form no piece holds,
 ' written from their callers. Where no part gives a rule, the body is the plainest one (the README names each).
 
 Partial Public Class BillOfMaterials_Frame_Sash
