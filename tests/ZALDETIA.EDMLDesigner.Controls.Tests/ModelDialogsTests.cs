@@ -118,7 +118,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             value.Focus();
             value.Text = "Depth";
 
-            // As the message loop hands the key on: the form's dialog keys first, then, if they leave it, 026's KeyDown.
+            // As the message loop hands the key on: the form's dialog keys first, then, if they leave it, ZALDETIA.EDMLDesigner.Controls's KeyDown.
             Message enter = Message.Create(value.Handle, 0x100, (System.IntPtr)Keys.Enter, System.IntPtr.Zero);
             if (!value.PreProcessMessage(ref enter))
                 Raise(value, "OnKeyDown", new KeyEventArgs(Keys.Enter));
@@ -134,7 +134,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
             try
             {
-                // A decimal-comma machine: the boxes take the machine's decimal comma, as 026's own number boxes do.
+                // A decimal-comma machine: the boxes take the machine's decimal comma, as ZALDETIA.EDMLDesigner.Controls's own number boxes do.
                 System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
                 AddConnectionPointForm form = new AddConnectionPointForm { NewConnectionPointType = AddConnectionPointControl.NewConnectionPointTypes.AnchorConnectionPoint };
                 form.Show();
@@ -144,7 +144,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
                 entry[1].Text = "1,5";
                 entry[2].Text = "36,25";
 
-                // 025's StaticValue writes the point into the PK's code.
+                // ZALDETIA.EDMLCore's StaticValue writes the point into the PK's code.
                 AnchorConnectionPoint point = Assert.IsType<AnchorConnectionPoint>(form.NewConnectionPoint);
                 Assert.Equal(1.5f, ((System.CodeDom.CodePrimitiveExpression)point.Point.X.GenerateExpression()).Value);
                 Assert.Equal(36.25f, ((System.CodeDom.CodePrimitiveExpression)point.Point.Y.GenerateExpression()).Value);

@@ -115,7 +115,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
 
         public AdvancedGraphicalEditPropertyDetailsForm() : base("Edit Details", true)
         {
-            // Enter applies the field it is typed in (026's EntryFieldControl), so it presses no OK here.
+            // Enter applies the field it is typed in (ZALDETIA.EDMLDesigner.Controls's EntryFieldControl), so it presses no OK here.
             AcceptButton = null;
             AddContent(oMoleculeControl);
             oMoleculeControl.ElementTypeChanged += oMoleculeControl_ElementTypeChanged;

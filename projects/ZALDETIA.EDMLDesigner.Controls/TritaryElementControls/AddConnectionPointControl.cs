@@ -70,7 +70,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             set { oNewConnectionPointType = value; UpdateNewConnectionPoint(); }
         }
 
-        /// <summary>The point as entered (its values in the machine's culture, as 025's StaticValue reads them); null until its ID and both coordinates are given.</summary>
+        /// <summary>The point as entered (its values in the machine's culture, as ZALDETIA.EDMLCore's StaticValue reads them); null until its ID and both coordinates are given.</summary>
         public AConnectionPoint NewConnectionPoint { get; private set; }
 
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
