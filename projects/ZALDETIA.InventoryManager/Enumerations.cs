@@ -1,4 +1,4 @@
-// Written from its caller (226's MasterControlInventory, the committed inventory reports); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, the committed inventory reports); in no part.
 namespace ZALDETIA.InventoryManager
 {
     public static class Enumerations

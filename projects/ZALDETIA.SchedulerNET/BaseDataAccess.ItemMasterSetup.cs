@@ -1,4 +1,4 @@
-// Written from their callers (229's SetupItemMaster and its reorder summary; 226's inventory screen, MasterControlInventory, and the dialogs it opens); in no part.
+// Written from their callers (ZALDETIA.SchedulerNET's SetupItemMaster and its reorder summary; ZALDETIA.InventoryManager's inventory screen, MasterControlInventory, and the dialogs it opens); in no part.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -104,7 +104,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>
-        /// The item master set-up's save: the item's fields by the stored procedure SaveItemMaster (the parameters 228's older
+        /// The item master set-up's save: the item's fields by the stored procedure SaveItemMaster (the parameters ZALDETIA.SchedulerNET's older
         /// layer passes it), the ID it returns taken by a new item and its locations, then each location (SaveItemLocation).
         /// </summary>
         public virtual void SaveInventoryItem(InventoryItem Original, InventoryItem Modified)

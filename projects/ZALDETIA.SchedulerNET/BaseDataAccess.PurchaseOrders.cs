@@ -11,7 +11,7 @@ using ZALDETIA.View;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (285's purchase order report, discount and landed cost controls, PurchasingClassLibrary
+    /// Written from its callers (ZALDETIA.SchedulerNET's purchase order report, discount and landed cost controls, PurchasingClassLibrary
     /// and PurchasingReportingLogicRevised); in no part. The revised purchase order's calls. A call handed a connection
     /// runs on it; handed none, on its own.
     /// </summary>
@@ -405,7 +405,7 @@ namespace ZALDETIA.SchedulerNET
             return table.Rows.Count == 0 || table.Rows[0][0] == DBNull.Value ? null : new System.IO.MemoryStream((byte[])table.Rows[0][0]);
         }
 
-        /// <summary>A unit's drawing as DXF text (285's Decralite export): the unit drawing handed in (UnitDrawing, else
+        /// <summary>A unit's drawing as DXF text (ZALDETIA.SchedulerNET's Decralite export): the unit drawing handed in (UnitDrawing, else
         /// UnitDrawingComp), else the line item's saved primes from PullFrom. With UseImageLayerRules, only the layers the rules
         /// name (comma, semicolon or line separated) are drawn. Empty when the unit has no drawing.</summary>
         public virtual string CreateWorkOrderImageToDFX(object UnitDrawing, object UnitDrawingComp, string LayerImageRules, bool UseImageLayerRules,
@@ -434,7 +434,7 @@ namespace ZALDETIA.SchedulerNET
             return Convert.ToDateTime(Query("GetServerDate").Rows[0][0]);
         }
 
-        /// <summary>One new stock line per inventory item picked (117's part search), in its purchase unit; the quantity is the
+        /// <summary>One new stock line per inventory item picked (ZALDETIA.SchedulerNET's part search), in its purchase unit; the quantity is the
         /// item's shortfall below its reorder point, at least its minimum reorder quantity, unless AllowZeroQuantity.</summary>
         public virtual List<TormeVex.Purchasing.PurchasedPartsGroup> CreatePurchasedPartsGroupsFromInventoryItem(List<InventoryItem> Items, bool AllowZeroQuantity, string BranchName)
         {

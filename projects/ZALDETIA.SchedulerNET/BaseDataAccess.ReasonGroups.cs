@@ -6,7 +6,7 @@ using System.Linq;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of 082's rework code and back-order reason editors
+    /// <summary>The scheduler data access's calls of ZALDETIA.SchedulerNET's rework code and back-order reason editors
     /// (ReworkCodeSelectEditControl, BackOrderReasonSelectEditControl): the codes or reasons, their
     /// groups (a tree by ParentGroupID), and which codes or reasons each group holds.</summary>
     public partial class BaseDataAccess

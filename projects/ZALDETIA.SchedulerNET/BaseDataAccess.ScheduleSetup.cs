@@ -10,7 +10,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers, 082's schedule set-up (AddSchedule and the controls it hosts); in no part.</summary>
+    /// <summary>Written from its callers, ZALDETIA.SchedulerNET's schedule set-up (AddSchedule and the controls it hosts); in no part.</summary>
     public partial class BaseDataAccess
     {
         /// <summary>Every stored view.</summary>
@@ -19,13 +19,13 @@ namespace ZALDETIA.SchedulerNET
             return ViewsOf(Query("GetAllViews"));
         }
 
-        /// <summary>Every stored view, as 082's machines tab asks for them (a view is always read from its definition).</summary>
+        /// <summary>Every stored view, as ZALDETIA.SchedulerNET's machines tab asks for them (a view is always read from its definition).</summary>
         public virtual List<IView> GetAllViews(bool WithDefinition)
         {
             return GetAllViews();
         }
 
-        /// <summary>The master schedule's reports of the types (every type when none is given); 082's set-up hands no user.</summary>
+        /// <summary>The master schedule's reports of the types (every type when none is given); ZALDETIA.SchedulerNET's set-up hands no user.</summary>
         public virtual ArrayList GetScheduleReportsForMasterSchedule(int ScheduleID, List<SchedulerActiveReportTypes> Types, clsUser User)
         {
             return GetScheduleReportsForMasterSchedule(ScheduleID, Types);

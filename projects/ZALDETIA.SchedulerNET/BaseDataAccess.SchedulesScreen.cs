@@ -1,4 +1,4 @@
-// Written from its caller, 012's schedules screen (MainSchedulesControl); in no part: its data access calls, each the stored
+// Written from its caller, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen (MainSchedulesControl); in no part: its data access calls, each the stored
 // procedure of its name, and the view cache it marks.
 using System;
 using System.Collections;
@@ -11,7 +11,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The module whose cached views a refresh marks (012's schedules screen and PendingControl).</summary>
+    /// <summary>The module whose cached views a refresh marks (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen and PendingControl).</summary>
     public enum CacheViewSource
     {
         Scheduler = 0,
@@ -27,7 +27,7 @@ namespace ZALDETIA.SchedulerNET
         public bool RefreshFromServer { get; set; }
     }
 
-    /// <summary>Written from its callers, 012's schedules screen (MainSchedulesControl); in no part. Each call is the
+    /// <summary>Written from its callers, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen (MainSchedulesControl); in no part. Each call is the
     /// stored procedure of its name.</summary>
     public partial class BaseDataAccess
     {
@@ -45,7 +45,7 @@ namespace ZALDETIA.SchedulerNET
             return views;
         }
 
-        /// <summary>Drops from the cached copy of a view the rows whose value in Column is one of IDs (012's pending release: the released rows).</summary>
+        /// <summary>Drops from the cached copy of a view the rows whose value in Column is one of IDs (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's pending release: the released rows).</summary>
         public virtual void DeleteRowFromLocalCacheDB(int ViewID, string Column, List<string> IDs, CacheViewSource Source)
         {
             CachedView cached;
@@ -56,7 +56,7 @@ namespace ZALDETIA.SchedulerNET
                 cached.View.ViewItems.RemoveAll(item => IDs.Contains(item.Fields[index].Value));
         }
 
-        /// <summary>012's schedules screen: the date written with the notes and the reason chosen for the change.</summary>
+        /// <summary>ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen: the date written with the notes and the reason chosen for the change.</summary>
         public virtual void UpdateDateValueFromData(List<IViewTag> Items, ViewTypes ViewType, object Value, FilterTypeDateSchedule DateType, string CommunicationNotes, int ReasonCodeID)
         {
             Execute("UpdateDateValueFromData", "@IDs", string.Join(",", Items.Select(t => t.ID)), "@ViewType", (int)ViewType, "@Value", Value, "@DateType", (int)DateType,

@@ -2,7 +2,7 @@ using System.Data;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Where a shipment's photo is kept (013's photo and signed document viewer): a file
+    /// <summary>Where a shipment's photo is kept (ZALDETIA.SchedulerNET.ShippingRevised's photo and signed document viewer): a file
     /// path on this network, else a blob name in the configured storage container.</summary>
     public enum ShipmentAttachmentAzureStorageEnum
     {
@@ -10,7 +10,7 @@ namespace ZALDETIA.SchedulerNET
         Azure = 1,
     }
 
-    /// <summary>The scheduler data access's calls of 013's photo and signed document viewer.</summary>
+    /// <summary>The scheduler data access's calls of ZALDETIA.SchedulerNET.ShippingRevised's photo and signed document viewer.</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The shipment's photos: "File Path", "StorageType" and the columns shown.</summary>

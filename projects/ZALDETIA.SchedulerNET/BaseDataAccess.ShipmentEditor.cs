@@ -9,7 +9,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the shipment editor (013's AddEditShipmentControl, ShipmentDetails,
+    /// <summary>The scheduler data access's calls of the shipment editor (ZALDETIA.SchedulerNET.ShippingRevised's AddEditShipmentControl, ShipmentDetails,
     /// MoveWorkOrders and SplitWorkOrderIntoAssemblies). A call handed a connection runs on it; handed none, on its own.</summary>
     public partial class BaseDataAccess
     {

@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the load-to-shipment scan (283's FormLoadWorkOrderToShipment).
+    /// <summary>The scheduler data access's calls of the load-to-shipment scan (ZALDETIA.SchedulerNET's FormLoadWorkOrderToShipment).
     /// The calls handed a connection run on it, so that one scan's updates share it.</summary>
     public partial class BaseDataAccess
     {

@@ -9,14 +9,14 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>A work order or line item the packing slip is filtered by (013's Paperwork): a split order by its work order ID, another by its line item ID.</summary>
+    /// <summary>A work order or line item the packing slip is filtered by (ZALDETIA.SchedulerNET.ShippingRevised's Paperwork): a split order by its work order ID, another by its line item ID.</summary>
     public class OrderFilter
     {
         public bool SplitFlag { get; set; }
         public string ItemID { get; set; }
     }
 
-    /// <summary>The scheduler data access's calls of the shipping report selection and its packing slip (013's ShippingReportSelection and Paperwork).</summary>
+    /// <summary>The scheduler data access's calls of the shipping report selection and its packing slip (ZALDETIA.SchedulerNET.ShippingRevised's ShippingReportSelection and Paperwork).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>How a caller's connection is opened; both kinds open a new connection to the scheduler database, which the caller disposes.</summary>

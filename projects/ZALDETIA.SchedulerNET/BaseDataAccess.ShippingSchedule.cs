@@ -9,7 +9,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The calls of 287's shipping schedule (the work order manager): its views, saved search filters and date values.</summary>
+    /// <summary>The calls of ZALDETIA.SchedulerNET's shipping schedule (the work order manager): its views, saved search filters and date values.</summary>
     public partial class BaseDataAccess
     {
         public virtual IView GetViewByName(string ViewName)

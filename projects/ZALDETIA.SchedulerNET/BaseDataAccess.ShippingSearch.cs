@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the shipping search and work order shipping summary (209).</summary>
+    /// <summary>The scheduler data access's calls of the shipping search and work order shipping summary (ZALDETIA.SchedulerNET.Shipping).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The clients of the orders, with their ship state (columns ID, Name, ShipState).</summary>

@@ -4,7 +4,7 @@ namespace ZALDETIA.SchedulerNET
 {
     public partial class BaseDataAccess
     {
-        /// <summary>Sets up the data access on the configuration's connection strings for the user (291's history save).</summary>
+        /// <summary>Sets up the data access on the configuration's connection strings for the user (TrackPointMaintenance's history save).</summary>
         public void Initialize(SchedulerConfiguration SchedulerConfig, clsUser User)
         {
             Initialize(string.Empty, string.Empty, string.Empty, System.Guid.Empty, SchedulerConfig, User, string.Empty);

@@ -6,8 +6,8 @@ using ZALDETIA.InventoryManager;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's inventory transfer calls (229's InventoryTransfer) and those of the
-    /// unload container scan (283's FormScanUnloadContainer).</summary>
+    /// <summary>The scheduler data access's inventory transfer calls (ZALDETIA.SchedulerNET's InventoryTransfer) and those of the
+    /// unload container scan (ZALDETIA.SchedulerNET's FormScanUnloadContainer).</summary>
     public partial class BaseDataAccess
     {
         public virtual int GetNextInventoryTransferNumber()

@@ -3,7 +3,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the trailer screen (013's TrailerControl).</summary>
+    /// <summary>The scheduler data access's calls of the trailer screen (ZALDETIA.SchedulerNET.ShippingRevised's TrailerControl).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The trailers of the branch ("0": of every branch).</summary>

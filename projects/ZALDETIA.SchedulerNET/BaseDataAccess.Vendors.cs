@@ -8,7 +8,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's vendor set-up calls (231's SetupVendor and AddEditVendor).</summary>
+    /// <summary>The scheduler data access's vendor set-up calls (ZALDETIA.SchedulerNET's SetupVendor and AddEditVendor).</summary>
     public partial class BaseDataAccess
     {
         public virtual TormeVex.Inventory.Vendor GetVendorInv(int VendorID)

@@ -8,7 +8,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The view setup's calls (082's FormSetupView): the field lists the server holds, the users a view is shared with, and saving a view.</summary>
+    /// <summary>The view setup's calls (ZALDETIA.SchedulerNET's FormSetupView): the field lists the server holds, the users a view is shared with, and saving a view.</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The application object's configuration (its quote and line item notes are view fields).</summary>

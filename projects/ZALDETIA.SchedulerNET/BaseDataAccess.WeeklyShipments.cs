@@ -3,7 +3,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the weekly shipment editor (013's WeeklyShipmentDetails).</summary>
+    /// <summary>The scheduler data access's calls of the weekly shipment editor (ZALDETIA.SchedulerNET.ShippingRevised's WeeklyShipmentDetails).</summary>
     public partial class BaseDataAccess
     {
         public virtual ShippingZoneList GetShippingZones()

@@ -8,7 +8,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the work order manager (153): splitting, statuses and dates of work orders.</summary>
+    /// <summary>The scheduler data access's calls of the work order manager (ZALDETIA.SchedulerNET): splitting, statuses and dates of work orders.</summary>
     public partial class BaseDataAccess
     {
         private static string WorkOrderIDs(WorkOrderList WorkOrders)

@@ -1,7 +1,7 @@
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (280's ComponentsListViewControl and ComponentsSearchControl); in no
+    /// Written from its callers (ZALDETIA.SchedulerNET's ComponentsListViewControl and ComponentsSearchControl); in no
     /// part. The components screens' data access: it hands on the scheduler's data access, whose
     /// calls (views, the pick list's line items, a line item's quote) the controls make.
     /// </summary>

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>A grid combo box column offering the values of the enum T (082's view setup's summary type column).</summary>
+    /// <summary>A grid combo box column offering the values of the enum T (ZALDETIA.SchedulerNET's view setup's summary type column).</summary>
     public class DataGidViewEnumComboBoxColumn<T> : DataGridViewComboBoxColumn where T : struct
     {
         public DataGidViewEnumComboBoxColumn(string DataPropertyName, string HeaderText)

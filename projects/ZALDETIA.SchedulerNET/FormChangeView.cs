@@ -24,17 +24,17 @@ namespace ZALDETIA.SchedulerNET
             CancelButton = btnCancel;
         }
 
-        /// <summary>The views of 082's schedule machines tab.</summary>
+        /// <summary>The views of ZALDETIA.SchedulerNET's schedule machines tab.</summary>
         public FormChangeView(System.Collections.Generic.List<IView> Views) : this(new ArrayList(Views))
         {
         }
 
-        /// <summary>The views of a view type (082's container list).</summary>
+        /// <summary>The views of a view type (ZALDETIA.SchedulerNET's container list).</summary>
         public FormChangeView(ArrayList Views, ViewTypes ViewType) : this(Views)
         {
         }
 
-        /// <summary>012's schedules screen hands the user's views as a list.</summary>
+        /// <summary>ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen hands the user's views as a list.</summary>
         public FormChangeView(System.Collections.Generic.List<IView> Views, ViewTypes ViewType) : this(new ArrayList(Views), ViewType)
         {
         }

@@ -4,7 +4,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The saved views of a type, one of which the user picks (082's backlog report adds the picked view to a schedule).</summary>
+    /// <summary>The saved views of a type, one of which the user picks (ZALDETIA.SchedulerNET's backlog report adds the picked view to a schedule).</summary>
     public class FormManageViews : Form
     {
         private readonly ListBox lstViews = new ListBox { Name = "lstViews", Dock = DockStyle.Fill, DisplayMember = "Name" };

@@ -8,7 +8,7 @@ using ZALDETIA.View;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its caller, 082's ScheduleCutListControl (a schedule report's settings); in no
+    /// Written from its caller, ZALDETIA.SchedulerNET's ScheduleCutListControl (a schedule report's settings); in no
     /// part: the view the report prints from, how many copies and on which printer (or the default
     /// one); Clear empties them, and the caller then takes the report's own printer back.
     /// </summary>

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The text prompt 082's rework code and back-order reason editors open to name a group (no
+    /// The text prompt ZALDETIA.SchedulerNET's rework code and back-order reason editors open to name a group (no
     /// part holds it): the prompt, a text box holding the default, OK and Cancel; InputText is the
     /// text entered. WTSIBox is the same prompt under the name the back-order reason editor uses.
     /// </summary>

@@ -1,8 +1,8 @@
 namespace ZALDETIA.TrackingShared
 {
     /// <summary>
-    /// Written from its callers (283's tracking display controls and 290's ScheduleAssemblyControl; in no part):
-    /// the tracking views a search or a drill up or down shows. The upper-case names that 283's assembly view
+    /// Written from its callers (ZALDETIA.SchedulerNET's tracking display controls and ZALDETIA.TrackingShared's ScheduleAssemblyControl; in no part):
+    /// the tracking views a search or a drill up or down shows. The upper-case names that ZALDETIA.SchedulerNET's assembly view
     /// climbs with are the same views under the older names (the tracking display switches on the others).
     /// </summary>
     public enum DisplayOptions

@@ -2,7 +2,7 @@ using System;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its callers (the history list of 290's ScheduleAssemblyControl and 283's assembly view;
+    /// <summary>Written from its callers (the history list of ZALDETIA.TrackingShared's ScheduleAssemblyControl and ZALDETIA.SchedulerNET's assembly view;
     /// in no part): one scan of an assembly sequence on a schedule, as the schedule grid shows the last one.</summary>
     public class TrackingHistory
     {

@@ -13,7 +13,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.InventoryManager.Tests
 {
-    /// <summary>226's inventory screen, opened from the scheduler's main window as its Inventory entry sets it up.</summary>
+    /// <summary>ZALDETIA.InventoryManager's inventory screen, opened from the scheduler's main window as its Inventory entry sets it up.</summary>
     public class InventoryScreenTests : IDisposable
     {
         /// <summary>The scheduler database with no server behind it: its reorder list cannot be read.</summary>

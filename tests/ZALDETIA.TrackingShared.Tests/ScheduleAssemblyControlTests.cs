@@ -9,7 +9,7 @@ using Xunit;
 
 namespace ZALDETIA.TrackingShared.Tests
 {
-    /// <summary>290's list of a master schedule's assemblies, shown from the schedule handed in.</summary>
+    /// <summary>ZALDETIA.TrackingShared's list of a master schedule's assemblies, shown from the schedule handed in.</summary>
     public class ScheduleAssemblyControlTests
     {
         /// <summary>The scans of a sequence on a schedule, in place of the tracking database.</summary>

@@ -1,4 +1,4 @@
-// Written from its caller (226's MasterControlInventory, its toolbar images); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, its toolbar images); in no part.
 using System.Drawing;
 using System.Resources;
 

@@ -2,7 +2,7 @@ using System.ComponentModel;
 
 namespace ZALDETIA.Controls
 {
-    /// <summary>The combo box's list restriction and style, as 229's container form sets them.</summary>
+    /// <summary>The combo box's list restriction and style, as ZALDETIA.SchedulerNET's container form sets them.</summary>
     public partial class AutoCompleteComboBox
     {
         public enum StyleComboBox { NONE, DropDownList, Normal = 2, Standard = 3 }

@@ -2,7 +2,7 @@ namespace ZALDETIA.TrackingShared.Properties
 {
     /// <summary>
     /// The images of this assembly: XPPurchasing marks a completion day and XPViewShipping a ship
-    /// day on the work order chart; the others are 290's schedule assembly toolbar's (blank placeholders).
+    /// day on the work order chart; the others are ZALDETIA.TrackingShared's schedule assembly toolbar's (blank placeholders).
     /// </summary>
     internal class Resources
     {

@@ -1,4 +1,4 @@
-// Written from its callers (294's view grid adapters); in no part.
+// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters); in no part.
 namespace ZALDETIA.Controls.GroupGrid
 {
     /// <summary>
@@ -28,7 +28,7 @@ namespace ZALDETIA.Controls.GroupGrid
         FullSize,
         /// <summary>The image alone, in place of the text.</summary>
         IMAGE,
-        /// <summary>The name 294's capacity and schedule formatters use for None.</summary>
+        /// <summary>The name ZALDETIA.SchedulerNET's capacity and schedule formatters use for None.</summary>
         NONE = None
     }
 

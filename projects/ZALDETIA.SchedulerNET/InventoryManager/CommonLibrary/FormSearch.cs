@@ -13,7 +13,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
     /// their IDs (SelectedItemMasterIDs) and the location (LocationID). What it is opened for
     /// (CallMenuTypes) decides whether a location must be chosen.
     /// </summary>
-    /// <summary>What the item search is opened for (written from 229's AddEditItemMaster).</summary>
+    /// <summary>What the item search is opened for (written from ZALDETIA.SchedulerNET's AddEditItemMaster).</summary>
     public enum FormSearchBehavioralStates
     {
         Normal,
