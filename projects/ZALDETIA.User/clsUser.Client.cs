@@ -29,8 +29,8 @@ namespace ZALDETIA.User
 
         /// <summary>
         /// Sets one configurator name/value of the user's configurator security: the Value of the
-        /// ConfiguratorNameValue of that Name under ConfiguratorNameValues, as 132's PK testing and
-        /// 032's client form keep them; added where there is none.
+        /// ConfiguratorNameValue of that Name under ConfiguratorNameValues, as ZALDETIA.PKTesting's PK testing and
+        /// ZALDETIA.AdministrativeUI's client form keep them; added where there is none.
         /// </summary>
         public void UpdateUserSecurityForConfigurator(string name, string value)
         {

@@ -97,7 +97,7 @@ namespace ZALDETIA.User
 
         public string UserName { get; set; }
 
-        /// <summary>The user's name, as a list or box shows the user (272's user box sets no display member).</summary>
+        /// <summary>The user's name, as a list or box shows the user (WeltaRia.PKTestHarness's user box sets no display member).</summary>
         public override string ToString() { return UserName; }
 
         /// <summary>The user's full name, as the documents the user signs show it.</summary>

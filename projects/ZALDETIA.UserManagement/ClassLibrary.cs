@@ -6,8 +6,8 @@ using ZALDETIA.User;
 namespace ZALDETIA.UserManagement
 {
     /// <summary>
-    /// Written from its callers (in no part): the user management data access a screen calls, by the members 032's client
-    /// form calls; 029's UserManagementDataAccessGeneral implements it over the server database.
+    /// Written from its callers (in no part): the user management data access a screen calls, by the members ZALDETIA.AdministrativeUI's client
+    /// form calls; ZALDETIA.UserManagement's UserManagementDataAccessGeneral implements it over the server database.
     /// </summary>
     public interface IUserManagementDataAccess
     {

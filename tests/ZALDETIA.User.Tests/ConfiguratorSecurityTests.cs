@@ -7,8 +7,8 @@ namespace ZALDETIA.User.Tests
     public class ConfiguratorSecurityTests
     {
         /// <summary>
-        /// The quote header's configurator values (071's UpdateUserSecurityWithQuoteHeaderSettings) go into the
-        /// client's configurator security in the form the server keeps them (132, 032): an entry of that name is
+        /// The quote header's configurator values (ParadigmPlus's UpdateUserSecurityWithQuoteHeaderSettings) go into the
+        /// client's configurator security in the form the server keeps them (ZALDETIA.PKTesting, ZALDETIA.AdministrativeUI): an entry of that name is
         /// updated, a new name added; they were written as elements of their own name, which nothing reads.
         /// </summary>
         [Fact]

@@ -8,7 +8,7 @@ namespace ZALDETIA.UserManagement.Tests
     public class UserSerializationTests
     {
         /// <summary>
-        /// The user a configurator gets as text (016's UserObj, read back by 172) works in local mode as the caller's does,
+        /// The user a configurator gets as text (ZALDETIA.CallOldParadigm's UserObj, read back by WindowAndDoorConfigurator) works in local mode as the caller's does,
         /// and keeps its configurator security, whose name/values a brand's data access hands the PK (140: ConfigNameValue of the user's).
         /// </summary>
         [Fact]
