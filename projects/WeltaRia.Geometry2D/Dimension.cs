@@ -169,9 +169,7 @@ namespace WeltaRia.Geometry2D
 							};
 							// Two proportional points: width is greatest x minus least x, so the
 							// result is never negative.
-							double x = Calculation.Greatest_x(X).X;
-							double x2 = Calculation.Least_x(X).X;
-							num = x - x2;
+							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 					}
 					else if (double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
@@ -188,9 +186,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_leftmost_point(),
 								Y
 							};
-							double x = Calculation.Greatest_x(X).X;
-							double x2 = Calculation.Least_x(X).X;
-							num = x - x2;
+							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 						else
 						{
@@ -202,9 +198,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_leftmost_point(0.0, 1.0),
 								Y
 							};
-							double x = Calculation.Greatest_x(X).X;
-							double x2 = Calculation.Least_x(X).X;
-							num = x - x2;
+							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 					}
 					else if (!double.IsNaN(this.start_segment_position) & double.IsNaN(this.end_segment_position))
@@ -219,9 +213,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_leftmost_point(),
 								Y
 							};
-							double x = Calculation.Greatest_x(X).X;
-							double x2 = Calculation.Least_x(X).X;
-							num = x - x2;
+							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 						else
 						{
@@ -233,9 +225,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_leftmost_point(0.0, 1.0),
 								Y
 							};
-							double x = Calculation.Greatest_x(X).X;
-							double x2 = Calculation.Least_x(X).X;
-							num = x - x2;
+							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 					}
 					else if (!(this.start_segment_id == 0) & !(this.end_segment_id == 0))
@@ -249,9 +239,7 @@ namespace WeltaRia.Geometry2D
 							segment2.Get_rightmost_point(0.0, 1.0),
 							segment2.Get_leftmost_point(0.0, 1.0)
 						};
-						double x = Calculation.Greatest_x(X).X;
-						double x2 = Calculation.Least_x(X).X;
-						num = x - x2;
+						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 					else if (this.start_segment_id == 0 & !(this.end_segment_id == 0))
 					{
@@ -264,9 +252,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_rightmost_point(0.0, 1.0),
 							segment.Get_leftmost_point(0.0, 1.0)
 						};
-						double x = Calculation.Greatest_x(X).X;
-						double x2 = Calculation.Least_x(X).X;
-						num = x - x2;
+						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 					else if (!(this.start_segment_id == 0) & this.end_segment_id == 0)
 					{
@@ -279,9 +265,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_rightmost_point(0.0, 1.0),
 							segment.Get_leftmost_point(0.0, 1.0)
 						};
-						double x = Calculation.Greatest_x(X).X;
-						double x2 = Calculation.Least_x(X).X;
-						num = x - x2;
+						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 					else
 					{
@@ -294,9 +278,7 @@ namespace WeltaRia.Geometry2D
 							shape2.Get_rightmost_point(),
 							shape2.Get_leftmost_point()
 						};
-						double x = Calculation.Greatest_x(X).X;
-						double x2 = Calculation.Least_x(X).X;
-						num = x - x2;
+						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 				}
 				else if (this.dimension_type == Dimension.dimension_types.vertical_dimension)
@@ -317,9 +299,7 @@ namespace WeltaRia.Geometry2D
 								this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position),
 								this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position)
 							};
-							double y = Calculation.Greatest_y(X).Y;
-							double y2 = Calculation.Least_y(X).Y;
-							num = y - y2;
+							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 					}
 					else if (double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
@@ -334,9 +314,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_lowest_point(),
 								Y
 							};
-							double y = Calculation.Greatest_y(X).Y;
-							double y2 = Calculation.Least_y(X).Y;
-							num = y - y2;
+							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 						else
 						{
@@ -348,9 +326,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_lowest_point(0.0, 1.0),
 								Y
 							};
-							double y = Calculation.Greatest_y(X).Y;
-							double y2 = Calculation.Least_y(X).Y;
-							num = y - y2;
+							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 					}
 					else if (!double.IsNaN(this.start_segment_position) & double.IsNaN(this.end_segment_position))
@@ -365,9 +341,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_lowest_point(),
 								Y
 							};
-							double y = Calculation.Greatest_y(X).Y;
-							double y2 = Calculation.Least_y(X).Y;
-							num = y - y2;
+							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 						else
 						{
@@ -379,9 +353,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_lowest_point(0.0, 1.0),
 								Y
 							};
-							double y = Calculation.Greatest_y(X).Y;
-							double y2 = Calculation.Least_y(X).Y;
-							num = y - y2;
+							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 					}
 					else if (!(this.start_segment_id == 0) & !(this.end_segment_id == 0))
@@ -395,9 +367,7 @@ namespace WeltaRia.Geometry2D
 							segment2.Get_highest_point(0.0, 1.0),
 							segment2.Get_lowest_point(0.0, 1.0)
 						};
-						double y = Calculation.Greatest_y(X).Y;
-						double y2 = Calculation.Least_y(X).Y;
-						num = y - y2;
+						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 					else if (this.start_segment_id == 0 & !(this.end_segment_id == 0))
 					{
@@ -410,9 +380,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_highest_point(0.0, 1.0),
 							segment.Get_lowest_point(0.0, 1.0)
 						};
-						double y = Calculation.Greatest_y(X).Y;
-						double y2 = Calculation.Least_y(X).Y;
-						num = y - y2;
+						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 					else if (!(this.start_segment_id == 0) & this.end_segment_id == 0)
 					{
@@ -425,9 +393,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_highest_point(0.0, 1.0),
 							segment.Get_lowest_point(0.0, 1.0)
 						};
-						double y = Calculation.Greatest_y(X).Y;
-						double y2 = Calculation.Least_y(X).Y;
-						num = y - y2;
+						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 					else
 					{
@@ -440,9 +406,7 @@ namespace WeltaRia.Geometry2D
 							shape2.Get_highest_point(),
 							shape2.Get_lowest_point()
 						};
-						double y = Calculation.Greatest_y(X).Y;
-						double y2 = Calculation.Least_y(X).Y;
-						num = y - y2;
+						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 				}
 			}
