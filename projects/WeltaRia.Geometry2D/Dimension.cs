@@ -90,16 +90,16 @@ namespace WeltaRia.Geometry2D
 		/// </summary>
 		public double Calculate_dimension_amount()
 		{
-			double num = 0.0;
+			double measurement = 0.0;
 			if (this.dimension_type == Dimension.dimension_types.dimension_amount)
 			{
-				num = this.dimension_value;
+				measurement = this.dimension_value;
 			}
 			else
 			{
 				if (this.dimension_type == Dimension.dimension_types.dimension_along_segments)
 				{
-					num = this.picture.shape_list[this.start_shape_id].Get_segment_lengths(this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position);
+					measurement = this.picture.shape_list[this.start_shape_id].Get_segment_lengths(this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position);
 				}
 				else if (this.dimension_type == Dimension.dimension_types.dimension_between_points)
 				{
@@ -107,45 +107,45 @@ namespace WeltaRia.Geometry2D
 					// a segment id of zero then means the whole shape.
 					if (!double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
 					{
-						num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
+						measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
 					}
 					else if (double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
 					{
 						if (this.start_segment_id == 0)
 						{
-							num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
+							measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
 						}
 						else
 						{
-							num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
+							measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
 						}
 					}
 					else if (!double.IsNaN(this.start_segment_position) & double.IsNaN(this.end_segment_position))
 					{
 						if (this.end_segment_id == 0)
 						{
-							num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id]);
+							measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id]);
 						}
 						else
 						{
-							num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id]);
+							measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id]);
 						}
 					}
 					else if (!(this.start_segment_id == 0) & !(this.end_segment_id == 0))
 					{
-						num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id]);
+						measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id]);
 					}
 					else if (this.start_segment_id == 0 & !(this.end_segment_id == 0))
 					{
-						num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id]);
+						measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id], this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id]);
 					}
 					else if (!(this.start_segment_id == 0) & this.end_segment_id == 0)
 					{
-						num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id], this.picture.shape_list[this.end_shape_id]);
+						measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id], this.picture.shape_list[this.end_shape_id]);
 					}
 					else
 					{
-						num = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id], this.picture.shape_list[this.end_shape_id]);
+						measurement = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id], this.picture.shape_list[this.end_shape_id]);
 					}
 				}
 				else if (this.dimension_type == Dimension.dimension_types.horizontal_dimension)
@@ -158,7 +158,7 @@ namespace WeltaRia.Geometry2D
 						{
 							PointD X = this.picture.shape_list[this.start_shape_id].Get_rightmost_point();
 							PointD Y = this.picture.shape_list[this.end_shape_id].Get_leftmost_point();
-							num = X.X - Y.X;
+							measurement = X.X - Y.X;
 						}
 						else
 						{
@@ -169,7 +169,7 @@ namespace WeltaRia.Geometry2D
 							};
 							// Two proportional points: width is greatest x minus least x, so the
 							// result is never negative.
-							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+							measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 					}
 					else if (double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
@@ -186,7 +186,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_leftmost_point(),
 								Y
 							};
-							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+							measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 						else
 						{
@@ -198,7 +198,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_leftmost_point(0.0, 1.0),
 								Y
 							};
-							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+							measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 					}
 					else if (!double.IsNaN(this.start_segment_position) & double.IsNaN(this.end_segment_position))
@@ -213,7 +213,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_leftmost_point(),
 								Y
 							};
-							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+							measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 						else
 						{
@@ -225,7 +225,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_leftmost_point(0.0, 1.0),
 								Y
 							};
-							num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+							measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 						}
 					}
 					else if (!(this.start_segment_id == 0) & !(this.end_segment_id == 0))
@@ -239,7 +239,7 @@ namespace WeltaRia.Geometry2D
 							segment2.Get_rightmost_point(0.0, 1.0),
 							segment2.Get_leftmost_point(0.0, 1.0)
 						};
-						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+						measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 					else if (this.start_segment_id == 0 & !(this.end_segment_id == 0))
 					{
@@ -252,7 +252,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_rightmost_point(0.0, 1.0),
 							segment.Get_leftmost_point(0.0, 1.0)
 						};
-						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+						measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 					else if (!(this.start_segment_id == 0) & this.end_segment_id == 0)
 					{
@@ -265,7 +265,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_rightmost_point(0.0, 1.0),
 							segment.Get_leftmost_point(0.0, 1.0)
 						};
-						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+						measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 					else
 					{
@@ -278,7 +278,7 @@ namespace WeltaRia.Geometry2D
 							shape2.Get_rightmost_point(),
 							shape2.Get_leftmost_point()
 						};
-						num = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
+						measurement = Calculation.Greatest_x(X).X - Calculation.Least_x(X).X;
 					}
 				}
 				else if (this.dimension_type == Dimension.dimension_types.vertical_dimension)
@@ -290,7 +290,7 @@ namespace WeltaRia.Geometry2D
 						{
 							PointD X = this.picture.shape_list[this.start_shape_id].Get_highest_point();
 							PointD Y = this.picture.shape_list[this.end_shape_id].Get_lowest_point();
-							num = X.Y - Y.Y;
+							measurement = X.Y - Y.Y;
 						}
 						else
 						{
@@ -299,7 +299,7 @@ namespace WeltaRia.Geometry2D
 								this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position),
 								this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position)
 							};
-							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+							measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 					}
 					else if (double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
@@ -314,7 +314,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_lowest_point(),
 								Y
 							};
-							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+							measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 						else
 						{
@@ -326,7 +326,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_lowest_point(0.0, 1.0),
 								Y
 							};
-							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+							measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 					}
 					else if (!double.IsNaN(this.start_segment_position) & double.IsNaN(this.end_segment_position))
@@ -341,7 +341,7 @@ namespace WeltaRia.Geometry2D
 								shape.Get_lowest_point(),
 								Y
 							};
-							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+							measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 						else
 						{
@@ -353,7 +353,7 @@ namespace WeltaRia.Geometry2D
 								segment.Get_lowest_point(0.0, 1.0),
 								Y
 							};
-							num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+							measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 						}
 					}
 					else if (!(this.start_segment_id == 0) & !(this.end_segment_id == 0))
@@ -367,7 +367,7 @@ namespace WeltaRia.Geometry2D
 							segment2.Get_highest_point(0.0, 1.0),
 							segment2.Get_lowest_point(0.0, 1.0)
 						};
-						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+						measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 					else if (this.start_segment_id == 0 & !(this.end_segment_id == 0))
 					{
@@ -380,7 +380,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_highest_point(0.0, 1.0),
 							segment.Get_lowest_point(0.0, 1.0)
 						};
-						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+						measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 					else if (!(this.start_segment_id == 0) & this.end_segment_id == 0)
 					{
@@ -393,7 +393,7 @@ namespace WeltaRia.Geometry2D
 							segment.Get_highest_point(0.0, 1.0),
 							segment.Get_lowest_point(0.0, 1.0)
 						};
-						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+						measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 					else
 					{
@@ -406,34 +406,34 @@ namespace WeltaRia.Geometry2D
 							shape2.Get_highest_point(),
 							shape2.Get_lowest_point()
 						};
-						num = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
+						measurement = Calculation.Greatest_y(X).Y - Calculation.Least_y(X).Y;
 					}
 				}
 			}
-			double num2 = 0.0;
+			double dependent_amount = 0.0;
 			// Chained dimensions recurse; a cycle through dependent ids would not terminate.
 			if (this.dependent_dimension_id != 0)
 			{
-				num2 = this.picture.dimension_list[this.dependent_dimension_id].Calculate_dimension_amount();
+				dependent_amount = this.picture.dimension_list[this.dependent_dimension_id].Calculate_dimension_amount();
 			}
-			double num3;
+			double multiplier;
 			// Division takes precedence over the multiplier. Each call advances division_index, so
 			// repeated calls return successive fractions: with 3 divisions, 1/4, 2/4, 3/4, and
 			// beyond that fractions above one.
 			if (this.total_division_number != 0)
 			{
 				this.division_index++;
-				num3 = Convert.ToDouble(this.division_index) / Convert.ToDouble(this.total_division_number + 1);
+				multiplier = Convert.ToDouble(this.division_index) / Convert.ToDouble(this.total_division_number + 1);
 			}
 			else if (double.IsNaN(this.multiplier_value))
 			{
-				num3 = 1.0;
+				multiplier = 1.0;
 			}
 			else
 			{
-				num3 = this.multiplier_value;
+				multiplier = this.multiplier_value;
 			}
-			return num3 * num + num2;
+			return multiplier * measurement + dependent_amount;
 		}
 
 		/// <summary>
@@ -447,40 +447,40 @@ namespace WeltaRia.Geometry2D
 			{
 				Segment segment = new Segment(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
 				// The amount is computed here and may advance division_index as a side effect.
-				double num = this.Calculate_dimension_amount();
-				double num2 = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
+				double amount = this.Calculate_dimension_amount();
+				double distance = Calculation.Calculate_distance(this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_proportional_point(this.start_segment_position), this.picture.shape_list[this.end_shape_id].segment_list[this.end_segment_id].Get_proportional_point(this.end_segment_position));
 				// Fraction of the straight distance, e.g. amount 3 over distance 12 places the
 				// point a quarter of the way.
-				double proportion_amount = num / num2;
+				double proportion_amount = amount / distance;
 				result = segment.Get_proportional_point(proportion_amount);
 			}
 			else if (this.dimension_type == Dimension.dimension_types.dimension_along_segments & !(this.start_segment_id == 0) & !(this.end_segment_id == 0) & !double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
 			{
-				double num = this.Calculate_dimension_amount();
+				double amount = this.Calculate_dimension_amount();
 				double proportion_amount;
 				// Avoids dividing by a zero path length when the amount is zero.
-				if (num == 0.0)
+				if (amount == 0.0)
 				{
 					proportion_amount = 0.0;
 				}
 				else
 				{
-					double num2 = this.picture.shape_list[this.start_shape_id].Get_segment_lengths(this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position);
-					proportion_amount = num / num2;
+					double segment_lengths = this.picture.shape_list[this.start_shape_id].Get_segment_lengths(this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position);
+					proportion_amount = amount / segment_lengths;
 				}
 				result = this.picture.shape_list[this.start_shape_id].Get_proportional_point(this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position, proportion_amount);
 			}
 			else if (this.dimension_type == Dimension.dimension_types.horizontal_dimension & !(this.start_segment_id == 0) & !(this.end_segment_id == 0) & !double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
 			{
-				double num = this.Calculate_dimension_amount();
-				result.X = this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_leftmost_point(this.start_segment_position, this.end_segment_position).X + num;
+				double amount = this.Calculate_dimension_amount();
+				result.X = this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_leftmost_point(this.start_segment_position, this.end_segment_position).X + amount;
 				// Takes the first y returned where the shape crosses that x.
 				result.Y = this.picture.shape_list[this.start_shape_id].Get_y_coordinate(result.X, this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position)[0];
 			}
 			else if (this.dimension_type == Dimension.dimension_types.vertical_dimension & !(this.start_segment_id == 0) & !(this.end_segment_id == 0) & !double.IsNaN(this.start_segment_position) & !double.IsNaN(this.end_segment_position))
 			{
-				double num = this.Calculate_dimension_amount();
-				result.Y = this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_lowest_point(this.start_segment_position, this.end_segment_position).Y + num;
+				double amount = this.Calculate_dimension_amount();
+				result.Y = this.picture.shape_list[this.start_shape_id].segment_list[this.start_segment_id].Get_lowest_point(this.start_segment_position, this.end_segment_position).Y + amount;
 				result.X = this.picture.shape_list[this.start_shape_id].Get_x_coordinate(result.Y, this.start_segment_id, this.end_segment_id, this.start_segment_position, this.end_segment_position)[0];
 			}
 			// Offset dimensions shift the point; adding to NaN coordinates leaves them NaN.

@@ -68,8 +68,8 @@ namespace WeltaRia.Geometry2D
 		/// </summary>
 		public void Add_reflection(PointD start_point, PointD end_point)
 		{
-			double num = (end_point.Y - start_point.Y) / (end_point.X - start_point.X);
-			double translation_amount = start_point.Y - num * start_point.X;
+			double slope = (end_point.Y - start_point.Y) / (end_point.X - start_point.X);
+			double translation_amount = start_point.Y - slope * start_point.X;
 			// With intercept 2 the line passes through (0,2); shifting by -2 makes it pass through
 			// the origin.
 			this.Add_translation(0.0, -translation_amount);

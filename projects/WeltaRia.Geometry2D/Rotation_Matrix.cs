@@ -8,12 +8,12 @@ namespace WeltaRia.Geometry2D
 	{
 		public Rotation_Matrix(double rotation_angle)
 		{
-			double num = Math.Cos(rotation_angle);
-			double num2 = Math.Sin(rotation_angle);
-			this.matrix[0, 0] = num;
-			this.matrix[0, 1] = num2;
-			this.matrix[1, 0] = -num2;
-			this.matrix[1, 1] = num;
+			double cos = Math.Cos(rotation_angle);
+			double sin = Math.Sin(rotation_angle);
+			this.matrix[0, 0] = cos;
+			this.matrix[0, 1] = sin;
+			this.matrix[1, 0] = -sin;
+			this.matrix[1, 1] = cos;
 		}
 	}
 }
