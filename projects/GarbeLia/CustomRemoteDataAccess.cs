@@ -737,7 +737,7 @@ namespace GarbeLia
                     {
                         ClientDeliveryZone deliveryZone = new ClientDeliveryZone();
                         deliveryZone.ZoneID = (Guid)reader["ZoneId"];
-                        deliveryZone.Name = (string)reader["Zone"].ToString();
+                        deliveryZone.Name = reader["Zone"].ToString();
                         deliveryZone.Monday = (bool)reader["Monday"];
                         deliveryZone.Tuesday = (bool)reader["Tuesday"];
                         deliveryZone.Wednesday = (bool)reader["Wednesday"];
@@ -799,7 +799,7 @@ namespace GarbeLia
                         {
                             DeliveryZone deliveryZone = new DeliveryZone();
                             deliveryZone.ZoneID = (Guid)reader["ZoneID"];
-                            deliveryZone.Name = (string)reader["Zone"].ToString();
+                            deliveryZone.Name = reader["Zone"].ToString();
                             deliveryZones.Add(deliveryZone);
                         }
                     }
@@ -876,7 +876,7 @@ namespace GarbeLia
                             // The cutoff is parsed from text, so the column must render as a
                             // TimeSpan string such as "14:30:00".
                             deliveryZone.CutoffTime = TimeSpan.Parse(reader["CutoffTime"].ToString());
-                            deliveryZone.Name = (string)reader["Zone"].ToString();
+                            deliveryZone.Name = reader["Zone"].ToString();
                             deliveryZone.Monday = (bool)reader["Monday"];
                             deliveryZone.Tuesday = (bool)reader["Tuesday"];
                             deliveryZone.Wednesday = (bool)reader["Wednesday"];
