@@ -243,7 +243,7 @@ namespace WeltaRia
                 //Combined Product Selection.
                 //
 
-                DecDialogResults result2;
+                DecDialogResults selectionResult;
                 AWindowGroup changedWindowGroup = null;
 
                 TormeVex.Quotation.clsLineItemMaster newLIM = null;
@@ -251,7 +251,7 @@ namespace WeltaRia
                 // With more than one valid variant the user must pick one, so the combined dialog
                 // is shown with the whole list.
                 if (validVariants.Count > 1) {
-                    result2 = RunCombinedProductSelectionAndDECForChangeProduct(WG, nomenclatureWindowGroup,
+                    selectionResult = RunCombinedProductSelectionAndDECForChangeProduct(WG, nomenclatureWindowGroup,
                         ref changedWindowGroup, LIM, out newLIM, validVariants, null, null,
                         nNomenSearchBrandParameter, parameters);
                 }
@@ -284,7 +284,7 @@ namespace WeltaRia
                     // this one windowset.
                     if (WeltaRia.BusinessLogic.BusinessLogicLayoutQuestions.
                         LayoutQuestionsNeedInput(matchWindowset, out unansweredQuestion, questionsToKeep)) {
-                        result2 = RunCombinedProductSelectionAndDECForChangeProduct(WG,
+                        selectionResult = RunCombinedProductSelectionAndDECForChangeProduct(WG,
                             nomenclatureWindowGroup,
                             ref changedWindowGroup, LIM, out newLIM, null, matchWindowset, null,
                             nNomenSearchBrandParameter, parameters);
@@ -334,7 +334,7 @@ namespace WeltaRia
                             // line is converted directly as a changed product.
                             WeltaRia.BusinessLogic.BusinessLogicDEC.ClearSoftStops(
                                 changedWindowGroup);
-                            result2 = DecDialogResults.OK;
+                            selectionResult = DecDialogResults.OK;
                             m_iReturnCode = ConfiguratorReturnCode.DoLineItemMaster;
                             // The current brand must match the changed group before converting it
                             // to a line.
@@ -352,7 +352,7 @@ namespace WeltaRia
                             }
                         }
                         else {
-                            result2 = RunCombinedProductSelectionAndDECForChangeProduct(WG,
+                            selectionResult = RunCombinedProductSelectionAndDECForChangeProduct(WG,
                                 nomenclatureWindowGroup, ref changedWindowGroup, LIM, out newLIM, null, null,
                                 oLimitations, nNomenSearchBrandParameter, parameters);
                         }
@@ -361,7 +361,7 @@ namespace WeltaRia
 
                 // Only an OK dialog or a direct conversion counts as success. On success the
                 // caller's LIM is replaced with the new one.
-                blnSuccessfullyChangeProduct = (result2 == DecDialogResults.OK);
+                blnSuccessfullyChangeProduct = (selectionResult == DecDialogResults.OK);
                 if (blnSuccessfullyChangeProduct) {
                     parameters.LIM = newLIM;
                     // The success message names the first windowset of the changed group.
