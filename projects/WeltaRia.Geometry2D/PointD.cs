@@ -47,11 +47,9 @@ namespace WeltaRia.Geometry2D {
 		}
 
 		public override string ToString() {
-			string str;
 			// The format follows the current culture, so the decimal separator can differ from one
 			// machine to another.
-			str = "{" + X + ", " + Y + "}";
-			return str;
+			return "{" + X + ", " + Y + "}";
 		}
 
 	}
