@@ -513,12 +513,12 @@ Inherits VSAPKLibrary
 
             ElseIf CC_IsFoldingDoorOrWindow(oWindow) Then
 
-                Dim str1 As String, str2 As String
-                str1 = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Stationary Panels")
-                str2 = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Floating Panels")
+                Dim strStationary As String, strFloating As String
+                strStationary = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Stationary Panels")
+                strFloating = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Floating Panels")
                 ' Not binds looser than "=", so this reads as neither answer being "Yes". Either
                 ' stationary or floating panels rules out center open.
-                If (Not str2 = "Yes" And Not str1 = "Yes") Then
+                If (Not strFloating = "Yes" And Not strStationary = "Yes") Then
                     Dim nNumLeft As Integer = 0
                     Dim nNumRight As Integer = 0
                     Dim strLeft As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Number of Left Panels")
