@@ -561,11 +561,11 @@ namespace WeltaRia
                             attr = optNode.Attributes["Value"];
                             if (attr != null)
                             {
-                                int num = -1;
+                                int numberWide = -1;
                                 // Option values that are not integers are dropped without error.
-                                if (int.TryParse(attr.Value, out num))
+                                if (int.TryParse(attr.Value, out numberWide))
                                 {
-                                    wstc.NumberWideOptions.Add(num);
+                                    wstc.NumberWideOptions.Add(numberWide);
                                 }
                             }
                         }
