@@ -8,7 +8,7 @@ namespace WeltaRiaEditor
 
         public BOMBaseUnit() { }
 
-        // 278's condition control names the base unit it picks by its ID and the name shown for it.
+        // The rule builder's condition control names the base unit it picks by its ID and the name shown for it.
         public BOMBaseUnit(int id, string name) { ID = id; Name = name; }
     }
 }

@@ -8,7 +8,7 @@ namespace WeltaRiaEditor
 
         public BOMPart() { }
 
-        // 278's rule targets name the record they pick by its ID and the name shown for it.
+        // The rule builder's rule targets name the record they pick by its ID and the name shown for it.
         public BOMPart(int id, string name) { ID = id; Name = name; }
     }
 }

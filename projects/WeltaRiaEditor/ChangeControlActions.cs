@@ -5,7 +5,7 @@ namespace WeltaRiaEditor
         Alter,
         Create,
         Delete,
-        // The names other callers (239, 015, 273's RuleLookup) log under: PKChangeControl reads Create, Alter and Delete.
+        // The names other callers (the editor's screens, the BOM generator, the editor's RuleLookup) log under: PKChangeControl reads Create, Alter and Delete.
         Add = Create,
         AddNew = Create,
         Added = Create,

@@ -16,10 +16,10 @@ namespace WeltaRiaEditor
         PassIfNoMatchingTarget,
         Single,
         US,
-        // One "check where" target under the names its readers use: the rule builder (278) stores
+        // One "check where" target under the names its readers use: the rule builder stores
         // FirstObject/AnySubObject/AnySubObjectOfAnyObject/AnyObject (labelled this unit or
         // subunit, any subunit in this unit, any unit subunit, any unit), the script generator
-        // (271) reads Window/UnitAndSubunits/AllUnitsSubUnits/AllUnits, the descriptions (277)
+        // reads Window/UnitAndSubunits/AllUnitsSubUnits/AllUnits, the descriptions
         // Unit/Subunit/AnyUnitOrSubunit/Any, and SimpleRule's default is ThisUnitOrSubunit.
         // In this order Mono prints the rule builder's names (they are exported by name).
         ThisUnitOrSubunit = FirstObject,

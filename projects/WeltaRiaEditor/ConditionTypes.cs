@@ -63,7 +63,7 @@ namespace WeltaRiaEditor
         NotLikeCondition,
         [ConditionTypeDescriptor("Mod", "%")]
         NotModulus,
-        // The script generator's names (271) for a divisibility test: it writes "x Mod n = 0" and "x Mod n <> 0".
+        // The script generator's names for a divisibility test: it writes "x Mod n = 0" and "x Mod n <> 0".
         [ConditionTypeDescriptor("Mod", "%")]
         ExcludeZero = Modulus,
         [ConditionTypeDescriptor("Mod", "%")]
@@ -94,9 +94,9 @@ namespace WeltaRiaEditor
         WrappingWidthCondition,
         and,
         or,
-        // One relation under the names its readers use: the rule builder (278) gives Like/NotLike
+        // One relation under the names its readers use: the rule builder gives Like/NotLike
         // and reads them back as LikeCondition/NotLikeCondition; the script generator's question
-        // conditions (271) write CustomFunction (like) and CustomScript (not like) as a pattern
+        // conditions write CustomFunction (like) and CustomScript (not like) as a pattern
         // search with the rule's search string. In this order Mono prints Like and NotLike.
         NotLike = NotLikeCondition,
         LikeCondition = Like,

@@ -56,7 +56,7 @@ namespace WeltaRiaEditor
         SwitchParametricCondition,
         SwitchParametricValue,
         ValueFunction,
-        // A rule type's slot with no custom function: the rule type mapping (273's
+        // A rule type's slot with no custom function: the rule type mapping (the editor's
         // GetCustomFunctionTypesForRuleType) gives NotSet, the condition control reads None and
         // NoCustomFunction, the data access Unknown.
         None = NotSet,

@@ -2,9 +2,9 @@ namespace WeltaRiaEditor
 {
     public enum EdmlModelTypes
     {
-        // The first three are numbered as 025's ModelTypes, the numbers EDMLModels.Type holds.
-        // 026's simple model control checks a new model's name against the library's simple
-        // models (Model); 239's compression and 271's model loader name the two model types
+        // The first three are numbered as the EDML core's ModelTypes, the numbers EDMLModels.Type holds.
+        // The EDML designer's simple model control checks a new model's name against the library's simple
+        // models (Model); the editor's compression and the script generator's model loader name the two model types
         // Simple and Complex. Declared in this order, Mono prints 1 and 2 as SimpleModel and
         // ComplexModel.
         NotSpecified,

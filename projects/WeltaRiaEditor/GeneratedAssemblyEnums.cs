@@ -22,7 +22,7 @@ namespace WeltaRiaEditor
         NumericValue,
         String,
         Number,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         Float = NumericValue,
         Numeric = Number,
     }
@@ -46,7 +46,7 @@ namespace WeltaRiaEditor
         Promotion,
         CalculationList,
         None,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         Option,
         LineItem,
     }
@@ -55,7 +55,7 @@ namespace WeltaRiaEditor
         Value,
         Quantity,
         ItemNumber,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         SnapshotPrice,
     }
     
@@ -80,11 +80,11 @@ namespace WeltaRiaEditor
         PerWindowset,
         PerSash,
         None,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         SumOfItems,
         SumOfItemsOrMsrp,
         MiscItem,
-        // 271's script generator: the wrapping-level (common) mods, the standard (per) mull and the continuous mull.
+        // The script generator: the wrapping-level (common) mods, the standard (per) mull and the continuous mull.
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         Slab = PerSlab,
         Glass = PerGlass,
@@ -164,7 +164,7 @@ namespace WeltaRiaEditor
         SkyWall,
         CommonFrame,
         CornerUnit,
-        // 278, 271, 239: members of another version (024's list entry Standard; 278's unset rule condition)
+        // The rule builder, script generator and editor screens: members of another version (the drawing discovery list's entry Standard; the rule builder's unset rule condition)
         UNDEFINED = Standard,
         NotSet = (int)SimpleRule.PCONF_NULL,
         None = NotSet,
@@ -328,7 +328,7 @@ namespace WeltaRiaEditor
         Shower,
         PushOutAwning,
         TiltSingleSlider,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         None = NotSpecified,
         Undefined = NotSpecified,
         UNDEFINED = NotSpecified,
@@ -341,7 +341,7 @@ namespace WeltaRiaEditor
     public enum PromotionMultipleDiscountOptions {
         StackAsPercentages,
         SumValues,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         TakeFirstActivated,
         Sum = SumValues,
     }
@@ -362,7 +362,7 @@ namespace WeltaRiaEditor
         And,
         IsOptionCollection,
         ValueNotInOptionCollection,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         NonRestConfigurationOption,
         // The condition control's save reads a question row's tag number (1 list, 2 free text,
         // 3 free numeric) under these names and keeps a free answer in AnswerValue.
@@ -410,8 +410,8 @@ namespace WeltaRiaEditor
         MullMirror,
         WindowGroupDimension,
         WindowsetLayout,
-        // 278, 271, 239: members of another version
-        // 239's grille general: the grille type question's fields (its pattern's are GrillePattern)
+        // The rule builder, script generator and editor screens: members of another version
+        // The editor's grille general screen: the grille type question's fields (its pattern's are GrillePattern)
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         MULT_SPEC_CUSTOM_VALUE_GENERAL = MullCustomValue,
         MULT_SPEC_OPTIONS_GENERAL = MullOption,
@@ -440,7 +440,7 @@ namespace WeltaRiaEditor
         Number,
         SingleEntry,
         TrueFalse,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         Cell,
         Code,
         NonRestConfigurationOption,
@@ -449,7 +449,7 @@ namespace WeltaRiaEditor
         Binary,
         Combo,
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
-        // With SingleSelect (122's global preferences generator: the nomenclature's brand question, one brand
+        // With SingleSelect (the global preferences generator: the nomenclature's brand question, one brand
         // chosen by its number) no order keeps 0's first-commit name: it prints as MultiChoiceAnswer.
         Text = FreeText,
         MultiChoiceAnswer = MultiChoiceNumeric,
@@ -464,7 +464,7 @@ namespace WeltaRiaEditor
         WindowsetXML,
         WindowSetNoXML,
         FullyConfigured,
-        // 239's QuickCode: the single window set (standard) code of another version
+        // The editor's QuickCode: the single window set (standard) code of another version
         SingleWindowset = Normal,
     }
     
@@ -555,7 +555,7 @@ namespace WeltaRiaEditor
         QuestionLabel,
         GridGroup,
         Product,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         ShapeGroup,
         DesignGrille,
         DistributedGrille,
@@ -583,7 +583,7 @@ namespace WeltaRiaEditor
         WidthBoth,
         HeightBoth,
         InterpolateWidthAndHeight,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         HeightThenInterpolate,
         InterpolateAll,
         InterpolateFirst,
@@ -627,7 +627,7 @@ namespace WeltaRiaEditor
         ParametricParameterValue,
         SubRule,
         TemplateRule,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         BaseUnit,
         BaseUnitWindowSet,
         GAIDX,
@@ -706,9 +706,9 @@ namespace WeltaRiaEditor
         LookupTable,
         Template,
         VariantRangeLookup,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         Direct,
-        // The lookup types the tables are stored under (1 dimension, 2 attribute, as 274's and 239's queries read them)
+        // The lookup types the tables are stored under (1 dimension, 2 attribute, as the editor's data access and screens read them)
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         NoDimRules = NonDimensional,
         Dimensional = Dimension,
@@ -760,7 +760,7 @@ namespace WeltaRiaEditor
         Profiles,
         SimpleStandardPart,
         WindowOrDoor,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         LimitationDimensionLookup,
         Simple,
         BOMValue,
@@ -841,7 +841,7 @@ namespace WeltaRiaEditor
         QANFRCAppendLookup,
         CustomLimitation,
         SpecialLimitation,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         Allow,
         AllowByDefault,
         AppendToEnumString,
@@ -912,7 +912,7 @@ namespace WeltaRiaEditor
         PolygonNotRectangle,
         None = NotSpecified,
         Polygonal = PolygonNotRectangle,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         NonRectangular = PolygonNotRectangle,
         NotSet = NotSpecified,
     }
@@ -968,7 +968,7 @@ namespace WeltaRiaEditor
         WindowDecorations,
         WindowDimensions,
         Wrap,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         TemplateQuestionValue,
         Answer,
         Application,
@@ -1237,7 +1237,7 @@ namespace WeltaRiaEditor
         StepSets,
         SummaryDrawingAttributes,
         ValidateQuote,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         AccessoryPricing,
         AccuratePricing,
         BarPricing,
@@ -1367,7 +1367,7 @@ namespace WeltaRiaEditor
         SpecifyUnit,
         UpdatePricingRollUp,
         WarnIfOptionMissing,
-        // 122's global preferences generator: the rules that hide preference questions
+        // The global preferences generator: the rules that hide preference questions
         PreferenceHidingRule,
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         WindowQuestionSetting = WindowQASetting,
@@ -1434,7 +1434,7 @@ namespace WeltaRiaEditor
         PriceMod,
         SumCatalogList,
         None,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         SubWindowsGlassArea,
         SubWindowsGlassFrontArea,
         SubWindowsGlassPerimeter,
@@ -1509,7 +1509,7 @@ namespace WeltaRiaEditor
         RightFrame,
         Left,
         Right,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         None = NotSpecified,
         NotSet = NotSpecified,
     }
@@ -1535,7 +1535,7 @@ namespace WeltaRiaEditor
         TipToTipLayer,
         Panel,
         Insert,
-        // 278, 271, 239: members of another version (278's unset rule condition)
+        // The rule builder, script generator and editor screens: members of another version (the rule builder's unset rule condition)
         None = (int)SimpleRule.SUTYPE_NULL,
         NotSet = None,
     }
@@ -1571,7 +1571,7 @@ namespace WeltaRiaEditor
         SubUnitTemplate,
         Window,
         WindowSet,
-        // 278, 271, 239: members of another version
+        // The rule builder, script generator and editor screens: members of another version
         BasePrice,
         BasePriceType,
         ProductConfigurator,
@@ -1739,7 +1739,7 @@ namespace WeltaRiaEditor
         ProductConfigurationTemplate,
         BaseProductTypeTemplate,
         SubUnitTemplate,
-        // 239's frmWindow: a member of another version
+        // The editor's frmWindow: a member of another version
         NormalWindow = Normal,
     }
 }

@@ -2,7 +2,7 @@ namespace WeltaRiaEditor
 {
     /// <summary>
     /// Where a long data run reports its progress: IEditorDataAccess.ImportItemGroupExtracts takes it,
-    /// and the editor's StatusMessage (239) is the one the editor hands in.
+    /// and the editor's StatusMessage is the one the editor hands in.
     /// </summary>
     public interface IStatusMessage
     {

@@ -3,7 +3,7 @@ using WeltaRia.Data;
 
 namespace WeltaRiaEditor
 {
-    /// <summary>The item master extracts of one item group (273's ItemGroupExtract).</summary>
+    /// <summary>The item master extracts of one item group (ItemGroupExtract).</summary>
     public class ItemMasterExtractList : List<ItemMasterExtract>
     {
     }

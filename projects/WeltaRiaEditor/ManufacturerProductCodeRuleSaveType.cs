@@ -6,10 +6,10 @@ namespace WeltaRiaEditor
         DirectMatch,
         DontSave,
         Found,
-        // One save under the names its readers use: the extra code rule dialog (239) gives DontSave,
-        // SaveSearchValue, SaveExplicitValue and SaveGroup, the rules' run (175) saves for Found, UseValue and
-        // RegexGroup, the rule's load (273) refuses Group on a rule that is no regular expression, and the
-        // configuration's grid (239) shows None, SearchValue, DirectMatch and CaptureGroup.
+        // One save under the names its readers use: the extra code rule dialog gives DontSave,
+        // SaveSearchValue, SaveExplicitValue and SaveGroup, the rules' run saves for Found, UseValue and
+        // RegexGroup, the rule's load refuses Group on a rule that is no regular expression, and the
+        // configuration's grid shows None, SearchValue, DirectMatch and CaptureGroup.
         Group = CaptureGroup,
         None = DontSave,
         RegexGroup = CaptureGroup,

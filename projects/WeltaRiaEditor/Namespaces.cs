@@ -1,4 +1,4 @@
-// Namespaces that 273's files import and that no built project declares: nothing in these files
+// Namespaces that the editor's files import and that no built project declares: nothing in these files
 // is taken from them, so they stand empty, as the using lines need.
 namespace ZALDETIA.Language { }
 namespace ZALDETIA.Services.Data { }
@@ -15,12 +15,12 @@ namespace ZALDETIA.TFLBusinessLogic { }
 namespace ZALDETIA.DataServices { }
 namespace WeltaRia.BusinessLogic.Participants
 {
-    /// <summary>The participants' entity collection that 273's rule helpers name by an alias (they use no member of it).</summary>
+    /// <summary>The participants' entity collection that the editor's rule helpers name by an alias (they use no member of it).</summary>
     public class EntityCollection { }
 }
 namespace ZALDETIA.PKTools.DBInterface { }
 namespace ZALDETIA.PKTools.DBInterface.RecordsV2 { }
-// Namespaces that 274's lock classes and IEditorDataAccess import and that no built project
+// Namespaces that the editor's lock classes and IEditorDataAccess import and that no built project
 // declares: the types those files take from them are written in the namespaces their callers name.
 namespace WeltaRiaEditor.UIBusinessLogic { }
 namespace TormeVex.CommonExceptions { }
@@ -40,7 +40,7 @@ namespace WeltaRiaNet.EntryDoors.DoorEdml { }
 namespace WeltaRiaNet.EntryDoors.EDMLData.DoorEdml { }
 namespace WeltaRiaNet.Grilles { }
 namespace WeltaRiaNet.Looks { }
-// Namespaces that 274's EditorRemoteDataAccess pieces import and that no built project declares:
+// Namespaces that the EditorRemoteDataAccess pieces import and that no built project declares:
 // nothing is taken from them. An alias that names a type of such a namespace and is used nowhere
 // in its piece is served by the namespace of that name.
 namespace OmniObject { }

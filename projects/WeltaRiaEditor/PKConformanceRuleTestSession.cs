@@ -12,7 +12,7 @@ namespace TormeVex.PKConformanceRules
         public System.DateTime CreationTime { get; set; }
         public int NumberOfRulesFailed { get; set; }
 
-        /// <summary>The rules run in this session, which its report lists (045, 239).</summary>
+        /// <summary>The rules run in this session, which its report lists (PKTestAutomation, the editor's screens).</summary>
         public PKConformanceRuleList RuleResults { get; } = new PKConformanceRuleList();
 
         /// <summary>The session and its rule results as the XML the test report reads.</summary>

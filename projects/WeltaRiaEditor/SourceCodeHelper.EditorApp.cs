@@ -3,7 +3,7 @@ using TormeVex.Brands;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The constructor the editor's app object (175) and 144's CompileVBNETPK call: the brand's PK
+    /// The constructor the editor's app object and CompileVBNETPK call: the brand's PK
     /// database, whether the PK history database is used, and the program and user files folders,
     /// kept for the members that read them (in no part yet).
     /// </summary>

@@ -8,7 +8,7 @@ namespace WeltaRiaEditor.Tests
         [Fact]
         public void ABOMValueTableBuiltFromTheLookupGridIsAnAttributeTable()
         {
-            // BOM attribute tables are stored as blt_Type 2 (274's attribute group and BOM attribute table queries).
+            // BOM attribute tables are stored as blt_Type 2 (the editor's attribute group and BOM attribute table queries).
             RuleLookupAttrRecordList table;
             using (var grid = new DataGridView())
                 LookupTableUiHelper.ValidateNonDimLookupGrid(grid, RuleLookupUseTypes.BOMValue, false, out table);

@@ -62,7 +62,7 @@ namespace WeltaRiaEditor.Tests
         [Fact]
         public void ADimensionTableAsTheDatabaseHoldsItIsLookedUpByTheUnitsSize()
         {
-            // 274's attribute group queries (and 239's translations) take lookup type 1 as a dimension table, 2 as an attribute table;
+            // The editor's attribute group queries (and its screens' translations) take lookup type 1 as a dimension table, 2 as an attribute table;
             // a table with no calculation dimension (NULL) keeps the one a new table has.
             var table = new RuleLookup { Name = "Sizes", LookupType = (RuleLookupTypes)1 };
             RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.WindowQADefault);

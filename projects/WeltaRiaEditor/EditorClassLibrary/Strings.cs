@@ -3,7 +3,7 @@ using System.Resources;
 namespace WeltaRiaEditor.EditorClassLibrary.Resources
 {
     /// <summary>
-    /// The editor class library's strings (EditorClassLibrary/Strings.resx): the texts 122's
+    /// The editor class library's strings (EditorClassLibrary/Strings.resx): the texts the global preferences generator's
     /// LockUIExtensions reads, as a resource class reads them.
     /// </summary>
     public class Strings

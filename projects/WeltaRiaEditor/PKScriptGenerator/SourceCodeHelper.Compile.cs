@@ -8,7 +8,7 @@ using System.Xml.Linq;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// What 144's VBNETCompile reads of a PK source's project (its .vbproj text): the root namespace,
+    /// What the PK compile's VBNETCompile reads of a PK source's project (its .vbproj text): the root namespace,
     /// the framework references and the PK's own assemblies it references, named for the PK version.
     /// </summary>
     public partial class SourceCodeHelper

@@ -5,10 +5,10 @@ namespace WeltaRiaEditor.Data
 {
     public partial class SourceCodeHelper
     {
-        /// <summary>The VB compiler version the editor's code providers ask for (271's generator, 144's compile, 026's model controls): net48's.</summary>
+        /// <summary>The VB compiler version the editor's code providers ask for (the script generator, the PK compile, the EDML designer's model controls): net48's.</summary>
         public const string CompilerVersion = "v4.0";
 
-        /// <summary>A script's line ends, whatever they were stored as, made this machine's (271's orchestrator, before it looks for its imports line by line).</summary>
+        /// <summary>A script's line ends, whatever they were stored as, made this machine's (the script generator's orchestrator, before it looks for its imports line by line).</summary>
         public static string FixNewlines(string script)
         {
             return Regex.Replace(script, @"\r\n|\r|\n", Environment.NewLine);
@@ -17,7 +17,7 @@ namespace WeltaRiaEditor.Data
         /// <summary>
         /// The index just inside the script's first class: after its Class line and the Inherits or
         /// Implements lines that follow it, so that the text before it is the script's imports and
-        /// the class's head, and its members come after (271's orchestrator replaces those).
+        /// the class's head, and its members come after (the script generator's orchestrator replaces those).
         /// </summary>
         public static int IndexOfInsideFirstClass(string script)
         {

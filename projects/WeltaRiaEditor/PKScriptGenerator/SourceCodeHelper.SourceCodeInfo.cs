@@ -7,7 +7,7 @@ using TormeVex;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The PK library entries of the brand's PK database that 144's CompileVBNETPK compiles: each kind's
+    /// The PK library entries of the brand's PK database that CompileVBNETPK compiles: each kind's
     /// table and key (as the conformance rules read them), its entries' source (Script) and project
     /// (Project), and what a source read from a file is given before it is compiled.
     /// </summary>

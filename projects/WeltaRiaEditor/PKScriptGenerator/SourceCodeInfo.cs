@@ -5,7 +5,7 @@ using TormeVex;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// One PK library entry to compile (144's CompileVBNETPK): its ID and kind, the assembly it is
+    /// One PK library entry to compile (CompileVBNETPK): its ID and kind, the assembly it is
     /// compiled into (named as the class factory loads it: PK12, W12, WS4, GP3...), the folder the
     /// library is written to, and its source and project files in the source code folder.
     /// </summary>

@@ -6,8 +6,8 @@ namespace WeltaRiaEditor.Data
 {
     /// <summary>
     /// A discount's and a preset discount's effective dates over the DiscountEffectiveDate and
-    /// PresetDiscountEffectiveDates columns 173's data access reads; a save replaces the rows as
-    /// 173's client discount dates save does (an open end date is stored as NULL).
+    /// PresetDiscountEffectiveDates columns the server data access reads; a save replaces the rows as
+    /// its client discount dates save does (an open end date is stored as NULL).
     /// </summary>
     public partial class EditorRemoteDataAccess
     {

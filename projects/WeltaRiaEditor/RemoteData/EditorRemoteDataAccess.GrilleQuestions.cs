@@ -5,8 +5,8 @@ using System.Data.SqlClient;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The grille question group and its two questions (FormMain's Grilles General item, 239's
-    /// frmGrilleGeneral) over the columns the configurator's data access (140) reads them by:
+    /// The grille question group and its two questions (FormMain's Grilles General item, the editor's
+    /// frmGrilleGeneral) over the columns the configurator's data access (WeltaRia.Data) reads them by:
     /// GrilleQuestionGroup's row 1 (GQGID, BackendName, DisplayName, DefaultExpandedState,
     /// GQGOrder) and GrilleQuestions (GQID 1 the grille type, 2 the grille pattern). No query
     /// names where a group's Visible or a question's answered StopType are kept: they are neither

@@ -7,7 +7,7 @@ namespace WeltaRiaEditor.Data
 {
     /// <summary>
     /// The grille apps and patterns (FormMain's Grille Apps and Grille Patterns items) over the
-    /// columns the configurator's data access (140) reads them by: GrilleApp with its hover text in
+    /// columns the configurator's data access (WeltaRia.Data) reads them by: GrilleApp with its hover text in
     /// GrilleAppTypeAnswerHoverData, GrillePattern, and their GrilleAppToWindow and
     /// GrillePatternToWindow links. A new record (ID -1) takes the next ID, and the next order
     /// where it has none. No query names where IncludeInGC and IncludeInPref are kept: they are

@@ -6,7 +6,7 @@ using System.Data.SqlClient;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// What the Looks Setup screen (239's frmLooksSetup and its pages) reads and writes beside 274's ratio
+    /// What the Looks Setup screen (frmLooksSetup and its pages) reads and writes beside the editor's ratio
     /// and base look members: the counts that enable its pages, and the looks. A look is a Looks row
     /// (LookID, LookConfiguration and its size range, the columns the configurator's data access reads it
     /// by) with its ratios (LooksToRatios), its numbered base looks (LooksToBaseLooks) and its layout answer

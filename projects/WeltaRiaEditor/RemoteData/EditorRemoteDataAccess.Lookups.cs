@@ -9,7 +9,7 @@ namespace WeltaRiaEditor.Data
     /// The rule builder's mull option column and range lookups, NFRC settings and ratings and lookup
     /// table notes, over the pieces' own readers (GetAllMullOptions, GetRuleLookupTablesByType,
     /// GetNotesForLookupTable, the configurator settings), PKToolsDataAccess and the NFRC ratings
-    /// tables the pieces and 239's NFRC helper read; an attribute group's notes (AttributesGroup's
+    /// tables the pieces and the editor's NFRC helper read; an attribute group's notes (AttributesGroup's
     /// TableNotes, where GetNotesForLookupTable reads a drawing parameter group's: no query names
     /// the notes of the other pricing group tables, which stay unimplemented as the lookup notes'
     /// other types do).

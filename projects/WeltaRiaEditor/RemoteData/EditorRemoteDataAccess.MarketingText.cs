@@ -8,7 +8,7 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// What the marketing text screen reads and writes: the texts of ProductTreeMarketingText (keyed by
     /// TreeNodeID, TreeNodeType and DisplayOrder, the columns the configurator's data access reads them by),
-    /// the window sets in the tree (WindowSets with a TreeID of 0 or more, as 201's conformance rule takes
+    /// the window sets in the tree (WindowSets with a TreeID of 0 or more, as the PP editor's conformance rule takes
     /// them) with their retail product categories (WindowSetsToRetailProductCategories), and the categories
     /// (RetailProductCategories).
     /// </summary>

@@ -9,7 +9,7 @@ using System.Threading.Tasks;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The nomenclature data backup and restore that 239's FormNomenclatureEntryPoint runs (through its progress
+    /// The nomenclature data backup and restore that FormNomenclatureEntryPoint runs (through its progress
     /// window): the named tables read whole, and tables written back whole in one transaction, each emptied first
     /// (the last named first, since the tables come parents first) and then filled, the values converted to the
     /// tables' column types and the IDs kept.

@@ -9,7 +9,7 @@ namespace WeltaRiaEditor.Data
     /// The product filters over the ProductFilters columns the configurator's data access reads
     /// (ID, PKClientGroupingID, SecuritySettingName, ConfiguratorContext, FilterDirection), with
     /// the filter's Name (a column the callers' words name; no query in the tree shows it); the
-    /// security settings a filter may name are the Braberen database's SecuritySettings (as 173's
+    /// security settings a filter may name are the Braberen database's SecuritySettings (as the server data access's
     /// data access lists them).
     /// </summary>
     public partial class EditorRemoteDataAccess

@@ -4,7 +4,7 @@ using System.Data.SqlClient;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The product tree's nodes over the Tree columns the configurator's data access (140) reads:
+    /// The product tree's nodes over the Tree columns the configurator's data access (WeltaRia.Data) reads:
     /// the info-link columns without a suffix are the node's question links (its tool tip message
     /// the question's marketing text, as the question levels repurpose it), those with _Child its
     /// answer links. A new node (not RecordExists) takes the ID the table gives it.

@@ -7,7 +7,7 @@ namespace WeltaRiaEditor.Data
 {
     /// <summary>
     /// The record locks the editor takes before it edits (Lock.TryAcquireLock, ReleaseLock), over
-    /// the AddLock and DeleteLock procedures 173's data access calls for its own locks; a deleted
+    /// the AddLock and DeleteLock procedures the server data access calls for its own locks; a deleted
     /// template's window and window set rows; a window's standards; the grille question group's
     /// order; the step sets.
     /// </summary>

@@ -7,7 +7,7 @@ namespace WeltaRiaEditor.Data
 {
     /// <summary>
     /// The touch quote products over the TouchQuoteProducts and TouchQuoteProductsWindowsets
-    /// columns the configurator's data access (140) reads; a new product (Id 0) takes the ID the
+    /// columns the configurator's data access (WeltaRia.Data) reads; a new product (Id 0) takes the ID the
     /// table gives it.
     /// </summary>
     public partial class EditorRemoteDataAccess

@@ -38,7 +38,7 @@ using ZALDETIA.Touchquote.Edit.Core.Models;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The members of IEditorDataAccess that are in no piece of 274's EditorRemoteDataAccess and that
+    /// The members of IEditorDataAccess that are in no piece of EditorRemoteDataAccess and that
     /// nothing in the build calls; each is to be written over the pieces' connection and SQL style
     /// when its caller comes into the build.
     /// </summary>

@@ -8,7 +8,7 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The editor's window and window set lists (FormMain, once a brand is chosen; the window set
     /// mapping's sets in tree order; the window set editor's full window set) and the stacking
-    /// screen's inclusions, over the columns the configurator's data access (140) and 239's screens
+    /// screen's inclusions, over the columns the configurator's data access (WeltaRia.Data) and the editor's screens
     /// read: Windows and WindowSets (ID, Name, ObjectTypeID; a full window set's columns as 140
     /// reads one; no query names its info links, which stay unread and unwritten), a template's WID/WSID and Active in
     /// Templates (as piece 8 writes them), Tree, Inclusions and CustomInclusions.
@@ -34,7 +34,7 @@ namespace WeltaRiaEditor.Data
         }
 
         /// <summary>
-        /// The window sets of the product tree, walked as the configurator's data access (140) walks
+        /// The window sets of the product tree, walked as the configurator's data access walks
         /// it for its window sets in the tree: from parent 0, each node's children in TreeOrder
         /// first, then the node's own window sets in fldOrder.
         /// </summary>
@@ -181,7 +181,7 @@ namespace WeltaRiaEditor.Data
             WSet.SaveSucceeded();
         }
 
-        /// <summary>The WindowSets columns a full window set is read and saved by, as the configurator (140) reads them.</summary>
+        /// <summary>The WindowSets columns a full window set is read and saved by, as the configurator reads them.</summary>
         private const string FullWindowSetColumns = "Name, DispName, TreeID, fldOrder, Facing, Stackable, KeepGrowVisible, CenterStack, MullsDefineStandard, " +
             "MinimumHMull, MaximumHMull, HMullType, MinimumVMull, MaximumVMull, VMullType, ObjectTypeID, SeriesID, ProductTypeID, BaseProductTypeID, ShapeID, " +
             "ProductConfigurationID, FlankerCallSizeAvailability";

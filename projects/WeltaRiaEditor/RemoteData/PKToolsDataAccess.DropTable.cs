@@ -1,6 +1,6 @@
 using System.Data.SqlClient;
 
-// 036's RunUnitTestTemplate drops the temporary table its publish left on the source server.
+// RunUnitTestTemplate drops the temporary table its publish left on the source server.
 [assembly: System.Runtime.CompilerServices.InternalsVisibleTo("RunUnitTestTemplate")]
 
 namespace PKToolsDataAccess

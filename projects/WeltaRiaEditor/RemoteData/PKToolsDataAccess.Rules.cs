@@ -9,7 +9,7 @@ namespace PKToolsDataAccess
     /// <summary>
     /// The rest of the PK tools' shared SQL: rule list IDs, NFRC ratings, call size group answers,
     /// the QA/GC preference tables and lookup column questions. Table and column names that no
-    /// query in the tree shows are taken from the callers' own words (see the README, part 274).
+    /// query in the tree shows are taken from the callers' own words (see the README).
     /// </summary>
     internal static partial class PKToolsDataAccess
     {
