@@ -4,7 +4,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>
-''' 268's bill of materials (PK library 240) and 257's wrapping bill (PK library 1028), created by
+''' The bill of materials (PK library 240) and the wrapping bill (PK library 1028), created by
 ''' the class factory as the library runs its classes by ID.
 ''' </summary>
 Public Class BillOfMaterialsClassTests
@@ -50,7 +50,7 @@ Public Class BillOfMaterialsClassTests
         Return NewUnit(database, "Double Hung", "Classic Series", "Unit Type", unitType)
     End Function
 
-    ''' <summary>Runs one of 268's bill of materials' own steps, as the bill runs it on its parts and assemblies.</summary>
+    ''' <summary>Runs one of the bill of materials' own steps, as the bill runs it on its parts and assemblies.</summary>
     Private Shared Sub RunBillStep(ByVal name As String, ByVal ParamArray args As Object())
         Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
         bill.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, args)
@@ -185,7 +185,7 @@ Public Class BillOfMaterialsClassTests
             unit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
             Dim frame As New MultilevelBom("Frame", 1)
             Dim part As New MultilevelBomPart("Jamb", 1) With {.Description = "Jamb", .WarehouseLocation = "1"}
-            ' A priced, located wood part whose drawn width varies, named as 268's AddProfileWidthThicknessInstructions writes it
+            ' A priced, located wood part whose drawn width varies, named as AddProfileWidthThicknessInstructions writes it
             ' (CheckPartValues reads "Profile Width From Drawing").
             For Each instruction In {New MultilevelBomInstruction("Profile", "1609"), New MultilevelBomInstruction("Part Class", "Wood Part"),
                                      New MultilevelBomInstruction("Profile Width from Drawing", "VARIES"),
@@ -448,7 +448,7 @@ Public Class BillOfMaterialsClassTests
     End Sub
 
     ''' <summary>
-    ''' The work order description 268's bill writes on a unit's order node of that name and those
+    ''' The work order description the bill of materials writes on a unit's order node of that name and those
     ''' instructions (name, value, ...), or Nothing when it writes none.
     ''' </summary>
     Private Shared Function WorkOrderDescriptionOf(ByVal node As String, ByVal ParamArray instructions As String()) As String

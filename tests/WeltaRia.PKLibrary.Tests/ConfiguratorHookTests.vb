@@ -4,7 +4,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>
-''' The configurator's hooks as a PK's transform logic (093, over 047's generated transform logic,
+''' The configurator's hooks as a PK's transform logic (over the generated transform logic,
 ''' in PK library 205) overrides them, the class created by the class factory.
 ''' </summary>
 Public Class ConfiguratorHookTests

@@ -3,7 +3,7 @@ Imports System.Data
 Imports WeltaRia
 Imports Xunit
 
-''' <summary>The line's common properties (261's SetCommonProperties), which 266's Description (PK library 230) sets after the line's text.</summary>
+''' <summary>The line's common properties (SetCommonProperties), which the Description (PK library 230) sets after the line's text.</summary>
 Public Class DescriptionTests
 
     <Fact>
@@ -28,7 +28,7 @@ Public Class DescriptionTests
             tree.Columns.Add("PARENT", GetType(Integer))
             tree.Rows.Add("Double Hung", 0)
             asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-            ' The glass sub-unit's drawing number, in the group 092's service filtering names "Internal Use".
+            ' The glass sub-unit's drawing number, in the group the service filtering names "Internal Use".
             Dim glass As New Window
             Dim asGlass As AWindow = glass
             asGlass.SubUnitName = "Glass"
@@ -143,7 +143,7 @@ Public Class DescriptionTests
         Dim question As New Question With {.BackendName = "Hinge Color", .DisplayName = "Hinge Color", .Visible = True, .QuestionType = QuestionTypes.pvtDropdownNoDefault}
         Dim questions As New QuestionList
         questions.Add(question)
-        ' QADictionary is keyed by ID1, then by the unit and sub-unit, and holds 266's own entry class.
+        ' QADictionary is keyed by ID1, then by the unit and sub-unit, and holds the Description's own entry class.
         Dim entry As Type = description.GetType().GetNestedType("clsDescrQAInfoMilenix", Reflection.BindingFlags.NonPublic)
         Dim inner As Type = GetType(Dictionary(Of ,)).MakeGenericType(GetType(String), GetType(List(Of )).MakeGenericType(entry))
         Dim qaDictionary As Object = Activator.CreateInstance(GetType(Dictionary(Of ,)).MakeGenericType(GetType(String), inner))
@@ -178,14 +178,14 @@ Public Class DescriptionTests
         Dim unit As AWindow = New Window
         unit.PerformanceRatingValues = New PerformanceRatingValueList
 
-        ' 266's Description passes the CPD on unchanged; the data access reads it as empty where the database holds none.
+        ' The Description passes the CPD on unchanged; the data access reads it as empty where the database holds none.
         Call New WeltaRia.PKLibrary.NonCS_Description().UpdateWindowPerformanceRatingNFRCValues(unit, 0.3F, 0.25F, 50.0F, 0.5F, 0.1F, "")
 
         Assert.False(unit.PerformanceRatingValues("U-Value").NotSet)
         Assert.True(unit.PerformanceRatingValues("CPD").NotSet)
     End Sub
 
-    ' The description's formatting steps (270's NonCS_Description), as ModifyDescriptions runs them on a description's tables.
+    ' The description's formatting steps (NonCS_Description), as ModifyDescriptions runs them on a description's tables.
     Private Shared Function Row(ByVal attr1 As String, ByVal attr2 As String, ByVal attr3 As String, ByVal value As String) As WeltaRia.PKLibrary.PKDataAccess.AttributeRecord
         Return New WeltaRia.PKLibrary.PKDataAccess.AttributeRecord(New FullAttributeRecord(1, attr1, attr2, attr3, value))
     End Function

@@ -4,7 +4,7 @@ Imports WeltaRia.PKLibrary
 Imports Xunit
 
 ''' <summary>
-''' The C# dimension logic (260, in PK library 1020), created by the class factory as the
+''' The C# dimension logic (in PK library 1020), created by the class factory as the
 ''' configurator does, filtering a windowset's dimensions.
 ''' </summary>
 Public Class DimensionFilteringTests
@@ -76,7 +76,7 @@ Public Class DimensionFilteringTests
         Assert.ThrowsAny(Of Exception)(Sub() logic.StandardWindowsetDimensionFiltering(windowset))
     End Sub
 
-    ''' <summary>A sash kit's "Bottom Bevel" as 248's dimension filter (PK library 1012) offers it.</summary>
+    ''' <summary>A sash kit's "Bottom Bevel" as the dimension filter (PK library 1012) offers it.</summary>
     Private Shared Function KitWithBottomBevel(ByVal series As String, ByVal windowsetName As String) As Window
         Dim unit As New Window
         Dim asUnit As AWindow = unit

@@ -5,7 +5,7 @@ Imports ZALDETIA.Controls.RenderControl.Primes
 Imports Xunit
 
 ''' <summary>
-''' The C# drawing logic (236, in PK library 1020) and the VB classes built over the C# bases
+''' The C# drawing logic (in PK library 1020) and the VB classes built over the C# bases
 ''' (PK library 205), created by the class factory as the configurator does.
 ''' </summary>
 Public Class DimensionLineTests

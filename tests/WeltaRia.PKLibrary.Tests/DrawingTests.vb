@@ -101,7 +101,7 @@ Public Class DrawingTests
 
     <Fact>
     Public Sub AShapeTakenFromAUnitReadsItsFrameHeadLengthAndAWindowSetsItsTipToTipSize()
-        ' 027's GeneralShapeParametric reads the reserved dimensions by the names its updates write back.
+        ' GeneralShapeParametric reads the reserved dimensions by the names its updates write back.
         Dim unit As New Window
         DirectCast(unit, AWindow).Dimensions = New DimensionList From {New Dimension With {.BackendName = "Frame Head Length", .Value = 12}}
         Assert.Equal(12.0, New GeneralShapeParametric(unit).HeadLength)

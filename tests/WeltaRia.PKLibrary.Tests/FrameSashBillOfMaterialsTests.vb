@@ -5,7 +5,7 @@ Imports TormeVex
 Imports WeltaRia
 Imports Xunit
 
-''' <summary>256's frame and sash bill of materials (PK library 1026), created by the class factory as the bills run it by ID.</summary>
+''' <summary>The frame and sash bill of materials (PK library 1026), created by the class factory as the bills run it by ID.</summary>
 Public Class FrameSashBillOfMaterialsTests
 
     ''' <summary>A rectangular frame's sides in turn: sill, left jamb, head, right jamb.</summary>

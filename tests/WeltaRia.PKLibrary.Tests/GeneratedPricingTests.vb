@@ -46,8 +46,8 @@ Public Class GeneratedPricingTests
             common.Windows.Add(unit)
             common.WindowSets.Add(windowset)
 
-            ' On a machine whose culture writes a decimal comma, as 046's list of a common's modifiers totals them
-            ' (the stock unit comparison, the invoice) and 267's client discounts read them.
+            ' On a machine whose culture writes a decimal comma, as TormeVex's list of a common's modifiers totals them
+            ' (the stock unit comparison, the invoice) and the client discounts read them.
             Dim culture = Threading.Thread.CurrentThread.CurrentCulture
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             Try

@@ -1,7 +1,7 @@
 Imports WeltaRia
 Imports Xunit
 
-''' <summary>A grille pattern from the build, on a unit priced by the brand's pricing library (251), both loaded through the class factory.</summary>
+''' <summary>A grille pattern from the build, on a unit priced by the brand's pricing library, both loaded through the class factory.</summary>
 Public Class GrillePricingTests
 
     Private Shared Function NewQuestion(ByVal name As String, ByVal answer As String) As Question
@@ -56,7 +56,7 @@ Public Class GrillePricingTests
             Dim found As Boolean
 
             ' Pattern 25 (Diamond) of 7 lites: PK 235's pricing first counts them into the glass's diamond lites
-            ' (asking 246's lite counts of the pattern), as it does before its price book's rules.
+            ' (asking the pattern's lite counts), as it does before its price book's rules.
             Dim glass = GlassOf(data, 25, "Number of Lites=7", "Number of Rectangle Lites=0")
             Dim unit = DirectCast(glass.ParentWindow, Window)
             Assert.Equal("WeltaRia.GrillePattern.GP25", unit.Grillepattern.GetType().FullName)
@@ -106,7 +106,7 @@ Public Class GrillePricingTests
             bookPricing.Pricing(common)
 
             ' Book 8's PDL kit rule prices the glass's diamond lites, as the pricing counted them, through the
-            ' shared functions (PK 200), which ask PK 1016 (251).
+            ' shared functions (PK 200), which ask PK 1016.
             Dim entry = Assert.Single(bookPricing.PricingHistory, Function(h) h.RuleID = 86768)
             Assert.Equal(45.5F, entry.Value)
         End Using

@@ -2,7 +2,7 @@ Imports System.Collections
 Imports WeltaRia
 Imports Xunit
 
-''' <summary>PK 210's window question filtering (262's grille rating script), loaded through the class factory, rating a unit.</summary>
+''' <summary>PK 210's window question filtering (the grille rating script), loaded through the class factory, rating a unit.</summary>
 Public Class GrilleRatingTests
 
     Private Shared Function Answered(ByVal unit As AWindow, ByVal groupName As String, ByVal questionName As String, ByVal answerName As String) As Question

@@ -3,7 +3,7 @@ Imports System.Data
 Imports WeltaRia
 Imports Xunit
 
-''' <summary>The limitations (190/265's CalcLimitations, PK library 225), created by the class factory as the configurator does.</summary>
+''' <summary>The limitations (CalcLimitations, PK library 225), created by the class factory as the configurator does.</summary>
 Public Class LimitationTests
 
     ''' <summary>A question whose answers, all hidden, are the approval states.</summary>

@@ -1,5 +1,5 @@
 ' The price book 8 mullion cache of the generated pricing script, which no part holds: the
-' counterpart of MullInfo_PB7 (259) for the flags book 8's rules read.
+' counterpart of MullInfo_PB7 for the flags book 8's rules read.
 Partial Public Class GeneratedScript_Pricing
 
     ''' <summary>

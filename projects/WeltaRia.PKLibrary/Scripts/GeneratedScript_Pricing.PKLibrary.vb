@@ -1,4 +1,4 @@
-' What the generated pricing script's pieces (259) call and no part holds, written from its callers.
+' What the generated pricing script's pieces call and no part holds, written from its callers.
 Partial Public Class GeneratedScript_Pricing
 
     Partial Private Class WrapInfo_PB8

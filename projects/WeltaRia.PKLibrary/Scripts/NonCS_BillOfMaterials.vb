@@ -116,7 +116,7 @@ Public MustInherit Class NonCS_BillOfMaterials
         End Sub
     End Class
 
-    ''' <summary>What a BOM rule did, as its history entry tells (the numbers of 257's copy).</summary>
+    ''' <summary>What a BOM rule did, as its history entry tells (the numbers of the wrapping bill's copy).</summary>
     Protected Enum BomHistoryActions
         NoAction = 0
         SetValue
@@ -130,7 +130,7 @@ Public MustInherit Class NonCS_BillOfMaterials
         Show
     End Enum
 
-    ''' <summary>What a BOM rule worked on (the numbers of 257's copy; the warehouse location last).</summary>
+    ''' <summary>What a BOM rule worked on (the numbers of the wrapping bill's copy; the warehouse location last).</summary>
     Protected Enum BomHistoryTargets
         NoTarget = 0
         Assembly
@@ -148,7 +148,7 @@ Public MustInherit Class NonCS_BillOfMaterials
     End Function
 
     ''' <summary>
-    ''' Records in the status log, in debug mode as 257's copy records it, what a rule did: the rule, the value or
+    ''' Records in the status log, in debug mode as the wrapping bill's copy records it, what a rule did: the rule, the value or
     ''' filtering it produced, its assembly, instruction, part and routing code (-1 where none), and what it took.
     ''' </summary>
     Protected Sub AddHistoryLogEntryStandardValueRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal value As String)

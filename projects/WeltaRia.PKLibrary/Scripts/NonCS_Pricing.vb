@@ -450,7 +450,7 @@ Public MustInherit Class NonCS_Pricing
     ''' <summary>
     ''' The price modifiers of every container, added up by name in the order first met, as the
     ''' common's pricing modifiers (the configurator's dealer price is their sum; their values
-    ''' in the machine's culture, as 267's client discounts read them): a temporary
+    ''' in the machine's culture, as the client discounts read them): a temporary
     ''' modifier (the second value the generator writes for it) or one no rule set is left out.
     ''' </summary>
     Protected Overridable Sub CopyPriceModsToCommon()

@@ -1,4 +1,4 @@
-' A member 253's Pricing_RH_2021 calls and none of its pieces holds.
+' A member Pricing_RH_2021 calls and none of its pieces holds.
 Partial Public Class Pricing_RH_2021
 
     ''' <summary>A calculated length as the decimal it stands for (the single's binary noise dropped), e.g. 98.0625.</summary>
