@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The add/edit shipment window, in no part: 013's shipment editor (AddEditShipmentControl, which acts fully only on a form
+    /// The add/edit shipment window, in no part: the shipment editor (AddEditShipmentControl, which acts fully only on a form
     /// named "AddEditShipment") with Save, which takes the editor's input (SaveInputs) and saves the shipment with its work order
     /// groups through the data access, and Close. The editor's Exception Report opens the shipment's report selection.
     /// </summary>
@@ -34,7 +34,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             addEditShipmentControl1.Initialize(AppObject, DataAccess, Config, Shipment, IsEdit, false);
         }
 
-        /// <summary>The summary's Exception Report: the shipment's report selection (013's), which offers its exception reports when a group is loaded short.</summary>
+        /// <summary>The summary's Exception Report: the shipment's report selection, which offers its exception reports when a group is loaded short.</summary>
         private void PrintExceptionReport(Shipment Shipment, clsApplicationObject AppObject)
         {
             using (ShippingReportSelection selection = new ShippingReportSelection())

@@ -15,7 +15,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
 {
-    /// <summary>013's two dialogs over a shipment's work orders: removing or moving them (RemoveWorkOrders) and
+    /// <summary>The two dialogs over a shipment's work orders: removing or moving them (RemoveWorkOrders) and
     /// completing the shipment with what is not loaded (frmShipmentComplete), on rows handed in.</summary>
     public class ShipmentCompletionTests
     {

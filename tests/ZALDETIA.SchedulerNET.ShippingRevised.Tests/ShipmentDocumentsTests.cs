@@ -34,7 +34,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         }
 
         /// <summary>
-        /// The shipment summary's photos and signed documents window (013): Save To Local writes the chosen signed document,
+        /// The shipment summary's photos and signed documents window: Save To Local writes the chosen signed document,
         /// unzipped, where the user saves it (it read the bytes from a grid column, which Mono's grid does not make for bytes).
         /// </summary>
         [Fact]
