@@ -3,7 +3,7 @@ using TormeVex;
 namespace WeltaRia.Data
 {
     /// <summary>
-    /// The tag 144's PK compile writes a PK object's injected data with: the brand's translator, or
+    /// The tag the PK compile (ZALDETIA.CreateNewPK) writes a PK object's injected data with: the brand's translator, or
     /// null when the compile includes no translations.
     /// </summary>
     public class PKDataSerializationTag : IWTSBinarySerializationTag

@@ -13,7 +13,7 @@ namespace WeltaRia.Data
     [Serializable]
     public abstract class PKDataWrapper
     {
-        /// <summary>Writes the wrapper to fileLocation as LoadBinarySerialization reads it (144's PK compile, before the DLL takes it as Injected.bin).</summary>
+        /// <summary>Writes the wrapper to fileLocation as LoadBinarySerialization reads it (the PK compile, before the DLL takes it as Injected.bin).</summary>
         public void GetBinarySerialization(TormeVex.IWTSBinarySerializationTag tag, string fileLocation)
         {
             using (FileStream stream = File.Create(fileLocation))

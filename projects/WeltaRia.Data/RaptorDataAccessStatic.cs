@@ -8,7 +8,7 @@ namespace WeltaRia.Data
 {
     /// <summary>
     /// Attribute lookups in a brand's RaptorDB attribute store (AttributeDB beside the PK), in the
-    /// layout 274's RaptorAttributeTableUtils writes: the key is the group and the attributes
+    /// layout the editor's RaptorAttributeTableUtils writes: the key is the group and the attributes
     /// joined by the group separator (0x1D), trailing spaces trimmed (an unset one is empty, as the
     /// database lookups send it); its value an
     /// AttributeDataList of the rows by effective date. The three-key store (AttributeDB) keeps the

@@ -11,7 +11,7 @@ using ZALDETIA.User;
 
 namespace WeltaRia.DaltaRix.Tests
 {
-    /// <summary>A quote the local store lacks, downloaded as 091's SimpleQuoteOperations does, from the web services' stand-in.</summary>
+    /// <summary>A quote the local store lacks, downloaded as WeltaRia's SimpleQuoteOperations does, from the web services' stand-in.</summary>
     public class QuoteDownloadBusinessLogicTests : IDisposable
     {
         private readonly string folder = Path.Combine(Path.GetTempPath(), "daltarix" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;

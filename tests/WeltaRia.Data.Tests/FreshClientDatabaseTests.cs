@@ -39,7 +39,7 @@ public class FreshClientDatabaseTests : IDisposable
                 null, new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
                 null, null, null, null, DateTime.Today, null, string.Empty, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
 
-            // A screen's lead time (PK 261's GetScreenLeadtimeValue) and the PK update's transformation releases (172).
+            // A screen's lead time (the PK's GetScreenLeadtimeValue) and the PK update's transformation releases (WeltaRia.Client).
             Assert.Equal(0, data.GetLeadTimeCodeValue("Forgent - Fentech"));
             Assert.Empty(data.GetTransformationPKInfo(braberen));
         }

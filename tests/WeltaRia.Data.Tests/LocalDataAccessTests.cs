@@ -124,7 +124,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AQuestionStoredAsTheEditorsFreeTextTypeIsReadBackAsFreeText()
     {
-        // 273's editor stores a free text question's type as 2, which 265's free text check compares with FreeText.
+        // The editor stores a free text question's type as 2, which the PK library's free text check compares with FreeText.
         Execute("UPDATE LayoutQuestions SET QuestionType = 2");
         using (LocalDataAccess data = Open())
             Assert.Equal(QuestionTypes.FreeText, Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions).QuestionType);
@@ -313,7 +313,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void TheRaptorAttributeStoreTakesAnUnsetAttributeAsEmptyAsTheDatabaseDoes()
     {
-        // The brand's three-key store beside the PK (pk5\Brand\Attributes\AttributeDB), as 274's RaptorAttributeTableUtils writes it.
+        // The brand's three-key store beside the PK (pk5\Brand\Attributes\AttributeDB), as the editor's RaptorAttributeTableUtils writes it.
         string folder = m_sDir + @"\pk5\Brand\Attributes";
         Directory.CreateDirectory(folder);
         using (RaptorDB.RaptorDBString32 store = new RaptorDB.RaptorDBString32(folder + @"\AttributeDB", false, false))
@@ -327,7 +327,7 @@ public class LocalDataAccessTests : IDisposable
             data.ConfiguratorPath = m_sDir;
             data.DLLList = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { BrandID = 1, PKDLLType = PKDLLTypes.Attributes, DLLPKVersion = 5 } };
 
-            // 263's bay and bow lookup hands on a unit's series, which VB leaves Nothing; the database sends it as "".
+            // The PK's bay and bow lookup hands on a unit's series, which VB leaves Nothing; the database sends it as "".
             Assert.Equal("2.5", data.LookupAttribute(null, "Casement::3", "Mull Offset", "126"));
         }
     }
@@ -618,7 +618,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AWindowTemplateComboTakesTheTemplatesTheEditorStoredForItsSeriesAndProductType()
     {
-        // The editor (273) stores a template's Type and a product type's ID by its numbering: Type 1 a series, 2 a product type; product type 3 a casement.
+        // The editor stores a template's Type and a product type's ID by its numbering: Type 1 a series, 2 a product type; product type 3 a casement.
         Execute("CREATE TABLE Templates (Type int, ID int, BackendName text, DisplayName text, WID int, WSID int)",
                 "INSERT INTO Templates VALUES (1, 12, 'S100', 'Series 100', NULL, 7)",
                 "INSERT INTO Templates VALUES (1, 13, 'S200', 'Series 200', NULL, 8)",
@@ -695,7 +695,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AQuestionsExtraFieldsAreReadUnderTheKindNumberTheEditorStoresThemUnder()
     {
-        // The editor stores a question's extra fields under its QuestionExtraFieldType (273's generated
+        // The editor stores a question's extra fields under its QuestionExtraFieldType (the editor's generated
         // enums): a window question's under 1, a layout question's under 16.
         Guid window = Guid.NewGuid(), layout = Guid.NewGuid();
         Execute(new object[] { "@Version", (int)DBSchemaVersions.AddedQuestionExtraFieldTables, "@Window", window.ToString(), "@Layout", layout.ToString() },

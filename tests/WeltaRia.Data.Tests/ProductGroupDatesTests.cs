@@ -47,7 +47,7 @@ public class ProductGroupDatesTests : IDisposable
                 "INSERT INTO Tree VALUES (2, 1, 'Current', 1, NULL)",
                 "INSERT INTO Tree VALUES (3, 1, 'Retired', 2, NULL)",
                 "INSERT INTO Tree VALUES (4, 1, 'No group', 3, NULL)",
-                // The editor links a tree node to its product groups as TreeNode (239's frmTreeNode).
+                // The editor links a tree node to its product groups as TreeNode (the editor's frmTreeNode).
                 "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 2, @TreeNode)",
                 "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 3, @TreeNode)" })
             {
