@@ -6,7 +6,7 @@ using System.Windows.Media.Imaging;
 namespace TormeVex
 {
     /// <summary>
-    /// The WPF window the client's WPF screens derive from (163's favorites window; 239's and 272's XAML name it too):
+    /// The WPF window the client's WPF screens derive from (the favorites window; the editor's and the PK test harness's XAML name it too):
     /// it takes its icon from a Windows Forms icon, as the forms that open it have one.
     /// </summary>
     public partial class WPFWindowWrapper : Window

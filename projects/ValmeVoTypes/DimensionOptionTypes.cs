@@ -7,7 +7,7 @@ namespace ValmeVoTypes
         CallSize,
         FrameSize,
         BlockSize,
-        // The dimensions step's names of the same kinds (106's BidSheetDimensionsStepViewModel).
+        // The dimensions step's names of the same kinds (ValmeVo's BidSheetDimensionsStepViewModel).
         Call_Size = CallSize,
         Frame_Size = FrameSize,
         Block_Size = BlockSize

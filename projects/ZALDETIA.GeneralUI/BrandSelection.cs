@@ -4,8 +4,8 @@ using TormeVex.Brands;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// Lets the user pick one brand of the list it is handed (the BOM Generator's start, 015, and the
-    /// PK testing brand selection, 132). OK with a brand chosen sets SelectedBrand.
+    /// Lets the user pick one brand of the list it is handed (the BOM Generator's start and the
+    /// PK testing brand selection). OK with a brand chosen sets SelectedBrand.
     /// </summary>
     public class BrandSelection : Form
     {

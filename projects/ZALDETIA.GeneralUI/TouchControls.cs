@@ -6,7 +6,7 @@ using System.Windows.Controls;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// The touch screens' scroll viewer (272's touch quote assessments, 071's line images): a user control
+    /// The touch screens' scroll viewer (the PK test harness's touch quote assessments, ParadigmPlus's line images): a user control
     /// holding a ScrollViewer, whose content the screen hands in once its panel is out of its grid.
     /// </summary>
     public class ucScrollViewerTouch : UserControl

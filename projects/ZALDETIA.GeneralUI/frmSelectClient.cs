@@ -10,8 +10,8 @@ using ZALDETIA.IDataAccess;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// The client search (163's favorites window, 272's test harness): clients whose whole name is the
-    /// text typed (a * stands for any text; 173's LIKE), among all the server database's clients, or, once Initialized for a
+    /// The client search (the favorites window, the PK test harness): clients whose whole name is the
+    /// text typed (a * stands for any text; the server data access's LIKE), among all the server database's clients, or, once Initialized for a
     /// user who is not the manufacturer, from that user's clients through the quote service. OK keeps
     /// the chosen one.
     /// </summary>

@@ -1,2 +1,2 @@
-// A namespace that part 132's MBOMItem imports and that no part declares.
+// A namespace that MBOMItem imports and that no part declares.
 namespace ZALDETIA.ErrorHandler { }

@@ -4,7 +4,7 @@ using ZALDETIA.ActiveReports;
 
 namespace ZALDETIA.Reporting
 {
-    /// <summary>The files a report is exported to (178's PDF export names PDF).</summary>
+    /// <summary>The files a report is exported to (TalsaVel's PDF export names PDF).</summary>
     public enum ReportExportTypes
     {
         PDF

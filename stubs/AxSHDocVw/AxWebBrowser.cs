@@ -1,5 +1,5 @@
 // Stand-in for the browser control's ActiveX wrapper (AxSHDocVw.AxWebBrowser, not served): what
-// 272's ViewXmlControl calls, the page shown by Windows Forms' WebBrowser.
+// the PK test harness's ViewXmlControl calls, the page shown by Windows Forms' WebBrowser.
 using System.ComponentModel;
 using System.Windows.Forms;
 

@@ -185,7 +185,7 @@ namespace ZALDETIA.Reporting.Tests
             }
         }
 
-        /// <summary>The server's data access, whose lock check answers as 173's QuoteLocked does for a quote no one holds.</summary>
+        /// <summary>The server's data access, whose lock check answers as ZALDETIA.RemoteDataAccessSQL's QuoteLocked does for a quote no one holds.</summary>
         private class AvailableQuoteServer : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
         {
             public override ZALDETIA.IDataAccess.LockReason QuoteLocked(Guid quoteID) { return ZALDETIA.IDataAccess.LockReason.Available; }

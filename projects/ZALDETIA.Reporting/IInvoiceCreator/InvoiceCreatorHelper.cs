@@ -1,5 +1,5 @@
 // The invoice creators' helper (namespace ZALDETIA.IInvoiceCreator), which no part holds: the member
-// 178's PDF export calls for the data file a report reads.
+// TalsaVel's PDF export calls for the data file a report reads.
 using System.IO;
 
 namespace ZALDETIA.IInvoiceCreator
