@@ -349,24 +349,24 @@ public class frmPurchasedPart : Form
         {
             if (IsNumeric(textQtyReceived.Text))
             {
-                double num = double.Parse(textQtyReceived.Text);
+                double receivedQuantity = double.Parse(textQtyReceived.Text);
                 if (m_oPurchasedPartsGroup.Status != PurchasedPartStatusEnum.Partial)
                 {
                     if ((string)cbReceivedUoM.SelectedItem != (string)cbOrderedUoM.SelectedItem)
                     {
-                        return CalculateReceivedQuantity(num);
+                        return CalculateReceivedQuantity(receivedQuantity);
                     }
-                    return num;
+                    return receivedQuantity;
                 }
                 if (m_bIsStockPurchaseOrder)
                 {
                     if ((string)cbReceivedUoM.SelectedItem != (string)cbOrderedUoM.SelectedItem)
                     {
-                        return CalculateReceivedQuantity(num);
+                        return CalculateReceivedQuantity(receivedQuantity);
                     }
-                    return num;
+                    return receivedQuantity;
                 }
-                return num;
+                return receivedQuantity;
             }
             return 0.0;
         }
@@ -506,40 +506,40 @@ public class frmPurchasedPart : Form
                     // becomes 2 * 12 / 6 = 4.
                     if (ReceivedQuantityUnitChange && item.DisplayedReceivedUnit != null && item.DisplayedReceivedUnit != text)
                     {
-                        double value = 1.0;
-                        double value2 = 1.0;
+                        double oldUnitFactor = 1.0;
+                        double newUnitFactor = 1.0;
                         if (text != m_oPurchasedPartsGroup.StockUoM)
                         {
-                            m_dcUnits.TryGetValue(item.DisplayedReceivedUnit, out value);
-                            m_dcUnits.TryGetValue(text, out value2);
-                            item.DisplayedReceivedUnitConversionFactor = value2;
-                            item.DisplayedReceivedQuantity *= value / value2;
+                            m_dcUnits.TryGetValue(item.DisplayedReceivedUnit, out oldUnitFactor);
+                            m_dcUnits.TryGetValue(text, out newUnitFactor);
+                            item.DisplayedReceivedUnitConversionFactor = newUnitFactor;
+                            item.DisplayedReceivedQuantity *= oldUnitFactor / newUnitFactor;
                         }
                         else
                         {
-                            m_dcUnits.TryGetValue(item.DisplayedReceivedUnit, out value);
+                            m_dcUnits.TryGetValue(item.DisplayedReceivedUnit, out oldUnitFactor);
                             item.DisplayedReceivedUnitConversionFactor = 1.0;
-                            item.DisplayedReceivedQuantity *= value;
+                            item.DisplayedReceivedQuantity *= oldUnitFactor;
                         }
                         item.DisplayedReceivedUnit = text;
                     }
                     else if (InitialLoad)
                     {
-                        double value3 = 1.0;
+                        double unitFactor = 1.0;
                         if (item.DisplayedReceivedUnit != null)
                         {
-                            m_dcUnits.TryGetValue(item.DisplayedReceivedUnit, out value3);
-                            item.DisplayedReceivedUnitConversionFactor = value3;
+                            m_dcUnits.TryGetValue(item.DisplayedReceivedUnit, out unitFactor);
+                            item.DisplayedReceivedUnitConversionFactor = unitFactor;
                             // A lot's ReceivedQuantity is divided by the unit factor for display.
                             // For example, 36 at factor 12 shows as 3. Lots with no remembered
                             // unit are shown in the purchase unit.
-                            item.DisplayedReceivedQuantity = item.ReceivedQuantity / value3;
+                            item.DisplayedReceivedQuantity = item.ReceivedQuantity / unitFactor;
                         }
                         else
                         {
-                            m_dcUnits.TryGetValue(m_oPurchasedPartsGroup.PurchaseUoM, out value3);
-                            item.DisplayedReceivedUnitConversionFactor = value3;
-                            item.DisplayedReceivedQuantity = item.ReceivedQuantity / value3;
+                            m_dcUnits.TryGetValue(m_oPurchasedPartsGroup.PurchaseUoM, out unitFactor);
+                            item.DisplayedReceivedUnitConversionFactor = unitFactor;
+                            item.DisplayedReceivedQuantity = item.ReceivedQuantity / unitFactor;
                         }
                         if (!item.DisplayedReceivedUnitID.HasValue)
                         {
@@ -632,15 +632,14 @@ public class frmPurchasedPart : Form
                 // The quantity is re-expressed through stock units: quantity * old factor / new
                 // factor. For example, 5 at factor 12 switched to factor 1 becomes 60.
                 double val = Convert.ToDouble(nudOrderQuantity.Value);
-                double num = m_dcUnits[m_sCurrentUoM];
-                val *= num;
+                double oldUnitFactor = m_dcUnits[m_sCurrentUoM];
+                val *= oldUnitFactor;
                 val /= m_fConversionFactor;
                 nudOrderQuantity.Value = (decimal)val;
                 lblConversion.Visible = true;
                 // Cost follows the unit: the per-stock-unit vendor cost times the new factor. For
                 // example, 1.00 per stock unit at factor 12 gives 12.00.
-                double num2 = m_dCostInStockUnit * m_fConversionFactor;
-                txtCost.Text = num2.ToString("#.00##");
+                txtCost.Text = (m_dCostInStockUnit * m_fConversionFactor).ToString("#.00##");
                 SetClosedCheckboxEnabled(ReceivedQuantity, val);
             }
             // The outgoing unit and factor are stored on the group. ValidateForm uses
@@ -764,9 +763,9 @@ public class frmPurchasedPart : Form
             string partsLineValidationMessage = PurchaseOrderControlRevised.GetPartsLineValidationMessage(warnings, errors);
             if (!string.IsNullOrEmpty(partsLineValidationMessage))
             {
-                bool num = errors.Count > 0;
+                bool hasErrors = errors.Count > 0;
                 string text;
-                if (num)
+                if (hasErrors)
                 {
                     text = "Invalid quantity.";
                 }
@@ -776,11 +775,11 @@ public class frmPurchasedPart : Form
                 }
                 // Errors offer only OK and always block. Warnings offer OK/Cancel, and only OK
                 // lets validation continue.
-                if (MessageBox.Show(this, text + Environment.NewLine + Environment.NewLine + partsLineValidationMessage, "Quantity Validation", num ? MessageBoxButtons.OK : MessageBoxButtons.OKCancel) != DialogResult.OK)
+                if (MessageBox.Show(this, text + Environment.NewLine + Environment.NewLine + partsLineValidationMessage, "Quantity Validation", hasErrors ? MessageBoxButtons.OK : MessageBoxButtons.OKCancel) != DialogResult.OK)
                 {
                     return false;
                 }
-                if (num)
+                if (hasErrors)
                 {
                     // After an error, the quantity is restored from the group's stored quantity.
                     // That quantity is re-expressed from the previous factor into the current one.
@@ -792,15 +791,15 @@ public class frmPurchasedPart : Form
         }
         if (m_oPurchasedPartsGroup.Status == PurchasedPartStatusEnum.Partial || m_oPurchasedPartsGroup.Status == PurchasedPartStatusEnum.Closed)
         {
-            double num2 = double.Parse(textQtyReceived.Text);
-            double num3 = Convert.ToDouble(nudOrderQuantity.Value);
+            double receivedQuantity = double.Parse(textQtyReceived.Text);
+            double orderedQuantity = Convert.ToDouble(nudOrderQuantity.Value);
             if ((string)cbReceivedUoM.SelectedItem == m_oPurchasedPartsGroup.StockUoM)
             {
-                num2 /= m_dReceivedConversionFactor;
+                receivedQuantity /= m_dReceivedConversionFactor;
             }
             if ((string)cbOrderedUoM.SelectedItem == m_oPurchasedPartsGroup.StockUoM)
             {
-                num3 /= m_fConversionFactor;
+                orderedQuantity /= m_fConversionFactor;
             }
             if (decimal.Parse(textQtyReceived.Text) < decimal.Zero)
             {
@@ -904,13 +903,13 @@ public class frmPurchasedPart : Form
         // between shows Partial.
         if (m_oPurchasedPartsGroup.Status != PurchasedPartStatusEnum.New)
         {
-            double num = double.Parse(textQtyReceived.Text);
+            double receivedQuantity = double.Parse(textQtyReceived.Text);
             // A received quantity entered in the stock unit is brought back to the purchase unit
             // before it is compared with the ordered quantity. For example, 24 with a factor of 12
             // gives 2.
             if ((string)cbReceivedUoM.SelectedItem == m_oPurchasedPartsGroup.StockUoM && m_dcUnits.ContainsKey(m_oPurchasedPartsGroup.PurchaseUoM))
             {
-                num /= m_dcUnits[m_oPurchasedPartsGroup.PurchaseUoM];
+                receivedQuantity /= m_dcUnits[m_oPurchasedPartsGroup.PurchaseUoM];
             }
             if (textQtyReceived.Text.Length == 0)
             {
@@ -927,12 +926,12 @@ public class frmPurchasedPart : Form
                 lblStatus.Text = PurchasedPartStatusEnum.Closed.ToString();
                 m_oPurchasedPartsGroup.Status = PurchasedPartStatusEnum.Closed;
             }
-            else if (Math.Round(num, 4) >= Math.Round(Convert.ToDouble(nudOrderQuantity.Value), 4))
+            else if (Math.Round(receivedQuantity, 4) >= Math.Round(Convert.ToDouble(nudOrderQuantity.Value), 4))
             {
                 lblStatus.Text = PurchasedPartStatusEnum.Closed.ToString();
                 chkClosed.Checked = true;
             }
-            else if (decimal.Parse(num.ToString()) == decimal.Zero)
+            else if (decimal.Parse(receivedQuantity.ToString()) == decimal.Zero)
             {
                 lblStatus.Text = PurchasedPartStatusEnum.Outstanding.ToString();
                 m_oPurchasedPartsGroup.Status = PurchasedPartStatusEnum.Outstanding;
@@ -949,13 +948,13 @@ public class frmPurchasedPart : Form
 
     private bool ValidateReceivingQuantity()
     {
-        double num = 0.0;
+        double receivedQuantity = 0.0;
         try
         {
-            num = double.Parse(textQtyReceived.Text);
+            receivedQuantity = double.Parse(textQtyReceived.Text);
             if ((string)cbReceivedUoM.SelectedItem != m_oPurchasedPartsGroup.PurchaseUoM)
             {
-                num = CalculateReceivedQuantity(num);
+                receivedQuantity = CalculateReceivedQuantity(receivedQuantity);
             }
         }
         catch
@@ -965,7 +964,7 @@ public class frmPurchasedPart : Form
         // The over-receive prompt appears only when the configuration asks for it. Without the
         // permission, the user sees OK only and the save is blocked. With the permission, Yes
         // proceeds and No blocks.
-        if (num > m_oPurchasedPartsGroup.Quantity && m_oSchedConfig.PurchasingWarningForOverReceiving)
+        if (receivedQuantity > m_oPurchasedPartsGroup.Quantity && m_oSchedConfig.PurchasingWarningForOverReceiving)
         {
             DialogResult dialogResult = DialogResult.None;
             dialogResult = ((!m_bAllowOverReceiving) ? MessageBox.Show("You do not have permission to over receive a part.", "Over Receive", MessageBoxButtons.OK, MessageBoxIcon.Hand) : MessageBox.Show("Are you sure you want to over receive the part?", "Over Receive", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation));
@@ -1080,32 +1079,32 @@ public class frmPurchasedPart : Form
         string text = cbReceivedUoM.SelectedItem.ToString();
         // The old received factor is held here because TryGetValue below overwrites the field with
         // the new unit's factor.
-        double num = m_dReceivedConversionFactor;
+        double oldReceivedFactor = m_dReceivedConversionFactor;
         if (!string.IsNullOrEmpty(m_sCurrentReceivedUoM) && text != m_sCurrentReceivedUoM)
         {
             if (cbReceivedUoM.SelectedIndex != -1)
             {
-                double num2 = Convert.ToDouble(textQtyReceived.Text);
+                double receivedQuantity = Convert.ToDouble(textQtyReceived.Text);
                 if (text == m_oPurchasedPartsGroup.StockUoM)
                 {
                     // Switching to the stock unit multiplies by the old factor and resets the
                     // factor to 1. For example, 2 at factor 12 becomes 24.
-                    num2 *= m_dReceivedConversionFactor;
+                    receivedQuantity *= m_dReceivedConversionFactor;
                     m_dReceivedConversionFactor = 1.0;
-                    textQtyReceived.Text = Math.Round(num2, 4).ToString();
+                    textQtyReceived.Text = Math.Round(receivedQuantity, 4).ToString();
                 }
                 else
                 {
                     // Switching between purchase units goes through stock units. For example, 4 at
                     // factor 6 becomes 24, and then 24 / 12 = 2.
-                    num2 *= num;
+                    receivedQuantity *= oldReceivedFactor;
                     m_dcUnits.TryGetValue(text, out m_dReceivedConversionFactor);
-                    num2 /= m_dReceivedConversionFactor;
-                    textQtyReceived.Text = Math.Round(num2, 4).ToString();
+                    receivedQuantity /= m_dReceivedConversionFactor;
+                    textQtyReceived.Text = Math.Round(receivedQuantity, 4).ToString();
                 }
                 // The ordered quantity is re-expressed in the new received unit so both arguments
                 // use the same unit.
-                SetClosedCheckboxEnabled(num2, Quantity * num / m_dReceivedConversionFactor);
+                SetClosedCheckboxEnabled(receivedQuantity, Quantity * oldReceivedFactor / m_dReceivedConversionFactor);
             }
             UpdatePurchaseLotsReceivingDisplayUnit(InitialLoad: false, ReceivedQuantityUnitChange: true);
         }
@@ -1312,19 +1311,19 @@ public class frmPurchasedPart : Form
     /// </summary>
     private void SetOrderedQuantityDecimalPlaces()
     {
-        int num = 0;
+        int incrementDecimals = 0;
         if (Math.Round(nudOrderQuantity.Increment) != nudOrderQuantity.Increment && nudOrderQuantity.Increment.ToString().IndexOf(".") != -1)
         {
-            num = nudOrderQuantity.Increment.ToString().Length - (nudOrderQuantity.Increment.ToString().IndexOf(".") + 1);
+            incrementDecimals = nudOrderQuantity.Increment.ToString().Length - (nudOrderQuantity.Increment.ToString().IndexOf(".") + 1);
         }
-        int num2 = 0;
+        int valueDecimals = 0;
         if (Math.Round(nudOrderQuantity.Value) != nudOrderQuantity.Value && nudOrderQuantity.Value.ToString().IndexOf(".") != -1)
         {
-            num2 = nudOrderQuantity.Value.ToString().Length - (nudOrderQuantity.Value.ToString().IndexOf(".") + 1);
+            valueDecimals = nudOrderQuantity.Value.ToString().Length - (nudOrderQuantity.Value.ToString().IndexOf(".") + 1);
         }
-        if (num < 4 && num2 < 4)
+        if (incrementDecimals < 4 && valueDecimals < 4)
         {
-            nudOrderQuantity.DecimalPlaces = Math.Max(num, num2);
+            nudOrderQuantity.DecimalPlaces = Math.Max(incrementDecimals, valueDecimals);
         }
         else
         {
