@@ -147,9 +147,9 @@ namespace ZALDETIA.SchedulerNET
         Credit = CreditMemo,
         Creditmemo = CreditMemo,
         SHIPPING = Shippping,
-        // 012's capacity screen's tab preference.
+        // The base schedules module's capacity screen's tab preference.
         CapacityTab = 9,
-        // 012's schedules screen's tab preference and search filters (0: a number past the others makes Mono print
+        // The base schedules module's schedules screen's tab preference and search filters (0: a number past the others makes Mono print
         // Shippping and CreditMemo as their aliases).
         tabTracking = 0,
     }
@@ -241,7 +241,7 @@ namespace ZALDETIA.SchedulerNET
         Open = 0,
         InTransit = 1,
         Arrived = 2,
-        // 013's shipment editor: an internal shipment that has shipped.
+        // The shipping module's shipment editor: an internal shipment that has shipped.
         Shipped = 3,
     }
 
@@ -315,7 +315,7 @@ namespace ZALDETIA.SchedulerNET
         ReleaseBinningBackground = 8,
         ReleaseMachineFilesBackground = 9,
         ReleasePaperworkBackground = 10,
-        // 012's schedules screen times its release's search and batch number.
+        // The base schedules module's schedules screen times its release's search and batch number.
         Search = 11,
         NextbatchNumber = 12,
     }
@@ -416,7 +416,7 @@ namespace ZALDETIA.SchedulerNET
         LoadShipment = ScanWorkOrderInShippment,
         PurchaseOrders = 21,
         FormPurchaseOrder = 22,
-        // 082's purchase order search keeps its filters under this key.
+        // The purchase order search keeps its filters under this key.
         BuildProject = 23,
     }
 
@@ -426,7 +426,7 @@ namespace ZALDETIA.SchedulerNET
         FromWIP = 1,
         FromPending = 2,
         FromBatch = 3,
-        // 012's PendingControl hands on machines run from its tool bar as SchedulerBar; the tool bar raises SchedulesEngine.
+        // The base schedules module's PendingControl hands on machines run from its tool bar as SchedulerBar; the tool bar raises SchedulesEngine.
         SchedulerBar = 4,
         SchedulesEngine = 5,
     }
@@ -496,7 +496,7 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderStatus = 34,
         SpecialOrderParts = 35,
         ShipDateChangedCommunication = 36,
-        // 013's shipping report selection names the ship date communication reports so.
+        // The shipping module's report selection names the ship date communication reports so.
         ShipDateCommunication = ShipDateChangedCommunication,
         ManufacturingTabReport = 37,
         InventoryCountReport = 38,
@@ -523,19 +523,19 @@ namespace ZALDETIA.SchedulerNET
         ContainerAndMaterialInternal = InternalContainer,
         ContainerAndMaterialExternal = ExternalContainer,
         MultipleInventoryAdjustments = InventoryAdjustment,
-        // 082's container list names its label and report types so.
+        // The container list names its label and report types so.
         ManageContainerStickers = ContainerLabel,
         InternalContainerReport = InternalContainer,
         ExternalContainerReport = ExternalContainer,
-        // 082's AddSchedule fetches the schedule's paperwork and cut list reports under this type
+        // AddSchedule fetches the schedule's paperwork and cut list reports under this type
         // (numbered past the others: after the aliases above it would have repeated WhoUsesProfile).
         PaperworkOnly = 51,
-        // 283's tracking window offers an assembly's paperwork reports under this type.
+        // The tracking window offers an assembly's paperwork reports under this type.
         AssemblyPaperwork,
-        // 082's purchase order search prints the orders' parts with the reports of this type.
+        // The purchase order search prints the orders' parts with the reports of this type.
         PurchasePart = 53,
         ItemMaster = 54,
-        // 012's schedules screen prints the list view's reports under this type.
+        // The base schedules module's schedules screen prints the list view's reports under this type.
         ListView = 55,
     }
 
@@ -554,10 +554,10 @@ namespace ZALDETIA.SchedulerNET
         WorkOrder = 0,
         Assembly = 1,
         ParentAssembly = 2,
-        // 082's schedule set-up: its default type, and the type its lineal optimization box stands for.
+        // The schedule set-up: its default type, and the type its lineal optimization box stands for.
         Manufacturing,
         LinealOptimization,
-        // 012's schedules screen: a production (PMS) schedule's release.
+        // The base schedules module's schedules screen: a production (PMS) schedule's release.
         PMS = 5,
     }
 

@@ -22,7 +22,7 @@ namespace ZALDETIA.SchedulerNET
         Shipped = 3,
         InTransit = 4,
         PartiallyDelivered = 5,
-        // 013's split of a work order into assemblies skips a cancelled shipment.
+        // The shipping module's split of a work order into assemblies skips a cancelled shipment.
         Cancelled = 6,
         New = 7,
         Planned = 8,
@@ -70,7 +70,7 @@ namespace ZALDETIA.SchedulerNET.ToUser
         Schedule = 2,
         CustomReport = 3,
         DefaultReport = 4,
-        // 082's AddSchedule reads a master schedule's users under this name; its general tab shares them as Schedule.
+        // AddSchedule reads a master schedule's users under this name; its general tab shares them as Schedule.
         MasterSchedule = Schedule
     }
 }

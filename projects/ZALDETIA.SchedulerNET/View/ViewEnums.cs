@@ -362,7 +362,7 @@ namespace ZALDETIA.View
         XmlData,
         ExtraData,
         PurchasedPart,
-        // 082's container list reads its container fields (set as Container) under this name.
+        // The container list reads its container fields (set as Container) under this name.
         TextField = Container,
     }
 
@@ -458,11 +458,11 @@ namespace ZALDETIA.View
         SchedulerView = 11,
         ALL = 12,
         Report = 13,
-        // 012's capacity screen: its sales order view.
+        // The base schedules module's capacity screen: its sales order view.
         SalesOrder = 14,
-        // 012's schedules screen: the cut list view of the assemblies.
+        // The base schedules module's schedules screen: the cut list view of the assemblies.
         AssembliesWithCutList = 15,
-        // 012's schedules list controls: the pending and overall schedule lists' designer view types.
+        // The base schedules module's schedules list controls: the pending and overall schedule lists' designer view types.
         PENDING = 16,
         OVERALL_SCHEDULE = 17,
     }
