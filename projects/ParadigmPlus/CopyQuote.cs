@@ -22,7 +22,7 @@ namespace ZALDETIA.QuoteManagement
 
 namespace ZALDETIA.QuoteManagement.CopyQuote
 {
-    /// <summary>The steps of 071's copy of a quote (and of its alternate, CreateAlternateStatic).</summary>
+    /// <summary>The steps of Form1's copy of a quote (and of its alternate, CreateAlternateStatic).</summary>
     public static class CopyQuoteHelper
     {
         /// <summary>

@@ -26,7 +26,7 @@ namespace WeltaRia.ClientApplication
         }
 
         public AlternateChangeTypes ChangeType { get; set; }
-        /// <summary>The alternate's comment (078's suggestions give one; no part reads it).</summary>
+        /// <summary>The alternate's comment (TorraTo's suggestions give one; nothing reads it).</summary>
         public string Comment { get; set; }
         /// <summary>The answers changed, by brand (GlobalChanges).</summary>
         public GlobalChangeOptions GlobalChangeOptions { get; set; }
@@ -37,7 +37,7 @@ namespace WeltaRia.ClientApplication
 
 namespace WeltaRia.ClientApplication.HelperClasses
 {
-    /// <summary>The steps of 071's alternate of a quote.</summary>
+    /// <summary>The steps of Form1's alternate of a quote.</summary>
     public static class CreateAlternateStatic
     {
         /// <summary>Throws when the alternate can't be made (as the copy refuses a quote: CopyQuoteHelper.QuoteCanBeCopiedReactive).</summary>
@@ -87,7 +87,7 @@ namespace WeltaRia.ClientApplication.GlobalChanges
                     quote.ConfiguratorPreferences.RemoveAll(old => old.BrandID == brandChanges.Key && old.Name == change.Name);
                     quote.ConfiguratorPreferences.Add(new clsPreferences { BrandID = brandChanges.Key, Name = change.Name, AnswerName = change.ReplacementValue });
                 }
-                // The quote is saved with its preferences' XML (as 293's preference update keeps it).
+                // The quote is saved with its preferences' XML (as ZALDETIA.UpdatePK's preference update keeps it).
                 QuotePreferencesHelper.RegenerateQuotePreferencesXml(quote);
                 // The listed lines are the caller's: on an alternate, the lines they were copied from (as the copy's LineItemMastersToCopy).
                 changedLIMIDList.AddRange(quote.LineItemMasters.Where(line => line.BrandID == brandChanges.Key && (options.LineItemMastersToChange == null

@@ -53,7 +53,7 @@ namespace WeltaRia.ClientApplication.CustomUI
         public bool Result { get; set; }
     }
 
-    /// <summary>Published by 078's suggestion on the custom UI's global events (071's OnCreateAlternateWithOptions takes its two values).</summary>
+    /// <summary>Published by TorraTo's suggestion on the custom UI's global events (Form1's OnCreateAlternateWithOptions takes its two values).</summary>
     public class CreateAlternateFromCustomRegionEvent : CustomUIEvent<CreateAlternateFromCustomRegionEventArgs>
     {
     }

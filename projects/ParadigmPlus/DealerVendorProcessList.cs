@@ -5,7 +5,7 @@ namespace WeltaRia.ClientApplication
 {
     /// <summary>
     /// The dealer's vendor systems the client started for a quote (the application object's
-    /// VendorProcessList); Form1 stops them when it is done with the quote. No part names the
+    /// VendorProcessList); Form1 stops them when it is done with the quote. Nothing names the
     /// vendor systems' programs, so StartNeededVendors starts none.
     /// </summary>
     public class DealerVendorProcessList : List<Process>

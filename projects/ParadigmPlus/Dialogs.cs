@@ -172,7 +172,7 @@ namespace WeltaRia.ClientApplication
     }
     /// <summary>
     /// The alternate's options: its name and the lines it takes (those preselected,
-    /// else all, checked). No part shows the global or series changes' page, so the alternate
+    /// else all, checked). Nothing shows the global or series changes' page, so the alternate
     /// makes none (ChangeType None).
     /// </summary>
     public class FormAlternateQuote : Form

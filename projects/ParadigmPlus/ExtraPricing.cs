@@ -4,7 +4,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ExtraPricing
 {
     /// <summary>
-    /// A customer's extra pricing of a quote (071's copy hands it on to the copy). No part holds
+    /// A customer's extra pricing of a quote (Form1's copy hands it on to the copy). No class holds
     /// one and no setting names one, so CreateExtraPricingClass makes none.
     /// </summary>
     public abstract class AExtraPricing

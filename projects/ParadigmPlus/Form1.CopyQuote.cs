@@ -12,7 +12,7 @@ using ZALDETIA.UpdatePK;
 namespace WeltaRia.ClientApplication
 {
     /// <summary>
-    /// Form1's members 071's copy and alternate call (in no part; written from their calls): the
+    /// Form1's members its copy and alternate call (written from their calls): the
     /// lines updated through the configurator, the PK checks, the child quotes and the background
     /// quote header controls.
     /// </summary>
@@ -57,9 +57,9 @@ namespace WeltaRia.ClientApplication
 
         /// <summary>
         /// Runs the quote's lines (those listed, null: all) that have a configurator through it
-        /// again with the product knowledge installed (293's update PK); OK when each was updated,
+        /// again with the product knowledge installed (ZALDETIA.UpdatePK's update PK); OK when each was updated,
         /// Cancel when one failed (its error shown). The other arguments are not read: nothing in
-        /// the parts shows what they choose.
+        /// the code shows what they choose.
         /// </summary>
         private DialogResult PerformUpdateLineItems(clsQuotation quote, bool keepPrices, bool screensRequired, bool keepCustomerPrices,
             bool keepOldDataOnParameterChange, bool pkVersionUpdateRequired, bool keepContConfigs, bool copying, List<Guid> toBeDeletedItems,
@@ -76,7 +76,7 @@ namespace WeltaRia.ClientApplication
         }
 
         /// <summary>
-        /// Marks the quote's lines whose PK version (ProductKnowledgeVer, as 293 checks it) is not on this machine (MissingPK); the flag
+        /// Marks the quote's lines whose PK version (ProductKnowledgeVer, as ZALDETIA.UpdatePK checks it) is not on this machine (MissingPK); the flag
         /// is set when a line's PK version is missing or older than the newest installed of its
         /// configurator. Nothing is downloaded here (the autoloader does that), so the check goes on.
         /// </summary>
@@ -125,7 +125,7 @@ namespace WeltaRia.ClientApplication
             return QuoteHelper.SaveChildQuote(parentQuote, childQuote, AppObject, oSQO, m_oProgrammingPoints);
         }
 
-        /// <summary>Saves the quote (a line it no longer holds is deleted, as 044's save after a line's delete) and sends it to the server (the quote service's upload); false, with the reason shown, when it is refused.</summary>
+        /// <summary>Saves the quote (a line it no longer holds is deleted, as GarvaFen's save after a line's delete) and sends it to the server (the quote service's upload); false, with the reason shown, when it is refused.</summary>
         private bool SendQuote(clsQuotation quote)
         {
             if (!oSQO.SaveQuote(quote, true, true))

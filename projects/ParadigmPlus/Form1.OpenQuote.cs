@@ -7,7 +7,7 @@ using WeltaRia.ProgrammingPoints;
 namespace WeltaRia.ClientApplication
 {
     /// <summary>
-    /// Form1's open and new quote (in no part; written from their callers in 071's copy and
+    /// Form1's open and new quote (written from their callers in Form1's copy and
     /// alternate, the project tree and the vendor's remoting host).
     /// </summary>
     public partial class Form1
@@ -25,7 +25,7 @@ namespace WeltaRia.ClientApplication
         /// points' BeforeQuoteOpen may refuse the loaded quote (then it is unlocked), and after
         /// AfterQuoteOpen the page is redisplayed when they ask for it (RefreshQuote). The second,
         /// sixth, eighth, ninth and tenth arguments (false; false; true from the alternate, false
-        /// from the copy; an empty text; false) are not read: nothing in the parts shows what they
+        /// from the copy; an empty text; false) are not read: nothing in the code shows what they
         /// choose.
         /// </summary>
         public bool Current_OpenQuote(Guid QuoteID, bool bUnread2, string StartTab, bool CheckLocking, bool UseThread,

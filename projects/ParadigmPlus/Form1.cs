@@ -12,7 +12,7 @@ using WeltaRia.ClientApplication.CustomUI;
 namespace WeltaRia.ClientApplication
 {
     /// <summary>
-    /// The quoting client's main window (part 071's pieces hold its quote callbacks and menu handlers):
+    /// The quoting client's main window (the other Form1 files hold its quote callbacks and menu handlers):
     /// the signed-in application object, the programming points, and the vendor's remoting host,
     /// started when the configuration allows the client to be driven by a vendor's system.
     /// </summary>
@@ -149,9 +149,9 @@ namespace WeltaRia.ClientApplication
 
         /// <summary>
         /// A vendor's system asks for a quote action through the remoting host: a quote it gets by
-        /// ID is loaded without the UI and handed back closed; a copy runs 071's copy on the window's
+        /// ID is loaded without the UI and handed back closed; a copy runs Form1's copy on the window's
         /// thread, which hands the copy back (the host's QuoteClosed) and ends the vendor's function.
-        /// The other actions' handlers (reopen, proposal, won/lost...) are in no part.
+        /// The other actions' handlers (reopen, proposal, won/lost...) are not written.
         /// </summary>
         private bool VendorHost_QuoteAction(QuoteInputData qid, QuoteActions action, bool SuppressUI)
         {

@@ -1,4 +1,4 @@
-// Namespaces that part 071's Form1 imports and that no part declares (they hold no type the
+// Namespaces that Form1 imports and that nothing declares (they hold no type the
 // quoting client uses yet); WeltaRia.ApplicationPrefs also names a class of the WeltaRia model,
 // which this declaration hides from Form1's imports.
 namespace WeltaRia.SpecialOrder.SpecialOrderBOM { }

@@ -21,7 +21,7 @@ namespace WeltaRia.ClientApplication
         [STAThread]
         public static int Main(string[] args)
         {
-            // As 036's and 045's programs: the client folder is the current one, where the programming points read their settings by name.
+            // As RunUnitTestTemplate's and PKTestAutomation's programs: the client folder is the current one, where the programming points read their settings by name.
             System.IO.Directory.SetCurrentDirectory(System.IO.Path.GetDirectoryName(typeof(Program).Assembly.Location));
             string sUserName = args.Length > 0 ? args[0] : string.Empty;
             string sPassword = args.Length > 1 ? args[1] : string.Empty;
@@ -38,7 +38,7 @@ namespace WeltaRia.ClientApplication
                 return 1;
             }
 
-            // The sync of the internal users is in no part: Base Camp's service logs the error code.
+            // The sync of the internal users is not written: Base Camp's service logs the error code.
             if (Array.IndexOf(args, "SyncInternalUsers") > 1)
                 return 1;
 
@@ -47,7 +47,7 @@ namespace WeltaRia.ClientApplication
             if (bQuiet)
                 return 0;
 
-            // The client's performance records, which Form1 and the line edit (293) write unguarded.
+            // The client's performance records, which Form1 and the line edit (ZALDETIA.UpdatePK) write unguarded.
             TormeVex.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject = new TormeVex.PerformanceData.AddPerformanceData();
             Application.EnableVisualStyles();
             Form1 oForm = new Form1(oAppObject, oProgrammingPoints);
@@ -56,7 +56,7 @@ namespace WeltaRia.ClientApplication
             // Mono, which takes this program as not interactive, ends it (Application.Exit): as WinForms does, it is shown, and Ignore goes on.
             Application.ThreadException -= ShowThreadException;
             Application.ThreadException += ShowThreadException;
-            // The client's background threads (118): PK cache, preload, translations, messages, quote upload and cache.
+            // The client's background threads (WeltaRia.ThreadManager): PK cache, preload, translations, messages, quote upload and cache.
             WeltaRia.ThreadManager.ThreadManager oThreads = new WeltaRia.ThreadManager.ThreadManager(oAppObject, oProgrammingPoints);
             oThreads.Initialize();
             oThreads.StartThreads(oThreads.CreateAllThreads());
@@ -102,8 +102,8 @@ namespace WeltaRia.ClientApplication
             }
             if (oGroups.Count > 0)
                 oUser.SecurityXML = new XMLMerger(oGroups[0].SecurityXML, oUser.SecurityXML).MergeXML();
-            // The preferences saved in an earlier session (017's report options); a terminal-server
-            // login reads them again from the profile folder (020's TerminalServicesStartup).
+            // The preferences saved in an earlier session (ZALDETIA.BraberenUI's report options); a terminal-server
+            // login reads them again from the profile folder (ZALDETIA.ApplicationObject's TerminalServicesStartup).
             oUser.ApplicationPreferences.Load();
 
             clsApplicationObject oAppObject = new clsApplicationObject { AppConfig = AppConfig, User = oUser, RemoteDataAccess = oRemoteDataAccess, NetworkIsAvailable = true };

@@ -92,7 +92,7 @@ namespace WeltaRia.ClientApplication
         }
 
         /// <summary>
-        /// Refreshes the quote's name, and shows a quote not shown yet (071's copy); a quote deleted
+        /// Refreshes the quote's name, and shows a quote not shown yet (Form1's copy); a quote deleted
         /// or gone leaves the tree, and so does a project left empty.
         /// </summary>
         public void UpdateQuote(Guid QuoteID)
@@ -128,7 +128,7 @@ namespace WeltaRia.ClientApplication
             oNode.Expand();
         }
 
-        /// <summary>A child quote shown before it became one (071's copy of a template) moves under its parent.</summary>
+        /// <summary>A child quote shown before it became one (Form1's copy of a template) moves under its parent.</summary>
         private void AddChildren(TreeNode oNode, QuoteLimitedInfo oInfo)
         {
             foreach (QuoteLimitedInfo oChild in oInfo.Children)

@@ -22,7 +22,7 @@ namespace WeltaRia.ClientApplication
         }
 
         /// <summary>Brings the quote's page to the front, on the given tab (null keeps its tab), its lines listed again
-        /// (071 shows the quote again so after the programming points, a custom region or an alternate changed it).</summary>
+        /// (Form1 shows the quote again so after the programming points, a custom region or an alternate changed it).</summary>
         public void DisplayQuote(Guid QuoteID, string Tab)
         {
             MasterControl oMasterControl = MasterControls[QuoteID];
@@ -66,13 +66,13 @@ namespace WeltaRia.ClientApplication
                 MasterControls[QuoteID].ShowLines();
         }
 
-        /// <summary>The open quote's extra pricing: no part makes one (AExtraPricing).</summary>
+        /// <summary>The open quote's extra pricing: nothing makes one (AExtraPricing).</summary>
         public WeltaRia.ExtraPricing.AExtraPricing GetExtraPricing(Guid QuoteID)
         {
             return null;
         }
 
-        /// <summary>The work flow queue's view: no part shows one in the client.</summary>
+        /// <summary>The work flow queue's view: nothing shows one in the client.</summary>
         public void RefreshWFQ()
         {
         }
@@ -132,7 +132,7 @@ namespace WeltaRia.ClientApplication
             Lines_SelectedIndexChanged(m_oLines, EventArgs.Empty);
         }
 
-        /// <summary>The IDs of the lines selected; null when none is, so that 071's alternate keeps its dialog's every line ticked.</summary>
+        /// <summary>The IDs of the lines selected; null when none is, so that Form1's alternate keeps its dialog's every line ticked.</summary>
         public List<Guid> GetSelectedLIMIDs()
         {
             List<Guid> oIDs = m_oLines.SelectedItems.Cast<ListViewItem>().Select(i => ((clsLineItemMaster)i.Tag).LineItemMasterID).ToList();

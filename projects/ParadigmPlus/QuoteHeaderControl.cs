@@ -9,10 +9,10 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ClientApplication
 {
     /// <summary>
-    /// The standard quote header control (in no part; written from 071's copy, which builds it in
+    /// The standard quote header control (written from Form1's copy, which builds it in
     /// the background for a quote): the quote header's fields (QuoteHeaderData/QuoteHeader's elements
     /// that carry a Value, as the programming points read them) as name/value pairs, written back by
-    /// AcquireDirtyData. No part says which fields a copy or a PK update resets, nor where the
+    /// AcquireDirtyData. Nothing says which fields a copy or a PK update resets, nor where the
     /// client's discount is kept (-1: none).
     /// </summary>
     public class QuoteHeaderControl : UserControl
@@ -68,7 +68,7 @@ namespace WeltaRia.ClientApplication
         /// <summary>
         /// Header control 1 shows the quote's header as it is now (the programming points may have
         /// changed it; made anew for another quote); control 2, a customer's
-        /// own header control, is handed in by no part, so it stays as it is. The other arguments
+        /// own header control, is handed in by no caller, so it stays as it is. The other arguments
         /// are not read.
         /// </summary>
         public void CreateAndUpdateQuoteHeaderControl(clsQuotation quote, bool forCopy, ref QuoteHeaderControl control1, ref QuoteHeaderControl control2,

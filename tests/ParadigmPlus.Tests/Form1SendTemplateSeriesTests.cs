@@ -24,7 +24,7 @@ namespace ParadigmPlus.Tests
         {
             clsQuotation oQuote = SaveQuoteWithLines("Windows");
             oQuote.QuotationName = "Windows, sent";
-            // A line deleted before the send stays deleted, as 044's delete and save of a line keep it.
+            // A line deleted before the send stays deleted, as GarvaFen's delete and save of a line keep it.
             oQuote.DeleteLineItemMaster(oQuote.LineItemMasters[0]);
             var oArgs = new SendQuoteFromCustomRegionEventArgs { Options = new BaseQuoteProgrammingPointParams(m_oAppObject, oQuote) };
             m_oProgrammingPoints.GetCustomUIFrameworkInstance().GlobalEventAggregator.GetEvent<SendQuoteFromCustomRegionEvent>().Publish(oArgs);

@@ -264,7 +264,7 @@ namespace ParadigmPlus.Tests
             Assert.Equal("Lake house - Windows (opened)", oPage.Text);
             ListViewItem oLine = ((ListView)oPage.Controls["Lines"]).Items.Cast<ListViewItem>().Single();
             Assert.Equal(new[] { "1", "Picture window", "2" }, oLine.SubItems.Cast<ListViewItem.ListViewSubItem>().Take(3).Select(i => i.Text));
-            // The custom UI's toolstrip (078's CAD button) acts on the selected lines.
+            // The custom UI's toolstrip (TorraTo's CAD button) acts on the selected lines.
             ToolStripItem oCAD = oPage.Controls.OfType<ToolStrip>().Single().Items["CAD"];
             Assert.False(oCAD.Enabled);
             oLine.Selected = true;

@@ -67,7 +67,7 @@ namespace ParadigmPlus.Tests
         [Fact]
         public void ColdStartSignsInAndRunsTheConfiguredProgrammingPoints()
         {
-            // Started from another folder, the programming points still read their settings by name from the client folder (as 232's do).
+            // Started from another folder, the programming points still read their settings by name from the client folder (as CydeTro's do).
             string sCurrent = Environment.CurrentDirectory;
             Environment.CurrentDirectory = m_sData;
             try
@@ -286,7 +286,7 @@ namespace ParadigmPlus.Tests
 
     /// <summary>
     /// The programming points the configuration names: they keep who was signed in at launch and
-    /// the quote a suggestion's action ran on; their custom UI is 044's.
+    /// the quote a suggestion's action ran on; their custom UI is GarvaFen's.
     /// </summary>
     public class LaunchRecorder : AProgrammingPoints
     {
@@ -343,7 +343,7 @@ namespace ParadigmPlus.Tests
             return quote.QuotationName != "Refused";
         }
 
-        /// <summary>Before a copy's lines are updated its route code is reset, and the header is asked to be rebuilt (as 044's reset does).</summary>
+        /// <summary>Before a copy's lines are updated its route code is reset, and the header is asked to be rebuilt (as GarvaFen's reset does).</summary>
         public override bool BeforeQuoteUpdatePK(BeforeAndAfterQuoteUpdatePKInfo param)
         {
             param.Quote.QuoteHeader.QuoteHeaderXML = param.Quote.QuoteHeader.QuoteHeaderXML?.Replace("Value=\"R7\"", "Value=\"\"");

@@ -465,7 +465,7 @@ namespace WeltaRia.ClientApplication
                 if (newQuote.DealerVendors.Count == 0)
                     Current_OpenQuote(newQuote.QuotationID, false, AppObject.User.ApplicationPreferences.DefaultStartTab, true, true, false, false, true, string.Empty, false);
 
-                // The save's hooks end after the open, as the copy's do (232's AfterQuoteSave ends
+                // The save's hooks end after the open, as the copy's do (CydeTro's AfterQuoteSave ends
                 // the saving state its BeforeQuoteSaveEvent began).
                 m_oProgrammingPoints.AfterQuoteSaveEvent(oSaveQuoteInfo);
                 m_oProgrammingPoints.AfterQuoteSave(newQuote, AppObject);
