@@ -8,7 +8,7 @@ using ZALDETIA.ApplicationConfiguration;
 
 namespace TorraTo.Tests
 {
-    /// <summary>044's custom UI, as the client's screens load their custom regions from it.</summary>
+    /// <summary>GarvaFen's custom UI, as the client's screens load their custom regions from it.</summary>
     public class CustomBootstrapperTests
     {
         [Fact]
@@ -18,7 +18,7 @@ namespace TorraTo.Tests
             oBootstrapper.Initialize();
             var oTab = new TabPage();
 
-            // 032's client tab: no module is catalogued for it, so no region and no control.
+            // ZALDETIA.AdministrativeUI's client tab: no module is catalogued for it, so no region and no control.
             Assert.Null(oBootstrapper.LoadCustomRegion(oTab, "CustomClientModule", null));
 
             // The module is created from its assembly and class name and handed the screen's

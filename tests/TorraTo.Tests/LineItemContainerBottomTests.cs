@@ -3,7 +3,7 @@ using Xunit;
 
 namespace TorraTo.Tests
 {
-    /// <summary>078's line item container bottom: its plain-code parts (the view and SuggestionWhole hold WPF types, which Mono can't load).</summary>
+    /// <summary>The line item container bottom: its plain-code parts (the view and SuggestionWhole hold WPF types, which Mono can't load).</summary>
     public class LineItemContainerBottomTests
     {
         [Fact]

@@ -11,7 +11,7 @@ using ZALDETIA.CustomUIFramework.Regions;
 
 namespace TorraTo.Tests
 {
-    /// <summary>078's quote toolstrip, as a quote's master control loads its toolstrip region from 044's custom UI.</summary>
+    /// <summary>The quote toolstrip, as a quote's master control loads its toolstrip region from GarvaFen's custom UI.</summary>
     public class MasterControlQuoteToolstripTests
     {
         [Fact]

@@ -21,7 +21,7 @@ using ZALDETIA.WorkflowProject;
 
 namespace TorraTo.Tests
 {
-    /// <summary>078's workflow tasks tab, as the workflow tab loads its tasks region from 044's custom UI; its tasks come from the vendor's web service, here a test one on this machine.</summary>
+    /// <summary>The workflow tasks tab, as the workflow tab loads its tasks region from GarvaFen's custom UI; its tasks come from the vendor's web service, here a test one on this machine.</summary>
     public class WorkflowTaskTests : IClassFixture<WorkflowTaskTests.Service>, IDisposable
     {
         [ServiceBehavior(InstanceContextMode = InstanceContextMode.Single, UseSynchronizationContext = false, ConcurrencyMode = ConcurrencyMode.Multiple)]

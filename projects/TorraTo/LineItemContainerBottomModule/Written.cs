@@ -6,9 +6,9 @@ using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 
-// Written from 078's line item container bottom module (in no part), with only what it calls.
+// Written from the line item container bottom module, with only what it calls.
 
-// Imported by 078's module; nothing of it is used.
+// Imported by the module; nothing of it is used.
 namespace WeltaRia.CustomCode.Shared { }
 
 namespace ApplicationQuery.Broker
