@@ -1,4 +1,4 @@
-// Namespaces 272's files import and that no built project declares publicly; the types the files
+// Namespaces the harness's files import and that no built project declares publicly; the types the files
 // use from them are declared where their callers' other names put them.
 namespace TormeVex.ConfigLines { }
 namespace TormeVex.ConfigurationHelper { }

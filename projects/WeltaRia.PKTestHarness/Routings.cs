@@ -16,7 +16,7 @@ namespace WeltaRia.PKTestHarness
     public static class Routings
     {
         /// <summary>The unit's bill of materials anew, then one sub-assembly for each assembly at every level (the common's, then each window's;
-        /// each before the assemblies in it, such as 028's RMA, Reship and marketing item under the unit), with its route's workstations.</summary>
+        /// each before the assemblies in it, such as WeltaRia.PKLibrary's RMA, Reship and marketing item under the unit), with its route's workstations.</summary>
         public static ArrayList CalculateRoutings(this AMullWindowGroup group)
         {
             group.GenerateBOM();
@@ -41,7 +41,7 @@ namespace WeltaRia.PKTestHarness
         }
 
         /// <summary>
-        /// The sub-assembly as an Assembly element in the form 211's scheduler reads a work order's routings in
+        /// The sub-assembly as an Assembly element in the form ZALDETIA.SchedulerNET's scheduler reads a work order's routings in
         /// (LoadAssemblies: each value in its element's Value attribute): its name, report fields and each
         /// workstation of its route (ID, name, capacities).
         /// </summary>

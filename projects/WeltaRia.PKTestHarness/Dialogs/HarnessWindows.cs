@@ -53,7 +53,7 @@ namespace WeltaRia.PKTestHarness
     }
 
     /// <summary>
-    /// The unit tests window (the harness's unit test button): no part holds it, and its caller reads nothing back, so it
+    /// The unit tests window (the harness's unit test button): written from its caller, which reads nothing back, so it
     /// shows the brand, user and PK cache it is run for.
     /// </summary>
     public class formUnitTest : Form
@@ -66,7 +66,7 @@ namespace WeltaRia.PKTestHarness
     }
 
     /// <summary>
-    /// The PK test groups window (the harness's PK test item): no part holds it, and its caller reads nothing back, so it
+    /// The PK test groups window (the harness's PK test item): written from its caller, which reads nothing back, so it
     /// shows whether brands are filtered.
     /// </summary>
     public class FormGroups : Form
@@ -80,7 +80,7 @@ namespace WeltaRia.PKTestHarness
     }
 
     /// <summary>
-    /// The nomenclature search data window: no part holds it, and its caller reads nothing back, so it shows the brand,
+    /// The nomenclature search data window: written from its caller, which reads nothing back, so it shows the brand,
     /// client and PK version it is run for.
     /// </summary>
     public class FormGenerateNomenclatureSearchData : Form

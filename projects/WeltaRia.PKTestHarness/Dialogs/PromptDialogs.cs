@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace WeltaRia.PKTestHarness
 {
     /// <summary>
-    /// The harness's prompts for one value (272 reads the value after OK): a label and a box for
+    /// The harness's prompts for one value (the harness reads the value after OK): a label and a box for
     /// each field, OK and Cancel. OK is refused while a number field holds no whole number (the
     /// callers read it as one).
     /// </summary>

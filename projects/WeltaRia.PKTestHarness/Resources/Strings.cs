@@ -1,7 +1,7 @@
 namespace WeltaRia.PKTestHarness.Resources
 {
     /// <summary>
-    /// 272's texts, read from Strings.resx (the part has no designer file for them).
+    /// The harness's texts, read from Strings.resx (the project has no designer file for them).
     /// </summary>
     internal static class Strings
     {

@@ -3,7 +3,7 @@ using System.Windows;
 
 namespace WeltaRia.TouchQuote
 {
-    /// <summary>Where the touch quote assessments window runs: on its own, or over the PK Test Harness's quote (272).</summary>
+    /// <summary>Where the touch quote assessments window runs: on its own, or over the PK Test Harness's quote.</summary>
     public enum TouchQuoteAssessmentsContext
     {
         Standalone,

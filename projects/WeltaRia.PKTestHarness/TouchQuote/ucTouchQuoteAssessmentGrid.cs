@@ -33,7 +33,7 @@ namespace WeltaRia.TouchQuote
     }
 
     /// <summary>
-    /// The touch quote assessment grid (272's assessments window): the quote's assessment lines of the chosen
+    /// The touch quote assessment grid (the harness's assessments window): the quote's assessment lines of the chosen
     /// product, one row each, with the buttons that ask the window to edit the row's assessment, its mulled
     /// (stacked) assessment or its configuration.
     /// </summary>

@@ -1,6 +1,6 @@
 // The renderer's prime converter (ZALDETIA.Controls.RenderControl), which the tree does not hold:
 // a drawing's prime containers in their binary serialized form (the primes' own) as Base64 text and back, since
-// 132 and 272 take a drawing's bytes as UTF-8 text (a PK test keeps its quote line's drawing so).
+// ZALDETIA.PKTesting and WeltaRia.PKTestHarness take a drawing's bytes as UTF-8 text (a PK test keeps its quote line's drawing so).
 using System.Collections;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;

@@ -9,7 +9,7 @@ namespace ZALDETIA.Controls.RenderControl
     {
         /// <summary>
         /// The drawing on a white bitmap at the scale (inches on the page to the foot, a foot being uom of the drawing's units:
-        /// 272's quarter inch to the foot is 0.25 with 12 for inches, 304.8 for millimetres), at the bitmap's 96 dots an inch: as large as
+        /// WeltaRia.PKTestHarness's quarter inch to the foot is 0.25 with 12 for inches, 304.8 for millimetres), at the bitmap's 96 dots an inch: as large as
         /// the primes' limits, at least one pixel each way; the stand-in renderer draws on it as DrawOnMe does.
         /// </summary>
         public static Image DrawOnMe(this RenderDrawing renderer, bool fitToSize, bool antiAlias, double scale, double uom)
