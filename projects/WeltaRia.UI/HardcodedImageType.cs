@@ -1,7 +1,7 @@
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>
-    /// Written from 200's calls (in no part): which of WeltaRia.UI's own images an image tile shows when the entry's
+    /// Written from ProductTreeAndImagesControl's calls: which of WeltaRia.UI's own images an image tile shows when the entry's
     /// picture can't be had (None: its own picture was shown).
     /// </summary>
     public enum HardcodedImageType

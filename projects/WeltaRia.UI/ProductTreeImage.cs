@@ -11,11 +11,11 @@ namespace WeltaRia.UI
 {
     using Image = System.Windows.Controls.Image;
 
-    /// <summary>Hands a decoded image to a tile on its own thread (200's background image load).</summary>
+    /// <summary>Hands a decoded image to a tile on its own thread (ProductTreeAndImagesControl's background image load).</summary>
     public delegate void SetImageDelegate(BitmapImage Image);
 
     /// <summary>
-    /// Written from 200's calls (in no part): one entry of the images area (WPF), a window set, quick code or tree
+    /// Written from ProductTreeAndImagesControl's calls: one entry of the images area (WPF), a window set, quick code or tree
     /// node (its IProductTreeImage in Tag) shown as a picture with its name under it. Its looks follow the images
     /// area: focused, pressed, unfocused. When focused, a window set can show up to 11 number-wide buttons, labelled
     /// 1 to 10 and O (keys 1-9, 0 and O), each answering the window set's main layout question; a context menu offers

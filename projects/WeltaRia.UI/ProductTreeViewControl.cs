@@ -5,7 +5,7 @@ using WeltaRia.BusinessLogic;
 namespace WeltaRia.UI
 {
     /// <summary>
-    /// Written from 200's calls (in no part): the product tree beside the images area (WPF). Its items are the host
+    /// Written from ProductTreeAndImagesControl's calls: the product tree beside the images area (WPF). Its items are the host
     /// form's TreeViewItems, each with the node's TreeNodeData in its Tag and its child nodes as its items; selecting
     /// one raises HandleSelectedItem, Enter on it raises EnterSelectedItem.
     /// </summary>

@@ -4,7 +4,7 @@ using WeltaRia.Data;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>
-    /// Written from 200's calls (in no part), beside QuickCodeInTree: a product tree node offered in the images area,
+    /// Written from ProductTreeAndImagesControl's calls, beside QuickCodeInTree: a product tree node offered in the images area,
     /// which chooses it to open it. A node with no parent is a tree of its own (Tree), any other a node in it (TreeNode);
     /// its picture is its image path under the images folder the host hands in.
     /// </summary>

@@ -1,7 +1,7 @@
 namespace WeltaRia.UI.Properties
 {
-    /// <summary>200's images (Resources.resx), which Visual Studio's generator would write: written from the product tree
-    /// image control's calls (in no part).</summary>
+    /// <summary>The project's images (Resources.resx), which Visual Studio's generator would write: written from the product tree
+    /// image control's calls.</summary>
     internal class Resources
     {
         private static global::System.Resources.ResourceManager s_oResourceManager;
