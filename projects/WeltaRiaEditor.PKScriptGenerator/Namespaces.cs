@@ -1,4 +1,4 @@
-// Namespaces that 271's script generator imports and that no project it references declares:
+// Namespaces that the script generator imports and that no project it references declares:
 // nothing in its files is taken from them, so they stand empty, as the using lines need.
 namespace EDMLLibraries.PK3 { }
 namespace EDMLLibraries.PK3.Basic { }

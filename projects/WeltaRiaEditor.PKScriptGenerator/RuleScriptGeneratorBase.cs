@@ -1,6 +1,6 @@
 namespace WeltaRiaEditor.PKScriptGenerator
 {
-    /// <summary>The base of the rule script generators (271's SimpleRuleScriptGenerator derives from it).</summary>
+    /// <summary>The base of the rule script generators (SimpleRuleScriptGenerator derives from it).</summary>
     internal abstract class RuleScriptGeneratorBase
     {
     }

@@ -8,21 +8,21 @@ namespace WeltaRiaEditor.PKScriptGenerator
 {
     internal partial class SimpleRuleScriptGenerator
     {
-        /// <summary>The grille app question filters (GrilleAppQAFilter), written like the window's: the override and its rule subroutines (271's orchestrator, window filter entry).</summary>
+        /// <summary>The grille app question filters (GrilleAppQAFilter), written like the window's: the override and its rule subroutines (the orchestrator, window filter entry).</summary>
         public List<ScriptComponent> GenerateGrilleAppFilterScript(Version oStandardPKVersion)
         {
             return GenerateQuestionRuleSubScript(oStandardPKVersion, "GAF", SimpleRuleTypes.GrilleAppQAFilter, "GrilleAppQuestionFiltering", PARAM_GA, "WeltaRia.AGrilleApp",
                 "CustomGrilleAppQuestionFilter", sb => SetWindowWrapFromGApp(sb, false, oStandardPKVersion), PARAM_GA + ".window", false);
         }
 
-        /// <summary>The wrapping question filters (WrappingQAFilter): the wrap's first window stands for the unit (271's orchestrator, wrapping filter entry).</summary>
+        /// <summary>The wrapping question filters (WrappingQAFilter): the wrap's first window stands for the unit (the orchestrator, wrapping filter entry).</summary>
         public List<ScriptComponent> GenerateWrappingFilterScript(Version oStandardPKVersion)
         {
             return GenerateQuestionRuleSubScript(oStandardPKVersion, "WRF", SimpleRuleTypes.WrappingQAFilter, "WrappingQuestionFiltering", PARAM_WRAP, "WeltaRia.AVSAWrapping",
                 "CustomWrappingQuestionFilter", sb => SetWindowGAppFromWrap(sb, false, oStandardPKVersion), "If(" + PARAM_WRAP + ".Windows.Count > 0, " + PARAM_WRAP + ".Windows.Item(0), Nothing)", false);
         }
 
-        /// <summary>The window question defaults (WindowQADefault), written like the grille app's (271's orchestrator, window default entry).</summary>
+        /// <summary>The window question defaults (WindowQADefault), written like the grille app's (the orchestrator, window default entry).</summary>
         public List<ScriptComponent> GenerateWindowDefaultScript(Version oStandardPKVersion)
         {
             return GenerateQuestionRuleSubScript(oStandardPKVersion, "WND", SimpleRuleTypes.WindowQADefault, "WindowQuestionDefaulting", PARAM_WINDOW, "WeltaRia.AWindow",
@@ -107,7 +107,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
         /// <summary>
         /// The wrapping question setting rules (WrappingQASetting), written like the grille app's: a
-        /// Boolean override that reports whether a rule changed a targeted question's value (271's
+        /// Boolean override that reports whether a rule changed a targeted question's value (the
         /// orchestrator, wrapping filter entry). They came with PK version 3.5.1017.4; before it,
         /// rules of this type are refused.
         /// </summary>

@@ -5,7 +5,7 @@ namespace WeltaRiaEditor.ProductGroups
 {
     /// <summary>
     /// The combination links dialog that the product group screen's Combination Links button opens.
-    /// It is in no part and nothing in the tree says what it shows, so it is not available: its
+    /// Nothing in the tree says what it shows, so it is not available: its
     /// Initialize refuses, and the button's handler shows that in its error message (README).
     /// </summary>
     public class frmCombinationProductGroupLinks : Form

@@ -60,7 +60,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             var values = new RuleDefinitionList { custom, vf };
             values.BOMTargetID = 12;
             data.BomRules[SimpleRuleTypes.WindowPartValue] = new List<RuleDefinitionList> { values };
-            // The PK's own class over the generated one, as 268's BillOfMaterials, with its custom BOM value (by the unit and assembly), and a virtual function.
+            // The PK's own class over the generated one, as WeltaRia.PKLibrary's BillOfMaterials, with its custom BOM value (by the unit and assembly), and a virtual function.
             data.Scripts[140] = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nPublic Class GeneratedScript_BillOfMaterials\n    Inherits NonCS_BillOfMaterials\nEnd Class\n";
             const string pk = "Public Class BillOfMaterials\n    Inherits GeneratedScript_BillOfMaterials\n"
                 + "    Protected Overrides Function CustomBOMValue(FunctionName As String, Params As CustomBOMValueParam) As String\n"
@@ -95,7 +95,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                 data.BomRules[type] = new List<RuleDefinitionList> { exclusions };
             }
             data.Scripts[140] = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nPublic Class GeneratedScript_BillOfMaterials\n    Inherits NonCS_BillOfMaterials\nEnd Class\n";
-            // The PK's own class over the generated one, as 268's BillOfMaterials, answering the window's custom condition.
+            // The PK's own class over the generated one, as WeltaRia.PKLibrary's BillOfMaterials, answering the window's custom condition.
             const string pk = "Public Class BillOfMaterials\n    Inherits GeneratedScript_BillOfMaterials\n"
                 + "    Protected Overrides Function CustomCondition(FunctionName As String, Params As CustomWindowBOMExclusionConditionParam) As Boolean\n"
                 + "        Return FunctionName = \"IsTall\" AndAlso Params.SourceWindow.EntryDoorGroupID = 0\n    End Function\nEnd Class\n";

@@ -17,7 +17,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
     {
         /// <summary>
         /// The EDML entry as the generator's GenEDMLScript writes it (the scene's models through the
-        /// VB code provider; their load is SQL Server's), compiled by 144 as the PK library's, and a
+        /// VB code provider; their load is SQL Server's), compiled by ZALDETIA.CreateNewPK as the PK library's, and a
         /// model recalculated over its property.
         /// </summary>
         [Fact]

@@ -81,7 +81,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         /// <summary>
-        /// The generated filter compiled as the PK library's window question filtering script (144's
+        /// The generated filter compiled as the PK library's window question filtering script (ZALDETIA.CreateNewPK's
         /// compile, with the framework this run stands on in the configurator's folder).
         /// </summary>
         private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering CompiledFilter(string script)
@@ -98,7 +98,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(library).GetType("PKSample.GeneratedScript_WindowQuestionFiltering"));
         }
 
-        /// <summary>The PK source compiled by 144's compile in a project of that root namespace; the library's file.</summary>
+        /// <summary>The PK source compiled by ZALDETIA.CreateNewPK's compile in a project of that root namespace; the library's file.</summary>
         internal static string CompiledLibrary(string source, string rootNamespace, string assemblyName)
         {
             string configurators = Path.Combine(Path.GetDirectoryName(typeof(ZALDETIA.CreateNewPK.VBNETCompile).Assembly.Location), @"Configurators\PP\PP1");

@@ -15,7 +15,7 @@ namespace WeltaRiaEditor.ProductGroups.Tests
         [Fact]
         public void AnAnswersTickedGroupsAreSavedAsItsOnlyLinks()
         {
-            // As 239's dimension answers screen binds the picker to an answer: the hardware groups
+            // As frmDimensionAnswers binds the picker to an answer: the hardware groups
             // are listed from the data access, then its links are read from the catalog, which
             // has no server here.
             var data = new EditorMemory.MemoryDataAccess();
