@@ -7,7 +7,7 @@ namespace ZALDETIA.EDMLCore
 {
     public partial class CoreRoutines
     {
-        // The model loaders and saver over the editor's data access that 239's
+        // The model loaders and saver over the editor's data access that the editor's
         // CompressEDMLDefinitionsForm calls, as the connection's loaders and saver above work.
 
         /// <summary>The simple model of the backend ID, read through the editor's data access.</summary>

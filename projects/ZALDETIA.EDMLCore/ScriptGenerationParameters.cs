@@ -1,9 +1,9 @@
 namespace WeltaRia
 {
-    /// <summary>The PK version's script generation choices that the EDML models and the rule checks (277) read.</summary>
+    /// <summary>The PK version's script generation choices that the EDML models and the rule checks (WeltaRiaEditor.TemplatesLogicCore) read.</summary>
     public class ScriptGenerationParameters
     {
-        /// <summary>For the standard PK version the data access reports (271's script generator, 036): the version-gated choices stay off.</summary>
+        /// <summary>For the standard PK version the data access reports (the PK script generator, RunUnitTestTemplate): the version-gated choices stay off.</summary>
         public ScriptGenerationParameters(string standardPKVersion)
         {
             StandardPKVersion = string.IsNullOrEmpty(standardPKVersion) ? null : ZALDETIA.Versioning.ApplicationVersioning.CreateVersionFromText(standardPKVersion);

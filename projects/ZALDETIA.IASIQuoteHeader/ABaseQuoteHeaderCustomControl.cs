@@ -1,4 +1,4 @@
-// Written from its callers (069's BrileLinControl); in no part.
+// Written from its callers (ZALDETIA.BaseQuoteHeaderCustomControl's BrileLinControl).
 using System;
 using System.Windows.Forms;
 using TormeVex.Quotation;

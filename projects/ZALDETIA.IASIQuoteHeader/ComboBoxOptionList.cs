@@ -1,4 +1,4 @@
-// Written from its callers (069's AlveVioCustomParadigmConfig and BrileLinControl); in no part.
+// Written from its callers (ZALDETIA.BaseQuoteHeaderCustomControl's AlveVioCustomParadigmConfig and BrileLinControl).
 using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Xml;

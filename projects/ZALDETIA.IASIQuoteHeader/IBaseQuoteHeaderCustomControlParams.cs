@@ -1,4 +1,4 @@
-// Written from its callers (069's BrileLinControl); in no part.
+// Written from its callers (ZALDETIA.BaseQuoteHeaderCustomControl's BrileLinControl).
 namespace ZALDETIA.IASIQuoteHeader
 {
     /// <summary>What a custom header control is filled from.</summary>

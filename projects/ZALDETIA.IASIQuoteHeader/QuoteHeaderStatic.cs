@@ -1,4 +1,4 @@
-// Written from its callers (069's BrileLinControl); in no part.
+// Written from its callers (ZALDETIA.BaseQuoteHeaderCustomControl's BrileLinControl).
 using System;
 using System.Windows.Forms;
 using TormeVex;
@@ -70,7 +70,7 @@ namespace ZALDETIA.IASIQuoteHeader
         }
     }
 
-    /// <summary>Which header asks for a field's visibility (069's custom header asks as Alphawin).</summary>
+    /// <summary>Which header asks for a field's visibility (ZALDETIA.BaseQuoteHeaderCustomControl's custom header asks as Alphawin).</summary>
     public enum StandardQuoteHeaderFieldVisibilityOptions
     {
         Alphawin,

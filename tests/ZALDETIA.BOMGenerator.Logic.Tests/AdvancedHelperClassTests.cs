@@ -9,7 +9,7 @@ using ZALDETIA.BOMGenerator.Logic.BaseObjects;
 namespace ZALDETIA.BOMGenerator.Logic.Tests
 {
     /// <summary>
-    /// The BOM Generator's logic (014): the helper as 015's start makes it from the tool's
+    /// The BOM Generator's logic: the helper as ZALDETIA.BOMGenerator.GUI's start makes it from the tool's
     /// configuration, and the lists and rules its screens rest on.
     /// </summary>
     public class AdvancedHelperClassTests

@@ -12,7 +12,7 @@ using Xunit;
 namespace ZALDETIA.DealerIntegration.Framework.Tests
 {
     /// <summary>
-    /// The dealer integration program (part 155) writes the standard quote of a quote on the web services' stand-in:
+    /// The dealer integration program (WeltaRia.BaseCampDealerIntegration) writes the standard quote of a quote on the web services' stand-in:
     /// a client folder whose BraberenIP.config points at the stand-in, the credentials on a named pipe, Inputs.xml
     /// beside the program; the stand-in holds the user dealer1 (password s3cret), its client, the server's version and the quote.
     /// </summary>

@@ -69,7 +69,7 @@ namespace ZALDETIA.EDMLCore.Tests
 
             Assert.True(CoreRoutines.LoadSimpleModelsFromDB(models, (WeltaRiaEditor.Data.IEditorDataAccess)dataAccess.GetTransparentProxy()));
 
-            // 025's own queries select the simple models by ModelTypes.SimpleModel's number.
+            // The EDML core's own queries select the simple models by ModelTypes.SimpleModel's number.
             Assert.Equal((int)ModelTypes.SimpleModel, Convert.ToInt32(dataAccess.Calls[0].Args[0]));
             Assert.Equal(7, models[0].BackendID);
             Assert.Equal("Width", models[0].Properties[0].ID);

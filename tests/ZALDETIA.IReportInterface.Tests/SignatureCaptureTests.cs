@@ -17,7 +17,7 @@ namespace ZALDETIA.IReportInterface.Tests
         }
 
         /// <summary>
-        /// The report viewer's Sign button (142's Invoice, in tablet mode) takes the signatures: the customer
+        /// The report viewer's Sign button (ZALDETIA.Reporting's Invoice, in tablet mode) takes the signatures: the customer
         /// signs the first box under the name typed above it; the user's box, left blank, gives no signature.
         /// </summary>
         [Fact]
