@@ -8,8 +8,8 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers, 012's capacity screen (MainCapacityControl, FormChangeStart) and 082's release
-    /// warnings (FormShowInventoryWarning); in no part.</summary>
+    /// <summary>Written from its callers, the base schedules module's capacity screen (MainCapacityControl, FormChangeStart) and release
+    /// warnings (FormShowInventoryWarning).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>One purchased part the released assemblies use, as the release warnings' inventory grid binds it.</summary>

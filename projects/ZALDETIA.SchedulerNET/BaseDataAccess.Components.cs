@@ -9,7 +9,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers (280's ComponentsListViewControl, the pick list of components); in no part.</summary>
+    /// <summary>Written from its callers (ComponentsListViewControl, the pick list of components).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>Fills the view with the line items of the configurator types and statuses that

@@ -8,7 +8,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls of the container form (229's FormContainer) and its dialogs.</summary>
+    /// <summary>The scheduler data access's calls of the container form (FormContainer) and its dialogs.</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The locations of both kinds (parent branches when ParentBranch).</summary>

@@ -59,7 +59,7 @@ namespace ZALDETIA.SchedulerNET
             return FillList<VendorPart>(Query("GetVendorsForPart", "@ItemMasterID", ItemMasterID));
         }
 
-        /// <summary>Saves the changed rows of the vendor lead times by location (229's table: a vendor part is its vendor and item).</summary>
+        /// <summary>Saves the changed rows of the vendor lead times by location (the inventory forms' table: a vendor part is its vendor and item).</summary>
         public virtual void SaveVendorPartLocations(DataTable LeadTimes)
         {
             DataTable changes = LeadTimes.GetChanges(DataRowState.Added | DataRowState.Modified);
@@ -153,7 +153,7 @@ namespace ZALDETIA.SchedulerNET
 
         /// <summary>
         /// Saves the added, changed and deleted units of measure of the table, a changed one with its
-        /// columns as parameters (229's units form: the name, factor, unit flags and Status, its delete).
+        /// columns as parameters (the units form: the name, factor, unit flags and Status, its delete).
         /// </summary>
         public virtual void SaveUnitsOfMeasure(DataTable Units)
         {
@@ -231,7 +231,7 @@ namespace ZALDETIA.SchedulerNET
         #endregion
 
         #region Purchase lots, vendors and purchase orders
-        /// <summary>The lots in a table named PurchaseLots, where 284's lot list and 229's lots form read them.</summary>
+        /// <summary>The lots in a table named PurchaseLots, where the lot list and the lots form read them.</summary>
         public virtual DataSet GetPurchaseLots(string PurchaseOrderID)
         {
             return PurchaseLots(QuerySet("GetPurchaseLots", "@PurchaseOrderID", PurchaseOrderID));
@@ -249,7 +249,7 @@ namespace ZALDETIA.SchedulerNET
             return Lots;
         }
 
-        /// <summary>Saves the added and changed purchase lots of the data set's first table, each with its columns as parameters (284's lot list: ID, item, order, received quantity and cost, ...).</summary>
+        /// <summary>Saves the added and changed purchase lots of the data set's first table, each with its columns as parameters (the lot list: ID, item, order, received quantity and cost, ...).</summary>
         public virtual void SavePurchaseLots(DataSet PurchaseLots)
         {
             DataTable changes = PurchaseLots.Tables.Count > 0 ? PurchaseLots.Tables[0].GetChanges(DataRowState.Added | DataRowState.Modified) : null;
@@ -288,8 +288,8 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetPurchaseOrderForPart", "@WorkOrderID", WorkOrderID, "@Status", Status, "@PartSequenceID", PartSequenceID);
         }
 
-        /// <summary>The order (the revised purchasing model every caller reads: 285's editor, 117's form, 082's search and
-        /// print list, 229's lot editor) and, asked for, its lines (the procedure's second table).</summary>
+        /// <summary>The order (the revised purchasing model every caller reads: the editor, FormEditPurchaseOrder, the search and
+        /// print list, the lot editor) and, asked for, its lines (the procedure's second table).</summary>
         public virtual TormeVex.Purchasing.PurchaseOrder LoadPurchaseOrder(int PurchaseOrderID, bool LoadLines)
         {
             DataSet set = QuerySet("LoadPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID, "@LoadLines", LoadLines);

@@ -230,7 +230,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         #region Reports
-        /// <summary>The reports of the rows; one read with its layout takes its page settings from it, as 104's LoadSerialization does.</summary>
+        /// <summary>The reports of the rows; one read with its layout takes its page settings from it, as LoadSerialization does.</summary>
         private static ArrayList FillReports(DataTable Table)
         {
             List<SchedulerActiveReport> reports = FillList<SchedulerActiveReport>(Table);

@@ -78,7 +78,7 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetInventoryTransferForPrinting", "@InventoryTransferID", InventoryTransferID);
         }
 
-        // The item master editor's calls (229's AddEditItemMaster, its location tabs and dialogs).
+        // The item master editor's calls (AddEditItemMaster, its location tabs and dialogs).
         /// <summary>The item's labor, overhead and material costing (a new costing when it has none).</summary>
         public virtual clsLaborCosting GetLaborCosting(int ItemMasterID)
         {
@@ -192,7 +192,7 @@ namespace ZALDETIA.SchedulerNET
             return FillList<SubLocationForItem>(Query("GetSubLocationsForItem", "@ItemMasterID", ItemMasterID, "@IncludeEmpty", false));
         }
 
-        // 117's InventoryBusinessLogic (the internal requisition's quote).
+        // InventoryBusinessLogic (the internal requisition's quote).
         /// <summary>The date less the days and hours; DateTime.MinValue when the date is unset or the result falls outside the calendar.</summary>
         public virtual DateTime SafeSubtractDate(DateTime Date, int Days, int Hours)
         {
@@ -212,7 +212,7 @@ namespace ZALDETIA.SchedulerNET
             Procedure(Connection, "UpdateQuoteStatusToPending", "@QuoteID", QuoteID).ExecuteNonQuery();
         }
 
-        /// <summary>Adjusts an item's quantities at a location and records the transaction, in the form 117's requisition
+        /// <summary>Adjusts an item's quantities at a location and records the transaction, in the form the requisition
         /// calls: its quantities (reserved, on hand, available, committed, WIP, on order, scrap), the quote line it orders
         /// and the requisition, on the connection given.</summary>
         public virtual void UpdateItemLocationAndInventoryTransaction(int ItemMasterID, int BranchID, double ReservedQuantityAdjustment,

@@ -50,8 +50,8 @@ namespace ZALDETIA.SchedulerNET
     }
 
     /// <summary>
-    /// The filters of one vendor discount template (which item masters it applies to), which no part
-    /// holds: a grid of the template's filter rows; OK saves the added and changed ones.
+    /// The filters of one vendor discount template (which item masters it applies to), written from its
+    /// callers: a grid of the template's filter rows; OK saves the added and changed ones.
     /// </summary>
     public class FormVendorDiscountTemplateFilters : Form
     {

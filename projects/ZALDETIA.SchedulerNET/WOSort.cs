@@ -1,7 +1,7 @@
 namespace ZALDETIA.SchedulerNET.WOSort
 {
-    /// <summary>Written from its callers (012's schedules screen's related schedules release and BaseDataAccess's
-    /// SortAssemblySequenceByWorkOrderID), in no part: a work order's place in the order the release reports are printed in.</summary>
+    /// <summary>Written from its callers (the base schedules module's schedules screen's related schedules release and BaseDataAccess's
+    /// SortAssemblySequenceByWorkOrderID): a work order's place in the order the release reports are printed in.</summary>
     public class WOSort
     {
         public int WorkOrderID { get; set; }

@@ -108,7 +108,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 
-    /// <summary>The inventory manager's vendor set-up (231's SetupVendor and AddEditVendor), as its screen opens it.</summary>
+    /// <summary>The inventory manager's vendor set-up (SetupVendor and AddEditVendor), as its screen opens it.</summary>
     public class InventoryVendorTests : IDisposable
     {
         private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "scheduler-vendors-" + Guid.NewGuid().ToString("N"));

@@ -8,7 +8,7 @@ using ZALDETIA.ItemMasterControl;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>229's item master set-up (SetupItemMaster) as the inventory screen opens it.</summary>
+    /// <summary>The item master set-up (SetupItemMaster) as the inventory screen opens it.</summary>
     public class ItemMasterSetupTests
     {
         private class ReorderData : RecordingDataAccess

@@ -398,7 +398,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         public void AJournalOfTheLastMonthAsksTheServerWithoutDates()
         {
             JournalQuery data = new JournalQuery();
-            // As 151's journal fills its filter for every range but the custom one.
+            // As the journal fills its filter for every range but the custom one.
             System.Collections.Hashtable filter = new System.Collections.Hashtable { { "FilterType", 1 }, { "StartDate", DateTime.MinValue }, { "EndDate", DateTime.MinValue } };
             int loaded = 0;
             bool previous = false, next = false;

@@ -51,7 +51,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             using (FormMasterContainer form = new FormMasterContainer(null, new clsApplicationObject { User = user }, data, config.SchedulerConfiguration))
             {
                 form.Show();
-                // The filled list paints through user32 (113's VirtualListView), which Mono lacks: the search runs with the window hidden.
+                // The filled list paints through user32 (ZALDETIA.Controls.VirtualListView), which Mono lacks: the search runs with the window hidden.
                 form.Hide();
                 Find<CheckBox>(form, "chkCode").Checked = true;
                 Find<TextBox>(form, "txtCode").Text = "BOX";

@@ -53,7 +53,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         /// <summary>
-        /// A purchase order's parts read back under the states 284 saved them with and 288's views count (1 ordered, 2 received,
+        /// A purchase order's parts read back under the states the purchase order control saved them with and the views count (1 ordered, 2 received,
         /// 4 partially received), so a received and a partly received line merge as partly received (they read as Approved and
         /// Back_Ordered, which the merge passed over).
         /// </summary>

@@ -12,7 +12,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>285's purchase order editor in 117's FormEditPurchaseOrder, on data handed in.</summary>
+    /// <summary>The purchase order editor in FormEditPurchaseOrder, on data handed in.</summary>
     public class PurchaseOrderEditorTests
     {
         /// <summary>One vendor (3, Acme) and one branch (4, Main) for every part, at the vendor's price; each part sold by the each.</summary>

@@ -15,7 +15,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>082's purchase order search and print/fax list, opened as the scheduler's main window opens them, on data handed in.</summary>
+    /// <summary>The purchase order search and print/fax list, opened as the scheduler's main window opens them, on data handed in.</summary>
     public class PurchaseOrderSearchTests
     {
         /// <summary>Branches 1 Main and 2 North, vendor 3 Acme; keeps each search's criteria and answers with the rows given.</summary>

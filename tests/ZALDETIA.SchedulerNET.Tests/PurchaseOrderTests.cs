@@ -8,7 +8,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>285's purchase order rules as the editor runs them: lines added and merged, the status its lines give, and the vendor's PO file.</summary>
+    /// <summary>The purchase order rules as the editor runs them: lines added and merged, the status its lines give, and the vendor's PO file.</summary>
     public class PurchaseOrderTests
     {
         private static PurchasedPartsGroup Line(string code, double quantity, PurchasedPartStatusEnum status)

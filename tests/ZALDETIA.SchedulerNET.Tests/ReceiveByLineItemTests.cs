@@ -9,7 +9,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>283's receiving by line item closing a scanned purchase order with its variances.</summary>
+    /// <summary>The receiving by line item closing a scanned purchase order with its variances.</summary>
     public class ReceiveByLineItemTests
     {
         /// <summary>Keeps the variances and status the close writes; knows the variance reasons 7 (under) and 8 (over).</summary>

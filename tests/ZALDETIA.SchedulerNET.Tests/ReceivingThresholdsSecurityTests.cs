@@ -7,7 +7,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>082's receiving thresholds security dialog over the scheduler data access's own calls: the
+    /// <summary>The receiving thresholds security dialog over the scheduler data access's own calls: the
     /// database's result sets come as a stored procedure gives them (Table, Table1) and the writes are kept.</summary>
     public class ReceivingThresholdsSecurityTests
     {

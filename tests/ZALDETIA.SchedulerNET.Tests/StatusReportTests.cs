@@ -37,7 +37,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
-        /// <summary>The server's procedures take a range of times, as 013's drop ETA hands GetDropETAPerWOG a day from 00:00:00 to 23:59:59.</summary>
+        /// <summary>The server's procedures take a range of times, as the shipping module's drop ETA hands GetDropETAPerWOG a day from 00:00:00 to 23:59:59.</summary>
         private class OrdersByCreation : RecordingDataAccess
         {
             public static readonly DateTime Created = new DateTime(2026, 4, 30, 14, 0, 0);

@@ -11,7 +11,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>283's tracking view of one assembly of a work order, shown from the schedules handed in.</summary>
+    /// <summary>The tracking view of one assembly of a work order, shown from the schedules handed in.</summary>
     public class TrackingAssemblyViewTests
     {
         /// <summary>The assembly's sequences on their schedules, in place of the tracking database.</summary>

@@ -14,7 +14,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>283's tracking window on the rows handed in, and 280's components list opening it.</summary>
+    /// <summary>The tracking window on the rows handed in, and the components list opening it.</summary>
     public class TrackingWindowTests
     {
         /// <summary>The tracking database's result sets by stored procedure, in place of the server.</summary>

@@ -4,7 +4,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
-    /// <summary>The scanned assembly sequence's details and its line item's picture on the work order status and label scans, which no part holds.</summary>
+    /// <summary>The scanned assembly sequence's details and its line item's picture on the work order status and label scans, written from its callers.</summary>
     public class AssemblyDetails : UserControl
     {
         private readonly PictureBox pictureAssembly = new PictureBox { Name = "pictureAssembly", Dock = DockStyle.Left, Width = 160, SizeMode = PictureBoxSizeMode.Zoom };

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// The base of the scan forms that derive from it (no part holds it): the scan status strip at
+    /// The base of the scan forms that derive from it (written from its callers): the scan status strip at
     /// the top, whose input line collects the scanner's keys and hands the scan to OnKeyEnter on
     /// Enter, and the Clear and Done buttons, which the derived form places. The derived form's
     /// OnClearClick, OnFormClosing and OnFormActivated run on those events.

@@ -6,7 +6,7 @@ using ZALDETIA.InventoryManager;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// The scanned part's details on the bar-coding scan forms, which no part holds: its code and
+    /// The scanned part's details on the bar-coding scan forms, written from its callers: its code and
     /// description, or a red panel after a refused scan.
     /// </summary>
     public class ItemMasterDetails : UserControl

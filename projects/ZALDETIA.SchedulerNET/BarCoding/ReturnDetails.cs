@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// The receive returns scan's details (no part holds it): the scanned return's work order and
+    /// The receive returns scan's details (written from its callers): the scanned return's work order and
     /// picture, the location it is received to (kept as the scan's preference; fixed when the user
     /// may not change it), the reason it came back and a comment, written back to its ReturnedUnit.
     /// </summary>

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// The scanned sales order on the work order status scan, which no part holds: the quote's row
+    /// The scanned sales order on the work order status scan, written from its callers: the quote's row
     /// (the data set's "Quote" table, as GetQuoteInfoByQuoteNumber reads it) and its line items,
     /// and the quote's ID, with which the scan completes the order's work orders.
     /// </summary>

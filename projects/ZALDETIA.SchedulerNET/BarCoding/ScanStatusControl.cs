@@ -8,7 +8,7 @@ namespace ZALDETIA.SchedulerNET
     public delegate void OnGrabFocusHandler();
 
     /// <summary>
-    /// The status strip of the bar-coding scan forms, which no part holds: the form's state (ready
+    /// The status strip of the bar-coding scan forms, written from its callers: the form's state (ready
     /// or unable to scan, in a coloured panel), the result of the last scan (in a coloured panel)
     /// and the input line. The scanner types into the input box; each key is handed on to the form
     /// through KeyPressEvent, which collects the code and acts on Enter.

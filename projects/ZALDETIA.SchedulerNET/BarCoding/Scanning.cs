@@ -4,7 +4,7 @@ using System.Media;
 
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
-    /// <summary>The scan screens' sound signal (no part holds it).</summary>
+    /// <summary>The scan screens' sound signal (written from its callers).</summary>
     public static class Scanning
     {
         /// <summary>Plays the sound (a WAV stream, such as Properties.Resources.Warning) once, without waiting.</summary>

@@ -8,7 +8,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// The lower half of the load-to-shipment scan, which no part holds: the grid of the shipment's
+    /// The lower half of the load-to-shipment scan, written from its callers: the grid of the shipment's
     /// work orders (the rows the form hands in, filtered as it sets), the chosen work order's details
     /// with its picture, and the details of a scanned assembly sequence, shown when the form scans
     /// assemblies.

@@ -9,7 +9,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
     public delegate void AssemblySequenceClickedEventHandler(object sender, EventArgs e);
 
     /// <summary>
-    /// The assembly sequences of one assembly of a work order (no part holds it): a grid of the
+    /// The assembly sequences of one assembly of a work order (written from its callers): a grid of the
     /// sequences the data access lists, the selected one (its ID, number and whether it is a
     /// reject), and the part sequences and assembly instances a rework is not to reuse.
     /// A click on a sequence raises AssemblySequenceClicked; any click in the grid, the control's Click.

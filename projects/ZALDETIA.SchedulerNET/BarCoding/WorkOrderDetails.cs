@@ -5,8 +5,8 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// The scanned work order's details on the work order status and label scans, which no part
-    /// holds: its picture beside its number, order, product, quantity, status and location; the
+    /// The scanned work order's details on the work order status and label scans, written from its
+    /// callers: its picture beside its number, order, product, quantity, status and location; the
     /// details show only once a scan finds the work order.
     /// </summary>
     public class WorkOrderDetails : UserControl

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET.Tracking
 {
-    /// <summary>Written for the tracking views (in no part): what 283's tracking display's views share, a title over a
+    /// <summary>Written for the tracking views: what the tracking display's views share, a title over a
     /// list of the rows handed in (every other row in the alternate colour, each row's item in its Tag) and a context
     /// menu; a double click or Enter on a row opens it (ItemOpened), Up climbs a level (ClimbUpClicked).</summary>
     public abstract class TrackingListView : UserControl

@@ -9,7 +9,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
 
     public delegate void ClearClick();
 
-    /// <summary>Written from its callers (283's BaseTrackingControl and CompleteTrackingForm; in no part): the tracking
+    /// <summary>Written from its callers (BaseTrackingControl and CompleteTrackingForm): the tracking
     /// window's search pane, a choice of what to search by (each shown with the user's right to it), the text, Search
     /// and Clear.</summary>
     public class TrackingSearchControl : UserControl

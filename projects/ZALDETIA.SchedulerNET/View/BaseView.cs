@@ -96,7 +96,7 @@ namespace ZALDETIA.View
         /// columns unless bSortItems is false (the shorter forms sort: the lists' header clicks add a column and reload),
         /// its first value as text and the others as sub-items, its tag as the row's Tag.
         /// FontColor is the index of the view's "start date" field (-1 for none), as the schedules'
-        /// GetFontColor finds it; no part gives the colours it stands for, so rows keep the list's own.</summary>
+        /// GetFontColor finds it; nothing gives the colours it stands for, so rows keep the list's own.</summary>
         public ListViewItem[] GenerateToListViewItemCollection(bool ApplyFilter, int FontColor, bool bSortItems)
         {
             if (bSortItems)
@@ -561,7 +561,7 @@ namespace ZALDETIA.View
                 if (field.Filters.Count == 0)
                     continue;
                 string value = i < oViewItem.Fields.Count ? oViewItem.Fields[i].Value : string.Empty;
-                // the clauses are joined by the AND/OR entries between them, as 288's GenerateFilterClause joins them (AND first)
+                // the clauses are joined by the AND/OR entries between them, as GenerateFilterClause joins them (AND first)
                 bool fieldMatch = false, clausesMatch = true;
                 foreach (string filter in field.Filters)
                 {

@@ -5,8 +5,8 @@ namespace ZALDETIA.View
 {
     /// <summary>
     /// The column type of a schedule's own fields (its SchedulerFieldType tells dates, numbers and text apart),
-    /// and a value of such a column as 294's grid adapters hand it to the grid: the text and the field,
-    /// compared as the field's dates or numbers (082's filter dialog treats the same types so), else as text.
+    /// and a value of such a column as the view grid adapters hand it to the grid: the text and the field,
+    /// compared as the field's dates or numbers (the filter dialog treats the same types so), else as text.
     /// </summary>
     public class SortByScheduleViewField
     {

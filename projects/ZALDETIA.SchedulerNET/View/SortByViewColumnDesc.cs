@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace ZALDETIA.View
 {
-    /// <summary>A descending sort column of a view (287's shipping schedule names its columns in the status bar).</summary>
+    /// <summary>A descending sort column of a view (the shipping schedule names its columns in the status bar).</summary>
     public class SortByViewColumnDesc : SortByViewColumn
     {
         public SortByViewColumnDesc(int sortField, Type columnType)

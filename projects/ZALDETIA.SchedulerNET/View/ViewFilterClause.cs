@@ -16,7 +16,7 @@ namespace ZALDETIA.View
         public static bool Matches(string clause, string value, Type columnType)
         {
             Match match = Clause.Match(clause ?? string.Empty);
-            // a clause without an operator of its own is a LIKE, as 288's SetAutomaticOperand writes it
+            // a clause without an operator of its own is a LIKE, as SetAutomaticOperand writes it
             if (!match.Success)
                 match = Clause.Match("LIKE " + clause);
             if (!match.Success)
@@ -26,7 +26,7 @@ namespace ZALDETIA.View
             if (literal.Length >= 2 && literal[0] == '\'' && literal[literal.Length - 1] == '\'')
                 literal = literal.Substring(1, literal.Length - 2).Replace("''", "'");
             value = value ?? string.Empty;
-            // a date column compares by its day, as 288's GenerateFilterClause converts it (style 101), where LIKE is the day's equality
+            // a date column compares by its day, as GenerateFilterClause converts it (style 101), where LIKE is the day's equality
             DateTime day;
             if (columnType == typeof(DateTime) && DateTime.TryParse(value, out day))
             {

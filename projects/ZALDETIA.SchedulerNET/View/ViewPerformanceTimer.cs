@@ -15,7 +15,7 @@ namespace ZALDETIA.View
             this.Message = Message;
         }
 
-        /// <summary>As the first, for a block that fills the view handed in (013's packing slip hands it before it is made).</summary>
+        /// <summary>As the first, for a block that fills the view handed in (the shipping module's packing slip hands it before it is made).</summary>
         public ViewPerformanceTimer(string MethodName, string Message, IView View)
             : this(MethodName, Message)
         {

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The date dialog of the work order manager and the shipping screens, which no part holds: a
+    /// The date dialog of the work order manager and the shipping screens, written from its callers: a
     /// labelled date (ship, completion, load or start date) and, when asked for, the notes sent to
     /// the customer with a changed ship date.
     /// </summary>
@@ -35,7 +35,7 @@ namespace ZALDETIA.SchedulerNET
             set { lblDate.Text = value; }
         }
 
-        /// <summary>Leaves only the notes (013's shipment editor asks for a communication note on a date already set).</summary>
+        /// <summary>Leaves only the notes (the shipping module's shipment editor asks for a communication note on a date already set).</summary>
         public void HideDateTimePicker()
         {
             dtpDate.Visible = lblDate.Visible = false;

@@ -4,7 +4,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The shipping method dialog of the work order manager, which no part holds: one of the scheduler's shipping methods, by name.</summary>
+    /// <summary>The shipping method dialog of the work order manager, written from its callers: one of the scheduler's shipping methods, by name.</summary>
     public class FormChangeShipMethod : Form
     {
         private readonly Label lblMethod = new Label { Name = "lblMethod", Location = new Point(12, 15), AutoSize = true };

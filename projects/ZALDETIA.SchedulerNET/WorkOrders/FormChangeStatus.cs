@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The status dialog of the work order manager and the shipping schedule, which no part holds:
+    /// The status dialog of the work order manager and the shipping schedule, written from its callers:
     /// the work orders' scheduled status to change to. A work order on a closed shipment keeps its
     /// status: the choice is locked and the dialog says why.
     /// </summary>

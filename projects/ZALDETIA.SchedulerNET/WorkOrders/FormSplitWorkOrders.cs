@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The split dialog of the work order manager, which no part holds: how many of the work order's
+    /// The split dialog of the work order manager, written from its callers: how many of the work order's
     /// own units (WorkOrderQty; Quantity is its line item's) go to a new work order; the rest stay with the order.
     /// </summary>
     public class FormSplitWorkOrders : Form
