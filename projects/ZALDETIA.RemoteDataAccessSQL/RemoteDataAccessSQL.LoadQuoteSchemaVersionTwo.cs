@@ -62,519 +62,519 @@ namespace ZALDETIA.RemoteDataAccessSQL
 							clsQuotation clsQuotation = oQD;
 							PersonalInfoTag pt2 = pt;
 							clsQuotation.PIT = pt2;
-							object obj = sqlDataReader["ErrorStatus"];
-							if (obj != DBNull.Value)
+							object errorStatus = sqlDataReader["ErrorStatus"];
+							if (errorStatus != DBNull.Value)
 							{
 								// Unboxing with (int) needs the column to come back as a SQL int
 								// exactly. A smallint or tinyint here throws InvalidCastException.
 								// The same rule holds for every (int), (byte), (Guid) and
 								// (DateTime) cast on a reader value below.
-								oQD.QuoteError = (QuoteErrors)((int)obj);
+								oQD.QuoteError = (QuoteErrors)((int)errorStatus);
 							}
-							object obj2 = sqlDataReader["ErrorStatusMessage"];
-							if (obj2 != DBNull.Value)
+							object errorStatusMessage = sqlDataReader["ErrorStatusMessage"];
+							if (errorStatusMessage != DBNull.Value)
 							{
-								oQD.QuoteErrorMessage = (string)obj2;
+								oQD.QuoteErrorMessage = (string)errorStatusMessage;
 							}
-							object obj3 = sqlDataReader["IsAlternateQuote"];
-							if (obj3 != DBNull.Value)
+							object isAlternateQuote = sqlDataReader["IsAlternateQuote"];
+							if (isAlternateQuote != DBNull.Value)
 							{
-								oQD.IsAlternateQuote = Convert.ToBoolean(obj3);
+								oQD.IsAlternateQuote = Convert.ToBoolean(isAlternateQuote);
 							}
-							object obj4 = sqlDataReader["ClientTaxCodeID"];
-							if (obj4 != DBNull.Value)
+							object clientTaxCodeID = sqlDataReader["ClientTaxCodeID"];
+							if (clientTaxCodeID != DBNull.Value)
 							{
-								oQD.ClientTaxCodeID = (int)obj4;
+								oQD.ClientTaxCodeID = (int)clientTaxCodeID;
 							}
-							object obj5 = sqlDataReader["TeamMember"];
-							if (obj5 != DBNull.Value)
+							object teamMember = sqlDataReader["TeamMember"];
+							if (teamMember != DBNull.Value)
 							{
-								oQD.TeamMember = (string)obj5;
+								oQD.TeamMember = (string)teamMember;
 							}
-							object obj6 = sqlDataReader["TabletQuoteType"];
-							if (obj6 != DBNull.Value)
+							object tabletQuoteType = sqlDataReader["TabletQuoteType"];
+							if (tabletQuoteType != DBNull.Value)
 							{
 								// Convert.ToInt16 accepts any integer column type that fits in a
 								// short, which the direct unboxing casts elsewhere do not.
-								oQD.TouchQuote.QuoteType = (TabletQuoteType)((int)Convert.ToInt16(obj6));
+								oQD.TouchQuote.QuoteType = (TabletQuoteType)((int)Convert.ToInt16(tabletQuoteType));
 							}
-							object obj7 = sqlDataReader["FollowupDate"];
-							if (obj7 != DBNull.Value)
+							object followupDate = sqlDataReader["FollowupDate"];
+							if (followupDate != DBNull.Value)
 							{
-								oQD.TouchQuote.FollowupDate = (DateTime?)obj7;
+								oQD.TouchQuote.FollowupDate = (DateTime?)followupDate;
 							}
-							object obj8 = sqlDataReader["IntegrationNotes"];
-							if (obj8 != DBNull.Value)
+							object integrationNotes = sqlDataReader["IntegrationNotes"];
+							if (integrationNotes != DBNull.Value)
 							{
-								oQD.TouchQuote.Notes = (string)obj8;
+								oQD.TouchQuote.Notes = (string)integrationNotes;
 							}
-							object obj9 = sqlDataReader["YearBuilt"];
-							if (obj9 != DBNull.Value)
+							object yearBuilt = sqlDataReader["YearBuilt"];
+							if (yearBuilt != DBNull.Value)
 							{
-								oQD.TouchQuote.YearBuilt = (DateTime?)obj9;
+								oQD.TouchQuote.YearBuilt = (DateTime?)yearBuilt;
 							}
-							object obj10 = sqlDataReader["IntegrationSpecialConsiderations"];
-							if (obj10 != DBNull.Value)
+							object integrationSpecialConsiderations = sqlDataReader["IntegrationSpecialConsiderations"];
+							if (integrationSpecialConsiderations != DBNull.Value)
 							{
-								oQD.TouchQuote.SpecialConsiderations = (string)obj10;
+								oQD.TouchQuote.SpecialConsiderations = (string)integrationSpecialConsiderations;
 							}
-							object obj11 = sqlDataReader["SecondMeasureStatus"];
-							if (obj11 != DBNull.Value)
+							object secondMeasureStatus = sqlDataReader["SecondMeasureStatus"];
+							if (secondMeasureStatus != DBNull.Value)
 							{
-								oQD.TouchQuote.SecondMeasureStatus = (SecondMeasureStatus)((int)Convert.ToInt16(obj11));
+								oQD.TouchQuote.SecondMeasureStatus = (SecondMeasureStatus)((int)Convert.ToInt16(secondMeasureStatus));
 							}
-							object obj12 = sqlDataReader["SecondMeasureCompleteDate"];
-							if (obj12 != DBNull.Value)
+							object secondMeasureCompleteDate = sqlDataReader["SecondMeasureCompleteDate"];
+							if (secondMeasureCompleteDate != DBNull.Value)
 							{
-								oQD.TouchQuote.SecondMeasureCompleteDate = (DateTime?)obj12;
+								oQD.TouchQuote.SecondMeasureCompleteDate = (DateTime?)secondMeasureCompleteDate;
 							}
-							object obj13 = sqlDataReader["EventID"];
-							if (obj13 != DBNull.Value)
+							object eventID = sqlDataReader["EventID"];
+							if (eventID != DBNull.Value)
 							{
-								oQD.EventID = (int)obj13;
+								oQD.EventID = (int)eventID;
 							}
-							object obj14 = sqlDataReader["CustomerPaymentTermsID"];
-							if (obj14 != DBNull.Value)
+							object customerPaymentTermsID = sqlDataReader["CustomerPaymentTermsID"];
+							if (customerPaymentTermsID != DBNull.Value)
 							{
-								oQD.CustomerPaymentTermsID = (int)obj14;
+								oQD.CustomerPaymentTermsID = (int)customerPaymentTermsID;
 							}
-							object obj15 = sqlDataReader["FlagStatus"];
-							if (obj15 != DBNull.Value)
+							object flagStatus = sqlDataReader["FlagStatus"];
+							if (flagStatus != DBNull.Value)
 							{
-								oQD.QuoteFlag = (QuoteFlags)((int)obj15);
+								oQD.QuoteFlag = (QuoteFlags)((int)flagStatus);
 							}
-							object obj16 = sqlDataReader["FlagMessageComp"];
-							if (obj16 != DBNull.Value)
+							object flagMessageComp = sqlDataReader["FlagMessageComp"];
+							if (flagMessageComp != DBNull.Value)
 							{
-								oQD.QuoteFlagMessage = Zip.UnZipData((byte[])obj16);
+								oQD.QuoteFlagMessage = Zip.UnZipData((byte[])flagMessageComp);
 							}
-							object obj17 = sqlDataReader["rushtiny"];
-							if (obj17 != DBNull.Value)
+							object rushtiny = sqlDataReader["rushtiny"];
+							if (rushtiny != DBNull.Value)
 							{
-								oQD.Rush = Convert.ToBoolean(obj17);
+								oQD.Rush = Convert.ToBoolean(rushtiny);
 							}
-							object obj18 = sqlDataReader["Hold"];
-							if (obj18 != DBNull.Value)
+							object hold = sqlDataReader["Hold"];
+							if (hold != DBNull.Value)
 							{
-								oQD.Hold = Convert.ToBoolean(obj18);
+								oQD.Hold = Convert.ToBoolean(hold);
 							}
-							object obj19 = sqlDataReader["Note"];
-							if (obj19 != DBNull.Value)
+							object note = sqlDataReader["Note"];
+							if (note != DBNull.Value)
 							{
-								oQD.Notes = Zip.UnZipData((byte[])obj19);
+								oQD.Notes = Zip.UnZipData((byte[])note);
 							}
-							object obj20 = sqlDataReader["ProjectOwnerComp"];
-							if (obj20 != DBNull.Value)
+							object projectOwnerComp = sqlDataReader["ProjectOwnerComp"];
+							if (projectOwnerComp != DBNull.Value)
 							{
 								// ProjectOwner is replaced with a new object only when the column
 								// has data. Otherwise any existing ProjectOwner on oQD is kept.
 								oQD.ProjectOwner = new ClientsStruct();
-								oQD.ProjectOwner.LoadSerialization(Zip.UnZipData((byte[])obj20));
+								oQD.ProjectOwner.LoadSerialization(Zip.UnZipData((byte[])projectOwnerComp));
 							}
-							object obj21 = sqlDataReader["CanceledTiny"];
-							if (obj21 != DBNull.Value)
+							object canceledTiny = sqlDataReader["CanceledTiny"];
+							if (canceledTiny != DBNull.Value)
 							{
 								// PreviousCancelledStatus starts equal to the loaded status. Both
 								// are left unchanged when the column is NULL.
-								oQD.Cancled = (CanceledStatus)Convert.ToInt32(obj21);
+								oQD.Cancled = (CanceledStatus)Convert.ToInt32(canceledTiny);
 								oQD.PreviousCancelledStatus = oQD.Cancled;
 							}
-							object obj22 = sqlDataReader["SkipCreditHoldTiny"];
-							if (obj22 != DBNull.Value)
+							object skipCreditHoldTiny = sqlDataReader["SkipCreditHoldTiny"];
+							if (skipCreditHoldTiny != DBNull.Value)
 							{
-								oQD.SkipCreditHold = Convert.ToBoolean(obj22);
+								oQD.SkipCreditHold = Convert.ToBoolean(skipCreditHoldTiny);
 							}
-							object obj23 = sqlDataReader["LastServerUpdate"];
-							if (obj23 != DBNull.Value)
+							object lastServerUpdate = sqlDataReader["LastServerUpdate"];
+							if (lastServerUpdate != DBNull.Value)
 							{
-								oQD.LastServerUpdate = (DateTime)obj23;
+								oQD.LastServerUpdate = (DateTime)lastServerUpdate;
 							}
-							object obj24 = sqlDataReader["MarkupType"];
-							if (obj24 != DBNull.Value)
+							object markupType = sqlDataReader["MarkupType"];
+							if (markupType != DBNull.Value)
 							{
 								// Unboxing straight to the enum works only when the column's boxed
 								// type matches the enum's underlying type. QuoteType, ChildType
 								// and QuoteLocation follow the same rule.
-								oQD.MarkupType = (MarkupTypes)obj24;
+								oQD.MarkupType = (MarkupTypes)markupType;
 							}
-							object obj25 = sqlDataReader["ReadOnly"];
-							if (obj25 != DBNull.Value)
+							object readOnly = sqlDataReader["ReadOnly"];
+							if (readOnly != DBNull.Value)
 							{
-								oQD.ReadOnly = Convert.ToBoolean(obj25);
+								oQD.ReadOnly = Convert.ToBoolean(readOnly);
 							}
-							object obj26 = sqlDataReader["QuoteType"];
-							if (obj26 != DBNull.Value)
+							object quoteType = sqlDataReader["QuoteType"];
+							if (quoteType != DBNull.Value)
 							{
-								oQD.QuoteType = (QuoteTypes)obj26;
+								oQD.QuoteType = (QuoteTypes)quoteType;
 							}
-							object obj27 = sqlDataReader["ChildType"];
-							if (obj27 != DBNull.Value)
+							object childType = sqlDataReader["ChildType"];
+							if (childType != DBNull.Value)
 							{
-								oQD.ChildType = (ChildQuoteTypes)obj27;
+								oQD.ChildType = (ChildQuoteTypes)childType;
 							}
-							object obj28 = sqlDataReader["Custom1Tiny"];
-							if (obj28 != DBNull.Value)
+							object custom1Tiny = sqlDataReader["Custom1Tiny"];
+							if (custom1Tiny != DBNull.Value)
 							{
-								oQD.Custom1Tiny = (byte)obj28;
+								oQD.Custom1Tiny = (byte)custom1Tiny;
 							}
-							object obj29 = sqlDataReader["Custom2Tiny"];
-							if (obj29 != DBNull.Value)
+							object custom2Tiny = sqlDataReader["Custom2Tiny"];
+							if (custom2Tiny != DBNull.Value)
 							{
-								oQD.Custom2Tiny = (byte)obj29;
+								oQD.Custom2Tiny = (byte)custom2Tiny;
 							}
-							object obj30 = sqlDataReader["Custom3Tiny"];
-							if (obj30 != DBNull.Value)
+							object custom3Tiny = sqlDataReader["Custom3Tiny"];
+							if (custom3Tiny != DBNull.Value)
 							{
-								oQD.Custom3Tiny = (byte)obj30;
+								oQD.Custom3Tiny = (byte)custom3Tiny;
 							}
-							object obj31 = sqlDataReader["Custom4Tiny"];
-							if (obj31 != DBNull.Value)
+							object custom4Tiny = sqlDataReader["Custom4Tiny"];
+							if (custom4Tiny != DBNull.Value)
 							{
-								oQD.Custom4Tiny = (byte)obj31;
+								oQD.Custom4Tiny = (byte)custom4Tiny;
 							}
-							object obj32 = sqlDataReader["Custom5Tiny"];
-							if (obj32 != DBNull.Value)
+							object custom5Tiny = sqlDataReader["Custom5Tiny"];
+							if (custom5Tiny != DBNull.Value)
 							{
-								oQD.Custom5Tiny = (byte)obj32;
+								oQD.Custom5Tiny = (byte)custom5Tiny;
 							}
-							object obj33 = sqlDataReader["Custom6Tiny"];
-							if (obj33 != DBNull.Value)
+							object custom6Tiny = sqlDataReader["Custom6Tiny"];
+							if (custom6Tiny != DBNull.Value)
 							{
-								oQD.Custom6Tiny = (byte)obj33;
+								oQD.Custom6Tiny = (byte)custom6Tiny;
 							}
-							object obj34 = sqlDataReader["TwoStepCompanyID"];
-							if (obj34 != DBNull.Value)
+							object twoStepCompanyID = sqlDataReader["TwoStepCompanyID"];
+							if (twoStepCompanyID != DBNull.Value)
 							{
-								oQD.TwoStepCompanyID = (Guid)obj34;
+								oQD.TwoStepCompanyID = (Guid)twoStepCompanyID;
 							}
-							object obj35 = sqlDataReader["ShippingMethodID"];
-							if (obj35 != DBNull.Value)
+							object shippingMethodID = sqlDataReader["ShippingMethodID"];
+							if (shippingMethodID != DBNull.Value)
 							{
-								oQD.ShippingMethodID = (Guid)obj35;
+								oQD.ShippingMethodID = (Guid)shippingMethodID;
 							}
-							object obj36 = sqlDataReader["PayTermsCode"];
-							if (obj36 != DBNull.Value)
+							object payTermsCode = sqlDataReader["PayTermsCode"];
+							if (payTermsCode != DBNull.Value)
 							{
-								oQD.PayTermsCode = (string)obj36;
+								oQD.PayTermsCode = (string)payTermsCode;
 							}
-							object obj37 = sqlDataReader["SalesRepCode"];
-							if (obj37 != DBNull.Value)
+							object salesRepCode = sqlDataReader["SalesRepCode"];
+							if (salesRepCode != DBNull.Value)
 							{
-								oQD.SalesRepCode = (string)obj37;
+								oQD.SalesRepCode = (string)salesRepCode;
 							}
-							object obj38 = sqlDataReader["FOB"];
-							if (obj38 != DBNull.Value)
+							object fOB = sqlDataReader["FOB"];
+							if (fOB != DBNull.Value)
 							{
-								oQD.FOB = (FOB)((int)obj38);
+								oQD.FOB = (FOB)((int)fOB);
 							}
-							object obj39 = sqlDataReader["DepositRequiredTiny"];
-							if (obj39 != DBNull.Value)
+							object depositRequiredTiny = sqlDataReader["DepositRequiredTiny"];
+							if (depositRequiredTiny != DBNull.Value)
 							{
-								oQD.DepositRequired = Convert.ToBoolean(obj39);
+								oQD.DepositRequired = Convert.ToBoolean(depositRequiredTiny);
 							}
-							object obj40 = sqlDataReader["DepositReceivedTiny"];
-							if (obj40 != DBNull.Value)
+							object depositReceivedTiny = sqlDataReader["DepositReceivedTiny"];
+							if (depositReceivedTiny != DBNull.Value)
 							{
-								oQD.DepositReceived = Convert.ToBoolean(obj40);
+								oQD.DepositReceived = Convert.ToBoolean(depositReceivedTiny);
 							}
-							object obj41 = sqlDataReader["PreferencesComp"];
-							if (obj41 != DBNull.Value)
+							object preferencesComp = sqlDataReader["PreferencesComp"];
+							if (preferencesComp != DBNull.Value)
 							{
-								oQD.Preferences = Zip.UnZipData((byte[])obj41);
+								oQD.Preferences = Zip.UnZipData((byte[])preferencesComp);
 							}
-							object obj42 = sqlDataReader["OrderAcknowledgementDate"];
-							if (obj42 != DBNull.Value)
+							object orderAcknowledgementDate = sqlDataReader["OrderAcknowledgementDate"];
+							if (orderAcknowledgementDate != DBNull.Value)
 							{
-								oQD.OrderAcknowledgementDate = (DateTime)obj42;
+								oQD.OrderAcknowledgementDate = (DateTime)orderAcknowledgementDate;
 							}
-							object obj43 = sqlDataReader["SendOrderAcknowledgementTiny"];
-							if (obj43 != DBNull.Value)
+							object sendOrderAcknowledgementTiny = sqlDataReader["SendOrderAcknowledgementTiny"];
+							if (sendOrderAcknowledgementTiny != DBNull.Value)
 							{
-								oQD.SendOrderAcknowledgement = Convert.ToBoolean(obj43);
+								oQD.SendOrderAcknowledgement = Convert.ToBoolean(sendOrderAcknowledgementTiny);
 							}
-							object obj44 = sqlDataReader["OrderAcknowledgementType"];
-							if (obj44 != DBNull.Value)
+							object orderAcknowledgementType = sqlDataReader["OrderAcknowledgementType"];
+							if (orderAcknowledgementType != DBNull.Value)
 							{
-								oQD.OrderAcknowledgementType = (OrderAcknowledgementTypes)((int)obj44);
+								oQD.OrderAcknowledgementType = (OrderAcknowledgementTypes)((int)orderAcknowledgementType);
 							}
-							object obj45 = sqlDataReader["ClientID"];
-							if (obj45 != DBNull.Value)
+							object clientID = sqlDataReader["ClientID"];
+							if (clientID != DBNull.Value)
 							{
-								oQD.ClientID = (Guid)obj45;
+								oQD.ClientID = (Guid)clientID;
 							}
-							object obj46 = sqlDataReader["QuoteNumber"];
-							if (obj46 != DBNull.Value)
+							object quoteNumber = sqlDataReader["QuoteNumber"];
+							if (quoteNumber != DBNull.Value)
 							{
-								oQD.UserQuoteNumber = (string)obj46;
+								oQD.UserQuoteNumber = (string)quoteNumber;
 							}
-							object obj47 = sqlDataReader["ProjectName"];
-							if (obj47 != DBNull.Value)
+							object projectName = sqlDataReader["ProjectName"];
+							if (projectName != DBNull.Value)
 							{
-								oQD.ProjectName = (string)obj47;
+								oQD.ProjectName = (string)projectName;
 							}
-							object obj48 = sqlDataReader["ProjectID"];
-							if (obj48 != DBNull.Value)
+							object projectID = sqlDataReader["ProjectID"];
+							if (projectID != DBNull.Value)
 							{
 								// Convert.ToInt32 accepts any numeric column type here, but it
 								// throws OverflowException for values outside the int range.
-								oQD.ProjectID = Convert.ToInt32(obj48);
+								oQD.ProjectID = Convert.ToInt32(projectID);
 							}
-							object obj49 = sqlDataReader["QuoteName"];
-							if (obj49 != DBNull.Value)
+							object quoteName = sqlDataReader["QuoteName"];
+							if (quoteName != DBNull.Value)
 							{
-								oQD.QuotationName = (string)obj49;
+								oQD.QuotationName = (string)quoteName;
 							}
-							object obj50 = sqlDataReader["TotalSalesTax"];
-							if (obj50 != DBNull.Value)
+							object totalSalesTax = sqlDataReader["TotalSalesTax"];
+							if (totalSalesTax != DBNull.Value)
 							{
 								// The column must be decimal or money for this unboxing.
 								// Converting decimal to double can drop digits beyond about 15
 								// significant figures.
-								oQD.TotalSalesTax = (double)((decimal)obj50);
+								oQD.TotalSalesTax = (double)((decimal)totalSalesTax);
 							}
-							object obj51 = sqlDataReader["TotalFreightCharges"];
-							if (obj51 != DBNull.Value)
+							object totalFreightCharges = sqlDataReader["TotalFreightCharges"];
+							if (totalFreightCharges != DBNull.Value)
 							{
-								oQD.TotalFreightCharges = (double)((decimal)obj51);
+								oQD.TotalFreightCharges = (double)((decimal)totalFreightCharges);
 							}
-							object obj52 = sqlDataReader["HasNoManufacturerLines"];
-							if (obj52 != DBNull.Value)
+							object hasNoManufacturerLines = sqlDataReader["HasNoManufacturerLines"];
+							if (hasNoManufacturerLines != DBNull.Value)
 							{
-								oQD.HasNoManufacturerLines = Convert.ToBoolean(obj52);
+								oQD.HasNoManufacturerLines = Convert.ToBoolean(hasNoManufacturerLines);
 							}
-							object obj53 = sqlDataReader["QuoteHeaderComp"];
-							if (obj53 != DBNull.Value)
+							object quoteHeaderComp = sqlDataReader["QuoteHeaderComp"];
+							if (quoteHeaderComp != DBNull.Value)
 							{
-								oQD.QuoteHeader.QuoteHeaderXML = Zip.UnZipData((byte[])obj53);
+								oQD.QuoteHeader.QuoteHeaderXML = Zip.UnZipData((byte[])quoteHeaderComp);
 							}
-							object obj54 = sqlDataReader["CreationDate"];
-							if (obj54 != DBNull.Value)
+							object creationDate = sqlDataReader["CreationDate"];
+							if (creationDate != DBNull.Value)
 							{
-								oQD.CreationDate = (DateTime)obj54;
+								oQD.CreationDate = (DateTime)creationDate;
 							}
-							object obj55 = sqlDataReader["OrderDate"];
-							if (obj55 != DBNull.Value)
+							object orderDate = sqlDataReader["OrderDate"];
+							if (orderDate != DBNull.Value)
 							{
-								oQD.OrderDate = (DateTime)obj55;
+								oQD.OrderDate = (DateTime)orderDate;
 							}
-							obj55 = sqlDataReader["FirstOrderDate"];
-							if (obj55 != DBNull.Value)
+							orderDate = sqlDataReader["FirstOrderDate"];
+							if (orderDate != DBNull.Value)
 							{
-								oQD.FirstOrderDate = (DateTime)obj55;
+								oQD.FirstOrderDate = (DateTime)orderDate;
 							}
-							object obj56 = sqlDataReader["POStatus"];
-							if (obj56 != DBNull.Value)
+							object pOStatus = sqlDataReader["POStatus"];
+							if (pOStatus != DBNull.Value)
 							{
-								oQD.POStatusCode = (int)obj56;
+								oQD.POStatusCode = (int)pOStatus;
 							}
-							object obj57 = sqlDataReader["QuoteHeaderFieldsChangedTiny"];
-							if (obj57 != DBNull.Value)
+							object quoteHeaderFieldsChangedTiny = sqlDataReader["QuoteHeaderFieldsChangedTiny"];
+							if (quoteHeaderFieldsChangedTiny != DBNull.Value)
 							{
-								oQD.QuoteHeaderFieldsChanged = Convert.ToBoolean(obj57);
+								oQD.QuoteHeaderFieldsChanged = Convert.ToBoolean(quoteHeaderFieldsChangedTiny);
 							}
-							object obj58 = sqlDataReader["DateRequestedSmall"];
+							object dateRequestedSmall = sqlDataReader["DateRequestedSmall"];
 							// A stored value of exactly 1900-01-01 12:00:00 means no date was
 							// requested and becomes DateTime.MinValue. Any other time on that day
 							// is kept, so 1900-01-01 08:00:00 stays as read.
-							if (obj58 != DBNull.Value)
+							if (dateRequestedSmall != DBNull.Value)
 							{
 								DateTime d = new DateTime(1900, 1, 1, 12, 0, 0, 0);
-								oQD.DateRequested = (DateTime)obj58;
+								oQD.DateRequested = (DateTime)dateRequestedSmall;
 								if (oQD.DateRequested == d)
 								{
 									oQD.DateRequested = DateTime.MinValue;
 								}
 							}
-							object obj59 = sqlDataReader["ShipDateSmall"];
-							if (obj59 != DBNull.Value)
+							object shipDateSmall = sqlDataReader["ShipDateSmall"];
+							if (shipDateSmall != DBNull.Value)
 							{
 								// Unlike most fields, a NULL ship date is written as
 								// DateTime.MinValue rather than leaving the previous value.
-								oQD.ShipDate = (DateTime)obj59;
+								oQD.ShipDate = (DateTime)shipDateSmall;
 							}
 							else
 							{
 								oQD.ShipDate = DateTime.MinValue;
 							}
-							object obj60 = sqlDataReader["ShippingZoneID"];
-							if (obj60 != DBNull.Value)
+							object shippingZoneID = sqlDataReader["ShippingZoneID"];
+							if (shippingZoneID != DBNull.Value)
 							{
-								oQD.ShippingZoneID = (Guid)obj60;
+								oQD.ShippingZoneID = (Guid)shippingZoneID;
 							}
-							object obj61 = sqlDataReader["DropNumber"];
-							if (obj61 != DBNull.Value)
+							object dropNumber = sqlDataReader["DropNumber"];
+							if (dropNumber != DBNull.Value)
 							{
-								oQD.DropNumber = (string)obj61;
+								oQD.DropNumber = (string)dropNumber;
 							}
-							object obj62 = sqlDataReader["LoadDateSmall"];
-							if (obj62 != DBNull.Value)
+							object loadDateSmall = sqlDataReader["LoadDateSmall"];
+							if (loadDateSmall != DBNull.Value)
 							{
-								oQD.LoadDate = (DateTime)obj62;
+								oQD.LoadDate = (DateTime)loadDateSmall;
 							}
-							object obj63 = sqlDataReader["CompletionDateSmall"];
-							if (obj63 != DBNull.Value)
+							object completionDateSmall = sqlDataReader["CompletionDateSmall"];
+							if (completionDateSmall != DBNull.Value)
 							{
-								oQD.CompletionDate = (DateTime)obj63;
+								oQD.CompletionDate = (DateTime)completionDateSmall;
 							}
-							object obj64 = sqlDataReader["CertificationComp"];
-							if (obj64 != DBNull.Value)
+							object certificationComp = sqlDataReader["CertificationComp"];
+							if (certificationComp != DBNull.Value)
 							{
-								oQD.XMLCertificate = Zip.UnZipData((byte[])obj64);
+								oQD.XMLCertificate = Zip.UnZipData((byte[])certificationComp);
 							}
-							object obj65 = sqlDataReader["OrderAckComp"];
-							if (obj65 != DBNull.Value)
+							object orderAckComp = sqlDataReader["OrderAckComp"];
+							if (orderAckComp != DBNull.Value)
 							{
-								oQD.XMLAcknowledgement = Zip.UnZipData((byte[])obj65);
+								oQD.XMLAcknowledgement = Zip.UnZipData((byte[])orderAckComp);
 							}
-							object obj66 = sqlDataReader["AdditionalFieldsComp"];
-							if (obj66 != DBNull.Value)
+							object additionalFieldsComp = sqlDataReader["AdditionalFieldsComp"];
+							if (additionalFieldsComp != DBNull.Value)
 							{
-								oQD.AdditionalFields = Zip.UnZipData((byte[])obj66);
+								oQD.AdditionalFields = Zip.UnZipData((byte[])additionalFieldsComp);
 							}
-							object obj67 = sqlDataReader["ContactComp"];
-							if (obj67 != DBNull.Value)
+							object contactComp = sqlDataReader["ContactComp"];
+							if (contactComp != DBNull.Value)
 							{
 								// clientinfo is rebuilt from the stored serialization. When
 								// ContactComp is NULL, the existing clientinfo is kept.
 								oQD.clientinfo = new ClientsStruct();
-								oQD.clientinfo.LoadSerialization(Zip.UnZipData((byte[])obj67));
+								oQD.clientinfo.LoadSerialization(Zip.UnZipData((byte[])contactComp));
 							}
-							object obj68 = sqlDataReader["ProjectOwnerComp"];
-							if (obj68 != DBNull.Value)
+							object projectOwnerCompAgain = sqlDataReader["ProjectOwnerComp"];
+							if (projectOwnerCompAgain != DBNull.Value)
 							{
 								oQD.ProjectOwner = new ClientsStruct();
-								oQD.ProjectOwner.LoadSerialization(Zip.UnZipData((byte[])obj68));
+								oQD.ProjectOwner.LoadSerialization(Zip.UnZipData((byte[])projectOwnerCompAgain));
 							}
-							object obj69 = sqlDataReader["PONumber"];
-							if (obj69 != DBNull.Value)
+							object pONumber = sqlDataReader["PONumber"];
+							if (pONumber != DBNull.Value)
 							{
-								oQD.PONumber = (string)obj69;
+								oQD.PONumber = (string)pONumber;
 							}
-							object obj70 = sqlDataReader["CPRNumber"];
-							if (obj70 != DBNull.Value)
+							object cPRNumber = sqlDataReader["CPRNumber"];
+							if (cPRNumber != DBNull.Value)
 							{
-								oQD.CPRNumber = (string)obj70;
+								oQD.CPRNumber = (string)cPRNumber;
 							}
-							object obj71 = sqlDataReader["CustomerDeliveryDate"];
-							if (obj71 != DBNull.Value)
+							object customerDeliveryDate = sqlDataReader["CustomerDeliveryDate"];
+							if (customerDeliveryDate != DBNull.Value)
 							{
-								oQD.CustomerDeliveryDate = (DateTime)obj71;
+								oQD.CustomerDeliveryDate = (DateTime)customerDeliveryDate;
 							}
-							object obj72 = sqlDataReader["DealerPONumber"];
-							if (obj72 != DBNull.Value)
+							object dealerPONumber = sqlDataReader["DealerPONumber"];
+							if (dealerPONumber != DBNull.Value)
 							{
-								oQD.DealerPONumber = (string)obj72;
+								oQD.DealerPONumber = (string)dealerPONumber;
 							}
-							object obj73 = sqlDataReader["IntegrationID"];
-							if (obj73 != DBNull.Value)
+							object integrationID = sqlDataReader["IntegrationID"];
+							if (integrationID != DBNull.Value)
 							{
-								oQD.IntegrationID = Convert.ToString(obj73);
+								oQD.IntegrationID = Convert.ToString(integrationID);
 							}
-							object obj74 = sqlDataReader["IntegrationID2"];
-							if (obj74 != DBNull.Value)
+							object integrationID2 = sqlDataReader["IntegrationID2"];
+							if (integrationID2 != DBNull.Value)
 							{
-								oQD.IntegrationID2 = Convert.ToString(obj74);
+								oQD.IntegrationID2 = Convert.ToString(integrationID2);
 							}
-							object obj75 = sqlDataReader["IntegrationIDINT"];
-							if (obj75 != DBNull.Value)
+							object integrationIDINT = sqlDataReader["IntegrationIDINT"];
+							if (integrationIDINT != DBNull.Value)
 							{
-								oQD.IntegrationIDINT = Convert.ToInt64(obj75);
+								oQD.IntegrationIDINT = Convert.ToInt64(integrationIDINT);
 							}
-							object obj76 = sqlDataReader["IntegrationIDINT2"];
-							if (obj76 != DBNull.Value)
+							object integrationIDINT2 = sqlDataReader["IntegrationIDINT2"];
+							if (integrationIDINT2 != DBNull.Value)
 							{
-								oQD.IntegrationIDINT2 = Convert.ToInt64(obj76);
+								oQD.IntegrationIDINT2 = Convert.ToInt64(integrationIDINT2);
 							}
-							object obj77 = sqlDataReader["JobSiteID"];
-							if (obj77 != DBNull.Value)
+							object jobSiteID = sqlDataReader["JobSiteID"];
+							if (jobSiteID != DBNull.Value)
 							{
-								oQD.JobSiteID = (Guid)obj77;
+								oQD.JobSiteID = (Guid)jobSiteID;
 							}
-							object obj78 = sqlDataReader["TrackingNumber"];
-							if (obj78 != DBNull.Value)
+							object trackingNumber = sqlDataReader["TrackingNumber"];
+							if (trackingNumber != DBNull.Value)
 							{
-								oQD.TrackingNumber = (string)obj78;
+								oQD.TrackingNumber = (string)trackingNumber;
 							}
-							object obj79 = sqlDataReader["RevisionNumber"];
-							if (obj79 != DBNull.Value)
+							object revisionNumber = sqlDataReader["RevisionNumber"];
+							if (revisionNumber != DBNull.Value)
 							{
-								oQD.RevisionNumber = Convert.ToInt32(obj79);
+								oQD.RevisionNumber = Convert.ToInt32(revisionNumber);
 							}
-							object obj80 = sqlDataReader["ChangeOrderNumber"];
-							if (obj80 != DBNull.Value)
+							object changeOrderNumber = sqlDataReader["ChangeOrderNumber"];
+							if (changeOrderNumber != DBNull.Value)
 							{
-								oQD.ChangeOrderNumber = Convert.ToInt32(obj80);
+								oQD.ChangeOrderNumber = Convert.ToInt32(changeOrderNumber);
 							}
-							object obj81 = sqlDataReader["PromotionID"];
-							if (obj81 != DBNull.Value)
+							object promotionID = sqlDataReader["PromotionID"];
+							if (promotionID != DBNull.Value)
 							{
-								oQD.PromotionID = Convert.ToInt32(obj81);
+								oQD.PromotionID = Convert.ToInt32(promotionID);
 							}
-							object obj82 = sqlDataReader["ExpirationDate"];
-							if (obj82 != DBNull.Value)
+							object expirationDate = sqlDataReader["ExpirationDate"];
+							if (expirationDate != DBNull.Value)
 							{
-								oQD.ExpirationDate = Convert.ToDateTime(obj82);
+								oQD.ExpirationDate = Convert.ToDateTime(expirationDate);
 							}
-							object obj83 = sqlDataReader["TotalDealerSH"];
-							if (obj83 != DBNull.Value)
+							object totalDealerSH = sqlDataReader["TotalDealerSH"];
+							if (totalDealerSH != DBNull.Value)
 							{
-								oQD.TotalDealerSH = Convert.ToDouble(obj83);
+								oQD.TotalDealerSH = Convert.ToDouble(totalDealerSH);
 							}
-							object obj84 = sqlDataReader["TotalDealerH"];
-							if (obj84 != DBNull.Value)
+							object totalDealerH = sqlDataReader["TotalDealerH"];
+							if (totalDealerH != DBNull.Value)
 							{
-								oQD.TotalDealerH = Convert.ToDouble(obj84);
+								oQD.TotalDealerH = Convert.ToDouble(totalDealerH);
 							}
-							object obj85 = sqlDataReader["TotalDealerMisc"];
-							if (obj85 != DBNull.Value)
+							object totalDealerMisc = sqlDataReader["TotalDealerMisc"];
+							if (totalDealerMisc != DBNull.Value)
 							{
-								oQD.TotalDealerMisc = Convert.ToDouble(obj85);
+								oQD.TotalDealerMisc = Convert.ToDouble(totalDealerMisc);
 							}
-							object obj86 = sqlDataReader["TotalDealerTax"];
-							if (obj86 != DBNull.Value)
+							object totalDealerTax = sqlDataReader["TotalDealerTax"];
+							if (totalDealerTax != DBNull.Value)
 							{
-								oQD.TotalDealerTax1 = Convert.ToDouble(obj86);
+								oQD.TotalDealerTax1 = Convert.ToDouble(totalDealerTax);
 							}
-							object obj87 = sqlDataReader["TotalDealerTax2"];
-							if (obj87 != DBNull.Value)
+							object totalDealerTax2 = sqlDataReader["TotalDealerTax2"];
+							if (totalDealerTax2 != DBNull.Value)
 							{
-								oQD.TotalDealerTax2 = Convert.ToDouble(obj87);
+								oQD.TotalDealerTax2 = Convert.ToDouble(totalDealerTax2);
 							}
-							object obj88 = sqlDataReader["TotalDealerSHOverRide"];
-							if (obj88 != DBNull.Value)
+							object totalDealerSHOverRide = sqlDataReader["TotalDealerSHOverRide"];
+							if (totalDealerSHOverRide != DBNull.Value)
 							{
-								oQD.TotalDealerSHOverRide = Convert.ToBoolean(obj88);
+								oQD.TotalDealerSHOverRide = Convert.ToBoolean(totalDealerSHOverRide);
 							}
-							object obj89 = sqlDataReader["TotalDealerMiscOverRide"];
-							if (obj89 != DBNull.Value)
+							object totalDealerMiscOverRide = sqlDataReader["TotalDealerMiscOverRide"];
+							if (totalDealerMiscOverRide != DBNull.Value)
 							{
-								oQD.TotalDealerMiscOverRide = Convert.ToBoolean(obj89);
+								oQD.TotalDealerMiscOverRide = Convert.ToBoolean(totalDealerMiscOverRide);
 							}
-							object obj90 = sqlDataReader["TotalDealerTaxOverRide"];
-							if (obj90 != DBNull.Value)
+							object totalDealerTaxOverRide = sqlDataReader["TotalDealerTaxOverRide"];
+							if (totalDealerTaxOverRide != DBNull.Value)
 							{
-								oQD.TotalDealerTax1OverRide = Convert.ToBoolean(obj90);
+								oQD.TotalDealerTax1OverRide = Convert.ToBoolean(totalDealerTaxOverRide);
 							}
-							object obj91 = sqlDataReader["TotalDealerHOverRide"];
-							if (obj91 != DBNull.Value)
+							object totalDealerHOverRide = sqlDataReader["TotalDealerHOverRide"];
+							if (totalDealerHOverRide != DBNull.Value)
 							{
-								oQD.TotalDealerHOverRide = Convert.ToBoolean(obj91);
+								oQD.TotalDealerHOverRide = Convert.ToBoolean(totalDealerHOverRide);
 							}
-							object obj92 = sqlDataReader["TotalDealerTax2OverRide"];
-							if (obj92 != DBNull.Value)
+							object totalDealerTax2OverRide = sqlDataReader["TotalDealerTax2OverRide"];
+							if (totalDealerTax2OverRide != DBNull.Value)
 							{
-								oQD.TotalDealerTax2OverRide = Convert.ToBoolean(obj92);
+								oQD.TotalDealerTax2OverRide = Convert.ToBoolean(totalDealerTax2OverRide);
 							}
 							// Reads field1 through field10, so each row adds exactly 10 entries. A
 							// NULL column adds an empty string, which keeps the positions fixed:
 							// ExtraFields[0] is always field1.
 							for (int i = 1; i < 11; i++)
 							{
-								object obj93 = sqlDataReader["field" + i.ToString()];
+								object field = sqlDataReader["field" + i.ToString()];
 								string item;
-								if (obj93 != DBNull.Value)
+								if (field != DBNull.Value)
 								{
-									item = (string)obj93;
+									item = (string)field;
 								}
 								else
 								{
@@ -583,42 +583,42 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								arrayList.Add(item);
 							}
 							oQD.ExtraFields = (string[])arrayList.ToArray(typeof(string));
-							object obj94 = sqlDataReader["QuoteLocation"];
-							if (obj94 != DBNull.Value)
+							object quoteLocation = sqlDataReader["QuoteLocation"];
+							if (quoteLocation != DBNull.Value)
 							{
-								oQD.Location = (QuoteLocations)obj94;
+								oQD.Location = (QuoteLocations)quoteLocation;
 							}
 							// status and preserverprocessingstatus have no DBNull check. Either
 							// one being NULL throws, and both must unbox to QuoteStatus's
 							// underlying type.
 							oQD.Status = (QuoteStatus)sqlDataReader["status"];
 							oQD.PreServerProcessingStatus = (QuoteStatus)sqlDataReader["preserverprocessingstatus"];
-							object obj95 = sqlDataReader["ManufacturingStatus"];
-							if (obj95 != DBNull.Value)
+							object manufacturingStatus = sqlDataReader["ManufacturingStatus"];
+							if (manufacturingStatus != DBNull.Value)
 							{
-								oQD.ManufacturingStatus = (ScheduledStatus)Convert.ToInt32(obj95);
+								oQD.ManufacturingStatus = (ScheduledStatus)Convert.ToInt32(manufacturingStatus);
 							}
-							object obj96 = sqlDataReader["EarliestLRD"];
-							if (obj96 != DBNull.Value)
+							object earliestLRD = sqlDataReader["EarliestLRD"];
+							if (earliestLRD != DBNull.Value)
 							{
-								oQD.EarliestLastRevisionDateFromServer = (DateTime)obj96;
+								oQD.EarliestLastRevisionDateFromServer = (DateTime)earliestLRD;
 							}
-							object obj97 = sqlDataReader["OpportunityComp"];
-							if (obj97 != DBNull.Value)
+							object opportunityComp = sqlDataReader["OpportunityComp"];
+							if (opportunityComp != DBNull.Value)
 							{
 								oQD.Opportunity = new Opportunity();
-								oQD.Opportunity.LoadSerialization(Zip.UnZipData((byte[])obj97));
+								oQD.Opportunity.LoadSerialization(Zip.UnZipData((byte[])opportunityComp));
 								// The AccountStatus column is used only when the deserialized
 								// opportunity has none, so a non-empty serialized value always
 								// wins. It is never read when OpportunityComp is NULL.
-								object obj98 = sqlDataReader["AccountStatus"];
-								if (obj98 != DBNull.Value && (oQD.Opportunity.AccountStatus == null || oQD.Opportunity.AccountStatus.Length == 0))
+								object accountStatus = sqlDataReader["AccountStatus"];
+								if (accountStatus != DBNull.Value && (oQD.Opportunity.AccountStatus == null || oQD.Opportunity.AccountStatus.Length == 0))
 								{
-									oQD.Opportunity.AccountStatus = obj98.ToString();
+									oQD.Opportunity.AccountStatus = accountStatus.ToString();
 								}
 							}
-							object obj99 = sqlDataReader["WindowStore"];
-							if (obj99 != DBNull.Value)
+							object windowStore = sqlDataReader["WindowStore"];
+							if (windowStore != DBNull.Value)
 							{
 								// WindowStore is preset to -1 so that a value Convert.ToInt32
 								// rejects is left as -1 rather than failing the load. For example,
@@ -626,26 +626,26 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								oQD.WindowStore = -1;
 								try
 								{
-									oQD.WindowStore = Convert.ToInt32(obj99);
+									oQD.WindowStore = Convert.ToInt32(windowStore);
 								}
 								catch
 								{
 								}
 							}
-							object obj100 = sqlDataReader["PrefinishSelected"];
-							if (obj100 != DBNull.Value)
+							object prefinishSelected = sqlDataReader["PrefinishSelected"];
+							if (prefinishSelected != DBNull.Value)
 							{
-								oQD.PrefinishSelected = Convert.ToBoolean(obj100);
+								oQD.PrefinishSelected = Convert.ToBoolean(prefinishSelected);
 							}
-							object obj101 = sqlDataReader["PrefinishDefaulted"];
-							if (obj101 != DBNull.Value)
+							object prefinishDefaulted = sqlDataReader["PrefinishDefaulted"];
+							if (prefinishDefaulted != DBNull.Value)
 							{
-								oQD.PrefinishDefaulted = Convert.ToBoolean(obj101);
+								oQD.PrefinishDefaulted = Convert.ToBoolean(prefinishDefaulted);
 							}
-							object obj102 = sqlDataReader["WasCertified"];
-							if (obj102 != DBNull.Value)
+							object wasCertified = sqlDataReader["WasCertified"];
+							if (wasCertified != DBNull.Value)
 							{
-								oQD.WasCertified = (int)obj102;
+								oQD.WasCertified = (int)wasCertified;
 							}
 							else
 							{
@@ -653,542 +653,542 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								// previous value.
 								oQD.WasCertified = 0;
 							}
-							object obj103 = sqlDataReader["NextItemID"];
-							if (obj103 != DBNull.Value)
+							object nextItemID = sqlDataReader["NextItemID"];
+							if (nextItemID != DBNull.Value)
 							{
-								oQD.NextItemID = (int)obj103;
+								oQD.NextItemID = (int)nextItemID;
 							}
-							object obj104 = sqlDataReader["NextChildNumber"];
-							if (obj104 != DBNull.Value)
+							object nextChildNumber = sqlDataReader["NextChildNumber"];
+							if (nextChildNumber != DBNull.Value)
 							{
-								oQD.NextChildNumber = Convert.ToInt32(obj104);
+								oQD.NextChildNumber = Convert.ToInt32(nextChildNumber);
 							}
-							object obj105 = sqlDataReader["AuthorizationNumber"];
-							if (obj105 != DBNull.Value)
+							object authorizationNumber = sqlDataReader["AuthorizationNumber"];
+							if (authorizationNumber != DBNull.Value)
 							{
-								oQD.AuthorizationNumber = obj105.ToString();
+								oQD.AuthorizationNumber = authorizationNumber.ToString();
 							}
-							object obj106 = sqlDataReader["QuoteHeaderExpandableField"];
-							if (obj106 != DBNull.Value)
+							object quoteHeaderExpandableField = sqlDataReader["QuoteHeaderExpandableField"];
+							if (quoteHeaderExpandableField != DBNull.Value)
 							{
-								oQD.QuoteHeaderExpandableField = (int)obj106;
+								oQD.QuoteHeaderExpandableField = (int)quoteHeaderExpandableField;
 							}
-							object obj107 = sqlDataReader["QuoteHeaderExpandableDateField"];
-							if (obj107 != DBNull.Value)
+							object quoteHeaderExpandableDateField = sqlDataReader["QuoteHeaderExpandableDateField"];
+							if (quoteHeaderExpandableDateField != DBNull.Value)
 							{
 								// The date column is read back through its text form, so the value
 								// depends on a culture round-trip rather than a direct cast.
-								oQD.QuoteHeaderExpandableDateField = DateTime.Parse(obj107.ToString());
+								oQD.QuoteHeaderExpandableDateField = DateTime.Parse(quoteHeaderExpandableDateField.ToString());
 							}
-							object obj108 = sqlDataReader["QuoteHeaderExpandableBitField"];
-							if (obj108 != DBNull.Value)
+							object quoteHeaderExpandableBitField = sqlDataReader["QuoteHeaderExpandableBitField"];
+							if (quoteHeaderExpandableBitField != DBNull.Value)
 							{
-								oQD.QuoteHeaderExpandableBitField = Convert.ToBoolean(obj108);
+								oQD.QuoteHeaderExpandableBitField = Convert.ToBoolean(quoteHeaderExpandableBitField);
 							}
-							object obj109 = sqlDataReader["PriceBookID"];
-							if (obj109 != DBNull.Value)
+							object priceBookID = sqlDataReader["PriceBookID"];
+							if (priceBookID != DBNull.Value)
 							{
-								oQD.PriceBook = (int)obj109;
+								oQD.PriceBook = (int)priceBookID;
 							}
-							object obj110 = sqlDataReader["QuoteTemplateID"];
-							if (obj110 != DBNull.Value)
+							object quoteTemplateID = sqlDataReader["QuoteTemplateID"];
+							if (quoteTemplateID != DBNull.Value)
 							{
-								oQD.QuoteTemplateID = (int)obj110;
+								oQD.QuoteTemplateID = (int)quoteTemplateID;
 							}
-							object obj111 = sqlDataReader["ShipHash"];
-							if (obj111 != DBNull.Value)
+							object shipHash = sqlDataReader["ShipHash"];
+							if (shipHash != DBNull.Value)
 							{
-								oQD.ShipHash = obj111.ToString();
+								oQD.ShipHash = shipHash.ToString();
 							}
-							object obj112 = sqlDataReader["WasBooked"];
-							if (obj112 != DBNull.Value)
+							object wasBooked = sqlDataReader["WasBooked"];
+							if (wasBooked != DBNull.Value)
 							{
-								oQD.WasBooked = Convert.ToBoolean(obj112);
+								oQD.WasBooked = Convert.ToBoolean(wasBooked);
 							}
-							object obj113 = sqlDataReader["Forecast"];
-							if (obj113 != DBNull.Value)
+							object forecast = sqlDataReader["Forecast"];
+							if (forecast != DBNull.Value)
 							{
-								oQD.Forecast = Convert.ToBoolean(obj113);
+								oQD.Forecast = Convert.ToBoolean(forecast);
 							}
-							object obj114 = sqlDataReader["ContractDate"];
-							if (obj114 != DBNull.Value)
+							object contractDate = sqlDataReader["ContractDate"];
+							if (contractDate != DBNull.Value)
 							{
-								oQD.ContractDate = (DateTime)obj114;
+								oQD.ContractDate = (DateTime)contractDate;
 							}
-							obj114 = sqlDataReader["BookDate"];
-							if (obj114 != DBNull.Value)
+							contractDate = sqlDataReader["BookDate"];
+							if (contractDate != DBNull.Value)
 							{
-								oQD.BookDate = (DateTime)obj114;
+								oQD.BookDate = (DateTime)contractDate;
 							}
-							object obj115 = sqlDataReader["PaymentDiscountPercent"];
-							if (obj115 != DBNull.Value)
+							object paymentDiscountPercent = sqlDataReader["PaymentDiscountPercent"];
+							if (paymentDiscountPercent != DBNull.Value)
 							{
 								// Parsing the ToString of the value uses the current culture for
 								// both the formatting and the parsing. A decimal 12.5 therefore
 								// round-trips as 12.5 whatever the decimal separator is. The same
 								// applies to the other double.Parse, float.Parse, int.Parse and
 								// DateTime.Parse calls below.
-								oQD.PaymentDiscountPercent = double.Parse(obj115.ToString());
+								oQD.PaymentDiscountPercent = double.Parse(paymentDiscountPercent.ToString());
 							}
-							object obj116 = sqlDataReader["PaymentDiscountAmount"];
-							if (obj116 != DBNull.Value)
+							object paymentDiscountAmount = sqlDataReader["PaymentDiscountAmount"];
+							if (paymentDiscountAmount != DBNull.Value)
 							{
-								oQD.PaymentDiscountAmount = double.Parse(obj116.ToString());
+								oQD.PaymentDiscountAmount = double.Parse(paymentDiscountAmount.ToString());
 							}
-							object obj117 = sqlDataReader["TaxRatePercent"];
-							if (obj117 != DBNull.Value)
+							object taxRatePercent = sqlDataReader["TaxRatePercent"];
+							if (taxRatePercent != DBNull.Value)
 							{
-								oQD.TaxRatePercent = double.Parse(obj117.ToString());
+								oQD.TaxRatePercent = double.Parse(taxRatePercent.ToString());
 							}
-							object obj118 = sqlDataReader["TaxRateAmount"];
-							if (obj118 != DBNull.Value)
+							object taxRateAmount = sqlDataReader["TaxRateAmount"];
+							if (taxRateAmount != DBNull.Value)
 							{
-								oQD.TaxRateAmount = double.Parse(obj118.ToString());
+								oQD.TaxRateAmount = double.Parse(taxRateAmount.ToString());
 							}
-							object obj119 = sqlDataReader["Note"];
-							if (obj119 != DBNull.Value)
+							object noteAgain = sqlDataReader["Note"];
+							if (noteAgain != DBNull.Value)
 							{
-								oQD.Notes = Zip.UnZipData((byte[])obj119);
+								oQD.Notes = Zip.UnZipData((byte[])noteAgain);
 							}
-							object obj120 = sqlDataReader["PrefinishSelected"];
-							if (obj120 != DBNull.Value)
+							object prefinishSelectedAgain = sqlDataReader["PrefinishSelected"];
+							if (prefinishSelectedAgain != DBNull.Value)
 							{
-								oQD.PrefinishSelected = Convert.ToBoolean(obj120);
+								oQD.PrefinishSelected = Convert.ToBoolean(prefinishSelectedAgain);
 							}
-							object obj121 = sqlDataReader["PrefinishDefaulted"];
-							if (obj121 != DBNull.Value)
+							object prefinishDefaultedAgain = sqlDataReader["PrefinishDefaulted"];
+							if (prefinishDefaultedAgain != DBNull.Value)
 							{
-								oQD.PrefinishDefaulted = Convert.ToBoolean(obj121);
+								oQD.PrefinishDefaulted = Convert.ToBoolean(prefinishDefaultedAgain);
 							}
-							object obj122 = sqlDataReader["StartedAsPO"];
-							if (obj122 != DBNull.Value)
+							object startedAsPO = sqlDataReader["StartedAsPO"];
+							if (startedAsPO != DBNull.Value)
 							{
-								oQD.StartedAsPO = Convert.ToBoolean(obj122);
+								oQD.StartedAsPO = Convert.ToBoolean(startedAsPO);
 							}
-							object obj123 = sqlDataReader["POOrderRoutingID"];
-							if (obj123 != DBNull.Value)
+							object pOOrderRoutingID = sqlDataReader["POOrderRoutingID"];
+							if (pOOrderRoutingID != DBNull.Value)
 							{
-								oQD.POOrderRoutingID = (int)obj123;
+								oQD.POOrderRoutingID = (int)pOOrderRoutingID;
 							}
-							object obj124 = sqlDataReader["SpecialRoutingCharge"];
-							if (obj124 != DBNull.Value)
+							object specialRoutingCharge = sqlDataReader["SpecialRoutingCharge"];
+							if (specialRoutingCharge != DBNull.Value)
 							{
-								oQD.SpecialRoutingCharge = Convert.ToDouble(obj124);
+								oQD.SpecialRoutingCharge = Convert.ToDouble(specialRoutingCharge);
 							}
-							object obj125 = sqlDataReader["ShipFullOrder"];
-							if (obj125 != DBNull.Value)
+							object shipFullOrder = sqlDataReader["ShipFullOrder"];
+							if (shipFullOrder != DBNull.Value)
 							{
-								oQD.ShipFullOrder = Convert.ToBoolean(obj125);
+								oQD.ShipFullOrder = Convert.ToBoolean(shipFullOrder);
 							}
-							object obj126 = sqlDataReader["PackedforExport"];
-							if (obj126 != DBNull.Value)
+							object packedforExport = sqlDataReader["PackedforExport"];
+							if (packedforExport != DBNull.Value)
 							{
-								oQD.PackedForExport = Convert.ToBoolean(obj126);
+								oQD.PackedForExport = Convert.ToBoolean(packedforExport);
 							}
-							object obj127 = sqlDataReader["ClientDisclaimerID"];
-							if (obj127 != DBNull.Value)
+							object clientDisclaimerID = sqlDataReader["ClientDisclaimerID"];
+							if (clientDisclaimerID != DBNull.Value)
 							{
-								oQD.ClientDisclaimerID = (int)obj127;
+								oQD.ClientDisclaimerID = (int)clientDisclaimerID;
 							}
-							object obj128 = sqlDataReader["PriceAdjustmentPct"];
-							if (obj128 != DBNull.Value)
+							object priceAdjustmentPct = sqlDataReader["PriceAdjustmentPct"];
+							if (priceAdjustmentPct != DBNull.Value)
 							{
 								// The column is named as a percentage but is stored as the float
 								// PriceAdjustmentFactor with no scaling. A stored 5 stays 5, not
 								// 0.05.
-								oQD.PriceAdjustmentFactor = float.Parse(obj128.ToString());
+								oQD.PriceAdjustmentFactor = float.Parse(priceAdjustmentPct.ToString());
 							}
-							object obj129 = sqlDataReader["CustomerTaxCodeID"];
-							if (obj129 != DBNull.Value)
+							object customerTaxCodeID = sqlDataReader["CustomerTaxCodeID"];
+							if (customerTaxCodeID != DBNull.Value)
 							{
-								oQD.CustomerTaxCodeID = int.Parse(obj129.ToString());
+								oQD.CustomerTaxCodeID = int.Parse(customerTaxCodeID.ToString());
 							}
-							object obj130 = sqlDataReader["PriceProtectionDate"];
-							if (obj130 != DBNull.Value)
+							object priceProtectionDate = sqlDataReader["PriceProtectionDate"];
+							if (priceProtectionDate != DBNull.Value)
 							{
-								oQD.PriceProtectionDate = DateTime.Parse(obj130.ToString());
+								oQD.PriceProtectionDate = DateTime.Parse(priceProtectionDate.ToString());
 							}
-							object obj131 = sqlDataReader["PriceProtection"];
-							if (obj131 != DBNull.Value)
+							object priceProtection = sqlDataReader["PriceProtection"];
+							if (priceProtection != DBNull.Value)
 							{
-								oQD.PriceProtection = Convert.ToBoolean(obj131);
+								oQD.PriceProtection = Convert.ToBoolean(priceProtection);
 							}
-							object obj132 = sqlDataReader["PriceProtectionStatus"];
-							if (obj132 != DBNull.Value)
+							object priceProtectionStatus = sqlDataReader["PriceProtectionStatus"];
+							if (priceProtectionStatus != DBNull.Value)
 							{
-								oQD.PriceProtectionStatus = (PriceProtectionStatuses)Convert.ToInt32(obj132);
+								oQD.PriceProtectionStatus = (PriceProtectionStatuses)Convert.ToInt32(priceProtectionStatus);
 							}
-							object obj133 = sqlDataReader["SpecialOrderApproval"];
-							if (obj133 != DBNull.Value)
+							object specialOrderApproval = sqlDataReader["SpecialOrderApproval"];
+							if (specialOrderApproval != DBNull.Value)
 							{
-								oQD.SpecialOrderApproval = Convert.ToBoolean(obj133);
+								oQD.SpecialOrderApproval = Convert.ToBoolean(specialOrderApproval);
 							}
-							object obj134 = sqlDataReader["SpecialOrderApprovalNotes"];
-							if (obj134 != DBNull.Value)
+							object specialOrderApprovalNotes = sqlDataReader["SpecialOrderApprovalNotes"];
+							if (specialOrderApprovalNotes != DBNull.Value)
 							{
-								oQD.SpecialOrderApprovalNotes = Zip.UnZipData((byte[])obj134);
+								oQD.SpecialOrderApprovalNotes = Zip.UnZipData((byte[])specialOrderApprovalNotes);
 							}
-							object obj135 = sqlDataReader["SpecialOrderAttachmentData"];
-							if (obj135 != DBNull.Value)
+							object specialOrderAttachmentData = sqlDataReader["SpecialOrderAttachmentData"];
+							if (specialOrderAttachmentData != DBNull.Value)
 							{
-								oQD.SpecialOrderAttachmentData = (byte[])obj135;
+								oQD.SpecialOrderAttachmentData = (byte[])specialOrderAttachmentData;
 							}
-							object obj136 = sqlDataReader["SpecialOrderAttachmentFileName"];
-							if (obj136 != DBNull.Value)
+							object specialOrderAttachmentFileName = sqlDataReader["SpecialOrderAttachmentFileName"];
+							if (specialOrderAttachmentFileName != DBNull.Value)
 							{
-								oQD.SpecialOrderAttachmentFileName = obj136.ToString();
+								oQD.SpecialOrderAttachmentFileName = specialOrderAttachmentFileName.ToString();
 							}
-							object obj137 = sqlDataReader["SpecialOrderExtraFieldsXml"];
-							if (obj137 != DBNull.Value)
+							object specialOrderExtraFieldsXml = sqlDataReader["SpecialOrderExtraFieldsXml"];
+							if (specialOrderExtraFieldsXml != DBNull.Value)
 							{
-								oQD.SpecialOrderExtraFieldsXml = Zip.UnZipData((byte[])obj137);
+								oQD.SpecialOrderExtraFieldsXml = Zip.UnZipData((byte[])specialOrderExtraFieldsXml);
 							}
-							object obj138 = sqlDataReader["SpecialOrderProcessComplete"];
-							if (obj138 != DBNull.Value)
+							object specialOrderProcessComplete = sqlDataReader["SpecialOrderProcessComplete"];
+							if (specialOrderProcessComplete != DBNull.Value)
 							{
-								oQD.SpecialOrderProcessComplete = Convert.ToBoolean(obj138);
+								oQD.SpecialOrderProcessComplete = Convert.ToBoolean(specialOrderProcessComplete);
 							}
-							object obj139 = sqlDataReader["SpecialOrderQuote"];
-							if (obj139 != DBNull.Value)
+							object specialOrderQuote = sqlDataReader["SpecialOrderQuote"];
+							if (specialOrderQuote != DBNull.Value)
 							{
-								oQD.SpecialOrderQuote = Convert.ToBoolean(obj139);
+								oQD.SpecialOrderQuote = Convert.ToBoolean(specialOrderQuote);
 							}
-							object obj140 = sqlDataReader["SpecialOrderQuoteSoft"];
-							if (obj140 != DBNull.Value)
+							object specialOrderQuoteSoft = sqlDataReader["SpecialOrderQuoteSoft"];
+							if (specialOrderQuoteSoft != DBNull.Value)
 							{
-								oQD.SpecialOrderQuoteSoft = Convert.ToBoolean(obj140);
+								oQD.SpecialOrderQuoteSoft = Convert.ToBoolean(specialOrderQuoteSoft);
 							}
-							object obj141 = sqlDataReader["SpecialOrderStatusID"];
-							if (obj141 != DBNull.Value)
+							object specialOrderStatusID = sqlDataReader["SpecialOrderStatusID"];
+							if (specialOrderStatusID != DBNull.Value)
 							{
-								oQD.SpecialOrderStatusID = int.Parse(obj141.ToString());
+								oQD.SpecialOrderStatusID = int.Parse(specialOrderStatusID.ToString());
 							}
-							object obj142 = sqlDataReader["SpecialOrderUserRequestedReview"];
-							if (obj142 != DBNull.Value)
+							object specialOrderUserRequestedReview = sqlDataReader["SpecialOrderUserRequestedReview"];
+							if (specialOrderUserRequestedReview != DBNull.Value)
 							{
-								oQD.SpecialOrderUserRequestedReview = Convert.ToBoolean(obj142);
+								oQD.SpecialOrderUserRequestedReview = Convert.ToBoolean(specialOrderUserRequestedReview);
 							}
-							object obj143 = sqlDataReader["SpecialOrderWorkStatus"];
-							if (obj143 != DBNull.Value)
+							object specialOrderWorkStatus = sqlDataReader["SpecialOrderWorkStatus"];
+							if (specialOrderWorkStatus != DBNull.Value)
 							{
-								oQD.SpecialOrderWorkStatus = (SpecialOrderWorkStatuses)int.Parse(obj143.ToString());
+								oQD.SpecialOrderWorkStatus = (SpecialOrderWorkStatuses)int.Parse(specialOrderWorkStatus.ToString());
 							}
-							object obj144 = sqlDataReader["SpecialOrderQuantityReapproval"];
-							if (obj144 != DBNull.Value)
+							object specialOrderQuantityReapproval = sqlDataReader["SpecialOrderQuantityReapproval"];
+							if (specialOrderQuantityReapproval != DBNull.Value)
 							{
-								oQD.SpecialOrderQuantityReapproval = Convert.ToBoolean(obj144);
+								oQD.SpecialOrderQuantityReapproval = Convert.ToBoolean(specialOrderQuantityReapproval);
 							}
-							object obj145 = sqlDataReader["SpecialOrderExpireDate"];
-							if (obj145 != DBNull.Value)
+							object specialOrderExpireDate = sqlDataReader["SpecialOrderExpireDate"];
+							if (specialOrderExpireDate != DBNull.Value)
 							{
-								oQD.SpecialOrderExpireDate = Convert.ToDateTime(obj145);
+								oQD.SpecialOrderExpireDate = Convert.ToDateTime(specialOrderExpireDate);
 							}
-							object obj146 = sqlDataReader["ParentClientID"];
-							if (obj146 != DBNull.Value)
+							object parentClientID = sqlDataReader["ParentClientID"];
+							if (parentClientID != DBNull.Value)
 							{
-								oQD.ParentClientID = (Guid)obj146;
+								oQD.ParentClientID = (Guid)parentClientID;
 							}
-							object obj147 = sqlDataReader["NewQuoteQuestionValues"];
-							if (obj147 != DBNull.Value)
+							object newQuoteQuestionValues = sqlDataReader["NewQuoteQuestionValues"];
+							if (newQuoteQuestionValues != DBNull.Value)
 							{
-								oQD.NewQuoteQuestionValuesNative = (byte[])obj147;
+								oQD.NewQuoteQuestionValuesNative = (byte[])newQuoteQuestionValues;
 							}
-							object obj148 = sqlDataReader["Token"];
-							if (obj148 != DBNull.Value)
+							object token = sqlDataReader["Token"];
+							if (token != DBNull.Value)
 							{
-								oQD.Token = (string)obj148;
+								oQD.Token = (string)token;
 							}
-							object obj149 = sqlDataReader["RestockPct"];
-							if (obj149 != DBNull.Value)
+							object restockPct = sqlDataReader["RestockPct"];
+							if (restockPct != DBNull.Value)
 							{
-								oQD.RestockPct = Convert.ToDouble(obj149);
+								oQD.RestockPct = Convert.ToDouble(restockPct);
 							}
-							object obj150 = sqlDataReader["CreditRGA"];
-							if (obj150 != DBNull.Value)
+							object creditRGA = sqlDataReader["CreditRGA"];
+							if (creditRGA != DBNull.Value)
 							{
-								oQD.CreditRGA = obj150.ToString();
+								oQD.CreditRGA = creditRGA.ToString();
 							}
-							object obj151 = sqlDataReader["CreditInternal"];
-							if (obj151 != DBNull.Value)
+							object creditInternal = sqlDataReader["CreditInternal"];
+							if (creditInternal != DBNull.Value)
 							{
-								oQD.CreditInternal = Convert.ToBoolean(obj151);
+								oQD.CreditInternal = Convert.ToBoolean(creditInternal);
 							}
-							object obj152 = sqlDataReader["CreditPriorYear"];
-							if (obj152 != DBNull.Value)
+							object creditPriorYear = sqlDataReader["CreditPriorYear"];
+							if (creditPriorYear != DBNull.Value)
 							{
-								oQD.CreditPriorYear = Convert.ToBoolean(obj152);
+								oQD.CreditPriorYear = Convert.ToBoolean(creditPriorYear);
 							}
-							object obj153 = sqlDataReader["CreditMemoNumber"];
-							if (obj153 != DBNull.Value)
+							object creditMemoNumber = sqlDataReader["CreditMemoNumber"];
+							if (creditMemoNumber != DBNull.Value)
 							{
-								oQD.CreditMemoNumber = obj153.ToString();
+								oQD.CreditMemoNumber = creditMemoNumber.ToString();
 							}
-							object obj154 = sqlDataReader["CreditComments"];
-							if (obj154 != DBNull.Value)
+							object creditComments = sqlDataReader["CreditComments"];
+							if (creditComments != DBNull.Value)
 							{
-								oQD.CreditComments = obj154.ToString();
+								oQD.CreditComments = creditComments.ToString();
 							}
-							object obj155 = sqlDataReader["CreditCashDiscountPct"];
-							if (obj155 != DBNull.Value)
+							object creditCashDiscountPct = sqlDataReader["CreditCashDiscountPct"];
+							if (creditCashDiscountPct != DBNull.Value)
 							{
-								oQD.CreditCashDiscountPct = Convert.ToDouble(obj155);
+								oQD.CreditCashDiscountPct = Convert.ToDouble(creditCashDiscountPct);
 							}
-							object obj156 = sqlDataReader["InvoiceID"];
-							if (obj156 != DBNull.Value)
+							object invoiceID = sqlDataReader["InvoiceID"];
+							if (invoiceID != DBNull.Value)
 							{
-								oQD.InvoiceID = obj156.ToString();
+								oQD.InvoiceID = invoiceID.ToString();
 							}
-							object obj157 = sqlDataReader["IsInvoiced"];
-							if (obj157 != DBNull.Value)
+							object isInvoiced = sqlDataReader["IsInvoiced"];
+							if (isInvoiced != DBNull.Value)
 							{
 								// Convert.ToBoolean on a string accepts only "True" or "False", in
 								// any case. A bit column's ToString gives one of those. A numeric
 								// column would give "1" or "0" and throw FormatException.
-								oQD.IsInvoiced = Convert.ToBoolean(obj157.ToString());
+								oQD.IsInvoiced = Convert.ToBoolean(isInvoiced.ToString());
 							}
-							object obj158 = sqlDataReader["CreditDiffAmt1"];
-							if (obj158 != DBNull.Value)
+							object creditDiffAmt1 = sqlDataReader["CreditDiffAmt1"];
+							if (creditDiffAmt1 != DBNull.Value)
 							{
-								oQD.CreditDiffAmt1 = Convert.ToDouble(obj158);
+								oQD.CreditDiffAmt1 = Convert.ToDouble(creditDiffAmt1);
 							}
-							object obj159 = sqlDataReader["CreditDiffAmt2"];
-							if (obj159 != DBNull.Value)
+							object creditDiffAmt2 = sqlDataReader["CreditDiffAmt2"];
+							if (creditDiffAmt2 != DBNull.Value)
 							{
-								oQD.CreditDiffAmt2 = Convert.ToDouble(obj159);
+								oQD.CreditDiffAmt2 = Convert.ToDouble(creditDiffAmt2);
 							}
-							object obj160 = sqlDataReader["CreditDiffAmt3"];
-							if (obj160 != DBNull.Value)
+							object creditDiffAmt3 = sqlDataReader["CreditDiffAmt3"];
+							if (creditDiffAmt3 != DBNull.Value)
 							{
-								oQD.CreditDiffAmt3 = Convert.ToDouble(obj160);
+								oQD.CreditDiffAmt3 = Convert.ToDouble(creditDiffAmt3);
 							}
-							object obj161 = sqlDataReader["SpecialOrderEngineerOnOrder"];
-							if (obj161 != DBNull.Value)
+							object specialOrderEngineerOnOrder = sqlDataReader["SpecialOrderEngineerOnOrder"];
+							if (specialOrderEngineerOnOrder != DBNull.Value)
 							{
-								oQD.SpecialOrderEngineerOnOrder = Convert.ToBoolean(obj161);
+								oQD.SpecialOrderEngineerOnOrder = Convert.ToBoolean(specialOrderEngineerOnOrder);
 							}
-							object obj162 = sqlDataReader["SpecialOrderAssignedToUserID"];
-							if (obj162 != DBNull.Value)
+							object specialOrderAssignedToUserID = sqlDataReader["SpecialOrderAssignedToUserID"];
+							if (specialOrderAssignedToUserID != DBNull.Value)
 							{
-								oQD.SpecialOrderAssignedToUserID = (Guid)obj162;
+								oQD.SpecialOrderAssignedToUserID = (Guid)specialOrderAssignedToUserID;
 							}
-							object obj163 = sqlDataReader["EngineeringDate"];
-							if (obj163 != DBNull.Value)
+							object engineeringDate = sqlDataReader["EngineeringDate"];
+							if (engineeringDate != DBNull.Value)
 							{
-								oQD.EngineeringDate = Convert.ToDateTime(obj163);
+								oQD.EngineeringDate = Convert.ToDateTime(engineeringDate);
 							}
-							object obj164 = sqlDataReader["SpecialOrderOwnerUserID"];
-							if (obj164 != DBNull.Value)
+							object specialOrderOwnerUserID = sqlDataReader["SpecialOrderOwnerUserID"];
+							if (specialOrderOwnerUserID != DBNull.Value)
 							{
-								oQD.SpecialOrderOwnerUserID = (Guid)obj164;
+								oQD.SpecialOrderOwnerUserID = (Guid)specialOrderOwnerUserID;
 							}
-							object obj165 = sqlDataReader["FirstSentToEngineeringDate"];
-							if (obj165 != DBNull.Value)
+							object firstSentToEngineeringDate = sqlDataReader["FirstSentToEngineeringDate"];
+							if (firstSentToEngineeringDate != DBNull.Value)
 							{
-								oQD.FirstSentToEngineeringDate = Convert.ToDateTime(obj165);
+								oQD.FirstSentToEngineeringDate = Convert.ToDateTime(firstSentToEngineeringDate);
 							}
-							object obj166 = sqlDataReader["OrderDateTime"];
-							if (obj166 != DBNull.Value)
+							object orderDateTime = sqlDataReader["OrderDateTime"];
+							if (orderDateTime != DBNull.Value)
 							{
-								oQD.OrderDateTime = Convert.ToDateTime(obj166);
+								oQD.OrderDateTime = Convert.ToDateTime(orderDateTime);
 							}
-							object obj167 = sqlDataReader["SourceQuoteID"];
-							if (obj167 != DBNull.Value)
+							object sourceQuoteID = sqlDataReader["SourceQuoteID"];
+							if (sourceQuoteID != DBNull.Value)
 							{
-								oQD.SourceQuoteID = (Guid)obj167;
+								oQD.SourceQuoteID = (Guid)sourceQuoteID;
 							}
-							object obj168 = sqlDataReader["SiteMeasurementDate"];
-							if (obj168 != DBNull.Value)
+							object siteMeasurementDate = sqlDataReader["SiteMeasurementDate"];
+							if (siteMeasurementDate != DBNull.Value)
 							{
-								oQD.SiteMeasurementDate = Convert.ToDateTime(obj168);
+								oQD.SiteMeasurementDate = Convert.ToDateTime(siteMeasurementDate);
 							}
-							object obj169 = sqlDataReader["SiteMeasurementStatus"];
-							if (obj169 != DBNull.Value)
+							object siteMeasurementStatus = sqlDataReader["SiteMeasurementStatus"];
+							if (siteMeasurementStatus != DBNull.Value)
 							{
-								oQD.SiteMeasurementStatus = (SiteMeasurementStatuses)Convert.ToInt32(obj169);
+								oQD.SiteMeasurementStatus = (SiteMeasurementStatuses)Convert.ToInt32(siteMeasurementStatus);
 							}
-							object obj170 = sqlDataReader["ClientIntegrationID"];
-							if (obj170 != DBNull.Value)
+							object clientIntegrationID = sqlDataReader["ClientIntegrationID"];
+							if (clientIntegrationID != DBNull.Value)
 							{
-								oQD.ClientIntegrationID = obj170.ToString();
+								oQD.ClientIntegrationID = clientIntegrationID.ToString();
 							}
-							object obj171 = sqlDataReader["ClientIntegrationID2"];
-							if (obj171 != DBNull.Value)
+							object clientIntegrationID2 = sqlDataReader["ClientIntegrationID2"];
+							if (clientIntegrationID2 != DBNull.Value)
 							{
-								oQD.ClientIntegrationID2 = obj171.ToString();
+								oQD.ClientIntegrationID2 = clientIntegrationID2.ToString();
 							}
 							// Column lookup by name falls back to a case-insensitive match.
 							// Field1, Field2 and Field3 therefore read the same columns as field1
 							// to field3 in the loop above, and that text goes into Lot, Block and
 							// Model as well.
-							object obj172 = sqlDataReader["Field1"];
-							if (obj172 != DBNull.Value)
+							object field1 = sqlDataReader["Field1"];
+							if (field1 != DBNull.Value)
 							{
-								oQD.Lot = obj172.ToString();
+								oQD.Lot = field1.ToString();
 							}
-							object obj173 = sqlDataReader["Field2"];
-							if (obj173 != DBNull.Value)
+							object field2 = sqlDataReader["Field2"];
+							if (field2 != DBNull.Value)
 							{
-								oQD.Block = obj173.ToString();
+								oQD.Block = field2.ToString();
 							}
-							object obj174 = sqlDataReader["Field3"];
-							if (obj174 != DBNull.Value)
+							object field3 = sqlDataReader["Field3"];
+							if (field3 != DBNull.Value)
 							{
-								oQD.Model = obj174.ToString();
+								oQD.Model = field3.ToString();
 							}
-							object obj175 = sqlDataReader["QuoteVerificationStatus"];
-							if (obj175 != DBNull.Value)
+							object quoteVerificationStatus = sqlDataReader["QuoteVerificationStatus"];
+							if (quoteVerificationStatus != DBNull.Value)
 							{
-								oQD.QuoteVerificationStatus = (QuoteVerificationStatuses)Convert.ToInt32(obj175);
+								oQD.QuoteVerificationStatus = (QuoteVerificationStatuses)Convert.ToInt32(quoteVerificationStatus);
 							}
-							object obj176 = sqlDataReader["QuoteVerificationCompletedUserID"];
-							if (obj176 != DBNull.Value)
+							object quoteVerificationCompletedUserID = sqlDataReader["QuoteVerificationCompletedUserID"];
+							if (quoteVerificationCompletedUserID != DBNull.Value)
 							{
-								oQD.QuoteVerificationCompletedUserID = (Guid)obj176;
+								oQD.QuoteVerificationCompletedUserID = (Guid)quoteVerificationCompletedUserID;
 							}
-							object obj177 = sqlDataReader["QuoteVerificationStatusModifiedUserID"];
-							if (obj177 != DBNull.Value)
+							object quoteVerificationStatusModifiedUserID = sqlDataReader["QuoteVerificationStatusModifiedUserID"];
+							if (quoteVerificationStatusModifiedUserID != DBNull.Value)
 							{
-								oQD.QuoteVerificationStatusModifiedUserID = (Guid)obj177;
+								oQD.QuoteVerificationStatusModifiedUserID = (Guid)quoteVerificationStatusModifiedUserID;
 							}
-							object obj178 = sqlDataReader["ForceQuoteVerification"];
-							if (obj178 != DBNull.Value)
+							object forceQuoteVerification = sqlDataReader["ForceQuoteVerification"];
+							if (forceQuoteVerification != DBNull.Value)
 							{
 								// Any nonzero byte gives true. Going through Convert.ToByte means
 								// a value outside 0..255 throws OverflowException instead of
 								// reading as true.
-								oQD.ForceQuoteVerification = Convert.ToBoolean(Convert.ToByte(obj178));
+								oQD.ForceQuoteVerification = Convert.ToBoolean(Convert.ToByte(forceQuoteVerification));
 							}
-							object obj179 = sqlDataReader["ConstructionType"];
-							if (obj179 != DBNull.Value)
+							object constructionType = sqlDataReader["ConstructionType"];
+							if (constructionType != DBNull.Value)
 							{
 								// The column and property names differ here: ConstructionType goes
 								// into BusinessSegment and ConstructionSubType into OrderType.
-								oQD.BusinessSegment = Convert.ToInt32(obj179);
+								oQD.BusinessSegment = Convert.ToInt32(constructionType);
 							}
-							object obj180 = sqlDataReader["ConstructionSubType"];
-							if (obj180 != DBNull.Value)
+							object constructionSubType = sqlDataReader["ConstructionSubType"];
+							if (constructionSubType != DBNull.Value)
 							{
-								oQD.OrderType = Convert.ToInt32(obj180);
+								oQD.OrderType = Convert.ToInt32(constructionSubType);
 							}
-							object obj181 = sqlDataReader["CurrencyID"];
-							if (obj181 != DBNull.Value)
+							object currencyID = sqlDataReader["CurrencyID"];
+							if (currencyID != DBNull.Value)
 							{
-								oQD.CurrencyID = Convert.ToInt32(obj181);
+								oQD.CurrencyID = Convert.ToInt32(currencyID);
 							}
-							object obj182 = sqlDataReader["TotalSurtax"];
-							if (obj182 != DBNull.Value)
+							object totalSurtax = sqlDataReader["TotalSurtax"];
+							if (totalSurtax != DBNull.Value)
 							{
 								// TotalSurtax and DevFundEst are kept as decimal, unlike the other
 								// totals, which are converted to double.
-								oQD.TotalSurtaxAmt = Convert.ToDecimal(obj182);
+								oQD.TotalSurtaxAmt = Convert.ToDecimal(totalSurtax);
 							}
-							object obj183 = sqlDataReader["WorkflowQueueStatus"];
-							if (obj183 != DBNull.Value)
+							object workflowQueueStatus = sqlDataReader["WorkflowQueueStatus"];
+							if (workflowQueueStatus != DBNull.Value)
 							{
-								oQD.WorkflowQueueQuoteStatus = Convert.ToInt32(obj183);
+								oQD.WorkflowQueueQuoteStatus = Convert.ToInt32(workflowQueueStatus);
 							}
-							object obj184 = sqlDataReader["WorkflowQueueLastChangedDate"];
-							if (obj184 != DBNull.Value)
+							object workflowQueueLastChangedDate = sqlDataReader["WorkflowQueueLastChangedDate"];
+							if (workflowQueueLastChangedDate != DBNull.Value)
 							{
-								oQD.WorkflowQueueLastChangedDate = Convert.ToDateTime(obj184);
+								oQD.WorkflowQueueLastChangedDate = Convert.ToDateTime(workflowQueueLastChangedDate);
 							}
-							object obj185 = sqlDataReader["ServiceType"];
-							if (obj185 != DBNull.Value)
+							object serviceType = sqlDataReader["ServiceType"];
+							if (serviceType != DBNull.Value)
 							{
-								oQD.ServiceType = (ServiceTypes)Convert.ToInt32(obj185);
+								oQD.ServiceType = (ServiceTypes)Convert.ToInt32(serviceType);
 							}
-							object obj186 = sqlDataReader["PKCustomSetupChargeRemoved"];
-							if (obj186 != DBNull.Value)
+							object pKCustomSetupChargeRemoved = sqlDataReader["PKCustomSetupChargeRemoved"];
+							if (pKCustomSetupChargeRemoved != DBNull.Value)
 							{
-								oQD.PKCustomSetupChargeRemoved = Convert.ToBoolean(obj186);
+								oQD.PKCustomSetupChargeRemoved = Convert.ToBoolean(pKCustomSetupChargeRemoved);
 							}
-							object obj187 = sqlDataReader["AllLinesPastLRD"];
-							if (obj187 != DBNull.Value)
+							object allLinesPastLRD = sqlDataReader["AllLinesPastLRD"];
+							if (allLinesPastLRD != DBNull.Value)
 							{
-								oQD.AllLinesPastLRD = Convert.ToBoolean(obj187);
+								oQD.AllLinesPastLRD = Convert.ToBoolean(allLinesPastLRD);
 							}
-							object obj188 = sqlDataReader["TemplateInfo"];
-							if (obj188 != DBNull.Value)
+							object templateInfo = sqlDataReader["TemplateInfo"];
+							if (templateInfo != DBNull.Value)
 							{
 								// TemplateInfo is loaded in place rather than replaced, so it must
 								// already exist on oQD. The column is read as text, not as
 								// compressed bytes.
-								oQD.TemplateInfo.LoadSerialization(obj188.ToString());
+								oQD.TemplateInfo.LoadSerialization(templateInfo.ToString());
 							}
-							object obj189 = sqlDataReader["RetentionBillDate"];
-							if (obj189 != DBNull.Value)
+							object retentionBillDate = sqlDataReader["RetentionBillDate"];
+							if (retentionBillDate != DBNull.Value)
 							{
-								oQD.RetentionBillDate = Convert.ToDateTime(obj189);
+								oQD.RetentionBillDate = Convert.ToDateTime(retentionBillDate);
 							}
-							object obj190 = sqlDataReader["ShippingBranchID"];
-							if (obj190 != DBNull.Value)
+							object shippingBranchID = sqlDataReader["ShippingBranchID"];
+							if (shippingBranchID != DBNull.Value)
 							{
-								oQD.ShippingBranchID = (Guid)obj190;
+								oQD.ShippingBranchID = (Guid)shippingBranchID;
 							}
-							object obj191 = sqlDataReader["TotalDealerPrice"];
-							if (obj191 != DBNull.Value)
+							object totalDealerPrice = sqlDataReader["TotalDealerPrice"];
+							if (totalDealerPrice != DBNull.Value)
 							{
-								oQD.TotalDealerPrice = Convert.ToDouble(obj191);
+								oQD.TotalDealerPrice = Convert.ToDouble(totalDealerPrice);
 							}
-							object obj192 = sqlDataReader["TotalTwoStepPrice"];
-							if (obj192 != DBNull.Value)
+							object totalTwoStepPrice = sqlDataReader["TotalTwoStepPrice"];
+							if (totalTwoStepPrice != DBNull.Value)
 							{
-								oQD.TotalTwoStepPrice = Convert.ToDouble(obj192);
+								oQD.TotalTwoStepPrice = Convert.ToDouble(totalTwoStepPrice);
 							}
-							object obj193 = sqlDataReader["TotalCustomerPrice"];
-							if (obj193 != DBNull.Value)
+							object totalCustomerPrice = sqlDataReader["TotalCustomerPrice"];
+							if (totalCustomerPrice != DBNull.Value)
 							{
-								oQD.TotalCustomerPrice = Convert.ToDouble(obj193);
+								oQD.TotalCustomerPrice = Convert.ToDouble(totalCustomerPrice);
 							}
-							object obj194 = sqlDataReader["OriginalTotalCustomerPrice"];
-							if (obj194 != DBNull.Value)
+							object originalTotalCustomerPrice = sqlDataReader["OriginalTotalCustomerPrice"];
+							if (originalTotalCustomerPrice != DBNull.Value)
 							{
-								oQD.OriginalTotalCustomerPrice = Convert.ToDouble(obj194);
+								oQD.OriginalTotalCustomerPrice = Convert.ToDouble(originalTotalCustomerPrice);
 							}
-							object obj195 = sqlDataReader["ShipDateLocked"];
-							if (obj195 != DBNull.Value)
+							object shipDateLocked = sqlDataReader["ShipDateLocked"];
+							if (shipDateLocked != DBNull.Value)
 							{
-								oQD.ShipDateLocked = Convert.ToBoolean(obj195);
+								oQD.ShipDateLocked = Convert.ToBoolean(shipDateLocked);
 							}
-							object obj196 = sqlDataReader["ExtendedInstallWarranty"];
-							if (obj196 != DBNull.Value)
+							object extendedInstallWarranty = sqlDataReader["ExtendedInstallWarranty"];
+							if (extendedInstallWarranty != DBNull.Value)
 							{
-								oQD.ExtendedInstallWarranty = Convert.ToBoolean(obj196);
+								oQD.ExtendedInstallWarranty = Convert.ToBoolean(extendedInstallWarranty);
 							}
-							object obj197 = sqlDataReader["DevFundStatus"];
-							if (obj197 != DBNull.Value)
+							object devFundStatus = sqlDataReader["DevFundStatus"];
+							if (devFundStatus != DBNull.Value)
 							{
-								oQD.DevFundStatus = (DevFundStatuses)Convert.ToInt32(obj197);
+								oQD.DevFundStatus = (DevFundStatuses)Convert.ToInt32(devFundStatus);
 							}
-							object obj198 = sqlDataReader["DevFundDate"];
-							if (obj198 != DBNull.Value)
+							object devFundDate = sqlDataReader["DevFundDate"];
+							if (devFundDate != DBNull.Value)
 							{
-								oQD.DevFundDate = (DateTime)obj198;
+								oQD.DevFundDate = (DateTime)devFundDate;
 							}
-							object obj199 = sqlDataReader["DevFundEst"];
-							if (obj199 != DBNull.Value)
+							object devFundEst = sqlDataReader["DevFundEst"];
+							if (devFundEst != DBNull.Value)
 							{
-								oQD.DevFundEst = Convert.ToDecimal(obj199);
+								oQD.DevFundEst = Convert.ToDecimal(devFundEst);
 							}
-							object obj200 = sqlDataReader["QuoteShell"];
-							if (obj200 != DBNull.Value)
+							object quoteShell = sqlDataReader["QuoteShell"];
+							if (quoteShell != DBNull.Value)
 							{
-								oQD.QuoteShell = Convert.ToBoolean(obj200);
+								oQD.QuoteShell = Convert.ToBoolean(quoteShell);
 							}
-							object obj201 = sqlDataReader["NumberOfTimesOrdered"];
-							if (obj201 != DBNull.Value)
+							object numberOfTimesOrdered = sqlDataReader["NumberOfTimesOrdered"];
+							if (numberOfTimesOrdered != DBNull.Value)
 							{
-								oQD.NumberOfTimesOrdered = Convert.ToInt32(obj201);
+								oQD.NumberOfTimesOrdered = Convert.ToInt32(numberOfTimesOrdered);
 							}
-							object obj202 = sqlDataReader["WebContainerType"];
-							if (obj202 != DBNull.Value)
+							object webContainerType = sqlDataReader["WebContainerType"];
+							if (webContainerType != DBNull.Value)
 							{
-								oQD.WebContainerType = (WebContainerType)Convert.ToInt32(obj202);
+								oQD.WebContainerType = (WebContainerType)Convert.ToInt32(webContainerType);
 							}
-							object obj203 = sqlDataReader["OrderBy"];
-							if (obj203 != DBNull.Value)
+							object orderBy = sqlDataReader["OrderBy"];
+							if (orderBy != DBNull.Value)
 							{
-								oQD.OrderBy = (Guid)obj203;
+								oQD.OrderBy = (Guid)orderBy;
 							}
 							// Set only after every column of the row has been read without an
 							// exception.
