@@ -59,9 +59,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 							// throw InvalidCastException. PersonalInfoTag is a struct, so it is
 							// filled first and then assigned whole; only gUserID is set on it.
 							pt.gUserID = (Guid)sqlDataReader["UserID"];
-							clsQuotation clsQuotation = oQD;
-							PersonalInfoTag pt2 = pt;
-							clsQuotation.PIT = pt2;
+							oQD.PIT = pt;
 							object errorStatus = sqlDataReader["ErrorStatus"];
 							if (errorStatus != DBNull.Value)
 							{
