@@ -1426,7 +1426,7 @@ Public Class GP1310
         ' The lookup keys are context "<n> Spokes" and attribute the shape enum name. The result
         ' is a "::" separated list of angles.
         Dim ContextName As String = CStr(NumSpokes) & " Spokes"
-        Dim AttributeName As String = CStr(oGlassShape.ToString())
+        Dim AttributeName As String = oGlassShape.ToString()
         Dim LookupValue As String = ""
 
         'Call paradigm to get the attribute

@@ -137,7 +137,7 @@ Partial Public Class WindowQuestionFiltering_Glass
 			singleTemp = CSng(SharedLibrary.MathHelpers.Round(CDbl(fractTemp), 0.015625, GeneralMath.RoundDirection.Nearest))
 			fracTemp2 = CommonConstants.Num2Frac(CDbl(singleTemp))
 			' Shows the millimetre total followed by the inch fraction in quotes.
-			CalculatedGlassThickness.CurrentStringValue = CStr(CStr(mckInc) & " mm (" & fracTemp2 & """)")
+			CalculatedGlassThickness.CurrentStringValue = CStr(mckInc) & " mm (" & fracTemp2 & """)"
 		End If
 
 		' These run after every visibility change, so each question is validated in its final
