@@ -1,14 +1,14 @@
-// Written from its callers; in no part. 216's GP1 is the customer part of a rectangle pattern
-// (089's GP1301 is the same pattern's Visual Basic form, on 219's RectangleBasePattern): its
+// Written from its callers. GP1 is the customer part of a rectangle pattern
+// (GP1301 is the same pattern's Visual Basic form, on RectangleBasePattern): its
 // pieces call the rectangle engine's structures and members, which no piece of GP1 holds. Its
 // structures (the joinery and the enums it names) are GP1's own, with the names and numbers of
-// 219's and 218's; the pattern library's helpers hand on to 085's PatternLibrary; the division
-// area, the glass description and the specify values hand on to 219's RectangleBasePattern,
+// RectangleBasePattern's and WeltaRia.GrillePattern's; the pattern library's helpers hand on to PatternLibrary; the division
+// area, the glass description and the specify values hand on to RectangleBasePattern,
 // over GP1's window, grille application and glass (the engine reads its own joinery there, as
 // for its VB patterns; GP1's light-speed offsets are handed to the division area).
-// PopulateBarThicknesses (private in 219) and GetDefaultLitePattern_Typical1 (private in 089's
+// PopulateBarThicknesses (private in RectangleBasePattern) and GetDefaultLitePattern_Typical1 (private in
 // GP1301) are written over GP1's structures as those files have them.
-// GetJoineryTypeForPattern gives the engine the pattern's joinery, as 224's GP12 does.
+// GetJoineryTypeForPattern gives the engine the pattern's joinery, as GP12 does.
 using System;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
@@ -64,7 +64,7 @@ namespace WeltaRia.GrillePattern
             public float SurroundHeadWidth;
         }
 
-        /// <summary>The pattern's joinery: the members of 219's JoineryInfoRectangle that GP1 sets or reads.</summary>
+        /// <summary>The pattern's joinery: the members of RectangleBasePattern's JoineryInfoRectangle that GP1 sets or reads.</summary>
         public struct JoineryInfo
         {
             public DivisionType DivisionType;
@@ -93,7 +93,7 @@ namespace WeltaRia.GrillePattern
         /// <summary>Set while ValidateSpecifyOptions runs again after restoring a spacing below the minimum daylight.</summary>
         private bool RecallValidateSpecifyOptions;
 
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (216's GP1).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP1's).</summary>
         public JoineryInfo GetJoineryTypeForPattern(Glass oGlass)
         {
             JoineryI = new JoineryInfo();
@@ -101,7 +101,7 @@ namespace WeltaRia.GrillePattern
             return JoineryI;
         }
 
-        /// <summary>219's rectangle engine over this pattern's window, grille application, glass and data.</summary>
+        /// <summary>RectangleBasePattern's rectangle engine over this pattern's window, grille application, glass and data.</summary>
         private sealed class RectangleEngine : RectangleBasePattern
         {
             public RectangleEngine(GP1 pattern)
@@ -122,21 +122,21 @@ namespace WeltaRia.GrillePattern
             }
         }
 
-        /// <summary>Gets the start and the width of the division area of the glass (219's).</summary>
+        /// <summary>Gets the start and the width of the division area of the glass (RectangleBasePattern's).</summary>
         private void GetDOWidth(Glass SourceGlass, AWindow owindow, ref float DivStartX, ref float DivWidth, ref JoineryInfo JoineryI)
         {
             RectangleEngine engine = new RectangleEngine(this);
             engine.GetDOWidth(SourceGlass, owindow, ref DivStartX, ref DivWidth, engine.Joinery(JoineryI));
         }
 
-        /// <summary>Gets the start and the height of the division area of the glass (219's).</summary>
+        /// <summary>Gets the start and the height of the division area of the glass (RectangleBasePattern's).</summary>
         private void GetDOHeight(Glass SourceGlass, AWindow owindow, ref float DivStartY, ref float DivHeight, ref JoineryInfo JoineryI)
         {
             RectangleEngine engine = new RectangleEngine(this);
             engine.GetDOHeight(SourceGlass, owindow, ref DivStartY, ref DivHeight, engine.Joinery(JoineryI));
         }
 
-        /// <summary>Where the glass stands among the window's (Lower, Upper, Left, Right...), empty when all daylight openings are the same (219's).</summary>
+        /// <summary>Where the glass stands among the window's (Lower, Upper, Left, Right...), empty when all daylight openings are the same (RectangleBasePattern's).</summary>
         private string GetGlassDescription(Glass oGlass, System.Collections.Generic.List<Glass> FullGlassList, AWindow oWindow, ref JoineryInfo Joinery)
         {
             RectangleEngine engine = new RectangleEngine(this);
@@ -147,31 +147,31 @@ namespace WeltaRia.GrillePattern
             return engine.GetGlassDescription(oGlass, glassList, oWindow, ref engineJoinery);
         }
 
-        /// <summary>Sets the glass's specify questions from its bars and divisions (219's).</summary>
+        /// <summary>Sets the glass's specify questions from its bars and divisions (RectangleBasePattern's).</summary>
         private void SetSpecifyValues(Glass oGlass)
         {
             new RectangleEngine(this).SetSpecifyValues(oGlass);
         }
 
-        /// <summary>Gives the question its first acceptable visible answer first, then its back-end name (085's PatternLibrary).</summary>
+        /// <summary>Gives the question its first acceptable visible answer first, then its back-end name (PatternLibrary).</summary>
         private string GetQuestionCurrentBackEndValue(Question oQ, bool bCheckVisiblity, ref string strStringValue)
         {
             return PatternLibrary.GetQuestionCurrentBackEndValue(oQ, bCheckVisiblity, ref strStringValue);
         }
 
-        /// <summary>The back-end name of a window question's answer (085's PatternLibrary).</summary>
+        /// <summary>The back-end name of a window question's answer (PatternLibrary).</summary>
         private string GetQuestionCurrentBackEndValue(AWindow oW, string strQG, string strQ, bool bCheckVisiblity, ref string strStringValue)
         {
             return PatternLibrary.GetQuestionCurrentBackEndValue(oW, strQG, strQ, bCheckVisiblity, ref strStringValue);
         }
 
-        /// <summary>Library 200's custom condition of the window (085's PatternLibrary).</summary>
+        /// <summary>Library 200's custom condition of the window (PatternLibrary).</summary>
         private bool CallCustomConditionLibrary(string FunctionName, AWindow oWindow)
         {
             return PatternLibrary.CallCustomConditionLibrary(FunctionName, (Window)oWindow);
         }
 
-        /// <summary>The number rounded to the nearest multiple of the tolerance (085's PatternLibrary).</summary>
+        /// <summary>The number rounded to the nearest multiple of the tolerance (PatternLibrary).</summary>
         private float RoundNearest(float Number, float RoundTolerance)
         {
             return PatternLibrary.RoundNearest(Number, RoundTolerance);
@@ -181,7 +181,7 @@ namespace WeltaRia.GrillePattern
         /// The thickness of each bar of an orientation, CountToPopulate + 1 of them: the default,
         /// or the checkrail's for a bar whose "Applied" question answers Yes (checkrail set per
         /// bar), else for the bar the "Checkrail Bar Number" names when the "Checkrail
-        /// Orientation" is this one. TotalBarThickness is their sum (219's).
+        /// Orientation" is this one. TotalBarThickness is their sum (RectangleBasePattern's).
         /// </summary>
         private float[] PopulateBarThicknesses(Glass oglass, ref JoineryInfo CurrentJoinery, string Orientation, int CountToPopulate, float defaultBarThickness, ref float TotalBarThickness)
         {
@@ -228,7 +228,7 @@ namespace WeltaRia.GrillePattern
         }
 
         /// <summary>
-        /// The "Typical 1" lite counts (089's GP1301): a colonial panel's counts from its name
+        /// The "Typical 1" lite counts (GP1301): a colonial panel's counts from its name
         /// ("COLONIAL4W3H"), three by three on a circle, else one lite per 12 of daylight width and
         /// per 15 of daylight height (at least one each, and never one by one: the longer way gets two).
         /// </summary>

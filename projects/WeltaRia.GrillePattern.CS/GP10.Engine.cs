@@ -1,10 +1,10 @@
-// Written from its callers; in no part. The sunburst engine members that 217's GP10 pieces call
-// and that no piece of GP10 holds: the division area (218's BasePatternLibrary.GetDOWidth and
-// GetDOHeight, over 218's shared DrawSurroundRoutines), the glass shape (218's GetGlassShape with
-// 222's SunburstBasePattern override), the radius of peak, the lite and specify-question counts
-// (private in 222's SunburstBasePattern), all over GP10's own JoineryInfo; answer validation
-// hands on to 218's GrillePatternHelperFunctions. GetJoineryTypeForPattern gives the engine the
-// pattern's joinery, as 224's GP12 does.
+// Written from its callers. The sunburst engine members that GP10's pieces call
+// and that no piece of GP10 holds: the division area (BasePatternLibrary.GetDOWidth and
+// GetDOHeight, over the shared DrawSurroundRoutines), the glass shape (BasePatternLibrary's GetGlassShape with
+// SunburstBasePattern's override), the radius of peak, the lite and specify-question counts
+// (private in SunburstBasePattern), all over GP10's own JoineryInfo; answer validation
+// hands on to GrillePatternHelperFunctions. GetJoineryTypeForPattern gives the engine the
+// pattern's joinery, as GP12 does.
 using System;
 using Microsoft.VisualBasic;
 
@@ -12,13 +12,13 @@ namespace WeltaRia.GrillePattern
 {
     public partial class GP10
     {
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (217's GP10.683).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP10's).</summary>
         public JoineryInfo GetJoineryTypeForPattern(Glass oGlass)
         {
             return GetJoineryType(oGlass);
         }
 
-        /// <summary>GP10 over another sunburst pattern's window, grille application, glass and data (073's GP11 shares GP10's structures).</summary>
+        /// <summary>GP10 over another sunburst pattern's window, grille application, glass and data (GP11 shares GP10's structures).</summary>
         private static GP10 Over(AGrillePattern pattern)
         {
             return new GP10 { window = pattern.window, Grilleapp = pattern.Grilleapp, glass = pattern.glass, DataAccess = pattern.DataAccess };
@@ -451,7 +451,7 @@ namespace WeltaRia.GrillePattern
             }
         }
 
-        /// <summary>Gives the question its first acceptable visible answer where its own is not (218's GrillePatternHelperFunctions).</summary>
+        /// <summary>Gives the question its first acceptable visible answer where its own is not (GrillePatternHelperFunctions).</summary>
         private void ValidateCurrentAnswer(Question oQ)
         {
             GrillePatternHelperFunctions.ValidateCurrentAnswer(oQ);

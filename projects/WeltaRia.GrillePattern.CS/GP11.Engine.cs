@@ -1,6 +1,6 @@
-// Written from its callers; in no part. 073's GP11 is the customer part of a sunburst pattern whose
-// main part is in no part: it uses the same structures (JoineryInfo, HubType, SpokeAngleType,
-// SpokeJoinery) and calls the same joinery dimension members as 217's GP10, whose main part holds
+// Written from its callers. GP11 is the customer part of a sunburst pattern whose
+// main part is missing: it uses the same structures (JoineryInfo, HubType, SpokeAngleType,
+// SpokeJoinery) and calls the same joinery dimension members as GP10, whose main part holds
 // them. GP11 takes GP10's structures and hands its calls on to GP10's members.
 global using JoineryInfo = WeltaRia.GrillePattern.GP10.JoineryInfo;
 global using HubType = WeltaRia.GrillePattern.GP10.HubType;
@@ -11,7 +11,7 @@ namespace WeltaRia.GrillePattern
 {
     public partial class GP11
     {
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (073's GP11).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP11's).</summary>
         public JoineryInfo GetJoineryTypeForPattern(Glass oGlass)
         {
             return GetJoineryType(oGlass);
@@ -29,7 +29,7 @@ namespace WeltaRia.GrillePattern
             GP10.SetRadiusSpokeSettings(this, ref TempJI, oGlass);
         }
 
-        /// <summary>Gives the question its first acceptable visible answer where its own is not (218's GrillePatternHelperFunctions).</summary>
+        /// <summary>Gives the question its first acceptable visible answer where its own is not (GrillePatternHelperFunctions).</summary>
         private void ValidateCurrentAnswer(Question oQ)
         {
             GrillePatternHelperFunctions.ValidateCurrentAnswer(oQ);

@@ -1,9 +1,9 @@
-// Written from its callers; in no part. The renaissance engine members that 235's GP12.cs (GP12's
-// Initialize, QuestionChangeLogic and ApplyLayout) calls and that no piece of GP12 holds. They hand
-// on to 196's RenaissanceBasePattern and 218's BasePatternLibrary, the built VB renaissance engine,
+// Written from its callers. The renaissance engine members that GP12's
+// Initialize, QuestionChangeLogic and ApplyLayout call and that no piece of GP12 holds. They hand
+// on to RenaissanceBasePattern and BasePatternLibrary, the built VB renaissance engine,
 // over this pattern's window, grille application, glass, questions and library, the engine's joinery
 // converted from GP12's own JoineryInfo (its enums carry the engine's numbers); the surround and
-// its overall box hand on to 218's DrawSurroundRoutines. DefaultNumSpokes is private in 196 and is
+// its overall box hand on to DrawSurroundRoutines. DefaultNumSpokes is private in RenaissanceBasePattern and is
 // written here over GP12's JoineryInfo. GP12's lines keep the model's pane list as a GlassList.
 using System;
 using System.Collections.Generic;
@@ -14,7 +14,7 @@ namespace WeltaRia.GrillePattern
     public partial class GP12
     {
         /// <summary>
-        /// 196's renaissance engine over the pattern: its joinery is the pattern's JoineryI, its
+        /// RenaissanceBasePattern's renaissance engine over the pattern: its joinery is the pattern's JoineryI, its
         /// grille application and glass validity the pattern's own ValidateGAIandGlass rule.
         /// </summary>
         private sealed class RenaissanceEngine : RenaissanceBasePattern
@@ -137,7 +137,7 @@ namespace WeltaRia.GrillePattern
             }
         }
 
-        /// <summary>Gives each pane the pattern's questions, keeping its answers (218's), once until a pane has none.</summary>
+        /// <summary>Gives each pane the pattern's questions, keeping its answers (WeltaRia.GrillePattern's), once until a pane has none.</summary>
         private void Validate_Questions()
         {
             Engine.Validate_Questions_Called = m_Validate_Questions_Called;
@@ -145,25 +145,25 @@ namespace WeltaRia.GrillePattern
             m_Validate_Questions_Called = Engine.Validate_Questions_Called;
         }
 
-        /// <summary>The grille division each pane allows (218's, with the pattern's ValidateGAIandGlass rule).</summary>
+        /// <summary>The grille division each pane allows (WeltaRia.GrillePattern's, with the pattern's ValidateGAIandGlass rule).</summary>
         private void ValidateGAIandGlass()
         {
             Engine.ValidateGAIandGlass();
         }
 
-        /// <summary>The pane's question and answer visibility (218's question filtering, with 196's renaissance filtering).</summary>
+        /// <summary>The pane's question and answer visibility (WeltaRia.GrillePattern's question filtering, with RenaissanceBasePattern's renaissance filtering).</summary>
         private void SetVisibility(Glass oGlass)
         {
             Engine.GrillePatternQuestionFilteringBase(oGlass);
         }
 
-        /// <summary>The pane's standard wide, high, radius and spoke counts (196's SetPatternStandards, as 218's SetStandardNum calls it).</summary>
+        /// <summary>The pane's standard wide, high, radius and spoke counts (RenaissanceBasePattern's SetPatternStandards, as WeltaRia.GrillePattern's SetStandardNum calls it).</summary>
         private void SetStandards(Glass oGlass)
         {
             Engine.SetPatternStandards(oGlass);
         }
 
-        /// <summary>Lays the renaissance pattern over the pane (196's ApplyGrillePattern).</summary>
+        /// <summary>Lays the renaissance pattern over the pane (RenaissanceBasePattern's ApplyGrillePattern).</summary>
         private void ApplyRenaissancePattern(Glass oGlass)
         {
             Engine.ApplyGrillePattern(oGlass);
@@ -181,7 +181,7 @@ namespace WeltaRia.GrillePattern
 
         private void ValidateSpecifyOptions(Glass oGlass)
         {
-#pragma warning disable CS0618 // 196's one-argument form, which GP12's lines call
+#pragma warning disable CS0618 // RenaissanceBasePattern's one-argument form, which GP12's lines call
             Engine.ValidateSpecifyOptions(oGlass);
 #pragma warning restore CS0618
         }
@@ -192,9 +192,9 @@ namespace WeltaRia.GrillePattern
         }
 
         /// <summary>
-        /// Defaults the number of spokes answer from the number wide (196's): two fewer a radius bar
+        /// Defaults the number of spokes answer from the number wide (RenaissanceBasePattern's): two fewer a radius bar
         /// past the first, three on a ladder or border where the joinery says so; an unanswered
-        /// question stays unanswered. (196's also counts one more wide on a division-line
+        /// question stays unanswered. (RenaissanceBasePattern's also counts one more wide on a division-line
         /// reference, which GP12's WideHighReference does not hold.)
         /// </summary>
         private void DefaultNumSpokes(Glass oGlass, int NumberWide)
@@ -215,7 +215,7 @@ namespace WeltaRia.GrillePattern
         }
 
         /// <summary>
-        /// The model's pane list as the GlassList GP12's lines keep (218's type): the list itself
+        /// The model's pane list as the GlassList GP12's lines keep (WeltaRia.GrillePattern's type): the list itself
         /// where it is one, else a GlassList of the same panes in the same order.
         /// </summary>
         private static GlassList AsGlassList(List<Glass> panes)

@@ -2,7 +2,7 @@ namespace WeltaRia.GrillePattern
 {
     public partial class GP12
     {
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (224's GP12.2).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP12's).</summary>
         public JoineryInfo GetJoineryTypeForPattern(Glass oGlass)
         {
             return GetJoineryType(oGlass);

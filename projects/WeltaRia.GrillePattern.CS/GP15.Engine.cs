@@ -1,12 +1,12 @@
-// Written from its callers; in no part. 031's GP15 is the customer part of a sunburst pattern whose
-// main part is in no part. Its joinery (GetJoineryType) calls the engine's SetRadiusSpokeSettings and
-// StandardSpokeAngles, which 217's GP10 holds over GP10's JoineryInfo: GP15's own private JoineryInfo
+// Written from its callers. GP15 is the customer part of a sunburst pattern whose
+// main part is missing. Its joinery (GetJoineryType) calls the engine's SetRadiusSpokeSettings and
+// StandardSpokeAngles, which GP10 holds over GP10's JoineryInfo: GP15's own private JoineryInfo
 // shares GP10's spoke joinery, spoke angle type, light-speed offsets and surround settings (GP15's
 // SurroundInfo has the fields of GP10's SurroundSettings), so these hand on to GP10's members over
 // those fields, converted by name. What GP10's members set beyond them (the spoke origins, static
-// spoke angles) has no field in GP15's JoineryInfo. Answer validation hands on to 218's
+// spoke angles) has no field in GP15's JoineryInfo. Answer validation hands on to
 // GrillePatternHelperFunctions. GetJoineryTypeForPattern gives the engine the pattern's joinery, as
-// 224's GP12 does (as an object, GP15's JoineryInfo being private, as 222's engine takes it).
+// GP12 does (as an object, GP15's JoineryInfo being private, as SunburstBasePattern's engine takes it).
 global using SurroundInfo = WeltaRia.GrillePattern.GP10.SurroundSettings;
 using System;
 
@@ -14,7 +14,7 @@ namespace WeltaRia.GrillePattern
 {
     public partial class GP15
     {
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (031's GP15).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP15's).</summary>
         public object GetJoineryTypeForPattern(Glass oGlass)
         {
             return GetJoineryType(oGlass);
@@ -59,7 +59,7 @@ namespace WeltaRia.GrillePattern
             FromGP10(ji, ref TempJI);
         }
 
-        /// <summary>Gives the question its first acceptable visible answer where its own is not (218's GrillePatternHelperFunctions).</summary>
+        /// <summary>Gives the question its first acceptable visible answer where its own is not (GrillePatternHelperFunctions).</summary>
         private void ValidateCurrentAnswer(Question oQ)
         {
             GrillePatternHelperFunctions.ValidateCurrentAnswer(oQ);

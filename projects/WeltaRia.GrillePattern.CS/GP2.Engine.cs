@@ -1,10 +1,10 @@
-// Written from its callers; in no part. The engine members that 182's GP2 pieces call and that no
+// Written from its callers. The engine members that GP2's pieces call and that no
 // piece of GP2 holds: its joinery field (JoineryI), GetPatternJoineryType (the pattern's own
 // GetJoineryType), the division area (GetDOWidth, GetDOHeight), the glass check and reorder
-// (ValidGlass, ReorderGlass over OrigWindowGlassList, as 218's BasePatternLibrary has them); the
-// bar, surround and segment builders hand on to 218's shared VB classes (GetGrilleBarRoutines,
+// (ValidGlass, ReorderGlass over OrigWindowGlassList, as BasePatternLibrary has them); the
+// bar, surround and segment builders hand on to the shared VB classes (GetGrilleBarRoutines,
 // DrawSurroundRoutines, GrillePatternHelperFunctions, SharedLibrary.DrawingHelpers), converting
-// GP2's own JoineryInfo, baseGrilleStructure, CompSegment and CompSettings to 218's where their
+// GP2's own JoineryInfo, baseGrilleStructure, CompSegment and CompSettings to WeltaRia.GrillePattern's where their
 // fields match, as GP10.Engine.cs does.
 using System.Collections.Generic;
 using Base = WeltaRia.GrillePattern.BasePatternLibrary;
@@ -22,7 +22,7 @@ namespace WeltaRia.GrillePattern
         /// <summary>The window's glass in its own order, kept while JoineryI.ReorderGlass has the panes reordered.</summary>
         private List<Glass> OrigWindowGlassList;
 
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (182's GP2.3).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP2's).</summary>
         private JoineryInfo GetPatternJoineryType(Glass oGlass)
         {
             return GetJoineryType(oGlass);
@@ -48,7 +48,7 @@ namespace WeltaRia.GrillePattern
             return CalcCompLengths(ref compSegments, ref settings);
         }
 
-        /// <summary>Gets the start and the width of the division area of the glass (the first member's overall box, as 218's GetDOWidth).</summary>
+        /// <summary>Gets the start and the width of the division area of the glass (the first member's overall box, as WeltaRia.GrillePattern's GetDOWidth).</summary>
         private void GetDOWidth(Glass SourceGlass, AWindow owindow, ref float DivStartX, ref float DivWidth, ref JoineryInfo JoineryI)
         {
             CompSegment[] lengths = GetDivisionArea(SourceGlass, JoineryI);
@@ -64,7 +64,7 @@ namespace WeltaRia.GrillePattern
             DivHeight = lengths != null && lengths.Length > 0 ? lengths[0].OAHeight : 0f;
         }
 
-        /// <summary>A glass is valid unless its daylight width or height is negative or infinite (218's ValidGlass).</summary>
+        /// <summary>A glass is valid unless its daylight width or height is negative or infinite (WeltaRia.GrillePattern's ValidGlass).</summary>
         private static bool ValidGlass(Glass oGlass)
         {
             if (oGlass == null)
@@ -76,7 +76,7 @@ namespace WeltaRia.GrillePattern
 
         /// <summary>
         /// The pattern's and the window's glass in their laid-out order: two lites swapped, any other
-        /// count as it is; reset puts back the order kept in OrigWindowGlassList (218's ReorderGlass).
+        /// count as it is; reset puts back the order kept in OrigWindowGlassList (WeltaRia.GrillePattern's ReorderGlass).
         /// </summary>
         private void ReorderGlass(bool ResetToOriginal)
         {
@@ -100,13 +100,13 @@ namespace WeltaRia.GrillePattern
             }
         }
 
-        /// <summary>218's start point for GP2's: only the glass is measured from the glass segments (218's rule).</summary>
+        /// <summary>WeltaRia.GrillePattern's start point for GP2's: only the glass is measured from the glass segments (WeltaRia.GrillePattern's rule).</summary>
         private static Base.DivisionStartPointEnum StartPoint218(DivisionStartPointEnum startPoint)
         {
             return startPoint == DivisionStartPointEnum.Based_From_Glass ? Base.DivisionStartPointEnum.Glass : Base.DivisionStartPointEnum.Daylight_Opening;
         }
 
-        /// <summary>218's grille structure with GP2's values; a check rail is the joinery's (GP2 keeps one for the unit).</summary>
+        /// <summary>WeltaRia.GrillePattern's grille structure with GP2's values; a check rail is the joinery's (GP2 keeps one for the unit).</summary>
         private static Base.BaseGrilleStructure Structure218(baseGrilleStructure grilles, bool hasCheckrail)
         {
             Base.BaseGrilleStructure result = new Base.BaseGrilleStructure();
@@ -132,7 +132,7 @@ namespace WeltaRia.GrillePattern
             return result;
         }
 
-        /// <summary>218's joinery with GP2's exterior, interior and internal grilles, which are what its bar builders read.</summary>
+        /// <summary>WeltaRia.GrillePattern's joinery with GP2's exterior, interior and internal grilles, which are what its bar builders read.</summary>
         private static Base.JoineryInfo Joinery218(JoineryInfo joinery)
         {
             Base.JoineryInfo result = new Base.JoineryInfo();
@@ -188,13 +188,13 @@ namespace WeltaRia.GrillePattern
             return result;
         }
 
-        /// <summary>The members of a loop of segments, labelled by orientation (218's GetCompSegments).</summary>
+        /// <summary>The members of a loop of segments, labelled by orientation (WeltaRia.GrillePattern's GetCompSegments).</summary>
         private static CompSegment[] GetCompSegments(SegmentList segments, WindowTypes shape, FacingTypes facing)
         {
             return FromComp218(Surround.GetCompSegments(segments, shape, facing));
         }
 
-        /// <summary>The members moved in by the settings' offsets and thicknesses (218's CalcCompLengths).</summary>
+        /// <summary>The members moved in by the settings' offsets and thicknesses (WeltaRia.GrillePattern's CalcCompLengths).</summary>
         private static CompSegment[] CalcCompLengths(ref CompSegment[] segments, ref CompSettings settings)
         {
             Surround.CompSettings cs = new Surround.CompSettings
@@ -212,7 +212,7 @@ namespace WeltaRia.GrillePattern
             return FromComp218(Surround.CalcCompLengths(ToComp218(segments), cs));
         }
 
-        /// <summary>A surround of the glass's daylight opening or glass (218's DrawSurround).</summary>
+        /// <summary>A surround of the glass's daylight opening or glass (WeltaRia.GrillePattern's DrawSurround).</summary>
         private static GrilleBarList DrawSurround(Glass oGlass, float sillOffset, float sideOffset, float headOffset, float sillWidth, float sideWidth, float headWidth, ref SegmentList isSurround, DivisionStartPointEnum startPoint)
         {
             return Surround.DrawSurround(oGlass, sillOffset, sideOffset, headOffset, sillWidth, sideWidth, headWidth, ref isSurround, StartPoint218(startPoint));
@@ -243,13 +243,13 @@ namespace WeltaRia.GrillePattern
             return SharedLibrary.DrawingHelpers.GetAngle(startX, startY, endX, endY);
         }
 
-        /// <summary>Whether any of the exterior, interior or internal grilles has a surround (218's UnitHasSurround).</summary>
+        /// <summary>Whether any of the exterior, interior or internal grilles has a surround (WeltaRia.GrillePattern's UnitHasSurround).</summary>
         private static bool UnitHasSurround(ref JoineryInfo joinery)
         {
             return Helpers.UnitHasSurround(Joinery218(joinery));
         }
 
-        /// <summary>The structure's bars drawn to cut length (218's GetCutLengthGlass fills its GBList).</summary>
+        /// <summary>The structure's bars drawn to cut length (WeltaRia.GrillePattern's GetCutLengthGlass fills its GBList).</summary>
         private static void GetCutLengthGlass(Glass oGlass, ref baseGrilleStructure grilles)
         {
             Base.BaseGrilleStructure structure = Structure218(grilles, false);
@@ -277,7 +277,7 @@ namespace WeltaRia.GrillePattern
             Helpers.RemoveInvalidGrilleBars(ref bars);
         }
 
-        // The bar builders: 218's, cut to the pane, its surround glass and its spacer glass by GP2's joinery.
+        // The bar builders: WeltaRia.GrillePattern's, cut to the pane, its surround glass and its spacer glass by GP2's joinery.
         private static GrilleBar GetLineGrilleBar(float x, float y, float angle, float thickness, Glass oGlass, Glass surroundGlass, Glass spacerGlass, ref JoineryInfo joinery)
         {
             return Routines.GetLineGrilleBar(x, y, angle, thickness, oGlass, surroundGlass, spacerGlass, Joinery218(joinery));

@@ -1,5 +1,5 @@
-// Written from its callers; in no part. The prairie engine members that 182's GP2 pieces call in
-// the forms 220's PrairieBasePattern holds them (private there, over its JoineryInfoPrairie): the
+// Written from its callers. The prairie engine members that GP2's pieces call in
+// the forms PrairieBasePattern holds them (private there, over its JoineryInfoPrairie): the
 // same rules over GP2's own structures (JoineryInfo, LadderSegs, DivisionType).
 using System;
 using System.Collections.Generic;
@@ -78,7 +78,7 @@ namespace WeltaRia.GrillePattern
 
         /// <summary>
         /// The bar centres that divide TotalDist from startPoint into numDivisions parts: equal
-        /// daylight openings between the bars, or equal centre-to-centre spacing (220's InsideToInside
+        /// daylight openings between the bars, or equal centre-to-centre spacing (PrairieBasePattern's InsideToInside
         /// and CenterToCenter, which GP2 names DaylightOpening and CenterLine).
         /// </summary>
         private List<float> GetEqualDivisions(DivisionType division, float numDivisions, float TotalDist, float startPoint)

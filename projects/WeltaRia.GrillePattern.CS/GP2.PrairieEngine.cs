@@ -1,15 +1,15 @@
-// Written from its callers; in no part. The prairie engine members that 182's GP2 pieces call in
-// 220's own forms, and 218's base members they call in other forms: GP2 derives the model's
-// clsGrillePattern, so they are handed on to a PrairieBasePattern (220, built in
+// Written from its callers. The prairie engine members that GP2's pieces call in
+// PrairieBasePattern's own forms, and WeltaRia.GrillePattern's base members they call in other forms: GP2 derives the model's
+// clsGrillePattern, so they are handed on to a PrairieBasePattern (built in
 // WeltaRia.GrillePattern) over GP2's own window, grille application, glass, bars, questions and
 // data, its joinery filled from GP2's JoineryInfo struct (the fields of one name, their enums by
 // name, by number where the names differ) and its structures converted, as GP5.Engine.cs does for
-// 221's ladder engine. 220 keeps AddSupportGrilleBars and SetAnswerVisibility private, so those two
-// are reached by name. SetStandardOptions gives the pane's standard bar options from 220's
+// LadderBasePattern's ladder engine. PrairieBasePattern keeps AddSupportGrilleBars and SetAnswerVisibility private, so those two
+// are reached by name. SetStandardOptions gives the pane's standard bar options from PrairieBasePattern's
 // standards (the subunit's standard answers, the perimeter configuration by division type and
 // mulls) and, when asked, answers the pane's "Vertical Bars" and "Horizontal Bars" with them, as
-// 220's SetPatternStandards does; SetStandardPrairieNum applies the standards to each pane (218's
-// SetStandardNum over 220's SetPatternStandards).
+// PrairieBasePattern's SetPatternStandards does; SetStandardPrairieNum applies the standards to each pane (BasePatternLibrary's
+// SetStandardNum over PrairieBasePattern's SetPatternStandards).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -24,7 +24,7 @@ namespace WeltaRia.GrillePattern
     {
         private PrairieEngine prairie;
 
-        /// <summary>220's prairie engine over this pattern's window, grille application, glass and data, its joinery GP2's.</summary>
+        /// <summary>PrairieBasePattern's prairie engine over this pattern's window, grille application, glass and data, its joinery GP2's.</summary>
         private sealed class PrairieEngine : Engine
         {
             internal GP2 Pattern;
@@ -105,7 +105,7 @@ namespace WeltaRia.GrillePattern
             return result;
         }
 
-        /// <summary>GP2's end point for 220's: measured to the bar's centre line (half a bar) or to the daylight opening.</summary>
+        /// <summary>GP2's end point for PrairieBasePattern's: measured to the bar's centre line (half a bar) or to the daylight opening.</summary>
         private static Base.DivisionType EndPoint220(DivisionType endPoint)
         {
             return endPoint == DivisionType.CenterLine ? Base.DivisionType.BrabeRen_Based_Division : Base.DivisionType.Reference_Based_Division;
@@ -189,7 +189,7 @@ namespace WeltaRia.GrillePattern
             return typeof(Engine).GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic);
         }
 
-        /// <summary>Each side's ladder bar offsets, and the support bar places of an arched full frame (220's).</summary>
+        /// <summary>Each side's ladder bar offsets, and the support bar places of an arched full frame (PrairieBasePattern's).</summary>
         private void GetOffsets(Glass oglass, SegmentList DLOSegList, LadderSegs Ladders, DivisionStartPointEnum DivStartPoint, DivisionType divEndPoint, ref Offsets Offsets, ref double[] SupportBarLoc)
         {
             Engine.LadderSegs ladders = new Engine.LadderSegs { LadderCount = Ladders.LadderCount };
@@ -202,7 +202,7 @@ namespace WeltaRia.GrillePattern
             Offsets = FromEngine(offsets);
         }
 
-        /// <summary>The support bars of one side of the pane (220's, private there).</summary>
+        /// <summary>The support bars of one side of the pane (PrairieBasePattern's, private there).</summary>
         private GrilleBarList AddSupportGrilleBars(Glass oGlass, CompSegment CurrentTempCSeg, CompSegment[] TempCSegs, ref GrilleBarList oGBList, ref Offsets oOffsets, ref JoineryInfo JoineryType, bool BPrevVertT, bool bPrevHorzT)
         {
             object[] args = { oGlass, ToComp218(new[] { CurrentTempCSeg })[0], ToComp218(TempCSegs), oGBList, ToEngine(oOffsets), EngineJoineryOf(JoineryType), BPrevVertT, bPrevHorzT };
@@ -212,7 +212,7 @@ namespace WeltaRia.GrillePattern
             return bars;
         }
 
-        /// <summary>Which bring-through questions the pane shows and how they are answered (220's), all lites alike or not.</summary>
+        /// <summary>Which bring-through questions the pane shows and how they are answered (PrairieBasePattern's), all lites alike or not.</summary>
         private void SetBringThroughVisibility(Glass SourceGlass, bool AllDOsSame)
         {
             JoineryInfo kept = JoineryI;
@@ -227,7 +227,7 @@ namespace WeltaRia.GrillePattern
             }
         }
 
-        /// <summary>Which bar-count answers the pane offers (220's, private there).</summary>
+        /// <summary>Which bar-count answers the pane offers (PrairieBasePattern's, private there).</summary>
         private void SetAnswerVisibility(Glass SourceGlass)
         {
             EnginePrivate("SetAnswerVisibility").Invoke(Prairie, new object[] { SourceGlass });
@@ -248,39 +248,39 @@ namespace WeltaRia.GrillePattern
             return Prairie.GetPreviousPoints(oGlass);
         }
 
-        /// <summary>Counts the pane's lites by the given joinery (220's).</summary>
+        /// <summary>Counts the pane's lites by the given joinery (PrairieBasePattern's).</summary>
         private void CalcNumLites(Glass Glass, ref JoineryInfo Joinery)
         {
             JoineryI = Joinery;
             Prairie.CalcNumLites(Glass);
         }
 
-        /// <summary>Resyncs each glass's questions to the pattern's (218's).</summary>
+        /// <summary>Resyncs each glass's questions to the pattern's (WeltaRia.GrillePattern's).</summary>
         private void Validate_Questions()
         {
             Prairie.Validate_Questions();
         }
 
-        /// <summary>Checks each glass against its subunit's "Valid For Grilles" and the pattern's own hook (218's).</summary>
+        /// <summary>Checks each glass against its subunit's "Valid For Grilles" and the pattern's own hook (WeltaRia.GrillePattern's).</summary>
         private void ValidateGAIandGlass()
         {
             Prairie.ValidateGAIandGlass();
         }
 
-        /// <summary>The glass's place in the unit, for its question labels (220's, over 218's), by this pattern's joinery.</summary>
+        /// <summary>The glass's place in the unit, for its question labels (PrairieBasePattern's, over WeltaRia.GrillePattern's), by this pattern's joinery.</summary>
         private string GetGlassDescription(Glass oglass, List<Glass> FullGlassList, AWindow oWindow)
         {
             Base.JoineryInfo joinery = EngineJoineryOf(JoineryI);
             return Prairie.GetGlassDescription(oglass, ToGlassList(FullGlassList), oWindow, ref joinery);
         }
 
-        /// <summary>Labels the glass's questions by its place (218's, which takes the glass and its description).</summary>
+        /// <summary>Labels the glass's questions by its place (WeltaRia.GrillePattern's, which takes the glass and its description).</summary>
         private void SetGlassQuestionDescriptions(Glass SourceGlass, string GlassDescription, bool First)
         {
             Prairie.SetGlassQuestionDescriptions(SourceGlass, GlassDescription);
         }
 
-        /// <summary>The pane's standard bar options (220's standards); with SetAnswers the pane's bar questions take them.</summary>
+        /// <summary>The pane's standard bar options (PrairieBasePattern's standards); with SetAnswers the pane's bar questions take them.</summary>
         private void SetStandardOptions(Glass SourceGlass, ref HorizontalBarOptions HorzOptions, ref VerticalBarOptions VertOptions, bool SetAnswers)
         {
             Engine.StandardsPropertiesPrairie standards = Prairie.Standards(SourceGlass);
@@ -315,7 +315,7 @@ namespace WeltaRia.GrillePattern
             }
         }
 
-        /// <summary>Applies the prairie standards to each pane (218's SetStandardNum, 220's SetPatternStandards).</summary>
+        /// <summary>Applies the prairie standards to each pane (WeltaRia.GrillePattern's SetStandardNum, PrairieBasePattern's SetPatternStandards).</summary>
         private void SetStandardPrairieNum()
         {
             foreach (Glass pane in glass)

@@ -1,8 +1,8 @@
-// Written from its callers; in no part. The prairie engine members that 115's GP3 calls and that
-// GP3 does not hold, over GP3's own structures: the division area's width (218's
-// BasePatternLibrary.GetDOWidth over 218's shared DrawSurroundRoutines), the ladder counts (220's
-// PrairieBasePattern.GetLadderCount, private there) and the ladder offsets (220's GetOffsets).
-// GetJoineryTypeForPattern gives the engine the pattern's joinery, as 224's GP12 does.
+// Written from its callers. The prairie engine members that GP3 calls and that
+// GP3 does not hold, over GP3's own structures: the division area's width
+// (BasePatternLibrary.GetDOWidth over the shared DrawSurroundRoutines), the ladder counts
+// (PrairieBasePattern.GetLadderCount, private there) and the ladder offsets (PrairieBasePattern's GetOffsets).
+// GetJoineryTypeForPattern gives the engine the pattern's joinery, as GP12 does.
 using System;
 using Microsoft.VisualBasic;
 
@@ -10,7 +10,7 @@ namespace WeltaRia.GrillePattern
 {
     public partial class GP3
     {
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (115's GP3).</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP3's).</summary>
         public JoineryInfo GetJoineryTypeForPattern(Glass oGlass)
         {
             return GetJoineryType(oGlass);
@@ -50,7 +50,7 @@ namespace WeltaRia.GrillePattern
         /// The ladders of the glass: each side named in its "Horizontal Bars" (Top, Bottom; Center
         /// on the sill) and "Vertical Bars" (Left, Right; Center on the left) answers takes the
         /// "Ladder Count" (1 where the pane has none), the others none. GP3's pattern type is always
-        /// a double prairie, never the ladder whose per-side counts 220 reads.
+        /// a double prairie, never the ladder whose per-side counts PrairieBasePattern reads.
         /// </summary>
         private void GetLadderCount(Glass SourceGlass, ref LadderSegs ladders)
         {

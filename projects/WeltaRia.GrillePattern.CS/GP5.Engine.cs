@@ -1,11 +1,11 @@
-// Written from its callers; in no part. The ladder engine members that 225's GP5 pieces call and
-// that no piece of GP5 holds. GP5 is the customer part of a ladder pattern: 221's LadderBasePattern
+// Written from its callers. The ladder engine members that GP5's pieces call and
+// that no piece of GP5 holds. GP5 is the customer part of a ladder pattern: LadderBasePattern
 // (built in WeltaRia.GrillePattern) holds these members over its JoineryInfoLadder class, so they
 // are handed on to a LadderBasePattern over GP5's own window, grille application and glass, its
 // joinery filled from GP5's JoineryInfo struct (the fields that match by name, their enums by
-// number) and read back. 221 keeps GetActualBarThicknessAndLocation and TotalBarWidths private, so
-// those two are reached by name. Answer validation hands on to 218's GrillePatternHelperFunctions.
-// GetJoineryTypeForPattern gives the pattern's joinery, as 224's GP12 does.
+// number) and read back. LadderBasePattern keeps GetActualBarThicknessAndLocation and TotalBarWidths private, so
+// those two are reached by name. Answer validation hands on to GrillePatternHelperFunctions.
+// GetJoineryTypeForPattern gives the pattern's joinery, as GP12 does.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -17,22 +17,22 @@ namespace WeltaRia.GrillePattern
 {
     public partial class GP5
     {
-        /// <summary>The pattern's joinery for the glass its hooks are working on (131's GP5 declares it).</summary>
+        /// <summary>The pattern's joinery for the glass its hooks are working on (GP5 declares it).</summary>
         private JoineryInfo JoineryI;
 
-        /// <summary>Set while ValidateSpecifyOptions calls itself again, as 221's LadderBasePattern keeps it for its own.</summary>
+        /// <summary>Set while ValidateSpecifyOptions calls itself again, as LadderBasePattern keeps it for its own.</summary>
         private bool RecallValidateSpecifyOptions = false;
 
         private LadderEngine ladder;
 
-        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (225's GP5.2), kept as the joinery its hooks read.</summary>
+        /// <summary>The pattern's joinery for a glass: the pattern's own GetJoineryType rules (GP5's), kept as the joinery its hooks read.</summary>
         public JoineryInfo GetJoineryTypeForPattern(Glass oGlass)
         {
             JoineryI = GetJoineryType(oGlass);
             return JoineryI;
         }
 
-        /// <summary>221's ladder engine over this pattern's window, grille application, glass and data, its joinery GP5's.</summary>
+        /// <summary>LadderBasePattern's ladder engine over this pattern's window, grille application, glass and data, its joinery GP5's.</summary>
         private sealed class LadderEngine : Engine
         {
             internal GP5 Pattern;
@@ -67,7 +67,7 @@ namespace WeltaRia.GrillePattern
             e.AllDOsSame = j.AllDOsSame;
             e.DoSizing = j.DoSizing;
             e.DivisionType = (Engine.DivisionType)(int)j.DivisionType;
-            // GP5's Frame start point has no engine counterpart: 218's division area takes the glass for every start but the daylight opening.
+            // GP5's Frame start point has no engine counterpart: WeltaRia.GrillePattern's division area takes the glass for every start but the daylight opening.
             e.DivisionStartPoint = j.DivisionStartPoint == DivisionStartPointEnum.Daylight_Opening
                 ? BasePatternLibrary.DivisionStartPointEnum.Daylight_Opening : BasePatternLibrary.DivisionStartPointEnum.Glass;
             e.OctagonDivision = (Engine.OctagonDivisionType)(int)j.OctagonDivision;
@@ -157,19 +157,19 @@ namespace WeltaRia.GrillePattern
             return e;
         }
 
-        /// <summary>The glass's divisions wide and high (and lower wide), counting specified bars where asked (221's).</summary>
+        /// <summary>The glass's divisions wide and high (and lower wide), counting specified bars where asked (LadderBasePattern's).</summary>
         private void GetDivisionWideHigh(Glass oGlass, ref int ActualWide, ref int ActualHigh, bool AccountForSpecify, ref int ActualLowerWide)
         {
             Ladder.GetDivisionWideHigh(oGlass, ref ActualWide, ref ActualHigh, AccountForSpecify, ref ActualLowerWide);
         }
 
-        /// <summary>The thickness of each bar across or up the glass, its per-bar check rails included (221's).</summary>
+        /// <summary>The thickness of each bar across or up the glass, its per-bar check rails included (LadderBasePattern's).</summary>
         private float[] getBarthickness(Glass oGlass, string orientation, int ActualNumWideHigh, bool bReturnBottomToTop)
         {
             return Ladder.getBarthickness(oGlass, orientation, ActualNumWideHigh, bReturnBottomToTop);
         }
 
-        /// <summary>The bars' thicknesses added up (221's, private there).</summary>
+        /// <summary>The bars' thicknesses added up (LadderBasePattern's, private there).</summary>
         private float TotalBarWidths(float[] aBarT, bool ForDivisionCalculations, ref JoineryInfo JoineryI)
         {
             object[] args = { aBarT, ForDivisionCalculations, EngineJoineryOf(JoineryI) };
@@ -178,7 +178,7 @@ namespace WeltaRia.GrillePattern
             return total;
         }
 
-        /// <summary>Each bar's actual thickness and location by the ladder counts and bar answers; null for the ladder types it can't place (221's, private there).</summary>
+        /// <summary>Each bar's actual thickness and location by the ladder counts and bar answers; null for the ladder types it can't place (LadderBasePattern's, private there).</summary>
         private List<BarToThickness> GetActualBarThicknessAndLocation(Glass oGlass, string BarOrientation, int ActualNumDivisions, int ActualNumBars,
             float[] alActualBarThickness, float[] alBarLocations, bool GetAllBarThicknesses)
         {
@@ -207,13 +207,13 @@ namespace WeltaRia.GrillePattern
             return typeof(Engine).GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic);
         }
 
-        /// <summary>Sets the glass's Specify questions from its divisions (221's).</summary>
+        /// <summary>Sets the glass's Specify questions from its divisions (LadderBasePattern's).</summary>
         private void SetSpecifyValues(Glass oGlass)
         {
             Ladder.SetSpecifyValues(oGlass);
         }
 
-        /// <summary>The glass's description for its question labels (221's, over 218's).</summary>
+        /// <summary>The glass's description for its question labels (LadderBasePattern's, over WeltaRia.GrillePattern's).</summary>
         private string GetGlassDescription(Glass oglass, List<Glass> FullGlassList, AWindow oWindow, ref JoineryInfo Joinery)
         {
             GlassList list = FullGlassList as GlassList;
@@ -231,25 +231,25 @@ namespace WeltaRia.GrillePattern
             return description;
         }
 
-        /// <summary>The start and width of the glass's division area (218's).</summary>
+        /// <summary>The start and width of the glass's division area (WeltaRia.GrillePattern's).</summary>
         private void GetDOWidth(Glass SourceGlass, AWindow owindow, ref float DivStartX, ref float DivWidth, ref JoineryInfo JoineryI)
         {
             Ladder.GetDOWidth(SourceGlass, owindow, ref DivStartX, ref DivWidth, EngineJoineryOf(JoineryI));
         }
 
-        /// <summary>The start and height of the glass's division area (218's).</summary>
+        /// <summary>The start and height of the glass's division area (WeltaRia.GrillePattern's).</summary>
         private void GetDOHeight(Glass SourceGlass, AWindow owindow, ref float DivStartY, ref float DivHeight, ref JoineryInfo JoineryI)
         {
             Ladder.GetDOHeight(SourceGlass, owindow, ref DivStartY, ref DivHeight, EngineJoineryOf(JoineryI));
         }
 
-        /// <summary>Gives the question its first acceptable visible answer where its own is not (218's GrillePatternHelperFunctions).</summary>
+        /// <summary>Gives the question its first acceptable visible answer where its own is not (GrillePatternHelperFunctions).</summary>
         private void ValidateCurrentAnswer(Glass oGlass, Question oQ)
         {
             GrillePatternHelperFunctions.ValidateCurrentAnswer(oQ);
         }
 
-        /// <summary>Does so for every question of the glass (218's GrillePatternHelperFunctions).</summary>
+        /// <summary>Does so for every question of the glass (GrillePatternHelperFunctions).</summary>
         private void ValidateCurrentAnswers(Glass oGlass)
         {
             GrillePatternHelperFunctions.ValidateCurrentAnswers(oGlass);

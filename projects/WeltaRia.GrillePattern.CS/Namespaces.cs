@@ -1,4 +1,4 @@
-// 217's GP10 reads the model's shapes as widow_calls.WindowTypes, assigned to and from the model's WindowTypes:
+// GP10 reads the model's shapes as widow_calls.WindowTypes, assigned to and from the model's WindowTypes:
 // widow_calls names the model's namespace.
 global using widow_calls = WeltaRia;
 // Namespaces that GP12's pieces import and that no built project declares: nothing in these files

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace WeltaRia.GrillePattern.CS.Tests
 {
-    /// <summary>GP12's own jobs (235's Initialize, QuestionChangeLogic, ApplyLayout) on pattern 12 as the class factory loads it.</summary>
+    /// <summary>GP12's own jobs (Initialize, QuestionChangeLogic, ApplyLayout) on pattern 12 as the class factory loads it.</summary>
     public class GP12LayoutTests
     {
         private static readonly string BuildOutput = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"));
@@ -149,7 +149,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
         }
 
         /// <summary>
-        /// On a circle unit (196's renaissance filtering keeps a division on circle, diamond and
+        /// On a circle unit (RenaissanceBasePattern's renaissance filtering keeps a division on circle, diamond and
         /// segment panes alone), each pane answered as the user would: a custom division, 4 wide,
         /// 3 high, one radius bar, three spokes.
         /// </summary>
@@ -179,7 +179,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
 
             pattern.ApplyLayout();
 
-            // The circle pane keeps its division and is counted: 224's counts name the radial,
+            // The circle pane keeps its division and is counted: GP12's counts name the radial,
             // radial prairie and rectangle shapes only, so a circle's come to none.
             Assert.Equal("Custom", circle.Questions["Grille Division Type"].CurrentAnswerBackendName);
             Assert.Equal(0f, circle.Questions["Number of Lites"].CurrentFloatValue);
@@ -188,7 +188,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
             Assert.Equal("None", radial.Questions["Grille Division Type"].CurrentAnswerBackendName);
             Assert.True(radial.Questions["Grille Division Type"].Locked);
             Assert.Equal(-1f, radial.Questions["Number of Lites"].CurrentFloatValue);
-            // 196's renaissance bar builders are empty: no bars are laid out.
+            // RenaissanceBasePattern's renaissance bar builders are empty: no bars are laid out.
             Assert.Empty((GrilleBarList)pattern.GrilleBars);
         }
 

@@ -74,7 +74,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
             Assert.Equal("SelectperBar", joinery.CheckrailSetup.ToString());
             Assert.Equal(1f, (float)joinery.CheckrailThickness);
 
-            // Every pane's questions are renamed: its place among the panes (219's description)
+            // Every pane's questions are renamed: its place among the panes (RectangleBasePattern's description)
             // and the bar sizes name the applied bar question and its answers.
             pattern.GetJoineryTypeForPattern(pattern.glass[1]);
             Glass right = pattern.glass[1];

@@ -59,7 +59,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
         private static Glass Pane(float width, float height, QuestionList questions)
         {
             Glass pane = new Glass { GlassShape = WindowTypes.Rectangle, Width = width, Height = height, DOStartX = 1, DOStartY = 1, DOWidth = width - 2, DOHeight = height - 2 };
-            // Left side, head, right side and sill, the order 218's members label a rectangle's.
+            // Left side, head, right side and sill, the order WeltaRia.GrillePattern's members label a rectangle's.
             pane.GlassSegments.AddLineSegment(0, 0, 0, height);
             pane.GlassSegments.AddLineSegment(0, height, width, height);
             pane.GlassSegments.AddLineSegment(width, height, width, 0);
