@@ -7,8 +7,8 @@ using ZALDETIA.AutoloaderLib;
 namespace ZALDETIA.Autoloader
 {
     /// <summary>
-    /// The database update step of AutoloaderProcess.dll, which the Autoloader (008's
-    /// UpdateBraberenDB) loads from its folder and the terminal-server start (020) calls. Brings
+    /// The database update step of AutoloaderProcess.dll, which the Autoloader (ZALDETIA.AutoloaderLib's
+    /// UpdateBraberenDB) loads from its folder and the terminal-server start (TerminalServicesStartup) calls. Brings
     /// one schema set of a local database up to a version: it runs, in version order, the Update
     /// statements of each Version of that set (Database/Versions set="N", Version Number="n") from
     /// DBSchemaUpdater.xml, then those of DBRowsUpdater.xml when it is there, and records in
@@ -16,7 +16,7 @@ namespace ZALDETIA.Autoloader
     /// </summary>
     public class PostProcess : IAutoloaderProcess
     {
-        /// <summary>As the Autoloader calls it: no localization, as 020 hands none for the Autoloader.</summary>
+        /// <summary>As the Autoloader calls it: no localization, as TerminalServicesStartup hands none for the Autoloader.</summary>
         public bool RunProcess(string databaseLocation, string rowsUpdaterXmlFilePath, string schemaUpdaterXmlFilePath,
             int startingVersion, int endingVersion, int setNumber, object status)
         {

@@ -7,7 +7,7 @@ using System.Windows.Forms;
 namespace CommonLibrary
 {
 	/// <summary>
-	/// Helpers over data tables. In no part; written from its caller, 239's frmNFRCRatings, which
+	/// Helpers over data tables, written from their caller, WeltaRiaEditor.Screens' frmNFRCRatings, which
 	/// shows a large table a page at a time.
 	/// </summary>
 	public static class DatatableExtensions

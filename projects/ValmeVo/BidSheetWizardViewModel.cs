@@ -1,5 +1,5 @@
-// Written from its callers (106's BidSheetDialog, and the steps' base class, whose current, ready
-// and active state and jump command a wizard drives); in no part.
+// Written from its callers (BidSheetDialog, and the steps' base class, whose current, ready
+// and active state and jump command a wizard drives).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -19,7 +19,7 @@ namespace ValmeVo.ViewModels
         ABidSheetStepViewModelBase m_currentStep;
 
         /// <summary>
-        /// The sheet is for the newest PK of the PK configurator (as 132's PK tests take it), with
+        /// The sheet is for the newest PK of the PK configurator (as ZALDETIA.PKTesting's PK tests take it), with
         /// the configured most rows; the numbers the units step names are read from the same
         /// configuration. The units step is current from the start.
         /// </summary>

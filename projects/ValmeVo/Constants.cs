@@ -1,5 +1,5 @@
-// Written from its callers (106's units step, which names these as TormeVex.Constants); in no part.
-// 046 declares TormeVex.Constants as a namespace: this class in ValmeVo's own source takes the
+// Written from its callers (ValmeVo's units step, which names these as TormeVex.Constants).
+// TormeVex declares TormeVex.Constants as a namespace: this class in ValmeVo's own source takes the
 // name here (warning CS0437). The numbers are site data, so each is a setting of the application
 // configuration, with no default: one that is not set throws, naming its setting.
 using System;

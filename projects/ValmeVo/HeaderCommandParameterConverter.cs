@@ -1,5 +1,5 @@
 // The call size grid's header check boxes hand their command a header's index and its new check
-// state together (106's SelectWidth/SelectHeight read an object[] of the two); 106 holds no XAML,
+// state together (ValmeVo's SelectWidth/SelectHeight read an object[] of the two); no XAML came with them,
 // so the view written here packs them with this converter.
 using System;
 using System.Globalization;

@@ -1,4 +1,4 @@
-// Namespaces that part 106's steps import and that no part declares.
+// Namespaces that ValmeVo's steps import and that no built project declares.
 namespace ZALDETIA.Configurator { }
 namespace ZALDETIA.Configurator.Workstep { }
 namespace ZALDETIA.ProgrammingPoints { }

@@ -2,7 +2,7 @@ using System;
 
 namespace WeltaRia.ProgrammingPoints
 {
-    /// <summary>The hooks the configurator bridge (016's CallConfigurator) raises.</summary>
+    /// <summary>The hooks the configurator bridge (ZALDETIA.CallOldParadigm's CallConfigurator) raises.</summary>
     public abstract partial class AProgrammingPoints
     {
         /// <summary>Lets the customer choose the date discounts are priced at; by default the quote's own.</summary>

@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace WeltaRia.ProgrammingPoints
 {
-    /// <summary>The hooks 172's configurator raises; by default each lets the configurator's own work go on.</summary>
+    /// <summary>The hooks WeltaRia.Client's configurator raises; by default each lets the configurator's own work go on.</summary>
     public abstract partial class AProgrammingPoints
     {
         /// <summary>The brands the parts configurator may offer; by default (null) no restriction of the customer's.</summary>

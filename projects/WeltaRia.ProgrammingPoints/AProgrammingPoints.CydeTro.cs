@@ -5,7 +5,7 @@ namespace WeltaRia.ProgrammingPoints
 {
     public abstract partial class AProgrammingPoints
     {
-        /// <summary>After a quote is saved, in the form a customer's programming points (232) override.</summary>
+        /// <summary>After a quote is saved, in the form a customer's programming points (CydeTro) override.</summary>
         public virtual bool AfterQuoteSave(clsQuotation oQuote, clsApplicationObject oAppObject) { return true; }
         /// <summary>After a quote is closed.</summary>
         public virtual bool AfterCloseQuote(CloseQuoteInfo Param) { return true; }

@@ -8,7 +8,7 @@ namespace WeltaRia.ProgrammingPoints
 {
     /// <summary>
     /// The quote, line, company, workflow and custom menu hooks a customer's programming points
-    /// override (044's); by default each lets the host go on as it would without them.
+    /// override (GarvaFen's); by default each lets the host go on as it would without them.
     /// </summary>
     public abstract partial class AProgrammingPoints
     {

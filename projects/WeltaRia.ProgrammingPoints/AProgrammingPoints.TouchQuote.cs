@@ -3,7 +3,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ProgrammingPoints
 {
-    /// <summary>The hooks 272's touch quote assessments raise; by default each lets the action go on.</summary>
+    /// <summary>The hooks WeltaRia.PKTestHarness's touch quote assessments raise; by default each lets the action go on.</summary>
     public abstract partial class AProgrammingPoints
     {
         /// <summary>Before a new assessment line is configured; false stops it.</summary>

@@ -3,7 +3,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ProgrammingPoints
 {
-    /// <summary>The line hooks 293's EditItemShared raises; by default each lets the action go on.</summary>
+    /// <summary>The line hooks ZALDETIA.UpdatePK's EditItemShared raises; by default each lets the action go on.</summary>
     public abstract partial class AProgrammingPoints
     {
         public virtual bool BeforeEditLineItem(clsQuotation oQuote, clsLineItemMaster oSelectedLIM, clsApplicationObject oAppObject) { return true; }

@@ -5,7 +5,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ProgrammingPoints
 {
-    /// <summary>What the configurator hands the hook it raises before updating a line's PK (172's UpdateProductKnowledge).</summary>
+    /// <summary>What the configurator hands the hook it raises before updating a line's PK (WeltaRia.Client's UpdateProductKnowledge).</summary>
     public class ConfiguratorUpdateProductKnowledgeSettings : BaseLineItemMasterProgrammingPointParams
     {
         public ConfiguratorUpdateProductKnowledgeSettings(clsApplicationObject appObject, clsQuotation quote, clsLineItemMaster lineItemMaster)

@@ -1,5 +1,5 @@
-// Written from 078's line item container bottom module (in no part): the context the line item
-// control's custom region is shown in. 078 only hands it on; no part names a context.
+// Written from TorraTo's line item container bottom module: the context the line item
+// control's custom region is shown in. TorraTo only hands it on; nothing names a context.
 namespace WeltaRia.ProgrammingPoints.LineItemControlSettings
 {
     public enum LineItemControlContexts

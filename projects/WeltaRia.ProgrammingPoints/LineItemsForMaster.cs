@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace WeltaRia.ProgrammingPoints
 {
     /// <summary>
-    /// Written from 078's suggestions (in no part): the lines of one line item master that a
+    /// Written from TorraTo's suggestions: the lines of one line item master that a
     /// change is to reach.
     /// </summary>
     public class LineItemsForMaster

@@ -18,9 +18,9 @@ using ZALDETIA.ZalnoTix.DrawingDiscovery.UI;
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The PK Tools Editor's main window (its designer is 239's; the constructor, the load and the
-    /// handlers are in no part): the brand's window sets and windows, and the menus that open the
-    /// editor's screens over the editor's app object. A menu item whose screen no part holds says
+    /// The PK Tools Editor's main window (its designer is WeltaRiaEditor's; the constructor, the load and the
+    /// handlers are written here): the brand's window sets and windows, and the menus that open the
+    /// editor's screens over the editor's app object. A menu item whose screen is missing says
     /// so (README, "WeltaRiaEditor.Program").
     /// </summary>
     public partial class FormMain : Form
@@ -284,8 +284,8 @@ namespace WeltaRiaEditor
         }
 
         /// <summary>
-        /// The custom logic's menu options (189's LorvoTra: its discount screens) on the Tools menu:
-        /// the assembly and class the configuration names, loaded as 239's NFRCHelper loads them.
+        /// The custom logic's menu options (LorvoTra: its discount screens) on the Tools menu:
+        /// the assembly and class the configuration names, loaded as NFRCHelper loads them.
         /// </summary>
         private void AddCustomMenuOptions()
         {
@@ -301,7 +301,7 @@ namespace WeltaRiaEditor
         }
 
         /// <summary>
-        /// 277's change control asks for the comment of its logged changes (after each at log level 3,
+        /// WeltaRiaEditor.TemplatesLogicCore's change control asks for the comment of its logged changes (after each at log level 3,
         /// and of those not yet commented before another brand is chosen) on the Tools menu's comment
         /// screen; a brand's change control is made anew, so each is handed it.
         /// </summary>
@@ -367,7 +367,7 @@ namespace WeltaRiaEditor
                 ShowScreen(() => create(windowSet.WindowSetID));
         }
 
-        /// <summary>The one message of a menu item whose screen no part holds.</summary>
+        /// <summary>The one message of a menu item whose screen is missing.</summary>
         private void ScreenNotAvailable(object sender)
         {
             string name = sender is ToolStripItem item ? item.Text : ((Control)sender).Text;
@@ -502,10 +502,10 @@ namespace WeltaRiaEditor
         private void miAbout_Click(object sender, EventArgs e) { MessageBox.Show(this, Strings.ApplicationName + " " + Application.ProductVersion, Strings.ApplicationName); }
         private void miRunBomGen_Click(object sender, EventArgs e) { RunTool("BOM Generator.exe"); }
         /// <summary>
-        /// Run Create Local: 107's publish copies the selected brand's SQL Server database (the main
+        /// Run Create Local: ZALDETIA.CreateLocalDatabase's publish copies the selected brand's SQL Server database (the main
         /// one for the default brand) into the local database of the editor's test PK in the user's
-        /// files (Configurators\PP\PP1\pk-1, where 036 and the harness read it), a brand's into
-        /// its own folder there as 036 does, on a worker thread whose progress 020's progress box shows;
+        /// files (Configurators\PP\PP1\pk-1, where RunUnitTestTemplate and the harness read it), a brand's into
+        /// its own folder there as RunUnitTestTemplate does, on a worker thread whose progress ZALDETIAThreadBox3 shows;
         /// Retry begins again at the table that failed.
         /// </summary>
         private void miRunCreateLocal_Click(object sender, EventArgs e)
@@ -599,7 +599,7 @@ namespace WeltaRiaEditor
         private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
         private void mnuPreferences_Click(object sender, EventArgs e) { ShowPreferences(true); }
 
-        /// <summary>239's preference screen, for the preferences or the global changes; every brand is allowed unless the user's brands filter them.</summary>
+        /// <summary>WeltaRiaEditor's preference screen, for the preferences or the global changes; every brand is allowed unless the user's brands filter them.</summary>
         private void ShowPreferences(bool preferences)
         {
             ShowScreen(() => new frmPreferences(preferences, AppObject, !(m_oConfig.EnableBrands && m_oConfig.EnableBrandFiltering)));

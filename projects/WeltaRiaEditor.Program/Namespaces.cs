@@ -1,5 +1,5 @@
-// Namespaces that 239's start imports and that no built project declares: nothing is taken from them.
+// Namespaces that WeltaRiaEditor's start imports and that no built project declares: nothing is taken from them.
 namespace ZALDETIA.Splash { }
 namespace WeltaRia.PKToolsStart { }
-// 239's drawing parameter lookups screen imports this one, declared empty in another assembly.
+// WeltaRiaEditor's drawing parameter lookups screen imports this one, declared empty in another assembly.
 namespace WeltaRiaEditor.RuleBuilder.Core { }

@@ -1,8 +1,8 @@
 namespace WeltaRiaEditor
 {
     /// <summary>
-    /// The editor program's own texts: what 239's start hands to PKToolsStartupHelper and what
-    /// FormMain says (the editor screens' Strings is internal to them). No part holds their wording.
+    /// The editor program's own texts: what WeltaRiaEditor's start hands to PKToolsStartupHelper and what
+    /// FormMain says (the editor screens' Strings is internal to them). Their wording is written here.
     /// </summary>
     internal static class Strings
     {

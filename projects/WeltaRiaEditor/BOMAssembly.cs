@@ -8,7 +8,7 @@ namespace WeltaRiaEditor
 
         public BOMAssembly() { }
 
-        // 278's rule targets name the record they pick by its ID and the name shown for it.
+        // WeltaRiaEditor.RuleBuilder.UI's rule targets name the record they pick by its ID and the name shown for it.
         public BOMAssembly(int id, string name) { ID = id; Name = name; }
     }
 }

@@ -56,7 +56,7 @@ namespace WeltaRiaEditor
         ClippedRightTriangle = 43,
         OffsetTriangle = 44,
         QuarterOvalRaceTrack = 45,
-        // 239: members of another version
+        // For WeltaRiaEditor: members of another version
         Triangle = 46,
         ExtendedRectangularAboveSpringline = 47,
         ExtendedTriangleAboveSpringline = 48,
@@ -66,7 +66,7 @@ namespace WeltaRiaEditor
         ClippedCornerTopLeft = 52,
         ClippedCornerTopRight = 53,
         Fan = 54,
-        // 278: a member of another version
+        // For WeltaRiaEditor.RuleBuilder.UI: a member of another version
         None = NotSet,
         Rectangular = Rectangle,
         Quarter = QuarterRound,

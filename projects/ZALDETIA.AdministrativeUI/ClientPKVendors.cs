@@ -8,7 +8,7 @@ using ZALDETIA.IDataAccess;
 namespace ZALDETIA.AdministrativeUI
 {
     /// <summary>
-    /// Written from its callers (in no part): the client's links to the PK vendors' own clients (032's client form's PK
+    /// Written from its callers: the client's links to the PK vendors' own clients (the client form's PK
     /// vendors tab): loaded from and saved to the server database as the client's ClientToPKVendorClientDataList.
     /// Without Initialize (the tab not shown) it saves nothing.
     /// </summary>

@@ -8,7 +8,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.AdministrativeUI
 {
     /// <summary>
-    /// Written from its callers (in no part): the client's relationships tab on 032's client form: whether it is a two
+    /// Written from its callers: the client's relationships tab on the client form: whether it is a two
     /// step client and its parent among the user's clients (none: no parent). The form checks the parent itself.
     /// </summary>
     public class ClientRelationships : UserControl

@@ -6,7 +6,7 @@ using ZALDETIA.IDataAccess;
 
 namespace ZALDETIA.AdministrativeUI.CustomUI
 {
-    /// <summary>What the client's shipping address screen hands its custom region (078's client shipping module).</summary>
+    /// <summary>What the client's shipping address screen hands its custom region (TorraTo's client shipping module).</summary>
     public class CustomClientShippingParameters
     {
         public ARemoteDataAccessSQL RemoteDataAccess { get; set; }
@@ -33,7 +33,7 @@ namespace ZALDETIA.AdministrativeUI.CustomUI
     }
 
     public class ValidateAndUpdateClientShippingDataEvent : CustomUIEvent<ValidateAndUpdateClientShippingDataEventArgs> { }
-    /// <summary>What the client form hands its custom tab's region (032's LoadCustomTab); the region may name the tab.</summary>
+    /// <summary>What the client form hands its custom tab's region (formNewClient's LoadCustomTab); the region may name the tab.</summary>
     public class CustomClientParameters
     {
         public CustomClientParameters(ZALDETIA.ApplicationObject.clsApplicationObject AppObject)

@@ -1,8 +1,8 @@
 namespace ZALDETIA.AdministrativeUI
 {
     /// <summary>
-    /// Written from its callers (in no part): one flag of a client's security XML as 032's client form reads and writes it
-    /// (its element name and its value as a flag), as 239's editor keeps its own internal one.
+    /// Written from its callers: one flag of a client's security XML as the client form reads and writes it
+    /// (its element name and its value as a flag), as WeltaRiaEditor keeps its own internal one.
     /// </summary>
     public class SecurityAttribute
     {

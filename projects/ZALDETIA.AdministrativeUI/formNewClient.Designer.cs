@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.AdministrativeUI
 {
     /// <summary>
-    /// Written for 032's client form (its layout is in no part): creates the 224 controls FormNewClientCE.cs declares, lays
+    /// Written for the client form (its layout is missing): creates the 224 controls FormNewClientCE.cs declares, lays
     /// them out plainly on the tabs, group boxes and panels their names show (the optional panels docked to the top of their
     /// panel, so hidden ones leave no gap) and wires the pieces' handlers to their controls' events by name.
     /// </summary>

@@ -8,7 +8,7 @@ namespace ZALDETIA.AdministrativeUI
     public partial class formNewClient
     {
         /// <summary>
-        /// Written from its caller (CheckForDuplicateClient, in no part): runs on a pool thread while the box is shown,
+        /// Written from its caller (CheckForDuplicateClient): runs on a pool thread while the box is shown,
         /// asks the server for the clients the one being saved may repeat (its configured duplicate check fields), keeps
         /// them in m_oDuplicateClients, then closes the box on its own thread once it is shown. A check the server cannot
         /// make finds no duplicates, so the save goes on and reports its own error.

@@ -6,7 +6,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.ApplicationObject
 {
-    /// <summary>The application object of the unattended tools (045's PK test automation, 036's unit test run).</summary>
+    /// <summary>The application object of the unattended tools (PKTestAutomation, RunUnitTestTemplate's unit test run).</summary>
     public partial class clsApplicationObject
     {
         /// <summary>
@@ -38,7 +38,7 @@ namespace ZALDETIA.ApplicationObject
         }
 
         /// <summary>
-        /// Gives the user this machine's ID, which the Autoloader keeps in the client folder's local database (008's GetMID);
+        /// Gives the user this machine's ID, which the Autoloader keeps in the client folder's local database (ZALDETIA.AutoloaderLib's GetMID);
         /// a local database the Autoloader did not make holds none, and the user keeps Guid.Empty.
         /// </summary>
         public void FillUserMachineID()

@@ -6,7 +6,7 @@ using TormeVex.ABTesting;
 
 namespace ZALDETIA.ApplicationObject
 {
-    /// <summary>What the configurator bridge (016's CallConfigurator) keeps on and reads from the application object.</summary>
+    /// <summary>What the configurator bridge (ZALDETIA.CallOldParadigm's CallConfigurator) keeps on and reads from the application object.</summary>
     public partial class clsApplicationObject
     {
         private ABTestDefinitionCollection abTestDefinitions;

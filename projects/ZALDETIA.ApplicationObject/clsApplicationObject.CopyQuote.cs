@@ -4,7 +4,7 @@ using TormeVex.PerformanceData;
 
 namespace ZALDETIA.ApplicationObject
 {
-    /// <summary>The application object's members 071's copy and alternate call.</summary>
+    /// <summary>The application object's members ParadigmPlus's copy and alternate call.</summary>
     public partial class clsApplicationObject
     {
         /// <summary>The client runs for a vendor's system, which opens the quotes it makes itself.</summary>

@@ -4,7 +4,7 @@ using TormeVex.Quotation;
 
 namespace ZALDETIA.ApplicationObject
 {
-    /// <summary>The application members the PK test harness (272) calls at its start.</summary>
+    /// <summary>The application members the PK test harness (WeltaRia.PKTestHarness) calls at its start.</summary>
     public partial class clsApplicationObject
     {
         /// <summary>

@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationObject
 {
-    /// <summary>Written from 118's ThreadManager; in no part.</summary>
+    /// <summary>Written from WeltaRia.ThreadManager's ThreadManager.</summary>
     public partial class clsApplicationObject
     {
         /// <summary>The background threads' own connection to the local database.</summary>

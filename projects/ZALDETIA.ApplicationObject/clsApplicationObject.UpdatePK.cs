@@ -4,7 +4,7 @@ using TormeVex.Quotation;
 
 namespace ZALDETIA.ApplicationObject
 {
-    /// <summary>The application members 293's EditItemShared calls around a line's edit.</summary>
+    /// <summary>The application members ZALDETIA.UpdatePK's EditItemShared calls around a line's edit.</summary>
     public partial class clsApplicationObject
     {
         /// <summary>Reads what the server changed on the quote since it was loaded: its lock (a quote another user or the server holds is read-only here).</summary>
@@ -42,7 +42,7 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>
         /// Whether the line's PK version is older than the latest one of its brand (of the configurator, when the brand has none);
-        /// a version the local store gives without its brands' versions reads them as 016's SetupBrandPKVersionsAndDLLList does.
+        /// a version the local store gives without its brands' versions reads them as ZALDETIA.CallOldParadigm's SetupBrandPKVersionsAndDLLList does.
         /// </summary>
         public bool LinePKVersionIsNotLatest(Guid clientID, ConfiguratorStruct latestVersion, int brandID, Guid configuratorVersion, int productKnowledgeVersion)
         {

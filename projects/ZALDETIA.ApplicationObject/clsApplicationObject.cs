@@ -61,7 +61,7 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>
         /// What a quote's totals are priced with, for this application's user and configuration: the
-        /// quote's tax code, from the server for a positive ID (as 155 builds it), and its client's list price codes.
+        /// quote's tax code, from the server for a positive ID (as WeltaRia.BaseCampDealerIntegration builds it), and its client's list price codes.
         /// </summary>
         public TormeVex.Quotation.QuotePricingParams GetQuotePricingParams(TormeVex.Quotation.clsQuotation Quote)
         {

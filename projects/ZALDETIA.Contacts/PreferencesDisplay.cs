@@ -13,7 +13,7 @@ namespace ZALDETIA.QuotePreferences
     using ZALDETIA.ApplicationObject;
 
     /// <summary>
-    /// Written from its callers (in no part): a client's quoting preferences on 032's client form: the margin (percent and
+    /// Written from its callers: a client's quoting preferences on ZALDETIA.AdministrativeUI's client form: the margin (percent and
     /// amount) its quotes start with, bounded by the client's markup limits, its markup type and its tax code's rates.
     /// </summary>
     public class PreferencesDisplay : UserControl

@@ -6,7 +6,7 @@ namespace ZALDETIA.CreateLocalDatabase
     public partial class CreateLocalDatabaseFromSQLServer
     {
         /// <summary>
-        /// 036's unit-test run asks the copy, before it publishes, for the source's released NFRC ratings.
+        /// RunUnitTestTemplate's unit-test run asks the copy, before it publishes, for the source's released NFRC ratings.
         /// Where the source database holds NFRCRatingsRelease, the publish data gets its column names and
         /// their definitions as SQL Server and as the local database declare them. The copy carries the
         /// table itself (it copies every dbo table), so no temporary source table is made and

@@ -1,4 +1,4 @@
-// Namespaces 107's files import and that no built project declares publicly.
+// Namespaces ZALDETIA.CreateLocalDatabase's files import and that no built project declares publicly.
 namespace ZALDETIA.Configurator { }
 namespace ZALDETIA.Toolkits { }
 namespace ZALDETIA.WebServices.PKFromConfig { }

@@ -5,7 +5,7 @@ using TormeVex.Quotation;
 
 namespace ZALDETIA.GlobalChanges
 {
-    /// <summary>Written from 078's line item container bottom module (in no part).</summary>
+    /// <summary>Written from TorraTo's line item container bottom module.</summary>
     public partial class GCNewWorkFlow
     {
         /// <summary>

@@ -11,7 +11,7 @@ namespace ZALDETIA.GlobalChanges
     public partial class GCNewWorkFlow
     {
         /// <summary>
-        /// After an assessment line's edit (272's touch quote assessments), applies its changed answers to the other lines the
+        /// After an assessment line's edit (WeltaRia.PKTestHarness's touch quote assessments), applies its changed answers to the other lines the
         /// user checked, each through the configurator (a line of another brand is not configured). Reports each line before it
         /// runs (its index from 1, the count, its number, the state). Gives each line's results; the lines changed are handed back.
         /// The customer discount is not read.

@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.UpdatePK
 {
-    /// <summary>Runs a quote's lines through the update PK (166's service orders): Success tells whether every line was updated.</summary>
+    /// <summary>Runs a quote's lines through the update PK (BrataTec's service orders): Success tells whether every line was updated.</summary>
     public class UpdateLineItemsLogic
     {
         private readonly clsQuotation m_oQuote;

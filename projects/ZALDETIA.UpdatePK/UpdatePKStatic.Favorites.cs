@@ -7,13 +7,13 @@ using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.UpdatePK
 {
-    /// <summary>Where the lines an update PK runs on are kept (163 updates its favorites in the local store).</summary>
+    /// <summary>Where the lines an update PK runs on are kept (WeltaRia.FavoritesWindows updates its favorites in the local store).</summary>
     public enum UpdateLocations
     {
         Local,
     }
 
-    /// <summary>The full form of the update PK 163's favorites window calls.</summary>
+    /// <summary>The full form of the update PK WeltaRia.FavoritesWindows' favorites window calls.</summary>
     public static partial class UpdatePKStatic
     {
         /// <summary>

@@ -8,7 +8,7 @@ using ZALDETIA.HelperClasses;
 
 namespace ZALDETIA.UpdatePK
 {
-    /// <summary>Update PK: lines run again through their configurators with the latest product knowledge (166, 069).</summary>
+    /// <summary>Update PK: lines run again through their configurators with the latest product knowledge (BrataTec, ZALDETIA.BaseQuoteHeaderCustomControl).</summary>
     public static partial class UpdatePKStatic
     {
         /// <summary>

@@ -663,7 +663,7 @@ namespace ZALDETIA.WinControls
 
 		#endregion
 
-		#region work calendar days (the members 295's MonthCalendarControl calls, from 295's version of this class)
+		#region work calendar days (the members MonthCalendarControl calls, from the other copy of this class)
 		public event ShiftMouseEventHandler DateShiftDoubleClicked;
 		public event ZALDETIA.WinControls.Utils.CellDragEventHandler CellDragDrop2;
 		private Data.ICalendarDataAccess dataAccess;

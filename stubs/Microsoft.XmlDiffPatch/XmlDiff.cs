@@ -1,4 +1,4 @@
-// Stand-in for the XmlDiffPatch library's XmlDiff (not served): the members PK testing (132) calls,
+// Stand-in for the XmlDiffPatch library's XmlDiff (not served): the members PK testing (ZALDETIA.PKTesting) calls,
 // the comparison done by XMLUnit.Core.
 using System;
 using System.Linq;

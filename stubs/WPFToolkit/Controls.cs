@@ -1,5 +1,5 @@
 // Stand-in for the WPF Toolkit (WPFToolkit.dll), which no package serves: only the grid and date
-// picker members 166 BrataTec names, over WPF's own DataGrid and DatePicker (net48 holds both).
+// picker members BrataTec names, over WPF's own DataGrid and DatePicker (net48 holds both).
 using System;
 using System.Windows.Markup;
 

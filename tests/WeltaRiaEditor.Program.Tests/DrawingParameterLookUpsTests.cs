@@ -12,7 +12,7 @@ using ZALDETIA.User;
 
 namespace WeltaRiaEditor.Program.Tests
 {
-    /// <summary>Templates > Drawing Parameter Lookups: 239's lookup tables screen over the editor's app object.</summary>
+    /// <summary>Templates > Drawing Parameter Lookups: WeltaRiaEditor's lookup tables screen over the editor's app object.</summary>
     public class DrawingParameterLookUpsTests
     {
         [Fact]

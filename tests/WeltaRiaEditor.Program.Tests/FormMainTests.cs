@@ -15,7 +15,7 @@ using ZALDETIA.User;
 namespace WeltaRiaEditor.Program.Tests
 {
     /// <summary>
-    /// The PK Tools Editor as its program joins it: 239's ZalnoTixMain.Main in this test's folder
+    /// The PK Tools Editor as its program joins it: ZalnoTixMain.Main in this test's folder
     /// (a client folder once it holds a local Braberen database; its secure service a local
     /// stand-in of the SOAP service), and FormMain's menus. No SQL Server is here: the editor's app
     /// object and every screen built over the catalog stop at its connection.
@@ -340,7 +340,7 @@ namespace WeltaRiaEditor.Program.Tests
             EditorAppObject editor = EditorMemory.Editor(dataAccess);
             typeof(EditorAppObject).GetField("<UserFilesPath>k__BackingField", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(editor, m_sApp);
             FormMain form = OpenInMemory(editor);
-            // The local database goes to the editor's test PK folder, where 036 and the harness read it.
+            // The local database goes to the editor's test PK folder, where RunUnitTestTemplate and the harness read it.
             string pk = Path.Combine(m_sApp, "Configurators", "PP", "PP1", "pk-1");
             if (Directory.Exists(pk))
                 Directory.Delete(pk, true);

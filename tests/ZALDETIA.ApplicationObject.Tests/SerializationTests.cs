@@ -4,7 +4,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.ApplicationObject.Tests
 {
-    /// <summary>The app object as 016's CallConfigurator hands it to a configurator in another AppDomain (172 reads it back).</summary>
+    /// <summary>The app object as ZALDETIA.CallOldParadigm's CallConfigurator hands it to a configurator in another AppDomain (WeltaRia.Client reads it back).</summary>
     public class SerializationTests
     {
         [Fact]

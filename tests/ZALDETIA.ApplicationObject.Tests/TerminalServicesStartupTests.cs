@@ -155,7 +155,7 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.True(ProfileHas(@"\Reporting.db3"));
         }
 
-        /// <summary>With shared catalogs and no minimum PK version set, every catalog is shared, the unversioned PK's (pk-1) too, as 096 and 058 default the minimum.</summary>
+        /// <summary>With shared catalogs and no minimum PK version set, every catalog is shared, the unversioned PK's (pk-1) too, as WeltaRia.Grille and ZALDETIA.PartsConfigurator default the minimum.</summary>
         [Fact]
         public void WithoutAMinimumVersionTheUnversionedPKsCatalogIsShared()
         {

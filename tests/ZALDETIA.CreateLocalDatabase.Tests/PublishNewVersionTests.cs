@@ -8,7 +8,7 @@ using ZALDETIA.CreateLocalDatabase;
 namespace ZALDETIA.CreateLocalDatabase.Tests
 {
     /// <summary>
-    /// Create Local's publish (107's PublishNewVersion.DoVersion) over a SQL Server that can't be
+    /// Create Local's publish (PublishNewVersion.DoVersion) over a SQL Server that can't be
     /// reached here: it reports the server's error as its message and keeps the local database.
     /// </summary>
     public class PublishNewVersionTests : IDisposable

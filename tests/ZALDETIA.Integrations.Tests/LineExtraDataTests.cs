@@ -13,7 +13,7 @@ namespace ZALDETIA.Integrations.Tests
         [Fact]
         public void RunIntegration_ALineLoadedFromTheStoreGetsItsShortDescriptionFromItsExtraData()
         {
-            // 173's line load sets the zipped extra data as stored; its fields stand in the extrafields CDATA.
+            // ZALDETIA.RemoteDataAccessSQL's line load sets the zipped extra data as stored; its fields stand in the extrafields CDATA.
             clsLineItem door = new clsLineItem { Number = 1, Description = "Oak door, white", DealerPrice = 10.5, CustomerPrice = 12.25 };
             door.ExtraDataNative = Zip.ZipData("<extradata><extrafields><![CDATA[<clsnamevaluelist><clsnamevalue><name Value=\"Integration_Short_Description\" />"
                 + "<value Value=\"Oak door\" /></clsnamevalue></clsnamevaluelist>]]></extrafields></extradata>");

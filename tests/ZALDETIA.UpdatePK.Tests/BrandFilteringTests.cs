@@ -32,7 +32,7 @@ namespace ZALDETIA.UpdatePK.Tests
                 clsQuotation quote = new clsQuotation();
 
                 QuoteServiceOrderHelper.ApplyBrandFiltering(appObject, quote);
-                // The configurator (172) loads every brand for a null list and only the line's own for an empty one.
+                // The configurator (WeltaRia.Client) loads every brand for a null list and only the line's own for an empty one.
                 Assert.Null(quote.BrandsAllowed);
 
                 using (DbConnection connection = localData.GetDBConnection())

@@ -56,7 +56,7 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.DoesNotContain(second, quote.LineItemMasters);
             Assert.Equal(new[] { 1, 2 }, quote.LineItemMasters.Select(line => line.Number));
             Assert.Equal(new[] { second.LineItemMasterID }, results.DeletedLines);
-            // Listed for the server's save, which deletes only the lines listed (091's SaveQuote).
+            // Listed for the server's save, which deletes only the lines listed (WeltaRia's SaveQuote).
             Assert.Equal(new[] { second }, quote.LineItemMasterListToDelete);
             Assert.True(results.QuoteSetDirty && results.DisplayQuote);
         }

@@ -10,7 +10,7 @@ using ZALDETIA.WinControls.Data;
 
 namespace ZALDETIA.WinControls.Tests
 {
-	// 295's work calendar screens on a work calendar handed in.
+	// ZALDETIA.WinControls' work calendar screens on a work calendar handed in.
 	public class WorkCalendarTests
 	{
 		const BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;

@@ -4,7 +4,7 @@ namespace WeltaRiaEditor.Properties
 {
     /// <summary>
     /// The window set and window toolbar images FormMain's designer reads, and the lookup grid's
-    /// and table notes' images of 239's drawing parameter lookups (no part holds them): each a
+    /// and table notes' images of WeltaRiaEditor's drawing parameter lookups (none came with them): each a
     /// blank placeholder of the toolbar's size.
     /// </summary>
     internal static class Resources

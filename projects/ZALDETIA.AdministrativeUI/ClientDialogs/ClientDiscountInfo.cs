@@ -1,4 +1,4 @@
-// Written from its callers (formNewClient's discount list keeps one in each row's Tag), in no part.
+// Written from its callers (formNewClient's discount list keeps one in each row's Tag).
 using System;
 
 namespace ZALDETIA.AdministrativeUI

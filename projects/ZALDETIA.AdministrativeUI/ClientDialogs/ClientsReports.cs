@@ -1,5 +1,5 @@
 // Written from its caller (formNewClient's reports menu item; its CancelForm clears the reports of
-// a cancelled new client through 029's data access), in no part.
+// a cancelled new client through ZALDETIA.UserManagement's data access).
 using System;
 using System.Windows.Forms;
 using WeltaRia.WebCommon;
@@ -10,7 +10,7 @@ using ZALDETIA.UserManagement;
 namespace ZALDETIA.AdministrativeUI
 {
     /// <summary>
-    /// The reports a client may run, through 029's data access on the configured server: every
+    /// The reports a client may run, through ZALDETIA.UserManagement's data access on the configured server: every
     /// report (GetAllReportsList), the client's ticked (GetReportsForClientList); the client is one
     /// of the user's clients handed in, the form's own first. OK saves the ticked ones as the
     /// chosen client's (SetReportsForClient).

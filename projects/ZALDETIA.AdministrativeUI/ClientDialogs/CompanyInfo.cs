@@ -1,4 +1,4 @@
-// Written from its callers (formNewClient's add and edit company buttons), in no part.
+// Written from its callers (formNewClient's add and edit company buttons).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

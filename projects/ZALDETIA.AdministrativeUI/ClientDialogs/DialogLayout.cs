@@ -1,4 +1,4 @@
-// Written for the client form's dialogs (ClientDialogs/), in no part: their layout is built in
+// Written for the client form's dialogs (ClientDialogs/): their layout is built in
 // code, a two-column table of labelled fields above a row of buttons.
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Written from its callers (formNewClient's add and edit discount buttons), in no part: a WPF
+// Written from its callers (formNewClient's add and edit discount buttons): a WPF
 // window built in code. It compiles with net48's WPF assemblies but, like the other WPF screens,
 // doesn't run under Mono (no PresentationFramework).
 using System;

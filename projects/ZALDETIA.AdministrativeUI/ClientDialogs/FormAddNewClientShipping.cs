@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient.EditShippingAddress), in no part.
+// Written from its caller (formNewClient.EditShippingAddress).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient's extra fields button), in no part.
+// Written from its caller (formNewClient's extra fields button).
 using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationConfiguration;

@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient's manage groupings button), in no part.
+// Written from its caller (formNewClient's manage groupings button).
 using System;
 using System.Windows.Forms;
 using TormeVex;

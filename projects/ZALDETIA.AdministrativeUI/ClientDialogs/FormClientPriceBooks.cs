@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient's price books button), in no part.
+// Written from its caller (formNewClient's price books button).
 using System;
 using System.Collections.Generic;
 using System.Drawing;

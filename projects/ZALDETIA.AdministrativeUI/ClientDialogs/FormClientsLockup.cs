@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient's lockup button), in no part.
+// Written from its caller (formNewClient's lockup button).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient.SaveClient, which reads the result and JumpToClientID), in no part.
+// Written from its caller (formNewClient.SaveClient, which reads the result and JumpToClientID).
 using System;
 using System.Windows.Forms;
 using TormeVex;

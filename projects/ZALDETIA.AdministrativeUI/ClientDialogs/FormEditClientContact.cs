@@ -1,4 +1,4 @@
-// Written from its callers (formNewClient's add and edit contact buttons), in no part.
+// Written from its callers (formNewClient's add and edit contact buttons).
 using System.Windows.Forms;
 using WeltaRia.WebCommon;
 

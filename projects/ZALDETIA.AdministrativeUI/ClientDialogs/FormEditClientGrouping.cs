@@ -1,5 +1,5 @@
 // Written from its caller (formNewClient.LaunchEditForm; FormClientGroupingManagement opens it the
-// same way), in no part.
+// same way).
 using System;
 using System.Windows.Forms;
 using TormeVex;

@@ -1,4 +1,4 @@
-// Written from its callers (formNewClient's comment and terms buttons), in no part.
+// Written from its callers (formNewClient's comment and terms buttons).
 using System.Drawing;
 using System.Windows.Forms;
 

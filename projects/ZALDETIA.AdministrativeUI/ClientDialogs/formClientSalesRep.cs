@@ -1,5 +1,5 @@
 // Written from its callers (formNewClient's sales people button; its CancelForm clears what a
-// cancelled new client was given), in no part.
+// cancelled new client was given).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Written from its caller (formNewClient hands the client's card in and reads it back), in no part.
+// Written from its caller (formNewClient hands the client's card in and reads it back).
 using TormeVex;
 
 namespace ZALDETIA.GeneralUI

@@ -1,5 +1,5 @@
 // Written from its caller (formNewClient's credit card button, which names it in
-// ZALDETIA.GeneralUI), in no part. Its CardInfo, over TormeVex.CreditCardInfo, is in
+// ZALDETIA.GeneralUI). Its CardInfo, over TormeVex.CreditCardInfo, is in
 // formCreditCardEntry.CardInfo.cs.
 using System;
 using System.Globalization;

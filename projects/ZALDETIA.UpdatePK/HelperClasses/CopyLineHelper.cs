@@ -9,7 +9,7 @@ using ZALDETIA.CallOldParadigm;
 
 namespace ZALDETIA.HelperClasses
 {
-    /// <summary>The steps of a line's copy that 293's EditItemShared runs.</summary>
+    /// <summary>The steps of a line's copy that EditItemShared runs.</summary>
     public static class CopyLineHelper
     {
         /// <summary>The user may use the PK version: it is on this machine.</summary>

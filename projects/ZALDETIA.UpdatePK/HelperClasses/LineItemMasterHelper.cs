@@ -8,7 +8,7 @@ using ZALDETIA.CallOldParadigm;
 
 namespace ZALDETIA.HelperClasses
 {
-    /// <summary>What 293's EditItemShared does to a line: create, delete, cancel and requantify it.</summary>
+    /// <summary>What EditItemShared does to a line: create, delete, cancel and requantify it.</summary>
     public static class LineItemMasterHelper
     {
         /// <summary>The empty line a new line of the quote starts from, numbered after its last.</summary>
@@ -53,7 +53,7 @@ namespace ZALDETIA.HelperClasses
             return string.Format(cancel ? "Cancel line {0}?" : "Reactivate line {0}?", line.Number);
         }
 
-        /// <summary>Sets the line items' cancel status; a reactivated line is active again. Past the line's last revision date only a user with CanChangeOrderAfterLRD may (as 293's quantity change).</summary>
+        /// <summary>Sets the line items' cancel status; a reactivated line is active again. Past the line's last revision date only a user with CanChangeOrderAfterLRD may (as EditItemShared's quantity change).</summary>
         public static bool SetLineCancelledStatus(SetLineCanceledParams parameters)
         {
             if (parameters.LIM.EarliestLastRevisionDate != DateTime.MinValue && parameters.LIM.EarliestLastRevisionDate < DateTime.Today && !parameters.AppObject.User.ValidateSecurity("CanChangeOrderAfterLRD"))

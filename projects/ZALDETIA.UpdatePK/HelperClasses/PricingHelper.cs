@@ -5,7 +5,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.HelperClasses
 {
-    /// <summary>The quote repricing 293's EditItemShared runs after its line changes.</summary>
+    /// <summary>The quote repricing EditItemShared runs after its line changes.</summary>
     public static class PricingHelper
     {
         /// <summary>

@@ -5,7 +5,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.HelperClasses
 {
-    /// <summary>Saving quotes made from other quotes (166's service orders).</summary>
+    /// <summary>Saving quotes made from other quotes (BrataTec's service orders).</summary>
     public static class QuoteHelper
     {
         /// <summary>

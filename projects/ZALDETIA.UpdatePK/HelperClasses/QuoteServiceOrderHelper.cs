@@ -4,7 +4,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.HelperClasses
 {
-    /// <summary>What the client does to a quote before its service orders or copies are made from it (166, 071).</summary>
+    /// <summary>What the client does to a quote before its service orders or copies are made from it (BrataTec, ParadigmPlus).</summary>
     public static class QuoteServiceOrderHelper
     {
         /// <summary>Limits the quote's lines to the brands the user may use (none, null, when the user has access to every brand: the configurator then loads them all).</summary>

@@ -139,7 +139,7 @@ namespace WeltaRia.SpecialOrder
             return line.HasSpecialOrderUnit() && !appObject.User.Manufacturer;
         }
 
-        /// <summary>A copied quote's special-order lines lose their approval (071's copy and alternate), as each line's does.</summary>
+        /// <summary>A copied quote's special-order lines lose their approval (ParadigmPlus's copy and alternate), as each line's does.</summary>
         public static bool RemoveSpecialOrderApprovalOnCopy(clsQuotation quote, clsApplicationObject appObject)
         {
             return quote.HasSpecialOrderLines() && !appObject.User.Manufacturer;

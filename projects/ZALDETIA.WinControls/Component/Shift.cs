@@ -1,4 +1,4 @@
-// The members of Shift that 295's calendar code reads (WorkDayCalendarDataAccess, Cell): its own
+// The members of Shift that ZALDETIA.WinControls' calendar code reads (WorkDayCalendarDataAccess, Cell): its own
 // ID, its owner (company, branch or department), the calendar day of an instance, the shift it is
 // an instance of, and its start and length. Description is the shift's Name, which callers set.
 using System;

@@ -1,5 +1,5 @@
 // Written from its callers, ApplyShiftForm, MonthCalendarControl, EditShiftForm and
-// EditShiftInstanceForm (in no part): a shift's description, start and length in hours. OK takes
+// EditShiftInstanceForm: a shift's description, start and length in hours. OK takes
 // the values only when the shift overlaps none of the other shifts handed in (the data access's
 // overlap check); Shift is the edited shift, or a new one of the owner handed in.
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// Written for the work calendar's edit dialogs (in no part): a form built in code with one
+// Written for the work calendar's edit dialogs: a form built in code with one
 // labelled row per field and OK/Cancel. OK closes the dialog only when Apply takes the values.
 using System;
 using System.Drawing;

@@ -1,4 +1,4 @@
-// Written from its caller, MonthCalendarControl (in no part): a calendar day's type, description
+// Written from its caller, MonthCalendarControl: a calendar day's type, description
 // and the colours its type is shown in. On OK they are set on the cell (Cell), which the caller
 // saves and whose colours it gives the day type.
 using System;

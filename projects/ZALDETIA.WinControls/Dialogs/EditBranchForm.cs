@@ -1,4 +1,4 @@
-// Written from its caller, WorkDayCalendar (in no part): edits a branch's name, address and
+// Written from its caller, WorkDayCalendar: edits a branch's name, address and
 // contact fields and whether it is active; the caller saves it.
 using System.Windows.Forms;
 using ZALDETIA.WinControls.Data;

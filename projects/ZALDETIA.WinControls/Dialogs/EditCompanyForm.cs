@@ -1,4 +1,4 @@
-// Written from its caller, WorkDayCalendar (in no part): edits a company's name; the caller saves it.
+// Written from its caller, WorkDayCalendar: edits a company's name; the caller saves it.
 using ZALDETIA.WinControls.Data;
 
 namespace ZALDETIA.WinControls

@@ -1,4 +1,4 @@
-// Written from its caller, WorkDayCalendar (in no part): the shifts of a company, branch or
+// Written from its caller, WorkDayCalendar: the shifts of a company, branch or
 // department, added, edited and deleted through the data access.
 using ZALDETIA.WinControls.Component;
 using ZALDETIA.WinControls.Data;

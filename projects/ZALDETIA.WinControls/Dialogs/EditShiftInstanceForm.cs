@@ -1,4 +1,4 @@
-// Written from its caller, MonthCalendarControl (in no part): the shift instances of one calendar
+// Written from its caller, MonthCalendarControl: the shift instances of one calendar
 // day, added, edited and deleted through the data access.
 using ZALDETIA.WinControls.Component;
 using ZALDETIA.WinControls.Data;

@@ -1,4 +1,4 @@
-// Written from its caller, SetupDaysForm (in no part): picks a floating holiday (the first to
+// Written from its caller, SetupDaysForm: picks a floating holiday (the first to
 // fourth or last weekday of a month) and its description; the caller saves SelectedFloatingHoliday.
 using System;
 using System.Globalization;

@@ -1,4 +1,4 @@
-// Written from its caller, SetupDaysForm (in no part): picks a preset holiday's month, day and
+// Written from its caller, SetupDaysForm: picks a preset holiday's month, day and
 // description; the caller saves SelectedDay.
 using System.Windows.Forms;
 using ZALDETIA.WinControls.Data;

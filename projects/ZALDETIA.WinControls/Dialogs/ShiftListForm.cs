@@ -1,4 +1,4 @@
-// Written for EditShiftForm and EditShiftInstanceForm (in no part): a list of shifts (description,
+// Written for EditShiftForm and EditShiftInstanceForm: a list of shifts (description,
 // start, hours) with Add, Edit and Delete through AddShiftDialog; each change is stored at once
 // through the subclass, and the list is read again from the data access.
 using System;
