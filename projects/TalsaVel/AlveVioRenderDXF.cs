@@ -564,9 +564,9 @@ namespace TalsaVel
                     oLayer.oPrimes.Add(oItem);
                     oItem = new DrawLine(PADDING_VALUE, (float)8.375, (float)10.875, (float)8.375, BORDER_LINE_WIDTH, Color.Black, (short)5);
                     oLayer.oPrimes.Add(oItem);
-                    oItem = new DrawLine((float)10.875, (float)8.375, (float)10.875, (float)PADDING_VALUE, BORDER_LINE_WIDTH, Color.Black, (short)5);
+                    oItem = new DrawLine((float)10.875, (float)8.375, (float)10.875, PADDING_VALUE, BORDER_LINE_WIDTH, Color.Black, (short)5);
                     oLayer.oPrimes.Add(oItem);
-                    oItem = new DrawLine((float)10.875, (float)PADDING_VALUE, (float)PADDING_VALUE, (float)PADDING_VALUE, BORDER_LINE_WIDTH, Color.Black, (short)5);
+                    oItem = new DrawLine((float)10.875, PADDING_VALUE, PADDING_VALUE, PADDING_VALUE, BORDER_LINE_WIDTH, Color.Black, (short)5);
                     oLayer.oPrimes.Add(oItem);
                     oContainer.oLayers.Add(oLayer);
                     // Only one border is added per sheet.
@@ -640,28 +640,28 @@ namespace TalsaVel
 
                     // Row dividers start at the logo cell edge (x = 2), so the logo cell is one
                     // undivided block.
-                    oItem = new DrawLine(2, (float)((float)LOGO_SECTION_HEIGHT_PER_LINE), LOGO_SECTION_WIDTH, (float)((float)LOGO_SECTION_HEIGHT_PER_LINE), (float)BORDER_LINE_WIDTH, Color.Black, (short)5);
+                    oItem = new DrawLine(2, LOGO_SECTION_HEIGHT_PER_LINE, LOGO_SECTION_WIDTH, LOGO_SECTION_HEIGHT_PER_LINE, BORDER_LINE_WIDTH, Color.Black, (short)5);
                     oLayer.oPrimes.Add(oItem);
-                    oItem = new DrawLine(2, (float)((float)LOGO_SECTION_HEIGHT_PER_LINE * 2), LOGO_SECTION_WIDTH, (float)((float)LOGO_SECTION_HEIGHT_PER_LINE * 2), (float)BORDER_LINE_WIDTH, Color.Black, (short)5);
+                    oItem = new DrawLine(2, LOGO_SECTION_HEIGHT_PER_LINE * 2, LOGO_SECTION_WIDTH, LOGO_SECTION_HEIGHT_PER_LINE * 2, BORDER_LINE_WIDTH, Color.Black, (short)5);
                     oLayer.oPrimes.Add(oItem);
-                    oItem = new DrawLine(2, (float)((float)LOGO_SECTION_HEIGHT_PER_LINE * 3), LOGO_SECTION_WIDTH, (float)((float)LOGO_SECTION_HEIGHT_PER_LINE * 3), (float)BORDER_LINE_WIDTH, Color.Black, (short)5);
+                    oItem = new DrawLine(2, LOGO_SECTION_HEIGHT_PER_LINE * 3, LOGO_SECTION_WIDTH, LOGO_SECTION_HEIGHT_PER_LINE * 3, BORDER_LINE_WIDTH, Color.Black, (short)5);
                     oLayer.oPrimes.Add(oItem);
 
                     float textStart = (float) 0.0625;
                     // The logo text sits 0.0625 above the midpoint of rows 1 and 2: 0.0625 + 0.5 =
                     // 0.5624.
-                    oItem = new DrawText((float)0.5, (float)textStart + (sectionH2Start + sectionH1Start) / (float)2, (float)7, Color.Black, "AlveVio", "");
+                    oItem = new DrawText((float)0.5, textStart + (sectionH2Start + sectionH1Start) / (float)2, (float)7, Color.Black, "AlveVio", "");
                     oLayer.oPrimes.Add(oItem);
                     // A null quote prints Unknown. A quote with an empty number prints TBD.
                     string sQuoteNumber = (m_oQuote != null ? (string.IsNullOrEmpty(m_oQuote.QuoteNumber) ? Strings.TBD : m_oQuote.QuoteNumber) : Strings.Unknown);
                     // Rows run from the top down: quote number (y 1.0624), line and quantity
                     // (0.7291), room (0.3958) and date (0.0625), each 0.0625 above its row's lower
                     // edge.
-                    oItem = new DrawText((float)textStart + (float)LOGO_PICTURE_WIDTH, (float)textStart + sectionH0Start, (float)7, Color.Black, string.Format(Strings.QuoteNumber, sQuoteNumber), "");
+                    oItem = new DrawText(textStart + LOGO_PICTURE_WIDTH, textStart + sectionH0Start, (float)7, Color.Black, string.Format(Strings.QuoteNumber, sQuoteNumber), "");
                     oLayer.oPrimes.Add(oItem);
                     string sLineMasterNumberQty = string.Format(Strings.LineNumberAndQuantity, ((m_oLineItemMaster != null) ? (m_oLineItemMaster.Number.ToString()) : Strings.Unknown),
                                                                                                ((m_oLineItemMaster != null) ? (m_oLineItemMaster.Quantity.ToString()) : Strings.Unknown));
-                    oItem = new DrawText((float)textStart + (float)LOGO_PICTURE_WIDTH, (float)textStart + sectionH1Start, (float)7, Color.Black, sLineMasterNumberQty, "");
+                    oItem = new DrawText(textStart + LOGO_PICTURE_WIDTH, textStart + sectionH1Start, (float)7, Color.Black, sLineMasterNumberQty, "");
                     oLayer.oPrimes.Add(oItem);
                     string sCustomerName = string.Empty;
                     if (m_oLineItemMaster != null)
@@ -684,11 +684,11 @@ namespace TalsaVel
                             }
                         }
                     }
-                    oItem = new DrawText((float)textStart + (float)LOGO_PICTURE_WIDTH, (float)textStart + sectionH2Start, (float)7, Color.Black, string.Format(Strings.Room, sCustomerName), "");
+                    oItem = new DrawText(textStart + LOGO_PICTURE_WIDTH, textStart + sectionH2Start, (float)7, Color.Black, string.Format(Strings.Room, sCustomerName), "");
                     oLayer.oPrimes.Add(oItem);
                     // The date is taken from the current time, in the current culture's short date
                     // format, when the label is built.
-                    oItem = new DrawText((float)textStart + (float)LOGO_PICTURE_WIDTH, (float)textStart, (float)7, Color.Black, string.Format(Strings.Date, DateTime.Now.ToShortDateString()), "");
+                    oItem = new DrawText(textStart + LOGO_PICTURE_WIDTH, textStart, (float)7, Color.Black, string.Format(Strings.Date, DateTime.Now.ToShortDateString()), "");
                     oLayer.oPrimes.Add(oItem);
 
                     oContainer.oLayers.Add(oLayer);
