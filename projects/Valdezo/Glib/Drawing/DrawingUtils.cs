@@ -96,7 +96,7 @@ namespace Valdezo.Glib.Drawing
             // Sets the focus so the solid centre colour covers all but about 5 units on each side.
             // For example a width of 100 gives 1 - 10/100 = 0.9. A width of 10 or less makes the
             // ratio zero or negative.
-            float ratio = 1 - (float)shadow * 2 / (float)gp.GetBounds().Width;
+            float ratio = 1 - shadow * 2 / gp.GetBounds().Width;
             
             // The brush takes its geometry from the path before the translation below. Because of
             // that, the gradient stays aligned with the original rectangle, not with the shifted

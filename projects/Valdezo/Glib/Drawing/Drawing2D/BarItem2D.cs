@@ -303,7 +303,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                 gradientBrush.CenterColor = Color.FromArgb(128, Color.White);
                 gradientBrush.CenterPoint = new PointF(newRect.Width / 2.0f, newRect.Height / 2.0f);
                 // On a rect narrower than 20 pixels at 0% the focus scale goes negative.
-                gradientBrush.FocusScales = new PointF(1.0f - (float)roundHeight * 2.0f / newRect.Width, 1.0f - (float)roundHeight * 2.0f / newRect.Height);
+                gradientBrush.FocusScales = new PointF(1.0f - roundHeight * 2.0f / newRect.Width, 1.0f - roundHeight * 2.0f / newRect.Height);
                 gradientBrush.SurroundColors = new Color[] { Color.FromArgb(100, Color.FromArgb(128, 128, 128)) };
                 g.FillPath(gradientBrush, gp);
 
@@ -364,7 +364,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                 PathGradientBrush gradientBrush = new PathGradientBrush(gp);
                 gradientBrush.CenterColor = Color.FromArgb(128, Color.White);
                 gradientBrush.CenterPoint = new PointF(newRect.Width / 2.0f, newRect.Height / 2.0f);
-                gradientBrush.FocusScales = new PointF(1.0f - (float)roundHeight * 2.0f / newRect.Width, 1.0f - (float)roundHeight * 2.0f / newRect.Height);
+                gradientBrush.FocusScales = new PointF(1.0f - roundHeight * 2.0f / newRect.Width, 1.0f - roundHeight * 2.0f / newRect.Height);
                 gradientBrush.SurroundColors = new Color[] { Color.FromArgb(100, Color.FromArgb(128, 128, 128)) };
                 g.FillPath(gradientBrush, gp);
 
