@@ -151,7 +151,7 @@ Partial Public MustInherit Class LadderBasePattern
                     iHorizontalDivs = CInt(oGlass.Questions("Number High").CurrentFloatValue) + 1
                 End If
             End If
-            For k As Integer = 1 To CInt(iHorizontalDivs)
+            For k As Integer = 1 To iHorizontalDivs
                 If UCase(oGlass.Questions("Horizontal Changed " & k).CurrentStringValue) = "TRUE" Then
                     orientationSw = True
                     Exit For
@@ -178,7 +178,7 @@ Partial Public MustInherit Class LadderBasePattern
                         iHorizontalDivs = CInt(oGlass.Questions("Number Wide").CurrentFloatValue) + 1
                 End Select
             End If
-            For j As Integer = 1 To CInt(iHorizontalDivs)
+            For j As Integer = 1 To iHorizontalDivs
                 If UCase(oGlass.Questions("Vertical Changed " & j).CurrentStringValue) = "TRUE" Then
                     orientationSw = True
                     Exit For

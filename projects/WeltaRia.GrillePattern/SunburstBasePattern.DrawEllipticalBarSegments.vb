@@ -790,7 +790,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterY = RadiusEndY
                         .Radius = EllipseCenterY + CurrentBarThickness / 2
                         .SegmentType = SegmentTypes.Circular
-                        .StartAngle = CSng(AngleFromCenterYForRadiusXLine)
+                        .StartAngle = AngleFromCenterYForRadiusXLine
                         .EndAngle = CSng(Math.PI - 2 * AngleFromCenterYForRadiusXLine)
                     End With
                     SegList.Add(TopArc)
@@ -847,7 +847,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX - CurrentBarThickness / 2
                         .SegmentType = SegmentTypes.Circular
-                        .StartAngle = CSng(AngleFromCenterYForRadiusXLine)
+                        .StartAngle = AngleFromCenterYForRadiusXLine
                         .EndAngle = -CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
 

@@ -1105,7 +1105,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 									bIsJoinedSegment = False
 									If sSymbolStartText <> "" Then
 										bIsJoinedSegment = True
-									ElseIf CInt(iIndex) > 0 Then
+									ElseIf iIndex > 0 Then
 										Dim SymbolStart As String = SymbolStartText(iIndex - 1)
 										If SymbolStart <> "" Then
 											bIsJoinedSegment = True

@@ -134,13 +134,13 @@ Partial Public Class BillOfMaterials_Frame_Sash
         oAstragalInstructions.Add( _
         New MultilevelBomInstruction("Cut Length", CStr(CutLength)))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Astragal Species", CStr(strAstragalSpecies)))
+        New MultilevelBomInstruction("Astragal Species", strAstragalSpecies))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Interior Species", CStr(strAstragalSpecies)))
+        New MultilevelBomInstruction("Interior Species", strAstragalSpecies))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Exterior Species", (CStr("-"))))
+        New MultilevelBomInstruction("Exterior Species", "-"))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Color", CStr(IF_FinishColor)))
+        New MultilevelBomInstruction("Color", IF_FinishColor))
 
         CreatePartByLookup(oAstragalAssembly, _
                            "Wood Part", _
@@ -171,13 +171,13 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' list carries both sets.
         oAstragalInstructions.AddRange(AddBevelAndEdgeAngleInstructions(5, 0))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Finish Type", CStr(FinishType)))
+        New MultilevelBomInstruction("Finish Type", FinishType))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Milenix Color Code", CStr(EF_MilenixColorCode)))
+        New MultilevelBomInstruction("Milenix Color Code", EF_MilenixColorCode))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Color Abbreviation", CStr(EF_ColorAbbreviation)))
+        New MultilevelBomInstruction("Color Abbreviation", EF_ColorAbbreviation))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Color_QA", CStr(EF_Color_QA)))
+        New MultilevelBomInstruction("Color_QA", EF_Color_QA))
 
         CreatePartByLookup(oAstragalAssembly, _
                            "Aluminum Extrusion", _
@@ -212,13 +212,13 @@ Partial Public Class BillOfMaterials_Frame_Sash
         New MultilevelBomInstruction("Cut Length", CStr(CutLength)))
         oAstragalInstructions.AddRange(AddBevelAndEdgeAngleInstructions(5, 0))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Finish Type", CStr(FinishType)))
+        New MultilevelBomInstruction("Finish Type", FinishType))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Milenix Color Code", CStr(EF_MilenixColorCode)))
+        New MultilevelBomInstruction("Milenix Color Code", EF_MilenixColorCode))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Color Abbreviation", CStr(EF_ColorAbbreviation)))
+        New MultilevelBomInstruction("Color Abbreviation", EF_ColorAbbreviation))
         oAstragalInstructions.Add( _
-        New MultilevelBomInstruction("Color_QA", CStr(EF_Color_QA)))
+        New MultilevelBomInstruction("Color_QA", EF_Color_QA))
 
         CreatePartByLookup(oAstragalAssembly, _
                            "Aluminum Extrusion", _

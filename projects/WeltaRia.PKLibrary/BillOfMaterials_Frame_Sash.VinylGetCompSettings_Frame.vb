@@ -511,7 +511,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 AddBomPartInstruction(oPart, oAssembly, geoBomInstruction.Name, geoBomInstruction.DefaultValue)
                 ' The part is added with the default value first, then overwritten with the
                 ' formula result.
-                oPart.Instructions(geoBomInstruction.Name).Value = CStr(sFormulaResult)
+                oPart.Instructions(geoBomInstruction.Name).Value = sFormulaResult
 
                 'add the fractional cut length instruction
                 If geoBomInstruction.Name = "Cut Length" And IsNumeric(oPart.Instructions(geoBomInstruction.Name).Value) Then

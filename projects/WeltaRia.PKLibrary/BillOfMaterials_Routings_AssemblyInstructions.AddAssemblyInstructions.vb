@@ -461,15 +461,15 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         ' opening is always the box size plus 0.5, so 36 x 60 gives 36.5 x
                         ' 60.5.
                         If (ProductTreeName.Contains("Bow") Or ProductTreeName.Contains("Bay") Or Model = "Replacement : 1 7/16"" Sash") And VinylJob Then
-                            RWO = CSng(realwidth) + 0.5
-                            RHO = CSng(realheight) + 0.5
+                            RWO = realwidth + 0.5
+                            RHO = realheight + 0.5
                         Else
                             ' A per-window rough opening of 0 means none was given, and that
                             ' side falls back to box size plus 0.5. Each side falls back
                             ' separately.
                             ReturnPerWindowRODimensions(Common.Windows(v), RWO, RHO)
-                            If RWO = 0 Then RWO = CSng(realwidth) + 0.5
-                            If RHO = 0 Then RHO = CSng(realheight) + 0.5
+                            If RWO = 0 Then RWO = realwidth + 0.5
+                            If RHO = 0 Then RHO = realheight + 0.5
                         End If
 
                         Dim RWO1 As Single = RWO

@@ -461,7 +461,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             sDim_W3 = sFrameWidth / 2
                             sDim_W2 = sDim_W3 / 2
                             sDim_W4 = sDim_W3 + sDim_W2
-                            sDim_W5 = CSng(sFrameWidth)
+                            sDim_W5 = sFrameWidth
 
                         ElseIf nWindowCount = 5 Then
                             ' Five windows, frame 96: W7 95.9375, W4 47.96875, W2 18.9875, W3

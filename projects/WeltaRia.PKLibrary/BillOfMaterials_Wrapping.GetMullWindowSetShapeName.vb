@@ -35,10 +35,10 @@ Partial Public Class BillOfMaterials_Wrapping
             RWind = oMull.RightWindows.Item(0)
             ' Shapes are matched by their ToString text, so the names below must match that text
             ' exactly.
-            RWindShape = CStr(RWind.Shape.ToString)
+            RWindShape = RWind.Shape.ToString
 
             LWind = oMull.LeftWindows.Item(0)
-            LWindshape = CStr(LWind.Shape.ToString)
+            LWindshape = LWind.Shape.ToString
 
             If LWindshape = "QuarterEyebrowAboveSpringline" And RWindShape = "QuarterEyebrowAboveSpringline" Then
                 MullSetShape = "EyebrowAboveSpringline"

@@ -38,7 +38,7 @@ Partial Public Class BillOfMaterials_Wrapping
         ' This starts as the exterior color. When the interior is laminate, the return cover and
         ' the center mull cover change it to "exterior/interior" before their ID lookup. The other
         ' covers look up their IDs with sColor alone.
-        Dim sOrdTypeVal As String = CStr(sColor)
+        Dim sOrdTypeVal As String = sColor
         Dim sSeriesNum As String = common.Windows(0).SeriesName.ToString
 
         ' The trim options come from the first window's parent wrapping, not from the window

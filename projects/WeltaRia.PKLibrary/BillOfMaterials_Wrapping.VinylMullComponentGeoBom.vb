@@ -511,7 +511,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 If dMullShims > 0 Then
                                     Dim bcas_MullShim As New MultilevelBomPart("MullShims", dMullShims)
                                     bcas_MullShim.Description = "Mull Shims"
-                                    bcas_MullShim.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullShims", CStr("-"))
+                                    bcas_MullShim.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullShims", "-")
                                     AddNewPartInstruction(bcas_MullShim, bom_MullShims, "Quantity", CStr(dMullShims))
                                     bom_MullShims.Parts.Add(bcas_MullShim)
                                     Dim instrMullShims As New MultilevelBomInstruction("Part Type", "Mull Shim")
@@ -525,7 +525,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 If dNumber_CladdedMullPair > 0 Then
                                     Dim bcas_MullPlug As New MultilevelBomPart("MullPlugs", dNumber_CladdedMullPair)
                                     bcas_MullPlug.Description = "Mull Plugs " & sField_ExteriorColor
-                                    bcas_MullPlug.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, bcas_MullPlug.Description, CStr("-"))
+                                    bcas_MullPlug.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, bcas_MullPlug.Description, "-")
                                     AddNewPartInstruction(bcas_MullPlug, bom_MullShims, "Quantity", CStr(dNumber_CladdedMullPair))
                                     bom_MullShims.Parts.Add(bcas_MullPlug)
                                     Dim instrMullPlugs As New MultilevelBomInstruction("Part Type", "Mull Plug")
@@ -539,7 +539,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 If dNumberOfMullScrews114 > 0 Then
                                     Dim bcasMullScrews114 As New MultilevelBomPart("MullScrew114", dNumberOfMullScrews114)
                                     bcasMullScrews114.Description = "Mull Screw 1-1/4"""
-                                    bcasMullScrews114.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullScrew114", CStr("-"))
+                                    bcasMullScrews114.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullScrew114", "-")
                                     AddNewPartInstruction(bcasMullScrews114, bom_MullShims, "Quantity", CStr(dNumberOfMullScrews114))
                                     bom_MullShims.Parts.Add(bcasMullScrews114)
                                     Dim instrMullScrews114 As New MultilevelBomInstruction("Part Type", "Mull Screw")
@@ -553,7 +553,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 If dNumberOfMullScrews2 > 0 Then
                                     Dim bcasMullScrews2 As New MultilevelBomPart("MullScrew2", dNumberOfMullScrews2)
                                     bcasMullScrews2.Description = "Mull Screw 2"""
-                                    bcasMullScrews2.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullScrew2", CStr("-"))
+                                    bcasMullScrews2.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullScrew2", "-")
                                     AddNewPartInstruction(bcasMullScrews2, bom_MullShims, "Quantity", CStr(dNumberOfMullScrews2))
                                     bom_MullShims.Parts.Add(bcasMullScrews2)
                                     Dim instrMullScrews2 As New MultilevelBomInstruction("Part Type", "Mull Screw")
@@ -642,7 +642,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                     MullPartInstructions(Common, CAMull, bcas_spreadMullBlocks, bom_MullShims, CAMullGroup, dNumBlocks)
                                     ' This lookup replaces any ID set above, including
                                     ' WoodMullReinforcementHP.
-                                    bcas_spreadMullBlocks.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, acasID_Woodmullreinforcement, CStr(sMatName))
+                                    bcas_spreadMullBlocks.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, acasID_Woodmullreinforcement, sMatName)
                                     ' When MullPartInstructions left a numeric Quantity, it is
                                     ' forced to the block count.
                                     If bcas_spreadMullBlocks.Instructions("Quantity") IsNot Nothing Then
@@ -768,7 +768,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                     End Select
 
                                     MullPartInstructions(Common, CAMull, bcas_SteelReinforcement, bom_MullShims, CAMullGroup)
-                                    bcas_SteelReinforcement.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, csSteelID, CStr("-"))
+                                    bcas_SteelReinforcement.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, csSteelID, "-")
                                     bom_MullShims.Parts.Add(bcas_SteelReinforcement)
 
                                     ' Add Instruction
@@ -785,7 +785,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                     If bHasTiePlate = True Then
                                         Dim bcas_SteelMullTiePlateKit As New MultilevelBomPart("SteelMullTiePlateKit", 1)
                                         bcas_SteelMullTiePlateKit.Description = "Steel Mull Tie Plate Kit"
-                                        bcas_SteelMullTiePlateKit.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "SteelMullTiePlateKit", CStr("-"))
+                                        bcas_SteelMullTiePlateKit.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "SteelMullTiePlateKit", "-")
                                         AddNewPartInstruction(bcas_SteelMullTiePlateKit, bom_CAMulls, "Quantity", CStr(1))
                                         bom_MullShims.Parts.Add(bcas_SteelMullTiePlateKit)
                                         Dim instrSteelMullTiePlateKit As New MultilevelBomInstruction("Part Type", "Mull Tie Plate Kit")
@@ -822,7 +822,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         If iStrapConnectors > 0 Then
                             Dim bcas_mullStrapConnectors As New MultilevelBomPart("MullConnectors", iStrapConnectors)
                             bcas_mullStrapConnectors.Description = "Mull Connectors"
-                            bcas_mullStrapConnectors.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullConnectors", CStr("-"))
+                            bcas_mullStrapConnectors.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullConnectors", "-")
                             AddNewPartInstruction(bcas_mullStrapConnectors, bom_CAMulls, "Quantity", CStr(iStrapConnectors))
                             bom_CAMulls.Parts.Add(bcas_mullStrapConnectors)
                             Dim instrMullStrapConnectors As New MultilevelBomInstruction("Part Type", "Mull Connector")
@@ -840,7 +840,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         If iOffsetStrapConnectors > 0 Then
                             Dim bcas_mullOffsetStrapConnectors As New MultilevelBomPart("OffsetMullConnectors", iOffsetStrapConnectors)
                             bcas_mullOffsetStrapConnectors.Description = "Offset Mull Connectors"
-                            bcas_mullOffsetStrapConnectors.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, bcas_mullOffsetStrapConnectors.ID, CStr("-"))
+                            bcas_mullOffsetStrapConnectors.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, bcas_mullOffsetStrapConnectors.ID, "-")
                             AddNewPartInstruction(bcas_mullOffsetStrapConnectors, bom_CAMulls, "Quantity", CStr(iOffsetStrapConnectors))
                             bom_CAMulls.Parts.Add(bcas_mullOffsetStrapConnectors)
                             Dim instrMullStrapConnectors As New MultilevelBomInstruction("Part Type", "Mull Connector")
@@ -860,14 +860,14 @@ Partial Public Class BillOfMaterials_Wrapping
                         If bHasMullCoverGlazingComponents = True And iNumberofMullCoverExplosures > 0 Then
                             Dim bcasMullCaps As New MultilevelBomPart("MullionCaps", iNumberofMullCoverExplosures)
                             bcasMullCaps.Description = "Mullion Caps " & sField_ExteriorColor
-                            bcasMullCaps.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, bcasMullCaps.Description, CStr("-"))
+                            bcasMullCaps.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, bcasMullCaps.Description, "-")
                             AddNewPartInstruction(bcasMullCaps, bom_CAMulls, "Quantity", CStr(iNumberofMullCoverExplosures))
                             AddNewPartInstruction(bcasMullCaps, bom_CAMulls, "Cut Length", CStr(6))
                             AddNewPartInstruction(bcasMullCaps, bom_CAMulls, "Part Length", CStr(183))
                             ' The coating color is stamped only when the coating is Yes and the
                             ' color is neither None nor blank.
                             If (sField_PaintOrClad = "Yes" And (sField_PaintOrCladColor <> "None")) And (sField_PaintOrCladColor <> "") Then
-                                AddNewPartInstruction(bcasMullCaps, bom_CAMulls, "Exterior Coating Color", CStr(sField_PaintOrCladColor))
+                                AddNewPartInstruction(bcasMullCaps, bom_CAMulls, "Exterior Coating Color", sField_PaintOrCladColor)
                             End If
                             bom_CAMulls.Parts.Add(bcasMullCaps)
                             Dim instrMotecMullCover As New MultilevelBomInstruction("Part Type", "Mullion Cap")
@@ -887,7 +887,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         If iNumberOfMullStrapScrews > 0 Then
                             Dim bcasMullScrews2 As New MultilevelBomPart("MullConnectors", iNumberOfMullStrapScrews)
                             bcasMullScrews2.Description = "Mull Connectors"
-                            bcasMullScrews2.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullConnectors", CStr("-"))
+                            bcasMullScrews2.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullConnectors", "-")
                             AddNewPartInstruction(bcasMullScrews2, bom_CAMulls, "Quantity", CStr(iNumberOfMullStrapScrews))
                             bom_CAMulls.Parts.Add(bcasMullScrews2)
 
@@ -906,7 +906,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         If iNS4 > 0 Then
                             Dim bcasMullScrews58 As New MultilevelBomPart("MullScrew58", iNS4)
                             bcasMullScrews58.Description = "Mull Screw 5/8"""
-                            bcasMullScrews58.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullScrew58", CStr("-"))
+                            bcasMullScrews58.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullScrew58", "-")
                             AddNewPartInstruction(bcasMullScrews58, bom_CAMulls, "Quantity", CStr(iNS4))
                             bom_CAMulls.Parts.Add(bcasMullScrews58)
                             AddNewPartInstruction(bcasMullScrews58, bom_CAMulls, "Part Type", "Mull Screw")
@@ -925,7 +925,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 If iNumberOfStraps > 0 Then
                     Dim bcasMullStraps As New MultilevelBomPart("MullStrap", iNumberOfStraps)
                     bcasMullStraps.Description = "Mull Strap"
-                    bcasMullStraps.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullStrap", CStr("-"))
+                    bcasMullStraps.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullStrap", "-")
                     AddNewPartInstruction(bcasMullStraps, bom_CAMulls, "Quantity", CStr(iNumberOfStraps))
                     bom_CAMulls.Parts.Add(bcasMullStraps)
                     Dim instrMullScrews58 As New MultilevelBomInstruction("Part Type", "Mull Strap")
@@ -934,7 +934,7 @@ Partial Public Class BillOfMaterials_Wrapping
                     ' The strap screw quantity is the running total built at four per strap.
                     Dim bcasMullStrapScrews As New MultilevelBomPart("MullStrap", iLouverMullCover)
                     bcasMullStrapScrews.Description = "Mull Strap Screw"
-                    bcasMullStrapScrews.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullStrapScrew", CStr("-"))
+                    bcasMullStrapScrews.ID = CommonConstants.PK_LookupAttribute(Common.Windows(0), "218", sField_SeriesName, "MullStrapScrew", "-")
                     AddNewPartInstruction(bcasMullStrapScrews, bom_CAMulls, "Quantity", CStr(iLouverMullCover))
                     bom_CAMulls.Parts.Add(bcasMullStrapScrews)
                     Dim instrMullStrapScrews As New MultilevelBomInstruction("Part Type", "Mull Screw")

@@ -232,7 +232,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         'For WrapInteriorCasing:
                         If oInst.Name = "Cut Length" And IsNumeric(oPart.Instructions.Item(oInst.Name).Value) = True Then
                             If dPartCutLength <> 0.0 Then
-                                oPart.Instructions.Item(oInst.Name).Value = CStr(CSng(oPart.Instructions.Item(oInst.Name).Value) + CSng(dPartCutLength))
+                                oPart.Instructions.Item(oInst.Name).Value = CStr(CSng(oPart.Instructions.Item(oInst.Name).Value) + dPartCutLength)
                             End If
 
                             ' The fractional instruction is built from the final cut length value.
