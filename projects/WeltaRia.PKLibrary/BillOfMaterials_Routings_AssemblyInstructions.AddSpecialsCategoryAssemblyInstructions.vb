@@ -108,46 +108,46 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                 ' Without a parent window set the category is still coded, but no
                                 ' description is added.
                                 If Not Common.Windows.Item(lWindow).ParentWindowset Is Nothing Then
-                                    Dim str1 As String = Common.Windows.Item(lWindow).ParentWindowset.Name
+                                    Dim windowsetName As String = Common.Windows.Item(lWindow).ParentWindowset.Name
                                     ' Replace removes every occurrence of "Latitude " with its
                                     ' trailing space, not just a leading one. A name ending in
                                     ' "Latitude" with no space after it is left as it is.
-                                    If str1.Contains("Latitude ") Then
-                                        str1 = Replace(str1, "Latitude ", "")
+                                    If windowsetName.Contains("Latitude ") Then
+                                        windowsetName = Replace(windowsetName, "Latitude ", "")
                                     End If
-                                    If str1.Contains("Windquest ") Then
-                                        str1 = Replace(str1, "Windquest ", "")
+                                    If windowsetName.Contains("Windquest ") Then
+                                        windowsetName = Replace(windowsetName, "Windquest ", "")
                                     End If
-                                    gSpecialsDescriptionInstruction.Value += "-" & str1
+                                    gSpecialsDescriptionInstruction.Value += "-" & windowsetName
                                 End If
                             End With
                         ElseIf geometricPlacedIn Then
                             With gSpecialsCategoryInstruction
                                 .Value += "-Geometric"
                                 If Not Common.Windows.Item(lWindow).ParentWindowset Is Nothing Then
-                                    Dim str1 As String = Common.Windows.Item(lWindow).ParentWindowset.Name
-                                    If str1.Contains("Latitude ") Then
-                                        str1 = Replace(str1, "Latitude ", "")
+                                    Dim windowsetName As String = Common.Windows.Item(lWindow).ParentWindowset.Name
+                                    If windowsetName.Contains("Latitude ") Then
+                                        windowsetName = Replace(windowsetName, "Latitude ", "")
                                     End If
-                                    If str1.Contains("Windquest ") Then
-                                        str1 = Replace(str1, "Windquest ", "")
+                                    If windowsetName.Contains("Windquest ") Then
+                                        windowsetName = Replace(windowsetName, "Windquest ", "")
                                     End If
-                                    gSpecialsDescriptionInstruction.Value += "-" & str1
+                                    gSpecialsDescriptionInstruction.Value += "-" & windowsetName
                                 End If
                             End With
                             'Flag bow and bay instructions on specials sheets...
                         ElseIf gProductTreeName.Contains("Bow") Or gProductTreeName.Contains("Bay") Then
                             With gSpecialsCategoryInstruction
                                 .Value += "-Bow/Bay"
-                                Dim str1 As String = ""
+                                Dim deflectionAngle As String = ""
                                 ' The angle is always read from the first window set, not this
                                 ' window's own parent set, so WindowSets must hold at least one
                                 ' item. With no answered angle, the category is still written but
                                 ' no description is.
                                 If Not Common.WindowSets(0).Dimensions.Item("Angle Of Deflection") Is Nothing Then
                                     If Not Common.WindowSets(0).Dimensions.Item("Angle Of Deflection").CurrentAnswer Is Nothing Then
-                                        str1 = Common.WindowSets(0).Dimensions.Item("Angle Of Deflection").CurrentAnswer.DisplayName.ToString
-                                        gSpecialsDescriptionInstruction.Value += "-" & str1 & " Degrees"
+                                        deflectionAngle = Common.WindowSets(0).Dimensions.Item("Angle Of Deflection").CurrentAnswer.DisplayName.ToString
+                                        gSpecialsDescriptionInstruction.Value += "-" & deflectionAngle & " Degrees"
                                     End If
                                 End If
                             End With
@@ -206,28 +206,28 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         With UnitSpecialsCategoryInstruction
                             .Value += "-Radius"
                             If Not Common.Windows.Item(lWindow).ParentWindowset Is Nothing Then
-                                Dim str1 As String = Common.Windows.Item(lWindow).ParentWindowset.Name
-                                If str1.Contains("Latitude ") Then
-                                    str1 = Replace(str1, "Latitude ", "")
+                                Dim windowsetName As String = Common.Windows.Item(lWindow).ParentWindowset.Name
+                                If windowsetName.Contains("Latitude ") Then
+                                    windowsetName = Replace(windowsetName, "Latitude ", "")
                                 End If
-                                If str1.Contains("Windquest ") Then
-                                    str1 = Replace(str1, "Windquest ", "")
+                                If windowsetName.Contains("Windquest ") Then
+                                    windowsetName = Replace(windowsetName, "Windquest ", "")
                                 End If
-                                UnitSpecialsDescriptionInstruction.Value += "-" & str1
+                                UnitSpecialsDescriptionInstruction.Value += "-" & windowsetName
                             End If
                         End With
                     ElseIf geometricPlacedIn Then
                         With UnitSpecialsCategoryInstruction
                             .Value += "-Geometric"
                             If Not Common.Windows.Item(lWindow).ParentWindowset Is Nothing Then
-                                Dim str1 As String = Common.Windows.Item(lWindow).ParentWindowset.Name
-                                If str1.Contains("Latitude ") Then
-                                    str1 = Replace(str1, "Latitude ", "")
+                                Dim windowsetName As String = Common.Windows.Item(lWindow).ParentWindowset.Name
+                                If windowsetName.Contains("Latitude ") Then
+                                    windowsetName = Replace(windowsetName, "Latitude ", "")
                                 End If
-                                If str1.Contains("Windquest ") Then
-                                    str1 = Replace(str1, "Windquest ", "")
+                                If windowsetName.Contains("Windquest ") Then
+                                    windowsetName = Replace(windowsetName, "Windquest ", "")
                                 End If
-                                UnitSpecialsDescriptionInstruction.Value += "-" & str1
+                                UnitSpecialsDescriptionInstruction.Value += "-" & windowsetName
                             End If
                         End With
                     ElseIf gProductTreeName = "Exterior Swinging Door" Or gProductTreeName = "Swinging Door Transom" Or gProductTreeName = "Commercial Swinging Door" Then
@@ -337,11 +337,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 Dim aSpecCatItem As MultilevelBomInstruction = New MultilevelBomInstruction("Specials Category", "Bow/Bay")
                 Dim aSpecDescItem As MultilevelBomInstruction = New MultilevelBomInstruction("Specials Description", "")
 
-                Dim str1 As String = ""
+                Dim deflectionAngle As String = ""
                 If Not Common.WindowSets(0).Dimensions.Item("Angle Of Deflection") Is Nothing Then
                     If Not Common.WindowSets(0).Dimensions.Item("Angle Of Deflection").CurrentAnswer Is Nothing Then
-                        str1 = Common.WindowSets(0).Dimensions.Item("Angle Of Deflection").CurrentAnswer.DisplayName.ToString
-                        aSpecDescItem.Value = str1 & " Degrees"
+                        deflectionAngle = Common.WindowSets(0).Dimensions.Item("Angle Of Deflection").CurrentAnswer.DisplayName.ToString
+                        aSpecDescItem.Value = deflectionAngle & " Degrees"
                     End If
                 End If
                 Common.MultiLevelBOM.Item(lUnitMullCompBom).Instructions.Add(aSpecCatItem)
