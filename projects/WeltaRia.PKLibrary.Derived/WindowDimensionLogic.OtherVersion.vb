@@ -1,4 +1,4 @@
-' Another version of members of WindowDimensionLogic that 263_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of WindowDimensionLogic that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class WindowDimensionLogic
 
     Public Overrides Function GetTipToTipOffsets(ByVal SourceWindowset As AWindowset, ByVal CurrentTipToTipMeasurement As TipToTipTypes) As OffsetSettings

@@ -1,4 +1,4 @@
-' Another version of members of WindowsetInitialSetup that 114_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of WindowsetInitialSetup that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class WindowsetInitialSetup
 
     Public Overrides Sub WindowsetDimensionDefaulting(ByVal windowset As AWindowset)

@@ -1,4 +1,4 @@
-' Another version of members of CalcLimitations that 265_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of CalcLimitations that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class CalcLimitations
 
     Public Overrides Function GetAvailableLimitations(ByVal common As VSACommon) As SharedLibrary.LimitationMetaDataList

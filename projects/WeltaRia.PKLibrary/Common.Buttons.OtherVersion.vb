@@ -1,4 +1,4 @@
-' Another version of members of CommonConstants that 035_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of CommonConstants that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class CommonConstants
 
     ''' <summary>

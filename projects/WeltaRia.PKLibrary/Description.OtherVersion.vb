@@ -1,4 +1,4 @@
-' Another version of members of Description that 266_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of Description that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class Description
 
     'function added to help us turn on/off custom description work. It is now deprecated, hard coded to always run custom desc.

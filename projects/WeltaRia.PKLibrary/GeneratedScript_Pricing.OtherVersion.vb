@@ -1,4 +1,4 @@
-' Another version of members of GeneratedScript_Pricing that 259_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of GeneratedScript_Pricing that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class GeneratedScript_Pricing
 
     'Overrides

@@ -1,4 +1,4 @@
-' Another version of members of NonCS_Description that 270_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of NonCS_Description that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class NonCS_Description
 
     ''' <summary>

@@ -1,4 +1,4 @@
-' Another version of members of Pricing that 267_WeltaRiaPKLibrary also holds: those are built, these are not (see README).
+' Another version of members of Pricing that its built pieces also hold: those are built, these are not (see README).
 Partial Public Class Pricing
 
     Protected Overrides Sub RunPricing()

@@ -210,7 +210,7 @@ namespace ZALDETIA.SchedulerNET
             return parts.Count > 0 ? parts[0] : null;
         }
 
-        #region The purchase order editor's calls (285's PurchaseOrderControlRevised)
+        #region The purchase order editor's calls (PurchaseOrderControlRevised)
         /// <summary>The vendors that supply the item master to the branch (0, 0: every vendor).</summary>
         public virtual List<TormeVex.Purchasing.POVendor> GetVendors(int ItemMasterID, int BranchID)
         {
