@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace TormeVex.Purchasing
 {
     /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order search and inventory warning, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedule and capacity
-    /// screens, ZALDETIA.SchedulerNET's inventory, ZALDETIA.SchedulerNET's item master); in no part. The order a screen asks to show, as ZALDETIA.SchedulerNET's
+    /// screens, ZALDETIA.SchedulerNET's inventory, ZALDETIA.SchedulerNET's item master). The order a screen asks to show, as ZALDETIA.SchedulerNET's
     /// FormEditPurchaseOrder.Initialize takes it: an existing order's ID (0: a new one), its kind, the vendor and branch
     /// chosen, and a new order's lines and the inventory items they were made from.</summary>
     public class DisplayPurchaseOrderEventInfo

@@ -78,8 +78,8 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's landed cost templates, ZALDETIA.SchedulerNET's landed cost control and purchase order); in no
-    /// part. A condition limiting which purchase order lines a landed cost applies to: a range of the line's cost,
+    /// Written from its callers (ZALDETIA.SchedulerNET's landed cost templates, ZALDETIA.SchedulerNET's landed cost control and purchase order).
+    /// A condition limiting which purchase order lines a landed cost applies to: a range of the line's cost,
     /// quantity, volume or weight (both bounds inclusive, a null bound open), or a purchased parts group the line is
     /// (or, when not inclusive, is not) identical to.
     /// </summary>
@@ -99,7 +99,7 @@ namespace TormeVex.Purchasing
 
     /// <summary>
     /// Written from its callers (ZALDETIA.SchedulerNET's landed cost templates, ZALDETIA.SchedulerNET's landed cost control, PO report and purchase
-    /// order); in no part. A cost added to a purchase order on top of its lines' prices (freight, duty, handling): a
+    /// order). A cost added to a purchase order on top of its lines' prices (freight, duty, handling): a
     /// fixed or manual amount (Cost), or for Auto a rate (Cost) times the lines' cost, quantity, volume or weight,
     /// distributed over the lines its filters let through. DistributedCosts holds each line's share.
     /// </summary>

@@ -1,6 +1,6 @@
 namespace TormeVex.Purchasing
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order editor); in no part. An approval tier of a user: the largest
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order editor). An approval tier of a user: the largest
     /// order total the user may approve.</summary>
     public class POApprovalTier
     {

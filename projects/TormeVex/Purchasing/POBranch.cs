@@ -1,6 +1,6 @@
 namespace TormeVex.Purchasing
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order editor); in no part. A branch a purchase order ships to.</summary>
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order editor). A branch a purchase order ships to.</summary>
     public class POBranch
     {
         public int BranchID { get; set; }

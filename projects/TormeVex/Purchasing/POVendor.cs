@@ -1,6 +1,6 @@
 namespace TormeVex.Purchasing
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order editor, ZALDETIA.SchedulerNET's FormEditPurchaseOrder); in no part. A vendor a
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's purchase order editor, ZALDETIA.SchedulerNET's FormEditPurchaseOrder). A vendor a
     /// purchase order can be placed with: its name, how orders go to it, and its limit on one order's total.</summary>
     public class POVendor
     {

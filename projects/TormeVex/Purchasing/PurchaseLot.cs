@@ -6,7 +6,7 @@ using System.Linq;
 namespace TormeVex.Purchasing
 {
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's editor, PurchasingClassLibrary and PO report; ZALDETIA.SchedulerNET's lot editor); in no part.
+    /// Written from its callers (ZALDETIA.SchedulerNET's editor, PurchasingClassLibrary and PO report; ZALDETIA.SchedulerNET's lot editor).
     /// One reception of a purchase order line into stock: quantities in stock units (Displayed* in the unit the
     /// user received in), cost per stock unit, and for lot-controlled items the branch and stock left.
     /// </summary>
@@ -53,7 +53,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers; in no part. A purchase order's lots. FilteredList gives the lots of one line (item,
+    /// Written from its callers. A purchase order's lots. FilteredList gives the lots of one line (item,
     /// group and, for lot-controlled items, branch; 0 matches any branch) sharing the lot objects; with
     /// MaintainCurrentFilteredList set it is kept as CurrentFilteredList, which the lot editor binds to.
     /// </summary>

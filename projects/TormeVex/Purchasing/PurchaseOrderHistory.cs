@@ -2,7 +2,7 @@ using System;
 
 namespace TormeVex.Purchasing
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's editor and PO report); in no part. One entry of a purchase order's history, newest first.</summary>
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's editor and PO report). One entry of a purchase order's history, newest first.</summary>
     public class PurchaseOrderHistory
     {
         public DateTime EntryDate { get; set; }

@@ -5,7 +5,7 @@ using TormeVex.Scheduling;
 namespace TormeVex.Purchasing
 {
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's purchase order editor, ZALDETIA.SchedulerNET's PurchaseLib and variance dialog, the written TempDataAccess); in no part.
+    /// Written from its callers (ZALDETIA.SchedulerNET's purchase order editor, ZALDETIA.SchedulerNET's PurchaseLib and variance dialog, the written TempDataAccess).
     /// One part record of a purchase order line: the work order part sequence it is bought for, its quantities in
     /// purchase units (QuantityStock in stock units), cost, dates and variance. PurchasedPartGroupParts are the records
     /// PurchaseLib merged into this one.

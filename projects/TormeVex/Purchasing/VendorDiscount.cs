@@ -23,7 +23,7 @@ namespace TormeVex.Purchasing
         PartNumber
     }
 
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's discount control and filter dialog); in no part. Which kind of test a discount filter makes.</summary>
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's discount control and filter dialog). Which kind of test a discount filter makes.</summary>
     public enum VendorDiscountFilterType
     {
         Item,
@@ -51,7 +51,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's discount control and filter dialog); in no part. A condition limiting which
+    /// Written from its callers (ZALDETIA.SchedulerNET's discount control and filter dialog). A condition limiting which
     /// lines a discount applies to: the line's item field equals the value (ignoring case), a line value lies in the
     /// range (both bounds inclusive, a null bound open), the line's quantity reaches RangeMin (Quantity), or the line is (or, when
     /// not inclusive, is not) the purchased parts group named.
@@ -71,7 +71,7 @@ namespace TormeVex.Purchasing
     }
 
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's discount control, PO report and editor); in no part. A discount taken off a
+    /// Written from its callers (ZALDETIA.SchedulerNET's discount control, PO report and editor). A discount taken off a
     /// purchase order: a fixed Amount (Cost), a percentage of the lines' cost (Auto, Markup), or a Manual amount,
     /// spread over the lines its filters let through. DistributedDiscounts holds each line's share.
     /// </summary>
