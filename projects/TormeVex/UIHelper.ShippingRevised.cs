@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TormeVex
 {
-    /// <summary>Written from its caller (ZALDETIA.SchedulerNET.ShippingRevised's RemoveWorkOrders; in no part): a grid's scaling.</summary>
+    /// <summary>Written from its caller (ZALDETIA.SchedulerNET.ShippingRevised's RemoveWorkOrders): a grid's scaling.</summary>
     public static partial class UIHelper
     {
         /// <summary>Scales the grid's column widths by the horizontal factor, which the form's own scaling leaves as they were.</summary>

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace TormeVex
 {
     /// <summary>
-    /// Written from its callers (in no part): the box ZALDETIA.AdministrativeUI's client form shows modally while a pool thread does the work
+    /// Written from its callers: the box ZALDETIA.AdministrativeUI's client form shows modally while a pool thread does the work
     /// (its duplicate client check): ZALDETIAThreadBox4's message, bar and Cancel button, the bar running. The worker runs its delegates on the
     /// box through Invoke once UICreated, and not after Canceled.
     /// </summary>

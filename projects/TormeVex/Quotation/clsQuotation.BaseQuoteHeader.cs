@@ -1,4 +1,4 @@
-// Written from ZALDETIA.BaseQuoteHeaderCustomControl's calls (its custom quote header control); in no part.
+// Written from ZALDETIA.BaseQuoteHeaderCustomControl's calls (its custom quote header control).
 namespace TormeVex.Quotation
 {
     /// <summary>The members ZALDETIA.BaseQuoteHeaderCustomControl's custom quote header control reads.</summary>

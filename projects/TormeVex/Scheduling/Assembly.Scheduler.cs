@@ -1,6 +1,6 @@
 namespace TormeVex.Scheduling
 {
-    /// <summary>An assembly of a work order (no part holds it; the rework scan lists a work order's
+    /// <summary>An assembly of a work order (no given file holds it; the rework scan lists a work order's
     /// assemblies): its name and description and the assembly it is part of (0 at the top).</summary>
     public class Assembly
     {

@@ -1,6 +1,6 @@
 namespace TormeVex.Scheduling
 {
-    /// <summary>A part of a purchase order as the receiving scan lists it (no part holds it).</summary>
+    /// <summary>A part of a purchase order as the receiving scan lists it (no given file holds it).</summary>
     public class PurchasedPartInfo
     {
         public int PurchasedPartsGroupsID { get; set; }
