@@ -9,7 +9,7 @@ using ZALDETIA.LocalDataAccess;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. Keeps the quote cache (the local copies of the
+    /// Written from WeltaRia.ThreadManager's ThreadManager. Keeps the quote cache (the local copies of the
     /// user's quotes) up to date: each minute, a local quote that the server changed since the cache
     /// got it, and that the user has neither open nor changed here, is downloaded again, under the
     /// local database's processing lock.

@@ -8,7 +8,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. Keeps an external user's downloaded quotes in
+    /// Written from WeltaRia.ThreadManager's ThreadManager. Keeps an external user's downloaded quotes in
     /// step with the server: each interval, a local quote that the server changed since, and that
     /// the user has neither open nor changed here, is handed to the client to download again
     /// (DownloadQuote); once each clean-up interval (and at the start, when asked), the local quotes

@@ -5,7 +5,7 @@ using ZALDETIA.IDataAccess;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. Each interval counts the user's unread messages
+    /// Written from WeltaRia.ThreadManager's ThreadManager. Each interval counts the user's unread messages
     /// and raises MessageCount with the number, for the client's status bar.
     /// </summary>
     public class DisplayUnreadMessageCountThread : MessageManagerThread

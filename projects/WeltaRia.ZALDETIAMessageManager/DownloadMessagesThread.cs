@@ -4,7 +4,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. Each interval brings the user's waiting messages
+    /// Written from WeltaRia.ThreadManager's ThreadManager. Each interval brings the user's waiting messages
     /// from the server into the local database (DownloadMessagesForQuote), where the message
     /// processing thread finds them.
     /// </summary>

@@ -8,7 +8,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager (the calls it makes on each of its threads); in no part. The
+    /// Written from WeltaRia.ThreadManager's ThreadManager (the calls it makes on each of its threads). The
     /// cycle the message manager's threads share, in the way of ZALDETIA.MessageManagement's MessageThread: the thread does
     /// its job, then waits its interval or a ForceRun; Stop ends it after the job at hand, Abort at
     /// once. A job that fails is written to the thread's log in the application folder, and the

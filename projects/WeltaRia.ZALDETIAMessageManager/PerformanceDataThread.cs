@@ -4,7 +4,7 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. Each interval (or on ForceRun) sends the
+    /// Written from WeltaRia.ThreadManager's ThreadManager. Each interval (or on ForceRun) sends the
     /// performance records that the client's AddPerformanceData wrote to the trace listeners on to
     /// their destination (Trace.Flush).
     /// </summary>

@@ -9,7 +9,7 @@ using ZALDETIA.IDataAccess;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. Each interval works through the user's messages
+    /// Written from WeltaRia.ThreadManager's ThreadManager. Each interval works through the user's messages
     /// still to be processed, oldest first, as ProcessMessagesForQuote does for one quote: a message
     /// that carries messagedata/updatedatabase/quote updates that quote's fields, and the client is
     /// told (RecieveMessage; RecieveCertifiedMessage for the server's verificationcomplete). Several

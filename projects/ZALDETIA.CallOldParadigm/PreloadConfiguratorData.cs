@@ -4,7 +4,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.CallOldParadigm
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager, beside CallConfigurator's LoadConfiguratorPKCache; in no part. Preloads
+    /// Written from WeltaRia.ThreadManager, beside CallConfigurator's LoadConfiguratorPKCache. Preloads
     /// the configurator's data not held in the PK cache (CallConfigurator.PreloadData) for the
     /// current PK version, on the client's preload thread.
     /// </summary>
@@ -25,7 +25,7 @@ namespace ZALDETIA.CallOldParadigm
     }
 
     /// <summary>
-    /// Written from WeltaRia.ThreadManager, beside CallConfigurator's LoadConfiguratorPKCache; in no part. Loads the
+    /// Written from WeltaRia.ThreadManager, beside CallConfigurator's LoadConfiguratorPKCache. Loads the
     /// configurator's translations (CallConfigurator.LoadTranslationsData) on the client's
     /// translations thread.
     /// </summary>

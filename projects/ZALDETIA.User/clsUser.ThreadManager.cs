@@ -1,6 +1,6 @@
 namespace ZALDETIA.User
 {
-    /// <summary>Written from WeltaRia.ThreadManager's ThreadManager; in no part.</summary>
+    /// <summary>Written from WeltaRia.ThreadManager's ThreadManager.</summary>
     public partial class clsUser
     {
         /// <summary>The user's quote cache options, which the threads' local data access takes.</summary>
