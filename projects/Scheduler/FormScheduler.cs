@@ -12,7 +12,7 @@ using ZALDETIA.SchedulerNET.ShippingRevised;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The scheduler's main window, which no part holds: one menu entry per top-level screen (those
+    /// The scheduler's main window, which no given file holds: one menu entry per top-level screen (those
     /// no other screen opens), grouped by area. An entry makes its screen and sets it up through the
     /// screen's own Initialize; a user control then fills the window, a form opens beside it. The
     /// screens reach everything else themselves.

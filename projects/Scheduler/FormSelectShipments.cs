@@ -7,7 +7,7 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// The shipments the shipping report selection (ShippingReportSelection) prints for, picked as the shipping screen that
-    /// hands them (in no part) would: every shipment, one a line; OK hands back those checked.
+    /// hands them (which the given code lacks) would: every shipment, one a line; OK hands back those checked.
     /// </summary>
     public class FormSelectShipments : Form
     {

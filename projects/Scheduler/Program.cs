@@ -11,7 +11,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Start of Scheduler.exe, which no part holds: <c>&lt;user&gt; &lt;password&gt; _ [SkipAutoloader]
+    /// Start of Scheduler.exe, which no given file holds: <c>&lt;user&gt; &lt;password&gt; _ [SkipAutoloader]
     /// [credentialsserver:&lt;id&gt;]</c>, read by AlternateMPLoginProcessData. Unless SkipAutoloader is
     /// given, the folder's Autoloader brings the client folder up to date first; a credentials server
     /// hands the user name and password over its named pipe. The scheduler configuration of the folder
