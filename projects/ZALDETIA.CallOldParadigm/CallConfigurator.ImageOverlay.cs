@@ -8,7 +8,7 @@ namespace ZALDETIA.CallOldParadigm
         /// <summary>
         /// Makes the application's product-node image overlays ready before the setup hands
         /// ProdNodeImageOverlayRepository.Instance to the configurator. The repository holds no overlay
-        /// yet (no part declares one), so there is nothing to read from the application object.
+        /// yet (no given file declares one), so there is nothing to read from the application object.
         /// </summary>
         private static ProdNodeImageOverlayRepository LoadProdNodeImageOverlayRepository(clsApplicationObject appObject)
         {

@@ -12,7 +12,7 @@ namespace ZALDETIA.CallOldParadigm
     {
         /// <summary>
         /// Would mark the master's lines whose accessory code the quote manages. ManagedAccessory declares
-        /// no code yet (no part holds its fields), so no line can be matched and none is changed.
+        /// no code yet (no given file holds its fields), so no line can be matched and none is changed.
         /// </summary>
         public static void SetMangedAccessories(clsLineItemMaster lineItemMaster, List<ManagedAccessory> managedAccessories, clsQuotation quote)
         {

@@ -1,4 +1,4 @@
-// Namespaces that the CallConfigurator pieces import and that no part declares; the types the
+// Namespaces that the CallConfigurator pieces import and that no given file declares; the types the
 // pieces use from them are declared where their callers' other names put them.
 namespace TormeVex.Assessments { }
 namespace TormeVex.Attributes { }
