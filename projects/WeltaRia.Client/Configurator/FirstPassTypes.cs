@@ -1,4 +1,4 @@
-// Types that WeltaRia.Client's configurator names in its member signatures and no part holds, written from those
+// Types that WeltaRia.Client's configurator names in its member signatures and no given file holds, written from those
 // signatures (first pass); their members come with the bodies that call them.
 using System.Collections.Generic;
 

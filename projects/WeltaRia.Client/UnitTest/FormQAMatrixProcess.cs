@@ -9,7 +9,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.GeneralUI.FormQAMatrix
 {
     /// <summary>
-    /// The QA matrix run of WeltaRia.Client's FormQAMatrix, which no part holds: shown, it writes the chosen window sets to the output
+    /// The QA matrix run of WeltaRia.Client's FormQAMatrix, which no given file holds: shown, it writes the chosen window sets to the output
     /// CSV file FormQAMatrix asks for, a line each (its ID, when asked, and its name, comma-separated, a name holding a comma or quote quoted), and closes when the run completes on its own.
     /// Nothing in the tree shows the layout of a window set's questions and answers in the matrix, so none are written.
     /// </summary>

@@ -265,14 +265,14 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Clears the Q&amp;A script history the user may view. No part keeps such a history (the PK
+        /// Clears the Q&amp;A script history the user may view. Nothing in the given code keeps such a history (the PK
         /// library writes its script trace to the log), so there is nothing to clear.
         /// </summary>
         public static void ClearAllQAHistoryLogs(AWindowGroup windowGroup)
         {
         }
 
-        /// <summary>A brand's own logic for a chosen answer; no part holds any, so the output is left as it is.</summary>
+        /// <summary>A brand's own logic for a chosen answer; the given code holds none, so the output is left as it is.</summary>
         public static void PerformCustomLogicForAnswerSelection(AnswerTag sourceAnswer, AWindowGroup windowGroup, QuestionInformation question,
             ConfigurationSessionParameters configInfo, ref bool doOutput)
         {
