@@ -1,6 +1,6 @@
 namespace ValmeVoTypes
 {
-    // Written from their callers (ValmeVo's units step); in no part. The units step hands these to
+    // Written from their callers (ValmeVo's units step). The units step hands these to
     // the PK library's custom functions, which fill them, and reads them back.
 
     /// <summary>GetWindowSetRenamingFlag sets whether the brand's windowsets are renamed on bid sheets.</summary>

@@ -1,4 +1,4 @@
-// The namespaces the files import and no part declares.
+// The namespaces the files import and no given file declares.
 namespace ZALDETIA.BusinessLogic { }
 namespace ZALDETIA.DataAccess { }
 namespace ZALDETIA.RuleBuilder { }

@@ -7,7 +7,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.PartsConfigurator.Data
 {
     /// <summary>
-    /// Stand-in for the SQL Server parts data access, which no part holds: the configurator (WeltaRia.Client) makes it when the
+    /// Stand-in for the SQL Server parts data access, which no given file holds: the configurator (WeltaRia.Client) makes it when the
     /// parts configurator runs against the server. There is no such server here, so it refuses to start;
     /// LocalDataAccess reads the parts database file.
     /// </summary>
