@@ -7,7 +7,7 @@ namespace TormeVex
 {
     /// <summary>
     /// The editing, selection and key handling that the lookup and attribute grids share (written
-    /// from the lookup screens' and the editor's calls; in no project).
+    /// from the lookup screens' and the editor's calls).
     /// </summary>
     public static class DataGridViewHelper
     {
