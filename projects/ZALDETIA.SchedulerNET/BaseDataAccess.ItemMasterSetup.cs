@@ -1,4 +1,4 @@
-// Written from their callers (ZALDETIA.SchedulerNET's SetupItemMaster and its reorder summary; ZALDETIA.InventoryManager's inventory screen, MasterControlInventory, and the dialogs it opens); in no part.
+// Written from their callers (ZALDETIA.SchedulerNET's SetupItemMaster and its reorder summary; ZALDETIA.InventoryManager's inventory screen, MasterControlInventory, and the dialogs it opens).
 using System;
 using System.Collections.Generic;
 using System.Data;

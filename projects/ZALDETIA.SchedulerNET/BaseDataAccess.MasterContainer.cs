@@ -4,7 +4,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its caller, ZALDETIA.SchedulerNET's container list (FormMasterContainer); in no part.</summary>
+    /// <summary>Written from its caller, ZALDETIA.SchedulerNET's container list (FormMasterContainer).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>Deletes the container; false when no row was deleted.</summary>

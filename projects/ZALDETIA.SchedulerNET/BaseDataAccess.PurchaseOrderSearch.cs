@@ -5,7 +5,7 @@ using TormeVex.Inventory;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's FormPurchaseOrderSearch and FormPrintFaxPurchaseOrders); in no part. The purchase order search's calls.</summary>
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's FormPurchaseOrderSearch and FormPrintFaxPurchaseOrders). The purchase order search's calls.</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The orders the criteria find: a row per order and sales order pair, grouped by PO number.</summary>

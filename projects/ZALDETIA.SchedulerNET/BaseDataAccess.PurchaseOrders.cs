@@ -12,7 +12,7 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// Written from its callers (ZALDETIA.SchedulerNET's purchase order report, discount and landed cost controls, PurchasingClassLibrary
-    /// and PurchasingReportingLogicRevised); in no part. The revised purchase order's calls. A call handed a connection
+    /// and PurchasingReportingLogicRevised). The revised purchase order's calls. A call handed a connection
     /// runs on it; handed none, on its own.
     /// </summary>
     public partial class BaseDataAccess

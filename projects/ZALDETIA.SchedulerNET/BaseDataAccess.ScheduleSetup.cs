@@ -10,7 +10,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers, ZALDETIA.SchedulerNET's schedule set-up (AddSchedule and the controls it hosts); in no part.</summary>
+    /// <summary>Written from its callers, ZALDETIA.SchedulerNET's schedule set-up (AddSchedule and the controls it hosts).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>Every stored view.</summary>

@@ -3,7 +3,7 @@ using System.Data;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedule and capacity screens (BaseSchedulesModuleRevised); in no part.</summary>
+    /// <summary>Written from its callers, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedule and capacity screens (BaseSchedulesModuleRevised).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>The master schedule's release batches still in the release queue, as ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's processing tab lists them.</summary>

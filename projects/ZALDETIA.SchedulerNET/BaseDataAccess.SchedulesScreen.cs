@@ -1,4 +1,4 @@
-// Written from its caller, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen (MainSchedulesControl); in no part: its data access calls, each the stored
+// Written from its caller, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen (MainSchedulesControl): its data access calls, each the stored
 // procedure of its name, and the view cache it marks.
 using System;
 using System.Collections;
@@ -27,7 +27,7 @@ namespace ZALDETIA.SchedulerNET
         public bool RefreshFromServer { get; set; }
     }
 
-    /// <summary>Written from its callers, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen (MainSchedulesControl); in no part. Each call is the
+    /// <summary>Written from its callers, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules screen (MainSchedulesControl). Each call is the
     /// stored procedure of its name.</summary>
     public partial class BaseDataAccess
     {

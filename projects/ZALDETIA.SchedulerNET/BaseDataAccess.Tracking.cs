@@ -4,7 +4,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's tracking window, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules and release; in no part): the
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's tracking window, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's schedules and release): the
     /// scheduler data access's calls of the tracking window's paperwork and work order comments.</summary>
     public partial class BaseDataAccess
     {
