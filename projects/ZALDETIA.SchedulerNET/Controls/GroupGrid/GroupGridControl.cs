@@ -1,4 +1,4 @@
-// The group grid (written from its callers, ZALDETIA.SchedulerNET's view grid adapters; in no part). It is the iGrid
+// The group grid (written from its callers, ZALDETIA.SchedulerNET's view grid adapters). It is the iGrid
 // stand-in's grid (a WinForms DataGridView inside a control, stubs/TenTec.Windows.iGridLib), whose
 // rows the adapters read as iGRow. It shows the rows added with AddRow sorted by the columns'
 // comparers and, once grouped, under a group row for each value of each group column, which gives

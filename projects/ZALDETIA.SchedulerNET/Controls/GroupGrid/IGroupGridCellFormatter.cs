@@ -1,4 +1,4 @@
-// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters); in no part.
+// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters).
 namespace ZALDETIA.Controls.GroupGrid
 {
     /// <summary>

@@ -1,4 +1,4 @@
-// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters, for the "Quote #" and "SO #" columns); in no part.
+// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters, for the "Quote #" and "SO #" columns).
 using System;
 using System.Collections;
 

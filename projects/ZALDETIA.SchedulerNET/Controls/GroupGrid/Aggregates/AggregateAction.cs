@@ -1,4 +1,4 @@
-// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters, which map a view field's summary to it); in no part.
+// Written from its callers (ZALDETIA.SchedulerNET's view grid adapters, which map a view field's summary to it).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
