@@ -9,7 +9,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.Controls.PropControl
 {
     /// <summary>
-    /// Written from its callers (FormPurchaseOrderSearch and its designer); in no part. A combo box whose
+    /// Written from its callers (FormPurchaseOrderSearch and its designer). A combo box whose
     /// drop-down is a list of check boxes, one per item of its DataSource, labelled by DisplayMemberSingleItem.
     /// Checking one writes the item's ValueMember property (a bool); the box shows the checked items' names.
     /// </summary>
@@ -116,7 +116,7 @@ namespace ZALDETIA.Controls.PropControl
         }
     }
 
-    /// <summary>Written from its callers; in no part. One check box of a CheckBoxComboBox, with the item it stands for.</summary>
+    /// <summary>Written from its callers. One check box of a CheckBoxComboBox, with the item it stands for.</summary>
     public class CheckBoxComboBoxItem : CheckBox
     {
         private readonly CheckBoxComboBox m_oOwner;
@@ -137,7 +137,7 @@ namespace ZALDETIA.Controls.PropControl
         }
     }
 
-    /// <summary>Written from its callers (the designer); in no part. How the check boxes of a CheckBoxComboBox look.</summary>
+    /// <summary>Written from its callers (the designer). How the check boxes of a CheckBoxComboBox look.</summary>
     [TypeConverter(typeof(ExpandableObjectConverter))]
     public class CheckBoxProperties
     {

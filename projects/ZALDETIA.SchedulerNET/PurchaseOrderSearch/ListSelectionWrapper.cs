@@ -7,7 +7,7 @@ using System.Linq;
 namespace ZALDETIA.Controls.PropControl
 {
     /// <summary>
-    /// Written from its callers (FormPurchaseOrderSearch); in no part. A list a CheckBoxComboBox binds to:
+    /// Written from its callers (FormPurchaseOrderSearch). A list a CheckBoxComboBox binds to:
     /// each source item wrapped with its name, its value (as text) and whether it is checked ("Selected", the
     /// combo's ValueMember). SelectedValues are the checked items' values, separated by commas.
     /// </summary>
@@ -38,7 +38,7 @@ namespace ZALDETIA.Controls.PropControl
         }
     }
 
-    /// <summary>Written from its callers; in no part. One item of a ListSelectionWrapper.</summary>
+    /// <summary>Written from its callers. One item of a ListSelectionWrapper.</summary>
     public class ObjectSelectionWrapper<T>
     {
         private readonly ListSelectionWrapper<T> m_oList;

@@ -5,7 +5,7 @@ using TormeVex.Purchasing;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (FormPurchaseOrderSearch and FormPrintFaxPurchaseOrders); in no part.
+    /// Written from its callers (FormPurchaseOrderSearch and FormPrintFaxPurchaseOrders).
     /// One row of a purchase order search: the search returns a row per purchase order and sales order pair,
     /// which the screens fold into one row per order. Text is never null, a missing date is DateTime.MinValue.
     /// </summary>
@@ -56,12 +56,12 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
-    /// <summary>Written from its callers; in no part. The rows of a purchase order search.</summary>
+    /// <summary>Written from its callers. The rows of a purchase order search.</summary>
     public class POLimitedInfoList : List<POLimitedInfo>
     {
     }
 
-    /// <summary>Written from its callers; in no part. The outstanding filter of the purchase order search.</summary>
+    /// <summary>Written from its callers. The outstanding filter of the purchase order search.</summary>
     public enum OutstandingType
     {
         All,
@@ -70,7 +70,7 @@ namespace ZALDETIA.SchedulerNET
     }
 
     /// <summary>
-    /// Written from its callers (the purchase order search and print/fax list); in no part. The criteria of
+    /// Written from its callers (the purchase order search and print/fax list). The criteria of
     /// BaseDataAccess.SearchForPONumber: empty text, zero, DateTime.MinValue and null mean "not filtered"; the
     /// branch filters are the checked branches' IDs, separated by commas.
     /// </summary>

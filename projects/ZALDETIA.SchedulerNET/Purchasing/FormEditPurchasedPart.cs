@@ -7,7 +7,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
     /// <summary>
-    /// Written from its caller (SpecialOrderPartDetailsByLI); in no part. Receives one purchase order line
+    /// Written from its caller (SpecialOrderPartDetailsByLI). Receives one purchase order line
     /// scanned by line item: the quantity being received now (the part's ReceivingQuantity, what is still outstanding
     /// to begin with; more adds an over-received variance when the order is closed), the branch's sub-location it goes to, and whether the order is
     /// marked outstanding, as the receiving scan's own part details offer them.

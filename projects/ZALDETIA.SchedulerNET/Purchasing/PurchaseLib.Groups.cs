@@ -4,7 +4,7 @@ using TormeVex.Purchasing;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (the purchase order editor and landed cost control); in no part. PurchaseLib's
+    /// Written from its callers (the purchase order editor and landed cost control). PurchaseLib's
     /// merging of purchase order lines (PurchasedPartsGroups), beside the merging of part records.
     /// </summary>
     public static partial class PurchaseLib

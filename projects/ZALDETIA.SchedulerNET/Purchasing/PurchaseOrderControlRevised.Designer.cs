@@ -1,5 +1,5 @@
 // The purchase order editor's designer half: the seven PurchaseOrderControlRevised pieces hold only methods; no
-// part holds the controls they name. Written from the pieces' calls (in no part): the header lists, the parts and
+// given file holds the controls they name. Written from the pieces' calls: the header lists, the parts and
 // history grids, the toolbar and context menu, the discount and landed cost tabs, and the handlers the pieces define
 // wired to their controls.
 using System.Windows.Forms;

@@ -1,6 +1,6 @@
-// The purchase order editor's other half: the seven PurchaseOrderControlRevised pieces hold only methods; no part
+// The purchase order editor's other half: the seven PurchaseOrderControlRevised pieces hold only methods; no given file
 // holds the control's fields, constructor, events or the members FormEditPurchaseOrder and the pieces call.
-// Written from those calls (in no part), in the style of the older PurchaseOrderControl.
+// Written from those calls, in the style of the older PurchaseOrderControl.
 using System;
 using System.Collections;
 using System.Collections.Generic;

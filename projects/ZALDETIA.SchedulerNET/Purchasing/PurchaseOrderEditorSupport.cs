@@ -1,4 +1,4 @@
-// Written from their callers (the purchase order editor, PurchaseOrderControlRevised); in no part: the enum display names of its status list, its vendor shipment chooser and its line validation
+// Written from their callers (the purchase order editor, PurchaseOrderControlRevised): the enum display names of its status list, its vendor shipment chooser and its line validation
 // messages dialog, and the Decralite image setting it reads.
 using System;
 using System.Collections.Generic;

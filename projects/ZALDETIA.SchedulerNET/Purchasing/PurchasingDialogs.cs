@@ -10,7 +10,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (the discount and landed cost controls); in no part. Lists the active templates
+    /// Written from its callers (the discount and landed cost controls). Lists the active templates
     /// (discount or landed cost) for the order's kind and returns the row picked with OK or a double click.
     /// </summary>
     public abstract class FormTemplateChooser : TrackingDialog
@@ -56,7 +56,7 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
-    /// <summary>Written from its caller (DiscountControl); in no part.</summary>
+    /// <summary>Written from its caller (DiscountControl).</summary>
     public class FormVendorDiscountTemplateChooser : FormTemplateChooser
     {
         public FormVendorDiscountTemplateChooser() : base("Vendor Discount Templates") { }
@@ -68,7 +68,7 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
-    /// <summary>Written from its caller (LandedCostControl); in no part.</summary>
+    /// <summary>Written from its caller (LandedCostControl).</summary>
     public class FormLandedCostTemplateChooser : FormTemplateChooser
     {
         public FormLandedCostTemplateChooser() : base("Landed Cost Templates") { }
@@ -80,7 +80,7 @@ namespace ZALDETIA.SchedulerNET
     }
 
     /// <summary>
-    /// Written from its caller (LandedCostControl); in no part. Edits a purchase order landed cost's range
+    /// Written from its caller (LandedCostControl). Edits a purchase order landed cost's range
     /// filters in place (name, value compared, bounds); its purchased parts group filters are kept as they are.
     /// </summary>
     public class FormLandedCostFilters : Form
@@ -126,7 +126,7 @@ namespace ZALDETIA.SchedulerNET
     }
 
     /// <summary>
-    /// Written from its caller (PurchasingClassLibrary.CreatePurchaseOrderIntegrationFile); in no part. Shows
+    /// Written from its caller (PurchasingClassLibrary.CreatePurchaseOrderIntegrationFile). Shows
     /// the purchase order's integration file name, which the user may change, before the file is written.
     /// </summary>
     public class FormIntegrationDialog : TrackingDialog

@@ -1,6 +1,6 @@
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers (the discount and landed cost controls and purchase order editor); in no part. The purchasing screens' message texts.</summary>
+    /// <summary>Written from its callers (the discount and landed cost controls and purchase order editor). The purchasing screens' message texts.</summary>
     internal static class Strings
     {
         internal const string PurchaseOrder = "Purchase Order";

@@ -4,7 +4,7 @@ using TormeVex.Purchasing;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Written from its callers (the discount control and PurchasingClassLibrary); in no part. Builds vendor discounts from template rows, as LandedCostLib builds landed costs.</summary>
+    /// <summary>Written from its callers (the discount control and PurchasingClassLibrary). Builds vendor discounts from template rows, as LandedCostLib builds landed costs.</summary>
     public static class VendorDiscountLib
     {
         /// <summary>A discount from a template or purchase order row, with its template's filter rows and related item master IDs (rows of other templates are skipped).</summary>
