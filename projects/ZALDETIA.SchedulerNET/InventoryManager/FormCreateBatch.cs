@@ -8,7 +8,7 @@ using ZALDETIA.SchedulerNET;
 namespace ZALDETIA.InventoryManager
 {
     /// <summary>
-    /// Written from its caller, ZALDETIA.SchedulerNET's container list (its "New Batch Container" entry); in no part:
+    /// Written from its caller, ZALDETIA.SchedulerNET's container list (its "New Batch Container" entry):
     /// makes a number of new, empty containers of a type at a location, coded as the container form
     /// codes a new one (the type's prefix, a dash and its next number, three digits at least), and
     /// keeps the type's last number.

@@ -5,7 +5,7 @@ using TormeVex;
 
 namespace ZALDETIA.InventoryManager.CommonLibrary
 {
-    /// <summary>Written from its callers (AddEditItemMaster; in no part): the item master's BOM and number helpers.</summary>
+    /// <summary>Written from its callers (AddEditItemMaster): the item master's BOM and number helpers.</summary>
     public static class InventoryHelper
     {
         /// <summary>
@@ -21,7 +21,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
         }
     }
 
-    /// <summary>Written from its callers (AddEditItemMaster; in no part): number entry checks.</summary>
+    /// <summary>Written from its callers (AddEditItemMaster): number entry checks.</summary>
     public static class MathLib
     {
         /// <summary>Marks the box with an error when its text is not a number; clears the mark when it is.</summary>

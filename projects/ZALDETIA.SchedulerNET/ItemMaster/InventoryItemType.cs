@@ -1,6 +1,6 @@
 namespace ZALDETIA.InventoryManager
 {
-    /// <summary>Written from its callers (AddEditItemMaster; in no part): an item type of the item master's type list.</summary>
+    /// <summary>Written from its callers (AddEditItemMaster): an item type of the item master's type list.</summary>
     public class InventoryItemType
     {
         public int ID { get; set; }

@@ -8,7 +8,7 @@ using ZALDETIA.SchedulerNET;
 namespace ZALDETIA.ItemMasterControl
 {
     /// <summary>
-    /// Written from its callers (AddEditItemMaster; in no part): the tab of one of the item's locations.
+    /// Written from its callers (AddEditItemMaster): the tab of one of the item's locations.
     /// It shows the location's quantities, edits its bin, account, reorder and kanban settings and its
     /// request method, and hands them back through ItemLocationObj once SaveInput has taken them.
     /// </summary>

@@ -10,7 +10,7 @@ using ZALDETIA.SchedulerNET;
 namespace ZALDETIA.ItemMasterControl
 {
     /// <summary>
-    /// Written from its callers (AddEditItemMaster; in no part): the item's labor costing. The labor cost,
+    /// Written from its callers (AddEditItemMaster): the item's labor costing. The labor cost,
     /// overhead percentage and overhead method are edited on a copy; GetLaborCosting hands back the copy after
     /// OK and the costing handed in otherwise (the editor saves it with the item).
     /// </summary>
@@ -80,7 +80,7 @@ namespace ZALDETIA.ItemMasterControl
         }
     }
 
-    /// <summary>Written from its callers (AddEditItemMaster; in no part): a read-only list dialog over a data access call.</summary>
+    /// <summary>Written from its callers (AddEditItemMaster): a read-only list dialog over a data access call.</summary>
     public class ItemMasterListForm : Form
     {
         protected readonly DataGridView Grid = new DataGridView
@@ -121,7 +121,7 @@ namespace ZALDETIA.ItemMasterControl
         }
     }
 
-    /// <summary>Written from its callers (AddEditItemMaster; in no part): the item's standard costs through time.</summary>
+    /// <summary>Written from its callers (AddEditItemMaster): the item's standard costs through time.</summary>
     public class FormStandardCosting : ItemMasterListForm
     {
         public void Initialize(int ItemMasterID, SchedulerConfiguration Configuration, BaseDataAccess DataAccess)
@@ -131,7 +131,7 @@ namespace ZALDETIA.ItemMasterControl
         }
     }
 
-    /// <summary>Written from its callers (AddEditItemMaster; in no part): the parts linked to the item.</summary>
+    /// <summary>Written from its callers (AddEditItemMaster): the parts linked to the item.</summary>
     public class FormLinkedParts : ItemMasterListForm
     {
         public void Initialize(int ItemMasterID, string Code, BaseDataAccess DataAccess, clsApplicationObject AppObject, Icon FormIcon)
@@ -143,7 +143,7 @@ namespace ZALDETIA.ItemMasterControl
     }
 
     /// <summary>
-    /// Written from its callers (AddEditItemMaster; in no part): the containers that hold the item, where a
+    /// Written from its callers (AddEditItemMaster): the containers that hold the item, where a
     /// container is added by its code or the selected one taken off.
     /// </summary>
     public class FormAddDeleteContainer : ItemMasterListForm
@@ -177,7 +177,7 @@ namespace ZALDETIA.ItemMasterControl
     }
 
     /// <summary>
-    /// Written from its callers (AddEditItemMaster; in no part): the vendors of the part, where one is made
+    /// Written from its callers (AddEditItemMaster): the vendors of the part, where one is made
     /// the default vendor of the selected location (when the editor may save).
     /// </summary>
     public class PartToVendorsList : ItemMasterListForm
@@ -200,7 +200,7 @@ namespace ZALDETIA.ItemMasterControl
     }
 
     /// <summary>
-    /// Written from its callers (AddEditItemMaster's part tree button; in no part): the item's values the PK
+    /// Written from its callers (AddEditItemMaster's part tree button): the item's values the PK
     /// tools' part takes from TrackPoint, shown for the part of the same code.
     /// </summary>
     public class PartSearchForm : ItemMasterListForm

@@ -9,7 +9,7 @@ using ZALDETIA.SchedulerNET;
 namespace ZALDETIA.ItemMasterControl
 {
     /// <summary>
-    /// Adds or edits one vendor part at one location (the vendor set-up opens it; in no part, written
+    /// Adds or edits one vendor part at one location (the vendor set-up opens it; written
     /// from its calls in its plainest form): the item by code, its location, the vendor's part number,
     /// description, cost and lead time, whether it applies to all the item's locations and whether the
     /// vendor is the location's default, and, where the configuration uses them, the vendor's landed cost

@@ -5,7 +5,7 @@ namespace ZALDETIA.ItemMasterControl
 {
     /// <summary>
     /// The name dialog of the purchasing list forms (FormFreeOnBoard, FormPOShippingMethod),
-    /// which no part holds: a new entry's name, or with StatusForm 1 the edited entry's.
+    /// which the given code lacks: a new entry's name, or with StatusForm 1 the edited entry's.
     /// </summary>
     public class FormAddListEntry : Form
     {

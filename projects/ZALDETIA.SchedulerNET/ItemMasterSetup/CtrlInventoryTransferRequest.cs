@@ -1,4 +1,4 @@
-// Written from its caller (MasterControlInventory, its Transfer Request tab); in no part.
+// Written from its caller (MasterControlInventory, its Transfer Request tab).
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.SchedulerNET;

@@ -1,11 +1,11 @@
-// Written from its caller (SetupItemMaster, the "Weekly Usage" tab); in no part.
+// Written from its caller (SetupItemMaster, the "Weekly Usage" tab).
 using System.Windows.Forms;
 using ZALDETIA.SchedulerNET;
 
 namespace ZALDETIA.ItemMasterControl
 {
     /// <summary>
-    /// The weekly usage tab. Its caller sets only the configuration and the data access: no part
+    /// The weekly usage tab. Its caller sets only the configuration and the data access: no given file
     /// shows what it lists, so the tab is empty (README, inventory paragraph).
     /// </summary>
     public class CtrlWeeklyUsage : UserControl

@@ -1,4 +1,4 @@
-// Written from its caller (SetupItemMaster, the "Inventory Dashboard" tab); in no part.
+// Written from its caller (SetupItemMaster, the "Inventory Dashboard" tab).
 using System.Diagnostics;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;

@@ -1,4 +1,4 @@
-// Written from its caller (MasterControlInventory, its New > Group command); in no part.
+// Written from its caller (MasterControlInventory, its New > Group command).
 using System.Windows.Forms;
 using TormeVex;
 using ZALDETIA.ApplicationObject;

@@ -1,4 +1,4 @@
-// Written from its caller (SetupItemMaster, the tab strip's Copy command); in no part.
+// Written from its caller (SetupItemMaster, the tab strip's Copy command).
 using System;
 using System.Windows.Forms;
 using TormeVex;

@@ -1,4 +1,4 @@
-// Written from its caller (MasterControlInventory, its Update Inventory Classification command); in no part.
+// Written from its caller (MasterControlInventory, its Update Inventory Classification command).
 using System;
 using System.Windows.Forms;
 

@@ -1,4 +1,4 @@
-// Written from its callers (SetupItemMaster, its "Inventory Management" tab); in no part.
+// Written from its callers (SetupItemMaster, its "Inventory Management" tab).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

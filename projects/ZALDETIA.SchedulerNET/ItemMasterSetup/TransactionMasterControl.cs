@@ -1,4 +1,4 @@
-// Written from its caller (MasterControlInventory, its "Setup-Journal" tab); in no part.
+// Written from its caller (MasterControlInventory, its "Setup-Journal" tab).
 using ZALDETIA.BaseControls;
 
 namespace ZALDETIA.TransactionControl
