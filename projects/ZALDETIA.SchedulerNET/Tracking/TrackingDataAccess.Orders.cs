@@ -3,7 +3,7 @@ using ZALDETIA.TrackingShared;
 
 namespace ZALDETIA.SchedulerNET.Tracking
 {
-    /// <summary>Written from its caller (TrackingDisplayControl; in no part): TrackingDataAccess's calls that
+    /// <summary>Written from its caller (TrackingDisplayControl): TrackingDataAccess's calls that
     /// return the scheduler's own sales order and shipment (ZALDETIA.SchedulerNET's, in this assembly, which TrackingShared can't
     /// reference), by stored procedures of their names; the row fills the model by column name.</summary>
     public static class TrackingDataAccessOrders

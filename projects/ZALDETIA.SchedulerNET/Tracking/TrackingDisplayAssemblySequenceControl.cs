@@ -5,7 +5,7 @@ using ZALDETIA.TrackingShared;
 
 namespace ZALDETIA.SchedulerNET.Tracking
 {
-    /// <summary>Written from its caller (TrackingDisplayControl; in no part): one assembly sequence, its
+    /// <summary>Written from its caller (TrackingDisplayControl): one assembly sequence, its
     /// assembly, work order, place, flags and the master schedules it is on a row each; Up climbs to the assembly
     /// (with its work order). Paperwork prints a schedule's paperwork for it; rush and rework (with the right to edit
     /// work orders) act on it.</summary>

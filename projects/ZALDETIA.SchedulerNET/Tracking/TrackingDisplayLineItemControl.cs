@@ -6,7 +6,7 @@ using ZALDETIA.SchedulerNET.Tracking;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here; in no part): a
+    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here): a
     /// line item's work orders, a row each; opening one drills down to it, Up climbs to the sales order. Status,
     /// rework, back order (with their rights) and rush act on the chosen rows.</summary>
     public class TrackingDisplayLineItemControl : TrackingListView

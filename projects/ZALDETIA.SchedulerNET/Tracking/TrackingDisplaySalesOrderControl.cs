@@ -7,7 +7,7 @@ using ZALDETIA.SchedulerNET.Tracking;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here; in no part): a
+    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here): a
     /// sales order's line items, a row each; opening one drills down to it. Unlock (with the right), attributes and
     /// rush act on the chosen rows.</summary>
     public class TrackingDisplaySalesOrderControl : TrackingListView

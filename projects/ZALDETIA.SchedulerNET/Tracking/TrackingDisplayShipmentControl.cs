@@ -6,7 +6,7 @@ using ZALDETIA.SchedulerNET.Tracking;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here; in no part): a
+    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here): a
     /// shipment's work orders (of its work order groups), a row each; opening one drills down to it.</summary>
     public class TrackingDisplayShipmentControl : TrackingListView
     {

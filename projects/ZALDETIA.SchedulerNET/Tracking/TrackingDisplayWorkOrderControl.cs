@@ -7,7 +7,7 @@ using ZALDETIA.SchedulerNET.Tracking;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here; in no part): a
+    /// <summary>Written from its caller (TrackingDisplayControl, whose designer names it here): a
     /// work order's assemblies, a row each; opening one drills down to it (with the work order), Up climbs to the line
     /// item. Comment, status, back order (with their rights), rush and the chosen assembly's rework act on the work
     /// order.</summary>
