@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its caller, FormAddEditAlert (in no part): lists the system users not yet on
+    /// Written from its caller, FormAddEditAlert: lists the system users not yet on
     /// the alert, each with a check box; OK adds the checked ones to the alert's system users.
     /// </summary>
     public class FormAddAlertUser : Form

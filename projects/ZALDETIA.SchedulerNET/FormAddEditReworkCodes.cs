@@ -3,7 +3,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The rework code and back-order reason dialogs (no part holds them) around ZALDETIA.SchedulerNET's
+    /// The rework code and back-order reason dialogs (no given file holds them) around ZALDETIA.SchedulerNET's
     /// select-edit controls: opened by the rework scan and the back-order reason control to pick
     /// one (Select, OK with one chosen), and from the scheduler's Setup menu to edit the codes or
     /// reasons and their groups (Edit, OK saves them through the control's CommitChanges).

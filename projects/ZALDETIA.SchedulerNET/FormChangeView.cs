@@ -5,7 +5,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The view chooser of the shipping schedule, which no part holds: one of the views handed in, by name.</summary>
+    /// <summary>The view chooser of the shipping schedule, which the given code lacks: one of the views handed in, by name.</summary>
     public class FormChangeView : Form
     {
         private readonly ListBox lstViews = new ListBox { Name = "lstViews", Location = new Point(12, 12), Size = new Size(260, 200), DisplayMember = "Name" };

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The question whether to mark a fully loaded shipment complete, which no part holds: the message,
+    /// The question whether to mark a fully loaded shipment complete, which the given code lacks: the message,
     /// Yes and No, and whether all its work orders are marked complete too (AssembliesStatus).
     /// </summary>
     public class FormConfirmationMarkShipment : Form

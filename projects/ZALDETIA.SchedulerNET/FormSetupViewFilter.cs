@@ -7,7 +7,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The filter dialog of the shipping schedule, which no part holds: the values each of the view's fields must hold
+    /// <summary>The filter dialog of the shipping schedule, which the given code lacks: the values each of the view's fields must hold
     /// (comma separated, a comma within a quoted value kept in it); OK writes them into the fields' filters.</summary>
     public class FormSetupViewFilter : Form
     {

@@ -5,7 +5,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The shipping schedule's "View Order" item, which no part holds: the view's values of each selected order.</summary>
+    /// <summary>The shipping schedule's "View Order" item, which the given code lacks: the view's values of each selected order.</summary>
     public partial class FormShippingSchedule
     {
         private void menuItemViewOrder_Click(object sender, EventArgs e)

@@ -7,7 +7,7 @@ using ZALDETIA.View;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's container list, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's capacity screen); in no part: the sorts
+    /// Written from its callers (ZALDETIA.SchedulerNET's container list, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's capacity screen): the sorts
     /// a view offers, each ticked to take part, ascending or descending; OK gives the chosen
     /// comparers, in the listed order, as ResultSet. The sorts in use come ticked.
     /// </summary>

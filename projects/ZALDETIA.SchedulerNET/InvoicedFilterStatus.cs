@@ -1,7 +1,7 @@
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>Written from its caller (ComponentsSearchControl: the Invoiced? filter's
-    /// Yes, No and All); in no part.</summary>
+    /// Yes, No and All).</summary>
     public enum InvoicedFilterStatus
     {
         All = 0,

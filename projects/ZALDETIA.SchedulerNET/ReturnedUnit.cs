@@ -2,7 +2,7 @@ using System;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>A returned unit received back (no part holds it): the line item it belongs to,
+    /// <summary>A returned unit received back (no given file holds it): the line item it belongs to,
     /// when it was received, why it came back and a comment.</summary>
     public class ReturnedUnit
     {

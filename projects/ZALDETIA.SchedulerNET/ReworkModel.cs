@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>A rework code (no part holds it): its ID, name and description, shown as its name.</summary>
+    /// <summary>A rework code (no given file holds it): its ID, name and description, shown as its name.</summary>
     public class ReworkCode
     {
         public int ID { get; set; }

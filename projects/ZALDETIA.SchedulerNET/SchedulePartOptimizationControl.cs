@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its caller, AddSchedule (its Optimization tab); in no part: the master
+    /// Written from its caller, AddSchedule (its Optimization tab): the master
     /// schedule's part optimizations, one row each (the machine, the fixture group, the part number
     /// and its length), added, edited and deleted in the grid; PartOptimizations gives them back
     /// for the schedule, as AddSchedule saves them.

@@ -4,7 +4,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The name AddSchedule's Paperwork tab gives its report grid (in no part): the cut list
+    /// The name AddSchedule's Paperwork tab gives its report grid, which no given file holds: the cut list
     /// control's grid, over the schedule's paperwork reports.
     /// </summary>
     public class ScheduleReportsControl : ScheduleCutListControl

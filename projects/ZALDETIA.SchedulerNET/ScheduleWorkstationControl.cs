@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its caller, AddSchedule (its Workstations tab); in no part: the
+    /// Written from its caller, AddSchedule (its Workstations tab): the
     /// workstations, each ticked to belong to the master schedule; a workstation ticked that another
     /// master schedule uses is refused, as the schedule-to-schedule grid (written from this one)
     /// refuses it.

@@ -1,7 +1,7 @@
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Written from its callers (in no part): an entry of FormChangeRunStatus's status list, a
+    /// Written from its callers: an entry of FormChangeRunStatus's status list, a
     /// production run status's name and value; the list shows its name.
     /// </summary>
     public class Status

@@ -4,7 +4,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using TormeVex;
 
-// Written from their caller (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's ReleaseToWIPControl: its Paperwork, Machine and Label Release tabs); in no part.
+// Written from their caller (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's ReleaseToWIPControl: its Paperwork, Machine and Label Release tabs).
 // Shaped as CutListRelease beside them: a Select All box over a checked list, the ticks passed on to the host
 // through ItemCheck, SkipAction raised while Select All ticks every row.
 namespace ZALDETIA.SchedulerNET
