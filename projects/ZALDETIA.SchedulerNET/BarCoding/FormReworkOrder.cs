@@ -129,12 +129,12 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                     }
                     else if (this.optAssembly.Checked)
                     {
-                        int result1;
+                        int assemblySequenceNumber;
                         // Assembly and part scans must be whole integers. Anything else is
                         // reported as not found.
-                        if (int.TryParse(input.Trim(), out result1))
+                        if (int.TryParse(input.Trim(), out assemblySequenceNumber))
                         {
-                            LoadAssembly(result1);
+                            LoadAssembly(assemblySequenceNumber);
                         }
                         else
                         {
@@ -143,10 +143,10 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                     }
                     else if (this.optPart.Checked)
                     {
-                        int result1;
-                        if (int.TryParse(input.Trim(), out result1))
+                        int partSequenceNumber;
+                        if (int.TryParse(input.Trim(), out partSequenceNumber))
                         {
-                            LoadPart(result1);
+                            LoadPart(partSequenceNumber);
                         }
                         else
                         {
