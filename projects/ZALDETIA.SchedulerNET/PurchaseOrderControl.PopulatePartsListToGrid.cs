@@ -228,34 +228,34 @@ namespace ZALDETIA.SchedulerNET
                 // the list to the vendors it has in common with the current list.
                 for (int i = 0; i < m_oPurchaseOrder.PurchasedParts.Count; i++)
                 {
-                    List<Vendor> list2 = oVendors.GetVendors(((PurchasedPart)m_oPurchaseOrder.PurchasedParts[i]).ItemMasterID);
+                    List<Vendor> partVendors = oVendors.GetVendors(((PurchasedPart)m_oPurchaseOrder.PurchasedParts[i]).ItemMasterID);
                     // A part after the first that has no vendor links is skipped and does not
                     // narrow the list.
-                    if (list2.Count > 0)
+                    if (partVendors.Count > 0)
                     {
                         if (i == 0)
                         {
                             // the first part's vendors start the list
-                            for (int j = 0; j < list2.Count; j++)
+                            for (int j = 0; j < partVendors.Count; j++)
                             {
-                                vendors.Add(list2[j]);
+                                vendors.Add(partVendors[j]);
                             }
                         }
                         else
                         {
-                            // check the vendors which are existing both on the current list and list2, and put them in a third list.
+                            // check the vendors which are existing both on the current list and partVendors, and put them in a third list.
                             // then use the third list as the current list.
                             // when all the parts are done, the list should contain all the vendors that can supply all selected parts.
-                            List<Vendor> list3 = new List<Vendor>();
-                            for (int k = 0; k < list2.Count; k++)
+                            List<Vendor> commonVendors = new List<Vendor>();
+                            for (int k = 0; k < partVendors.Count; k++)
                             {
                                 for (int a = 0; a < vendors.Count; a++)
                                 {
-                                    // List3 keeps the Vendor objects from the current list, not
-                                    // the ones from list2.
-                                    if (vendors[a].VendorID == list2[k].VendorID)
+                                    // commonVendors keeps the Vendor objects from the current list, not
+                                    // the ones from partVendors.
+                                    if (vendors[a].VendorID == partVendors[k].VendorID)
                                     {
-                                        list3.Add(vendors[a]);
+                                        commonVendors.Add(vendors[a]);
                                         break;
                                     }
                                 }
@@ -263,13 +263,13 @@ namespace ZALDETIA.SchedulerNET
 
                             // Once the list is empty it stays empty, because no later intersection
                             // can add vendors.
-                            if (list3.Count > 0)
+                            if (commonVendors.Count > 0)
                             {
-                                vendors = list3;
+                                vendors = commonVendors;
                             }
                             else
                             {
-                                // if list3 has no items inside, no vendor can supply all selected parts.
+                                // if commonVendors has no items inside, no vendor can supply all selected parts.
                                 vendors = new List<Vendor>();
                             }
                         }
@@ -321,33 +321,33 @@ namespace ZALDETIA.SchedulerNET
                 // with no branch links leaves the list empty, so the result is empty.
                 for (int i = 0; i < m_oPurchaseOrder.PurchasedParts.Count; i++)
                 {
-                    List<POBranch> list2 = oBranches.GetBranches(((PurchasedPart)m_oPurchaseOrder.PurchasedParts[i]).ItemMasterID);
-                    if (list2.Count > 0)
+                    List<POBranch> partBranches = oBranches.GetBranches(((PurchasedPart)m_oPurchaseOrder.PurchasedParts[i]).ItemMasterID);
+                    if (partBranches.Count > 0)
                     {
                         if (i == 0)
                         {
-                            for (int j = 0; j < list2.Count; j++)
+                            for (int j = 0; j < partBranches.Count; j++)
                             {
-                                branches.Add(list2[j]);
+                                branches.Add(partBranches[j]);
                             }
                         }
                         else
                         {
-                            List<POBranch> list3 = new List<POBranch>();
-                            for (int k = 0; k < list2.Count; k++)
+                            List<POBranch> commonBranches = new List<POBranch>();
+                            for (int k = 0; k < partBranches.Count; k++)
                             {
                                 for (int a = 0; a < branches.Count; a++)
                                 {
-                                    if (branches[a].BranchID == list2[k].BranchID)
+                                    if (branches[a].BranchID == partBranches[k].BranchID)
                                     {
-                                        list3.Add(branches[a]);
+                                        commonBranches.Add(branches[a]);
                                         break;
                                     }
                                 }
                             }
-                            if (list3.Count > 0)
+                            if (commonBranches.Count > 0)
                             {
-                                branches = list3;
+                                branches = commonBranches;
                             }
                             else
                             {
