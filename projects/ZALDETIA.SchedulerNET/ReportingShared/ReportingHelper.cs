@@ -202,10 +202,10 @@ namespace ReportingShared
             }
             // The hh hour is 12-hour, so tt is needed to tell AM from PM; milliseconds reduce
             // collisions, e.g. "Daily_2024-01-05_03-07-09.123-PM.xml".
-            string str2 = string.Format("{0}_{1}.xml", report.Name, DateTime.Now.ToString("yyyy-MM-dd_hh-mm-ss.fff-tt"));
+            string fileName = string.Format("{0}_{1}.xml", report.Name, DateTime.Now.ToString("yyyy-MM-dd_hh-mm-ss.fff-tt"));
             // Stripping invalid file name characters also removes path separators, so a report
             // name cannot point into another folder.
-            string path = Path.Combine(RemoveInvalidPathChars(reportDataSourcePath), RemoveInvalidFileNameChars(str2));
+            string path = Path.Combine(RemoveInvalidPathChars(reportDataSourcePath), RemoveInvalidFileNameChars(fileName));
             AddDataSourceInfo(ref xml, report, userName, oDA);
             SaveXMLToPath(xml, path);
         }
