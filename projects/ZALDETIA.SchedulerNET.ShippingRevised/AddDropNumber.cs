@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
-    /// <summary>The shipment editor's "Drop Number" dialog, in no part: the drop number given to the groups chosen.</summary>
+    /// <summary>The shipment editor's "Drop Number" dialog, written from its callers: the drop number given to the groups chosen.</summary>
     public class AddDropNumber : Form
     {
         private readonly NumericUpDown nudDropNumber = new NumericUpDown { Name = "nudDropNumber", Location = new Point(110, 12), Width = 100, Maximum = 9999 };

@@ -8,7 +8,7 @@ using TormeVex;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The trailer screen's add/edit dialog, in no part: the trailer's name, VIN and plate numbers, size,
+    /// The trailer screen's add/edit dialog, written from its callers: the trailer's name, VIN and plate numbers, size,
     /// type, weight and area capacities and branch. OK writes them into the trailer handed in (the screen
     /// saves it); a capacity that is not a number is refused.
     /// </summary>

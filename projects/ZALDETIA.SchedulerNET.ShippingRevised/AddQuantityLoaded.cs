@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The shipment editor's "Quantity Loaded" dialog, in no part: the quantity of the group loaded. Sash and window groups
+    /// The shipment editor's "Quantity Loaded" dialog, written from its callers: the quantity of the group loaded. Sash and window groups
     /// load in steps, so for them it is the quantity loaded now (at most what is left); for the others the new total.
     /// </summary>
     public class AddQuantityLoaded : Form

@@ -6,7 +6,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The shipping screen that hosts the shipment editor and opens its report selection, in no part. The report selection
+    /// The shipping screen (written from its callers) that hosts the shipment editor and opens its report selection. The report selection
     /// names it only for the folder of its assembly, where the report data files are written; the shipment editor and its
     /// move dialog for the drop numbers of a shipment's groups.
     /// </summary>

@@ -1,4 +1,4 @@
-// Written from its caller (frmShipmentComplete; in no part): the equality of the assembly
+// Written from its caller (frmShipmentComplete): the equality of the assembly
 // sequences read for a shipment, by which the rows the query repeats are dropped.
 using System.Collections.Generic;
 using TormeVex.Scheduling;

@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The add/edit shipment window, in no part: the shipment editor (AddEditShipmentControl, which acts fully only on a form
+    /// The add/edit shipment window, written from its callers: the shipment editor (AddEditShipmentControl, which acts fully only on a form
     /// named "AddEditShipment") with Save, which takes the editor's input (SaveInputs) and saves the shipment with its work order
     /// groups through the data access, and Close. The editor's Exception Report opens the shipment's report selection.
     /// </summary>

@@ -4,5 +4,5 @@ global using Truck = TormeVex.Scheduling.Truck;
 global using StatusSearch = ZALDETIA.SchedulerNET.Invoicing.StatusSearch;
 // The report selection and packing slip call ReportingShared's ReportingHelper without its namespace.
 global using ReportingHelper = ReportingShared.ReportingHelper;
-// The shipment details name the scheduler's configuration under a Configuration namespace, which no part holds.
+// The shipment details name the scheduler's configuration under a Configuration namespace, which no given file holds.
 global using Configuration = ZALDETIA.SchedulerNET;

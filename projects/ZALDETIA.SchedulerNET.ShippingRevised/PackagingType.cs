@@ -8,7 +8,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The shipment editor's "Packaging Type" dialog, in no part: the packaging types set up (name and one unit's weight),
+    /// The shipment editor's "Packaging Type" dialog, written from its callers: the packaging types set up (name and one unit's weight),
     /// one picked. With none set up it says so and stands cancelled before it is shown.
     /// </summary>
     public class PackagingType : Form

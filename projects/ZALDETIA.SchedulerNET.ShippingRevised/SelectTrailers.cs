@@ -6,7 +6,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The shipment trailer tab's trailer picker, in no part: the trailers of every branch, one a row;
+    /// The shipment trailer tab's trailer picker, written from its callers: the trailers of every branch, one a row;
     /// OK (or a double click) hands back the one picked as SelectedTruck.
     /// </summary>
     public class SelectTrailers : Form

@@ -10,7 +10,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The shipment details' work order picker, in no part: the work orders ready to ship that are on no shipment, less those
+    /// The shipment details' work order picker, written from its callers: the work orders ready to ship that are on no shipment, less those
     /// already on this one (by work order, and an unsplit order by its line item), one a checked row; OK hands back those checked.
     /// </summary>
     public class SelectWorkOrders : Form

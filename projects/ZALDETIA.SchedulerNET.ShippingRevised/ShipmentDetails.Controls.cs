@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// ShipmentDetails' InitializeControls, a piece in no part: its lists filled (statuses, zones by name, methods, weight types,
+    /// ShipmentDetails' InitializeControls, a piece written from its callers: its lists filled (statuses, zones by name, methods, weight types,
     /// drivers after a blank one, the shipping branches and receiving locations the configuration asks for); LoadInput then
     /// sets them on the shipment's values.
     /// </summary>

@@ -7,7 +7,7 @@ using TormeVex.Scheduling;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// WeeklyShipmentDetails' InitializeControls, a piece in no part: its eight lists filled and set on the
+    /// WeeklyShipmentDetails' InitializeControls, a piece written from its callers: its eight lists filled and set on the
     /// weekly shipment's values (a new one, with no load day yet, gets today as its load and ship days).
     /// </summary>
     public partial class WeeklyShipmentDetails

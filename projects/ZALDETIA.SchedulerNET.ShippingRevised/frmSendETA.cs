@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {
     /// <summary>
-    /// The drop ETA screen's send dialog, in no part: the recipients the screen worked out (one row per client,
+    /// The drop ETA screen's send dialog, written from its callers: the recipients the screen worked out (one row per client,
     /// address and e-mail/fax pair, with their sales orders), e-mail or fax checked per row. Sending the ETA
     /// report to them is not built yet (README, ShippingRevised).
     /// </summary>
