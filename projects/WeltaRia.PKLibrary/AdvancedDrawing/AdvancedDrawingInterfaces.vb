@@ -1,4 +1,4 @@
-' The advanced drawing engine's interfaces, which no part holds: each is written from the members
+' The advanced drawing engine's interfaces, which no given file holds: each is written from the members
 ' its implementing classes (in WeltaRia.PKLibrary) declare with Implements.
 Imports System.Drawing.Drawing2D
 Imports ZALDETIA.Controls.RenderControl.Primes

@@ -1,4 +1,4 @@
-' The advanced drawing engine's kinds that no part holds, with the values their callers name.
+' The advanced drawing engine's kinds that no given file holds, with the values their callers name.
 
 ''' <summary>Which way a recalculation runs through the ADP tree.</summary>
 Public Enum RecalculationDirections

@@ -1,4 +1,4 @@
-' Members of WeltaRia.PKLibrary's BillOfMaterials (PK library 240) that its pieces call and no part holds, written from their callers.
+' Members of WeltaRia.PKLibrary's BillOfMaterials (PK library 240) that its pieces call and no given file holds, written from their callers.
 
 Partial Public Class BillOfMaterials
 
@@ -11,7 +11,7 @@ Partial Public Class BillOfMaterials
     ''' An additional line's items applied to a common (as AdditionalLinesBOM moves the mull kits
     ''' and complementary items of the common's own and its mull group's lines to it): a copy of
     ''' each of the line's assemblies, with their parts, routings and sub-assemblies, joins the
-    ''' common's bill. No part tells what a line taken from another common (the flag) changes, so
+    ''' common's bill. No given file tells what a line taken from another common (the flag) changes, so
     ''' the flag is not read.
     ''' </summary>
     Private Sub AdditionalLinesBOM2(ByVal oAdditionalLine As AVSACommon, ByVal common As AVSACommon, ByVal bFromOtherCommon As Boolean)

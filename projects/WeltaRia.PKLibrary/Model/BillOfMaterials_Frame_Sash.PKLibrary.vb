@@ -1,5 +1,5 @@
-' Members of WeltaRia.PKLibrary's BillOfMaterials_Frame_Sash that its pieces call and no part holds, or call in a form no piece holds,
-' written from their callers. Where no part gives a rule, the body is the plainest one (the README names each).
+' Members of WeltaRia.PKLibrary's BillOfMaterials_Frame_Sash that its pieces call and no given file holds, or call in a form no piece holds,
+' written from their callers. Where no given file gives a rule, the body is the plainest one (the README names each).
 
 Partial Public Class BillOfMaterials_Frame_Sash
 
@@ -34,16 +34,16 @@ Partial Public Class BillOfMaterials_Frame_Sash
         oInstructions.Add(New MultilevelBomInstruction(strInstructionName, strValue))
     End Sub
 
-    ''' <summary>The integral mull parts of a vinyl frame; no part gives the rule, so it allocates none.</summary>
+    ''' <summary>The integral mull parts of a vinyl frame; no given file gives the rule, so it allocates none.</summary>
     Private Function VinylAllocateMullParts(ByVal oWindow As AWindow, ByVal oFrameAssembly As MultilevelBom, ByVal oMullList As MullList) As MultilevelBomPartList
         Return New MultilevelBomPartList
     End Function
 
-    ''' <summary>The direct set picture frame's parts; no part gives the rule, so it adds none.</summary>
+    ''' <summary>The direct set picture frame's parts; no given file gives the rule, so it adds none.</summary>
     Private Sub CreateBOMParts_TransomsStudioPicture_Frame_NEW(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oSegs() As CompSegment, ByVal sWindowProductName As String)
     End Sub
 
-    ''' <summary>The hung window's frame parts; no part gives the rule, so it adds none.</summary>
+    ''' <summary>The hung window's frame parts; no given file gives the rule, so it adds none.</summary>
     Private Sub CreateBOMParts_DoubleHung_Frame(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oSegs() As CompSegment)
     End Sub
 

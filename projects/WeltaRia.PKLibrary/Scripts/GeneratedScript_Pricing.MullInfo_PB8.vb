@@ -1,4 +1,4 @@
-' The price book 8 mullion cache of the generated pricing script, which no part holds: the
+' The price book 8 mullion cache of the generated pricing script, which no given file holds: the
 ' counterpart of MullInfo_PB7 for the flags book 8's rules read.
 Partial Public Class GeneratedScript_Pricing
 

@@ -1,4 +1,4 @@
-' What the generated pricing script's pieces call and no part holds, written from its callers.
+' What the generated pricing script's pieces call and no given file holds, written from its callers.
 Partial Public Class GeneratedScript_Pricing
 
     Partial Private Class WrapInfo_PB8
@@ -39,7 +39,7 @@ Partial Public Class GeneratedScript_Pricing
 
     ' The stages books 7 and 8 run in order (GeneratePriceMods_PB7_S156, GeneratePriceMods_PB8_S157 and
     ' GeneratePriceMods_PB8) and the rules their stages run for a window, a slab, a mull or the order, that
-    ' no part holds: no part gives their rules, so each sets no price modifier.
+    ' no given file holds: none gives their rules, so each sets no price modifier.
     Private Sub GeneratePriceMods_PB7_S1(ByVal iWindowCount As Integer, ByVal iMullCount As Integer, ByVal iWindowsetCount As Integer, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB7, ByVal lWsInfos() As WindowSetInfo_PB7, ByVal lMullInfos() As MullInfo_PB7, ByVal lWinInfos() As WindowInfo_PB7, ByVal lGaInfos() As GrilleAppInfo_PB7, ByVal lGlassInfos()() As GlassInfo_PB7, ByVal lSlabInfos()() As SlabInfo_PB7, ByVal lWoodPanelInfos()() As WoodPanelInfo_PB7)
     End Sub
     Private Sub GeneratePriceMods_PB7_S2(ByVal iWindowCount As Integer, ByVal iMullCount As Integer, ByVal iWindowsetCount As Integer, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB7, ByVal lWsInfos() As WindowSetInfo_PB7, ByVal lMullInfos() As MullInfo_PB7, ByVal lWinInfos() As WindowInfo_PB7, ByVal lGaInfos() As GrilleAppInfo_PB7, ByVal lGlassInfos()() As GlassInfo_PB7, ByVal lSlabInfos()() As SlabInfo_PB7, ByVal lWoodPanelInfos()() As WoodPanelInfo_PB7)

@@ -1,5 +1,5 @@
 ' The configurator's hooks that the generated transform logic, the PK's transform logic
-' and the grille rating script override, which no part declares: the question, grille,
+' and the grille rating script override, which no given file declares: the question, grille,
 ' wrapping, mull and transform events a PK class reacts to, the mull attribute values, the
 ' configuration steps, the ratings and the advanced drawing parametric's window steps. A PK class
 ' that does not override one leaves the configurator's work as it is.
