@@ -2,7 +2,7 @@ using System;
 
 namespace WeltaRia.DaltaRix.Messages
 {
-    // Written from WeltaRia.ThreadManager's ThreadManager (its message processing thread's events); in no part.
+    // Written from WeltaRia.ThreadManager's ThreadManager (its message processing thread's events).
 
     /// <summary>The progress callback a quote's download reports to, asked of the client for the quote; null for none.</summary>
     public delegate TormeVex.IASIProgressCallback4 RetrievesDownloadProgressCallback(Guid quoteID);

@@ -7,7 +7,7 @@ using ZALDETIA.ApplicationConfiguration;
 namespace WeltaRia.FENMEROMaintenanceWatcher
 {
     /// <summary>
-    /// Written from WeltaRia.ThreadManager's ThreadManager; in no part. In a terminal server session that runs the
+    /// Written from WeltaRia.ThreadManager's ThreadManager. In a terminal server session that runs the
     /// shared application folder, watches the client's program file there each minute: when a
     /// maintenance release replaces it, the client is closed (Application.Exit), so that the user
     /// starts the new release.

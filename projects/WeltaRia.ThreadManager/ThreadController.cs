@@ -4,7 +4,7 @@ using System.Threading;
 
 namespace WeltaRia.ThreadManager
 {
-    // Written from ThreadManager's calls (WeltaRia.ThreadManager); in no part.
+    // Written from ThreadManager's calls (WeltaRia.ThreadManager).
 
     /// <summary>The job a ThreadController runs once, given the controller (to see Stopping) and its state object.</summary>
     public delegate void ControlledThreadStart(ThreadController controller, object state);

@@ -1,4 +1,4 @@
-// The renderer's drawing settings (ZALDETIA.Controls.RenderControl.Primes), which no part holds: the
+// The renderer's drawing settings (ZALDETIA.Controls.RenderControl.Primes), which no given file holds: the
 // members TalsaVel's PDF export sets. RenderDrawing's stand-in keeps them and draws nothing.
 using System.Drawing;
 

@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// Written from its callers (in no part): the brands a client may quote, checked in the list of all brands (the administrative UI's client
+    /// Written from its callers: the brands a client may quote, checked in the list of all brands (the administrative UI's client
     /// form), and whether brands added later are given to it.
     /// </summary>
     public class BrandAssociations : UserControl

@@ -6,7 +6,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// Written from its callers (in no part): the warranties a client has, checked in the list of all warranties (the administrative UI's
+    /// Written from its callers: the warranties a client has, checked in the list of all warranties (the administrative UI's
     /// client form), by their numbers.
     /// </summary>
     public class WarrantyAssociations : UserControl

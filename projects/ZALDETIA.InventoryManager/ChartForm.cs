@@ -1,4 +1,4 @@
-// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, an item location's Chart command); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, an item location's Chart command).
 using System.Windows.Forms;
 using ZALDETIA.SchedulerNET;
 

@@ -1,4 +1,4 @@
-// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, its Reports command); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, its Reports command).
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;

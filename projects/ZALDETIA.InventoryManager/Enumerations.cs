@@ -1,4 +1,4 @@
-// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, the committed inventory reports); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, the committed inventory reports).
 namespace ZALDETIA.InventoryManager
 {
     public static class Enumerations

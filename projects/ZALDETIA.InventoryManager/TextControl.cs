@@ -1,4 +1,4 @@
-// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, the title above its tabs); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, the title above its tabs).
 using System.Drawing;
 using System.Windows.Forms;
 

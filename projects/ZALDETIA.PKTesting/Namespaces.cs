@@ -1,2 +1,2 @@
-// A namespace that MBOMItem imports and that no part declares.
+// A namespace that MBOMItem imports and that no given file declares.
 namespace ZALDETIA.ErrorHandler { }

@@ -1,4 +1,4 @@
-// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, its toolbar images); in no part.
+// Written from its caller (ZALDETIA.InventoryManager's MasterControlInventory, its toolbar images).
 using System.Drawing;
 using System.Resources;
 

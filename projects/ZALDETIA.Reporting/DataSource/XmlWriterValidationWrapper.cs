@@ -1,4 +1,4 @@
-// The report data writer (ZALDETIA.Reporting.DataSource), which no part holds: the members TalsaVel's PDF
+// The report data writer (ZALDETIA.Reporting.DataSource), which no given file holds: the members TalsaVel's PDF
 // export calls. It writes through the XmlWriter it is given, leaving out of each text the characters
 // XML cannot hold, so that a line's own text (a room, a quote number) cannot stop the data file.
 using System.Text;

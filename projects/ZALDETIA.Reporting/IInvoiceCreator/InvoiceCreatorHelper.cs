@@ -1,4 +1,4 @@
-// The invoice creators' helper (namespace ZALDETIA.IInvoiceCreator), which no part holds: the member
+// The invoice creators' helper (namespace ZALDETIA.IInvoiceCreator), which no given file holds: the member
 // TalsaVel's PDF export calls for the data file a report reads.
 using System.IO;
 
