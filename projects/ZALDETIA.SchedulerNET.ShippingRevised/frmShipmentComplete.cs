@@ -1651,16 +1651,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                                    Key = GRP.Key,
                                                    Num = GRP.Sum(obj => obj.Value)
                                                });
-                        foreach (KeyValuePair<int, int> item1 in m_groupWorkOrderCount)
+                        foreach (KeyValuePair<int, int> workOrderAssemblyCount in m_groupWorkOrderCount)
                         {
-                            foreach (var item2 in selectWorkorder)
+                            foreach (var workOrderCheckedCount in selectWorkorder)
                             {
-                                if ((item1.Key == item2.Key) && (item1.Value == item2.Num))
+                                if ((workOrderAssemblyCount.Key == workOrderCheckedCount.Key) && (workOrderAssemblyCount.Value == workOrderCheckedCount.Num))
                                 {
                                     for (int rowcount = 0; rowcount < iGrid1.Rows.Count; rowcount++)
                                     {
                                         if (iGrid1.Rows[rowcount].Cells["colSequenceNumber"].Value == null
-                                            && Convert.ToInt32(iGrid1.Rows[rowcount].Cells["colWorkOrderID"].Value) == item1.Key)
+                                            && Convert.ToInt32(iGrid1.Rows[rowcount].Cells["colWorkOrderID"].Value) == workOrderAssemblyCount.Key)
                                         {
                                             iGrid1.Rows[rowcount].Cells["colChecked"].Value = true;
                                         }
