@@ -76,8 +76,8 @@ namespace Valdezo.Glib.Axis.Label
 		}
 		public IEnumerator GetEnumerator() 
 		{
-			IEnumerator enumerator1 = items.GetEnumerator();
-			return enumerator1;
+			IEnumerator enumerator = items.GetEnumerator();
+			return enumerator;
 		}
 		
 		public void RemoveAt(int index) 
