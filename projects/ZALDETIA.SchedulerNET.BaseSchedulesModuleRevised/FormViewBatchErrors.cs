@@ -3,7 +3,7 @@ using System.Collections;
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
     /// <summary>
-    /// Written from its caller (BatchControl, View Errors); in no part. The batches' errors in ZALDETIA.SchedulerNET's error list
+    /// Written from its caller (BatchControl, View Errors). The batches' errors in ZALDETIA.SchedulerNET's error list
     /// (FormViewErrors, which the complete queue monitor shows its errors in).
     /// </summary>
     public class FormViewBatchErrors : FormViewErrors

@@ -11,7 +11,7 @@ using ZALDETIA.View.ViewGridAdapter;
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
     /// <summary>
-    /// Written from its caller, the capacity screen (MainCapacityControl); in no part. The capacity list: the capacity view
+    /// Written from its caller, the capacity screen (MainCapacityControl). The capacity list: the capacity view
     /// shown on the group grid through ZALDETIA.View's CapacityViewGridAdapter (group rows with counts and totals, rush/rework icons,
     /// held rows yellow), the stored capacity views to choose from, and a menu on the grid whose entries raise the screen's
     /// events for the selected items.

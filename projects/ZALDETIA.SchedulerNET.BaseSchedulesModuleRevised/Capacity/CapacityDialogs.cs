@@ -8,7 +8,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
-    // Written from their callers, the capacity screen (MainCapacityControl); in no part. They share the tracking dialogs'
+    // Written from their callers, the capacity screen (MainCapacityControl). They share the tracking dialogs'
     // OK/Cancel base (ZALDETIA.SchedulerNET's TrackingDialog).
 
     /// <summary>The screen's view list hands the newly chosen view on.</summary>
@@ -69,9 +69,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         public List<int> WorkOrderIdList { get; set; }
         public bool UpdatePlannedShipDateOnClick { get; set; }
         public clsApplicationObject AppOpbject { get; set; }
-        /// <summary>No part shows a check of the production sequence for this dialog: none is made, so none is reported.</summary>
+        /// <summary>The given code shows no check of the production sequence for this dialog: none is made, so none is reported.</summary>
         public bool HasProductionSequenceErrors { get; private set; }
-        /// <summary>The reason code for the change (0: none; no part shows the dialog's reason list).</summary>
+        /// <summary>The reason code for the change (0: none; no given file shows the dialog's reason list).</summary>
         public int SelectedReasonCodeID { get; set; }
     }
 

@@ -10,15 +10,15 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
-    /// <summary>Written from its callers, the schedules screen (MainSchedulesControl), AllControl and PendingControl; in no part.</summary>
+    /// <summary>Written from its callers, the schedules screen (MainSchedulesControl), AllControl and PendingControl.</summary>
     public delegate void ViewEditWorkOrderEventHandler(IViewTag Tag);
 
-    /// <summary>Written from its caller, PendingControl (the model of the list's status); in no part.</summary>
+    /// <summary>Written from its caller, PendingControl (the model of the list's status).</summary>
     public delegate void ShowModelEventHandler(AssemblyStatus Status);
 
     /// <summary>
     /// Written from its callers (AllControl and PendingControl, the WIP and complete lists, and the schedules screen,
-    /// which sets m_oMainSchedulesControl); in no part. The schedule list the list controls derive from: a list view of the
+    /// which sets m_oMainSchedulesControl). The schedule list the list controls derive from: a list view of the
     /// view the screen fills (RefreshListView), chosen from the stored views of the list's type; the user's sort (a column
     /// header click, or the screen's sort dialog through SaveUserPreferences) is put on the view the screen fills next;
     /// the selected items handed back and set; Move Up/Down move the selected items one place in the list's sequence;

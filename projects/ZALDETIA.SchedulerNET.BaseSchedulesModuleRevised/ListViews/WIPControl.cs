@@ -8,7 +8,7 @@ using ZALDETIA.View;
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
     /// <summary>
-    /// Written from its caller, the schedules screen (MainSchedulesControl, its WIP tab); in no part, shaped as
+    /// Written from its caller, the schedules screen (MainSchedulesControl, its WIP tab), shaped as
     /// PendingControl beside it. The work in progress list: the schedule list (status InProduction) under the tool bar,
     /// whose Complete releases the selected items to complete through the screen, Refresh (from the server once when
     /// asked) refreshes the screen, and whose other buttons and list events are handed on to the screen.

@@ -3,7 +3,7 @@ using System.Resources;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Properties
 {
-    /// <summary>The module's images, as the module's designers read them; written from its callers, in no part (Resources.resx).</summary>
+    /// <summary>The module's images, as the module's designers read them; written from its callers, as no given file holds them (Resources.resx).</summary>
     internal static class Resources
     {
         private static readonly ResourceManager s_oManager = new ResourceManager("ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Properties.Resources", typeof(Resources).Assembly);

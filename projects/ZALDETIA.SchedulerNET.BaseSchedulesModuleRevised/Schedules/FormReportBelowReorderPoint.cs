@@ -1,4 +1,4 @@
-// Written from its caller, the schedules screen (its release to complete); in no part: the report of the parts below their
+// Written from its caller, the schedules screen (its release to complete): the report of the parts below their
 // reorder point that the release leaves in a text file, shown read only.
 using System.Drawing;
 using System.IO;

@@ -5,7 +5,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
     /// <summary>
     /// Written from its caller (FormRelease: Edit Quantity to Print on the paperwork, label and cut list
-    /// lists); in no part. A number under the caller's caption and label, OK keeping it.
+    /// lists). A number under the caller's caption and label, OK keeping it.
     /// </summary>
     public class FormSetSelectedItems : TrackingDialog
     {

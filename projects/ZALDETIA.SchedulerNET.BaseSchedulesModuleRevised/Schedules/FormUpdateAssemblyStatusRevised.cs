@@ -1,4 +1,4 @@
-// Written from its caller, the schedules screen (its Scan Barcode button); in no part: the scan that marks what is
+// Written from its caller, the schedules screen (its Scan Barcode button): the scan that marks what is
 // scanned complete, on ZALDETIA.SchedulerNET's work order status scan (whose work order, assembly and sales order options it keeps).
 using TormeVex.Scheduling;
 using ZALDETIA.ApplicationObject;

@@ -1,4 +1,4 @@
-// Written from its callers (MainSchedulesControl), in no part: one page of a paged view search and the
+// Written from its callers (MainSchedulesControl): one page of a paged view search and the
 // list of them that the schedules screen's background loader walks, each with its load status.
 namespace ZALDETIA.View
 {

@@ -1,4 +1,4 @@
-// Written from their caller, the schedules screen (MainSchedulesControl); in no part: its dialogs, its two refresh delegates
+// Written from their caller, the schedules screen (MainSchedulesControl): its dialogs, its two refresh delegates
 // and MyUtilities. The dialogs share the tracking dialogs' OK/Cancel base (ZALDETIA.SchedulerNET's TrackingDialog), as the
 // capacity screen's do.
 using System;
