@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's assembly view, ZALDETIA.TrackingShared's ScheduleAssemblyControl; in no part): an assembly
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's assembly view, ZALDETIA.TrackingShared's ScheduleAssemblyControl): an assembly
     /// sequence on a master schedule, its status there, who scanned it last and when, and its history (read on demand).</summary>
     public class AssemblySequenceSchedule
     {

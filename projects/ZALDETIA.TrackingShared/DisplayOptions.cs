@@ -1,7 +1,7 @@
 namespace ZALDETIA.TrackingShared
 {
     /// <summary>
-    /// Written from its callers (ZALDETIA.SchedulerNET's tracking display controls and ZALDETIA.TrackingShared's ScheduleAssemblyControl; in no part):
+    /// Written from its callers (ZALDETIA.SchedulerNET's tracking display controls and ZALDETIA.TrackingShared's ScheduleAssemblyControl):
     /// the tracking views a search or a drill up or down shows. The upper-case names that ZALDETIA.SchedulerNET's assembly view
     /// climbs with are the same views under the older names (the tracking display switches on the others).
     /// </summary>

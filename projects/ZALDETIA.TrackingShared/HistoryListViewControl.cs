@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's assembly view and ZALDETIA.TrackingShared's ScheduleAssemblyControl host it; in no part):
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's assembly view and ZALDETIA.TrackingShared's ScheduleAssemblyControl host it):
     /// the list of an assembly sequence's scans, a row each, every other row in the alternate colour.</summary>
     public class HistoryListViewControl : UserControl
     {

@@ -5,7 +5,7 @@ using TormeVex.Scheduling;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's tracking display, its unlock and attribute dialogs; in no part): a
+    /// <summary>Written from its callers (ZALDETIA.SchedulerNET's tracking display, its unlock and attribute dialogs): a
     /// line item of a sales order as tracking shows it, with its work orders.</summary>
     public class LineItem
     {

@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its callers (ZALDETIA.TrackingShared's ScheduleAssemblyControl, ZALDETIA.SchedulerNET's assembly view; in no part): a master
+    /// <summary>Written from its callers (ZALDETIA.TrackingShared's ScheduleAssemblyControl, ZALDETIA.SchedulerNET's assembly view): a master
     /// schedule as tracking shows it, with the assembly sequences scheduled on it.</summary>
     public class MasterSchedule
     {

@@ -2,7 +2,7 @@ using System.Windows.Forms;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its caller (ZALDETIA.TrackingShared's ScheduleAssemblyControl; in no part): the tracking views' questions to the user.</summary>
+    /// <summary>Written from its caller (ZALDETIA.TrackingShared's ScheduleAssemblyControl): the tracking views' questions to the user.</summary>
     public static class TrackingBusinessLogic
     {
         /// <summary>Whether the user goes on with marking the work order a rush (or taking the rush off).</summary>

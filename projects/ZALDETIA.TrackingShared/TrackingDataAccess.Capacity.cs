@@ -3,7 +3,7 @@ using System.Data;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its caller, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's FormChangeStart (the change start dialog's assembly chart); in no part.</summary>
+    /// <summary>Written from its caller, ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised's FormChangeStart (the change start dialog's assembly chart).</summary>
     public partial class TrackingDataAccess
     {
         /// <summary>The start date details the assembly chart (CtlWorkOrderAssembliesChart) draws, for each assembly sequence on the

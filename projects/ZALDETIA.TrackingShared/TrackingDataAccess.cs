@@ -9,7 +9,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.TrackingShared
 {
     /// <summary>
-    /// The tracking screens' data access (no part holds it): work orders, assemblies and assembly
+    /// The tracking screens' data access (no given file holds it): work orders, assemblies and assembly
     /// sequences read from the scheduler (FENMERO) database by stored procedures named after the
     /// calls, with their values as parameters; rows fill the model by column name. Against no
     /// server a call fails with the SqlException of its connection, which the caller reports.

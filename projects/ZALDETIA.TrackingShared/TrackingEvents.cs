@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace ZALDETIA.TrackingShared
 {
-    // Written from their callers (ZALDETIA.SchedulerNET's tracking display controls and ZALDETIA.TrackingShared's ScheduleAssemblyControl; in no part):
+    // Written from their callers (ZALDETIA.SchedulerNET's tracking display controls and ZALDETIA.TrackingShared's ScheduleAssemblyControl):
     // what a tracking view asks of the window that hosts it.
 
     /// <summary>Show the view with the item of the ID (a GUID for a sales order or line item, else a number).</summary>
@@ -17,7 +17,7 @@ namespace ZALDETIA.TrackingShared
 
 namespace ZALDETIA.TrackingShared
 {
-    // Written from their caller (ZALDETIA.SchedulerNET's tracking display subscribes to its five views' events; in no part).
+    // Written from their caller (ZALDETIA.SchedulerNET's tracking display subscribes to its five views' events).
 
     /// <summary>Show the view with the item of the two IDs (an assembly and its work order).</summary>
     public delegate void DrillUpDown2Event(DisplayOptions display, string SearchID1, string SearchID2);

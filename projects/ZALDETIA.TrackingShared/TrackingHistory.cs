@@ -2,8 +2,8 @@ using System;
 
 namespace ZALDETIA.TrackingShared
 {
-    /// <summary>Written from its callers (the history list of ZALDETIA.TrackingShared's ScheduleAssemblyControl and ZALDETIA.SchedulerNET's assembly view;
-    /// in no part): one scan of an assembly sequence on a schedule, as the schedule grid shows the last one.</summary>
+    /// <summary>Written from its callers (the history list of ZALDETIA.TrackingShared's ScheduleAssemblyControl and ZALDETIA.SchedulerNET's assembly view):
+    /// one scan of an assembly sequence on a schedule, as the schedule grid shows the last one.</summary>
     public class TrackingHistory
     {
         public DateTime ScanTime { get; set; }
