@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>Written from its caller (the scheduler's tracking window hands it to the sales order view; in no part): the
+    /// <summary>Written from its caller (the scheduler's tracking window hands it to the sales order view): the
     /// tracking settings.</summary>
     public partial class clsApplicationConfiguration
     {

@@ -1,7 +1,7 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
     /// <summary>
-    /// The settings ValmeVo's bid sheet wizard reads (written from its callers; in no part): the site's
+    /// The settings ValmeVo's bid sheet wizard reads (written from its callers): the site's
     /// numbers its units step names as TormeVex.Constants, and the most rows a sheet may have. Each
     /// is unset (null) until the configuration gives a whole number.
     /// </summary>

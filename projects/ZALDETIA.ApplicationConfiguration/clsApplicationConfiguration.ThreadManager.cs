@@ -1,6 +1,6 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>Written from WeltaRia.ThreadManager (the client's background threads); in no part.</summary>
+    /// <summary>Written from WeltaRia.ThreadManager (the client's background threads).</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>Whether the configurator's data is preloaded on a thread at the start.</summary>
@@ -21,7 +21,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public FENMERORemotingSettings FENMERORemotingConfiguration { get; private set; } = new FENMERORemotingSettings();
     }
 
-    /// <summary>Written from WeltaRia.ThreadManager; in no part. The remoting configuration in force.</summary>
+    /// <summary>Written from WeltaRia.ThreadManager. The remoting configuration in force.</summary>
     public class FENMERORemotingSettings
     {
         public FENMERORemotingConfiguration ActiveConfig { get; } = new FENMERORemotingConfiguration(null, 0, null);

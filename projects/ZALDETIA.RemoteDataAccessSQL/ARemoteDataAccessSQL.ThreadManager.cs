@@ -3,7 +3,7 @@ using TormeVex;
 
 namespace ZALDETIA.IDataAccess
 {
-    /// <summary>Written from WeltaRia.ThreadManager (a manufacturer's message threads work on the server database); in no part.</summary>
+    /// <summary>Written from WeltaRia.ThreadManager (a manufacturer's message threads work on the server database).</summary>
     public abstract partial class ARemoteDataAccessSQL
     {
         bool IMessagesDataAccess.SaveMessages(List<Message> alMessages)

@@ -1,4 +1,4 @@
-// Written from its caller, ZALDETIA.SchedulerNET.Modeling's ModelCalenderControl (in no part): the modeling calendar's reads
+// Written from its caller, ZALDETIA.SchedulerNET.Modeling's ModelCalenderControl: the modeling calendar's reads
 // from the scheduler database. As the scheduler's data access (BaseDataAccess, whose connection
 // and configuration it uses), each call runs the stored procedure of its name with its values
 // as parameters; against no server it fails with the connection's SqlException.

@@ -6,7 +6,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.UserManagement
 {
     /// <summary>
-    /// Written from its callers (in no part): the user management data access a screen calls, by the members ZALDETIA.AdministrativeUI's client
+    /// Written from its callers: the user management data access a screen calls, by the members ZALDETIA.AdministrativeUI's client
     /// form calls; ZALDETIA.UserManagement's UserManagementDataAccessGeneral implements it over the server database.
     /// </summary>
     public interface IUserManagementDataAccess
@@ -15,7 +15,7 @@ namespace ZALDETIA.UserManagement
         DiscountInfoList GetDiscountsForClientLimitedInfo(Guid clientID);
     }
 
-    /// <summary>Written from its callers (in no part): makes the user management data access over the configured server database.</summary>
+    /// <summary>Written from its callers: makes the user management data access over the configured server database.</summary>
     public static class ClassLibrary
     {
         public static IUserManagementDataAccess CreateDataAccess(clsApplicationConfiguration AppConfig, clsUser User)
