@@ -1,4 +1,4 @@
-// Stand-in: the EDML designer's component renderer, which no part holds. A renderer is not
+// Stand-in: the EDML designer's component renderer, which no given file holds. A renderer is not
 // rebuilt: this plain control draws each component as the line from its start to its end point
 // and each named point as a dot, keeps the selection its callers read and raises the events they
 // handle (a click in the drawing, a point dragged, edit and remove from its menu).

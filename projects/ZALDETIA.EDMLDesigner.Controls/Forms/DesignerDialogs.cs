@@ -10,7 +10,7 @@ using ZALDETIA.EDMLCore.Elements.Model;
 using ZALDETIA.EDMLCore.Elements.Property;
 using ZALDETIA.EDMLDesigner.Controls.TritaryElementControls;
 
-// The model controls' dialogs, which no part holds, in their plainest form: each hosts the
+// The model controls' dialogs, which no given file holds, in their plainest form: each hosts the
 // control that does its work, or lists its choices, with OK and Cancel.
 namespace ZALDETIA.EDMLDesigner.Controls.Forms
 {

@@ -1,4 +1,4 @@
-// Stand-in: the EDML designer's molecule renderer, which no part holds. A renderer is not
+// Stand-in: the EDML designer's molecule renderer, which no given file holds. A renderer is not
 // rebuilt: this plain control lays out and draws the atoms, electrons and labels it is given by
 // their own geometry, keeps the selection its caller reads (a click selects the element under the
 // cursor, Ctrl adds to it) and shows the caller's menu options on a right click.

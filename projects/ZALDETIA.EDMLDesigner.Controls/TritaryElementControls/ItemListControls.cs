@@ -179,7 +179,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
 
     /// <summary>
     /// The designer's scene host, which model controls name as their parent. Its own job, laying
-    /// a scene's models out, belongs to the designer program, which no part holds; no caller uses
+    /// a scene's models out, belongs to the designer program, which no given file holds; no caller uses
     /// a member of it.
     /// </summary>
     public class SceneControl : UserControl
