@@ -5,7 +5,7 @@ namespace SharedLibrary { }
 
 namespace WeltaRia.DaldaZa
 {
-    /// <summary>The brand's PK library base, which no part holds: the PK library's, as the class's other version (WeltaRia.PKLibrary.NonCS's) derives from it.</summary>
+    /// <summary>The brand's PK library base, which no given file holds: the PK library's, as the class's other version (WeltaRia.PKLibrary.NonCS's) derives from it.</summary>
     public abstract class VSADaldaZa : VSAPKLibrary
     {
     }

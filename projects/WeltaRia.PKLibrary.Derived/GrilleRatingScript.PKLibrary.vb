@@ -1,4 +1,4 @@
-' What the grille rating script (run by the WeltaRia PK library) calls and no part holds, written from its callers.
+' What the grille rating script (run by the WeltaRia PK library) calls and no given file holds, written from its callers.
 Partial Public Class GrilleRatingScript
 
     ''' <summary>
@@ -27,7 +27,7 @@ Partial Public Class GrilleRatingScript
         Return SourceGrilleApp.GAI = GrillAppIndex.NOGA
     End Function
 
-    ''' <summary>The unit's calculated NFRC values after its grilles are applied: no part gives how they are calculated, so nothing changes.</summary>
+    ''' <summary>The unit's calculated NFRC values after its grilles are applied: no given file gives how they are calculated, so nothing changes.</summary>
     Private Sub UpdateCalculatedNFRCValues(ByVal SourceWindow As AWindow)
     End Sub
 

@@ -1,4 +1,4 @@
-' The quadrants WindowDrawing's casing drawing (DrawCasingForWindows) numbers a segment's ends by, in no part.
+' The quadrants WindowDrawing's casing drawing (DrawCasingForWindows) numbers a segment's ends by, which the given code lacks.
 Partial Public Class WindowDrawing
 
     Public Const QUADRANT_I As Integer = 1

@@ -5,7 +5,7 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The constructor the editor's app object and CompileVBNETPK call: the brand's PK
     /// database, whether the PK history database is used, and the program and user files folders,
-    /// kept for the members that read them (in no part yet).
+    /// kept for the members that read them (none in the given code yet).
     /// </summary>
     public partial class SourceCodeHelper
     {

@@ -7,7 +7,7 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The editor's source code helper, as EditorRemoteDataAccess holds it. The data access's only
     /// calls (GenerateProject/GenerateScript) are private methods that nothing calls; the default
-    /// project and source it would generate are in no part, so these two bodies are the plainest
+    /// project and source it would generate are in no given file, so these two bodies are the plainest
     /// that compile (README).
     /// </summary>
     public partial class SourceCodeHelper
