@@ -58,16 +58,16 @@ namespace ZALDETIA.ApplicationConfiguration
             {
                 // The Name check gates all three visibility properties, so clearing Name hides the
                 // note everywhere.
-                bool flag = this.Name != null && !(this.Name.Length == 0);
-                bool flag1 = false;
+                bool hasName = this.Name != null && !(this.Name.Length == 0);
+                bool visibleAtLevel = false;
                 QuoteNoteVisibility quoteNoteVisibility = this.Visibility;
 
                 if (quoteNoteVisibility == QuoteNoteVisibility.QuoteAndLineItem || quoteNoteVisibility == QuoteNoteVisibility.Quote ||
                     quoteNoteVisibility == QuoteNoteVisibility.QuoteAndVerificationTabs || quoteNoteVisibility == QuoteNoteVisibility.AllLocations)
-                    flag1 = true;
+                    visibleAtLevel = true;
                 else
-                    flag1 = false;
-                return (flag ? flag1 : false);
+                    visibleAtLevel = false;
+                return (hasName ? visibleAtLevel : false);
             }
         }
         /// <summary>
@@ -77,15 +77,15 @@ namespace ZALDETIA.ApplicationConfiguration
         {
             get
             {
-                bool flag = this.Name != null && !(this.Name.Length == 0);
-                bool flag1 = false;
+                bool hasName = this.Name != null && !(this.Name.Length == 0);
+                bool visibleAtLevel = false;
                 QuoteNoteVisibility quoteNoteVisibility = this.Visibility;
                 if (quoteNoteVisibility == QuoteNoteVisibility.QuoteAndLineItem || quoteNoteVisibility == QuoteNoteVisibility.LineItem ||
                     quoteNoteVisibility == QuoteNoteVisibility.LineItemAndVerificationTab || quoteNoteVisibility == QuoteNoteVisibility.AllLocations)
-                    flag1 = true;
+                    visibleAtLevel = true;
                 else
-                    flag1 = false;
-                return (flag ? flag1 : false);
+                    visibleAtLevel = false;
+                return (hasName ? visibleAtLevel : false);
             }
         }
         /// <summary>
@@ -95,17 +95,17 @@ namespace ZALDETIA.ApplicationConfiguration
         {
             get
             {
-                bool flag = this.Name != null && !(this.Name.Length == 0);
-                bool flag1 = false;
+                bool hasName = this.Name != null && !(this.Name.Length == 0);
+                bool visibleAtLevel = false;
                 QuoteNoteVisibility quoteNoteVisibility = this.Visibility;
                 // This relies on the numeric order of QuoteNoteVisibility: every value from
                 // QuoteAndVerificationTabs through AllLocations counts as visible on the
                 // verification tab. Reordering or inserting enum members changes this result.
                 if (quoteNoteVisibility >= QuoteNoteVisibility.QuoteAndVerificationTabs && quoteNoteVisibility <= QuoteNoteVisibility.AllLocations)
-                    flag1 = true;
+                    visibleAtLevel = true;
                 else
-                    flag1 = false;
-                return (flag ? flag1 : false);
+                    visibleAtLevel = false;
+                return (hasName ? visibleAtLevel : false);
             }
         }
         /// <summary>
