@@ -66,13 +66,13 @@ namespace WeltaRiaEditor
                 // list counts as sorted.
                 for (int i = 0 ; i < (this.Items.Count - 1) ; ++i)
                 {
-                    WindowCallSizeGroup item1 = this.Items[i];
-                    WindowCallSizeGroup item2 = this.Items[i + 1];
+                    WindowCallSizeGroup currentItem = this.Items[i];
+                    WindowCallSizeGroup nextItem = this.Items[i + 1];
 
                     if (this.SortPropertyCore != null)
                     {
-                        object oStart = item1 == null ? null : this.SortPropertyCore.GetValue(item1);
-                        object oEnd = item2 == null ? null : this.SortPropertyCore.GetValue(item2);
+                        object oStart = currentItem == null ? null : this.SortPropertyCore.GetValue(currentItem);
+                        object oEnd = nextItem == null ? null : this.SortPropertyCore.GetValue(nextItem);
 
                         // A null value ranks before a non-null one, and two nulls give -1.
                         int comparison = (oStart != null) ?
@@ -359,15 +359,15 @@ namespace WeltaRiaEditor
             {
                 for (int i = 0 ; i < (this.Items.Count - 1) ; ++i)
                 {
-                    WindowCallSizeCase item1 = this.Items[i];
-                    WindowCallSizeCase item2 = this.Items[i + 1];
+                    WindowCallSizeCase currentItem = this.Items[i];
+                    WindowCallSizeCase nextItem = this.Items[i + 1];
 
                     if (this.SortPropertyCore != null)
                     {
                         // Reads ShortDescription through the descriptor, so each check rebuilds
                         // the description of both items.
-                        object oStart = item1 == null ? null : this.SortPropertyCore.GetValue(item1);
-                        object oEnd = item2 == null ? null : this.SortPropertyCore.GetValue(item2);
+                        object oStart = currentItem == null ? null : this.SortPropertyCore.GetValue(currentItem);
+                        object oEnd = nextItem == null ? null : this.SortPropertyCore.GetValue(nextItem);
 
                         int comparison = (oStart != null) ?
                             ((oEnd != null) ?
