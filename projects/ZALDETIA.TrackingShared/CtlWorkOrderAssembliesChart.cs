@@ -68,7 +68,7 @@ namespace ZALDETIA.TrackingShared
             // Only the first table is read. Each row must have every column named below, even when
             // the value is DBNull.
             DataTable dataTable = dsWorkOrderAssemblyData.Tables[0];
-            List<CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow> list = new List<CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow>();
+            List<CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow> assemblyRows = new List<CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow>();
             DateTime earlier = DateTime.MaxValue;
             DateTime dtEnd = DateTime.MinValue;
             string salesOrder = "";
@@ -149,7 +149,7 @@ namespace ZALDETIA.TrackingShared
                     masterScheduleID = Convert.ToInt32(row["MasterScheduleID"]);
                 }
 
-                list.Add(new CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow(dtStart, iLeadTime, iStatus, strName, strDescription, strSchedule, strSequenceNum, dtPlanShipDate, dtCompleteDate, salesOrder, workOrder, masterScheduleID));
+                assemblyRows.Add(new CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow(dtStart, iLeadTime, iStatus, strName, strDescription, strSchedule, strSequenceNum, dtPlanShipDate, dtCompleteDate, salesOrder, workOrder, masterScheduleID));
                 // earlier is the smallest known start, completion or ship date of any row.
                 // MinValue marks a missing date and is skipped.
                 if ((dtStart != DateTime.MinValue) && (dtStart < earlier))
@@ -257,7 +257,7 @@ namespace ZALDETIA.TrackingShared
                 // would already exceed that limit.
                 cthis.FillWeight = 1F;
             }
-            List<DataGridViewImageColumn> list2 = new List<DataGridViewImageColumn>();
+            List<DataGridViewImageColumn> dayColumns = new List<DataGridViewImageColumn>();
             // Caps the chart at 3650 days plus the end column, so a far-off date cannot create an
             // unbounded number of columns.
             if (iNumDays > 3650)
@@ -288,32 +288,32 @@ namespace ZALDETIA.TrackingShared
                 {
                     imgColDate.DefaultCellStyle.BackColor = Color.Gray;
                 }
-                list2.Add(imgColDate);
+                dayColumns.Add(imgColDate);
             }
-            DataGridViewImageColumn[] imgCols = list2.ToArray();
+            DataGridViewImageColumn[] imgCols = dayColumns.ToArray();
             this.dgvMain.Columns.AddRange(imgCols);
-            foreach (CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow row2 in list)
+            foreach (CtlWorkOrderAssembliesChart.WorkOrderAssemblyRow assemblyRow in assemblyRows)
             {
                 int iRowIndex = this.dgvMain.Rows.Add();
                 // Offset in days of this row's start from the first day column. Example: earlier 1
                 // Mar and start 4 Mar give 3, so painting begins at column iLastCommonCol + 3.
-                TimeSpan span2 = new TimeSpan(row2.StartDate.Ticks - earlier.Date.Ticks);
-                int iDayDifference = span2.Days;
+                TimeSpan startOffset = new TimeSpan(assemblyRow.StartDate.Ticks - earlier.Date.Ticks);
+                int iDayDifference = startOffset.Days;
                 Color assemblyColor = Color.Blue;
-                DataGridViewRow row3 = this.dgvMain.Rows[iRowIndex];
-                row3.Cells["dgcolName"].Value = row2.Name + " [" + row2.SequenceNumber + "]";
-                row3.Cells["dgcolSchedule"].Value = row2.Schedule;
-				row3.Cells["dgcolStartDate"].Value = (row2.StartDate == DateTime.MinValue) ? "" : row2.StartDate.ToShortDateString();
-                row3.Cells["dgcolLeadTime"].Value = row2.LeadTime;
-                row3.Cells["dgcolStatus"].Value = row2.Status.ToString();
+                DataGridViewRow gridRow = this.dgvMain.Rows[iRowIndex];
+                gridRow.Cells["dgcolName"].Value = assemblyRow.Name + " [" + assemblyRow.SequenceNumber + "]";
+                gridRow.Cells["dgcolSchedule"].Value = assemblyRow.Schedule;
+				gridRow.Cells["dgcolStartDate"].Value = (assemblyRow.StartDate == DateTime.MinValue) ? "" : assemblyRow.StartDate.ToShortDateString();
+                gridRow.Cells["dgcolLeadTime"].Value = assemblyRow.LeadTime;
+                gridRow.Cells["dgcolStatus"].Value = assemblyRow.Status.ToString();
                 if (showAssemblyDescription)
                 {
-                    row3.Cells["dgcolDesc"].Value = row2.Description;
+                    gridRow.Cells["dgcolDesc"].Value = assemblyRow.Description;
                 }
                 if (bChangeStartForm)
                 {
-                    row3.Cells["dgcolWorkOrderNum"].Value = row2.WorkOrderNum;
-                    row3.Cells["dgcolSalesOrderNum"].Value = row2.SalesOrderNum;
+                    gridRow.Cells["dgcolWorkOrderNum"].Value = assemblyRow.WorkOrderNum;
+                    gridRow.Cells["dgcolSalesOrderNum"].Value = assemblyRow.SalesOrderNum;
                 }
                 // Each icon is placed at most once per row. When ship and completion fall on the
                 // same day, the else-if gives that cell the ship icon and the completion icon is
@@ -334,14 +334,14 @@ namespace ZALDETIA.TrackingShared
                         dt = ((DateTime)tag).Date;
                         // Day columns are matched by calendar date only, so the time of day on
                         // either side is ignored.
-                        if (!bHasColBeenSet && dt == row2.PlanShipDate.Date && row2.PlanShipDate != DateTime.MinValue)
+                        if (!bHasColBeenSet && dt == assemblyRow.PlanShipDate.Date && assemblyRow.PlanShipDate != DateTime.MinValue)
                         {
-                            row3.Cells[j].Value = new Bitmap(Properties.Resources.XPViewShipping, 16, 16);
+                            gridRow.Cells[j].Value = new Bitmap(Properties.Resources.XPViewShipping, 16, 16);
                             bHasColBeenSet = true;
                         }
-                        else if (!bHasRowBeenSet && dt == row2.CompleteDate.Date && row2.CompleteDate != DateTime.MinValue)
+                        else if (!bHasRowBeenSet && dt == assemblyRow.CompleteDate.Date && assemblyRow.CompleteDate != DateTime.MinValue)
                         {
-                            row3.Cells[j].Value = new Bitmap(Properties.Resources.XPPurchasing, 16, 16);
+                            gridRow.Cells[j].Value = new Bitmap(Properties.Resources.XPPurchasing, 16, 16);
                             bHasRowBeenSet = true;
                         }
                         if (bHasRowBeenSet && bHasColBeenSet)
@@ -352,12 +352,12 @@ namespace ZALDETIA.TrackingShared
                     }
                 }
 
-                switch (row2.Status)
+                switch (assemblyRow.Status)
                 {
                     case AssemblyStatus.NotScheduled:
                         // A not-scheduled assembly whose start is already before today is drawn in
                         // the past-due colour.
-                        if (row2.StartDate < DateTime.Today)
+                        if (assemblyRow.StartDate < DateTime.Today)
                         {
                             assemblyColor = this.m_oColorPastDue;
                         }
@@ -379,7 +379,7 @@ namespace ZALDETIA.TrackingShared
                         assemblyColor = this.m_oColorScheduled;
                         break;
                 }
-                if (row2.StartDate != DateTime.MinValue)
+                if (assemblyRow.StartDate != DateTime.MinValue)
                 {
                     int leadTimeCounter = 0;
                     // Walks calendar days from the start, and only days not excluded for this
@@ -388,9 +388,9 @@ namespace ZALDETIA.TrackingShared
                     // while Saturday and Sunday are grey.
                     for (int j = 0; j < (iNumDays + 1); j++)
                     {
-                        DateTime dtCellDate = row2.StartDate.AddDays((double)j);
+                        DateTime dtCellDate = assemblyRow.StartDate.AddDays((double)j);
                         int iColIndex = iDayDifference + j + iLastCommonCol;
-                        if (!IsExcluded(dtCellDate, row2.MasterScheduleID))
+                        if (!IsExcluded(dtCellDate, assemblyRow.MasterScheduleID))
                         {
                             leadTimeCounter++;
                             
@@ -400,21 +400,21 @@ namespace ZALDETIA.TrackingShared
                             // days can run past the last column, so the column check keeps the
                             // index in range.
                             if ((this.dgvMain.Rows.Count > iRowIndex) && 
-                                (row3.Cells.Count > iColIndex) && (leadTimeCounter <= row2.LeadTime) && 
-                                ((row2.CompleteDate == DateTime.MinValue) ||
-                                ((this.dgvMain.Columns[iColIndex].HeaderText != row2.CompleteDate.ToString("MM/dd")) && 
-                                (dtCellDate < row2.CompleteDate))))
+                                (gridRow.Cells.Count > iColIndex) && (leadTimeCounter <= assemblyRow.LeadTime) && 
+                                ((assemblyRow.CompleteDate == DateTime.MinValue) ||
+                                ((this.dgvMain.Columns[iColIndex].HeaderText != assemblyRow.CompleteDate.ToString("MM/dd")) && 
+                                (dtCellDate < assemblyRow.CompleteDate))))
                             {
-                                row3.Cells[iColIndex].Style.BackColor = assemblyColor;
-                                row3.Cells[iColIndex].Style.SelectionBackColor = Color.Orange;
+                                gridRow.Cells[iColIndex].Style.BackColor = assemblyColor;
+                                gridRow.Cells[iColIndex].Style.SelectionBackColor = Color.Orange;
                             }
                         }
-                        else if ((this.dgvMain.Rows.Count > iRowIndex) && (row3.Cells.Count > iColIndex))
+                        else if ((this.dgvMain.Rows.Count > iRowIndex) && (gridRow.Cells.Count > iColIndex))
                         {
                             // Excluded days in the row are greyed whatever the lead time, which
                             // also shows the master-schedule exclusions that the column shading
                             // leaves out.
-                            row3.Cells[iColIndex].Style.BackColor = Color.Gray;
+                            gridRow.Cells[iColIndex].Style.BackColor = Color.Gray;
                         }
                     }
                 }
