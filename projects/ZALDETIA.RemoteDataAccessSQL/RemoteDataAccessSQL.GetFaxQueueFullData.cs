@@ -207,9 +207,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				}
 
 				// get the secondary lists
-				foreach( FaxQueueData item2 in list )
+				foreach( FaxQueueData queuedFax in list )
 				{
-					item2.FaxQueueSecondaryList = GetFaxQueueSecondary( item2.ID, conn );
+					queuedFax.FaxQueueSecondaryList = GetFaxQueueSecondary( queuedFax.ID, conn );
 				}			
 
 				return list;
