@@ -860,51 +860,51 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     if (formSelectMachines.ShowDialog() == System.Windows.Forms.DialogResult.OK && formSelectMachines.SelectedMachines.Count > 0)
                     {
                         this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
-                        System.Collections.Generic.Dictionary<int, ZALDETIA.View.ViewItemCollection> dictionary = new System.Collections.Generic.Dictionary<int, ZALDETIA.View.ViewItemCollection>();
-                        System.Collections.Generic.Dictionary<int, System.Collections.Generic.List<int>> dictionary2 = new System.Collections.Generic.Dictionary<int, System.Collections.Generic.List<int>>();
+                        System.Collections.Generic.Dictionary<int, ZALDETIA.View.ViewItemCollection> itemsByBatch = new System.Collections.Generic.Dictionary<int, ZALDETIA.View.ViewItemCollection>();
+                        System.Collections.Generic.Dictionary<int, System.Collections.Generic.List<int>> sequenceIDsByBatch = new System.Collections.Generic.Dictionary<int, System.Collections.Generic.List<int>>();
                         ZALDETIA.View.ViewItemCollection viewItemCollection = new ZALDETIA.View.ViewItemCollection();
-                        System.Collections.Generic.List<int> list = new System.Collections.Generic.List<int>();
-                        int num = 0;
+                        System.Collections.Generic.List<int> sequenceIDs = new System.Collections.Generic.List<int>();
+                        int sessionID = 0;
                         int batchID = 0;
                         // A single clone is reused for every batch. Its items are replaced for
                         // each group before output.
-                        ZALDETIA.View.IView iView2 = iView.CloneMe();
+                        ZALDETIA.View.IView batchView = iView.CloneMe();
                         foreach (ZALDETIA.View.ViewItem viewItem in iView.ViewItems)
                         {
                             ZALDETIA.View.ViewTag viewTag = (ZALDETIA.View.ViewTag)viewItem.Tag;
                             batchID = viewTag.BatchID;
                             if (batchID > 0 || source == ScheduleControlSource.FromWIP)
                             {
-                                if (dictionary.ContainsKey(batchID))
+                                if (itemsByBatch.ContainsKey(batchID))
                                 {
-                                    viewItemCollection = dictionary[batchID];
+                                    viewItemCollection = itemsByBatch[batchID];
                                     viewItemCollection.Add(viewItem);
-                                    dictionary[batchID] = viewItemCollection;
-                                    list = dictionary2[batchID];
-                                    list.Add(viewTag.SequenceID);
-                                    dictionary2[batchID] = list;
+                                    itemsByBatch[batchID] = viewItemCollection;
+                                    sequenceIDs = sequenceIDsByBatch[batchID];
+                                    sequenceIDs.Add(viewTag.SequenceID);
+                                    sequenceIDsByBatch[batchID] = sequenceIDs;
                                 }
                                 else
                                 {
                                     viewItemCollection = new ZALDETIA.View.ViewItemCollection();
                                     viewItemCollection.Add(viewItem);
-                                    dictionary.Add(batchID, viewItemCollection);
+                                    itemsByBatch.Add(batchID, viewItemCollection);
                                     // Sequences
-                                    list = new System.Collections.Generic.List<int>();
-                                    list.Add(viewTag.SequenceID);
-                                    dictionary2.Add(batchID, list);
+                                    sequenceIDs = new System.Collections.Generic.List<int>();
+                                    sequenceIDs.Add(viewTag.SequenceID);
+                                    sequenceIDsByBatch.Add(batchID, sequenceIDs);
                                 }
                             }
                         }
-                        foreach (int current in dictionary.Keys)
+                        foreach (int groupBatchID in itemsByBatch.Keys)
                         {
                             // Each batch's sequence IDs are written to a filter session. The
                             // session is purged right after output so the table does not keep rows
                             // from earlier batches.
-                            num = this.m_oDataAccess.PopulateViewFilterIDs(dictionary2[current]);
-                            iView2.ViewItems = dictionary[current];
-                            this.OutputMachineFiles(iView2, formSelectMachines.SelectedMachines, current, string.Empty, this.m_oCurrentMasterSchedule.ScheduleID, this.m_oCurrentMasterSchedule.ScheduleType, num);
-                            this.m_oDataAccess.PurgeViewFilterIDs(num);
+                            sessionID = this.m_oDataAccess.PopulateViewFilterIDs(sequenceIDsByBatch[groupBatchID]);
+                            batchView.ViewItems = itemsByBatch[groupBatchID];
+                            this.OutputMachineFiles(batchView, formSelectMachines.SelectedMachines, groupBatchID, string.Empty, this.m_oCurrentMasterSchedule.ScheduleID, this.m_oCurrentMasterSchedule.ScheduleType, sessionID);
+                            this.m_oDataAccess.PurgeViewFilterIDs(sessionID);
                         }
                         this.Cursor = System.Windows.Forms.Cursors.Default;
                     }
@@ -928,9 +928,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         // dates.
                         viewBatch.StartDate = System.DateTime.Now;
                         viewBatch.CompletionDate = System.DateTime.Now;
-                        foreach (string current2 in selectedItems)
+                        foreach (string batchName in selectedItems)
                         {
-                            this.m_oDataAccess.AddToScheduleReleaseQueue(new System.Collections.Generic.List<int>(), viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, 0, this.m_oCurrentMasterSchedule.ScheduleType, null, this.m_oCurrentMasterSchedule.ScheduleID, new System.Collections.ArrayList(), new System.Collections.ArrayList(formSelectMachines2.SelectedMachines), false, null, current2, -1, true, null);
+                            this.m_oDataAccess.AddToScheduleReleaseQueue(new System.Collections.Generic.List<int>(), viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, 0, this.m_oCurrentMasterSchedule.ScheduleType, null, this.m_oCurrentMasterSchedule.ScheduleID, new System.Collections.ArrayList(), new System.Collections.ArrayList(formSelectMachines2.SelectedMachines), false, null, batchName, -1, true, null);
                         }
                     }
                     formSelectMachines2.Dispose();
@@ -1122,13 +1122,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         private bool OutputMachineFiles(ZALDETIA.View.IView view, System.Collections.Generic.List<MachineSchedule> alSelectedMachines, int BatchID, string sCounter, int ScheduleID, ScheduleTypes oScheduleTypes, int sessionID)
         {
             bool result = true;
-            System.Collections.Generic.List<int> list = new System.Collections.Generic.List<int>();
+            System.Collections.Generic.List<int> sequenceIDs = new System.Collections.Generic.List<int>();
             for (int i = 0; i < view.ViewItems.Count; i++)
             {
                 ZALDETIA.View.IViewItem viewItem = view.ViewItems[i];
                 if (viewItem.Tag != null)
                 {
-                    list.Add(viewItem.Tag.SequenceID);
+                    sequenceIDs.Add(viewItem.Tag.SequenceID);
                 }
             }
             for (int j = 0; j < alSelectedMachines.Count; j++)
@@ -1136,7 +1136,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // By default, each machine receives the sequence IDs of the view's items as
                 // strings. When the machine has a view, the list is replaced by the IDs from a
                 // requery through that view.
-                System.Collections.Generic.List<string> list2 = list.ConvertAll<string>((int x) => x.ToString());
+                System.Collections.Generic.List<string> machineSequenceIDs = sequenceIDs.ConvertAll<string>((int x) => x.ToString());
                 MachineSchedule machineSchedule = alSelectedMachines[j];
                 // The machine's own view is loaded and requeried with the release session. Its
                 // item order and filtering then decide which IDs reach the integration.
@@ -1163,14 +1163,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                     }
                     iView.ViewItems.Clear();
-                    this.DoRefreshViewRelatedSchedule(iView, list, ScheduleID, string.Empty, oScheduleTypes, sessionID);
-                    list2.Clear();
+                    this.DoRefreshViewRelatedSchedule(iView, sequenceIDs, ScheduleID, string.Empty, oScheduleTypes, sessionID);
+                    machineSequenceIDs.Clear();
                     for (int k = 0; k < iView.ViewItems.Count; k++)
                     {
-                        ZALDETIA.View.IViewItem viewItem2 = iView.ViewItems[k];
-                        if (viewItem2.Tag != null)
+                        ZALDETIA.View.IViewItem machineViewItem = iView.ViewItems[k];
+                        if (machineViewItem.Tag != null)
                         {
-                            list2.Add(viewItem2.Tag.SequenceID.ToString());
+                            machineSequenceIDs.Add(machineViewItem.Tag.SequenceID.ToString());
                         }
                     }
                     // This is an optional XML copy of the data source, written to the configured
@@ -1196,7 +1196,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // next machine. Only a false return affects the result.
                 try
                 {
-                    result &= this.CreateOutputMachine(machineSchedule, list2, BatchID, sCounter, ScheduleID);
+                    result &= this.CreateOutputMachine(machineSchedule, machineSequenceIDs, BatchID, sCounter, ScheduleID);
                 }
                 catch (System.Exception e)
                 {
@@ -1205,8 +1205,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     errorHandler.Dispose();
                 }
             }
-            list.Clear();
-            list = null;
+            sequenceIDs.Clear();
+            sequenceIDs = null;
             return result;
         }
 
@@ -3290,35 +3290,35 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     if (dialogResult == System.Windows.Forms.DialogResult.Yes)
                     {
                         AssemblySequencesList assemblySequencesList = this.m_oDataAccess.GetAssemblySequenceForRelatedSchedule(TormeVex.Scheduling.AssemblyStatus.InProduction, relatedSchedulesCount, items);
-                        AssemblySequencesList assemblySequencesList2 = null;
-                        System.Collections.Generic.List<int> list2 = new System.Collections.Generic.List<int>();
-                        bool flag2 = false;
-                        foreach (MasterSchedule current2 in relatedSchedulesCount)
+                        AssemblySequencesList scheduleSequences = null;
+                        System.Collections.Generic.List<int> relatedSequenceIDs = new System.Collections.Generic.List<int>();
+                        bool allReleased = false;
+                        foreach (MasterSchedule relatedSchedule in relatedSchedulesCount)
                         {
-                            assemblySequencesList2 = ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllAssemblySequenceForRelatedSchedule(assemblySequencesList, current2.ScheduleID);
-                            list2.Clear();
-                            if (assemblySequencesList2.Count > 0)
+                            scheduleSequences = ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllAssemblySequenceForRelatedSchedule(assemblySequencesList, relatedSchedule.ScheduleID);
+                            relatedSequenceIDs.Clear();
+                            if (scheduleSequences.Count > 0)
                             {
-                                foreach (AssemblySequenceArray current3 in assemblySequencesList2)
+                                foreach (AssemblySequenceArray assemblySequence in scheduleSequences)
                                 {
-                                    list2.Add(current3.AssemblySequenceID);
+                                    relatedSequenceIDs.Add(assemblySequence.AssemblySequenceID);
                                 }
-                                flag2 &= this.ReleaseToComplete(list2, scheduleTypes, current2.ScheduleID, false);
+                                allReleased &= this.ReleaseToComplete(relatedSequenceIDs, scheduleTypes, relatedSchedule.ScheduleID, false);
                             }
                         }
-                        if (flag2)
+                        if (allReleased)
                         {
                             this.DoSearch();
                         }
                     }
                     else
                     {
-                        System.Collections.Generic.List<int> list3 = new System.Collections.Generic.List<int>();
-                        foreach (ZALDETIA.View.IViewTag current4 in items)
+                        System.Collections.Generic.List<int> sequenceIDs = new System.Collections.Generic.List<int>();
+                        foreach (ZALDETIA.View.IViewTag viewTag in items)
                         {
-                            list3.Add(current4.SequenceID);
+                            sequenceIDs.Add(viewTag.SequenceID);
                         }
-                        this.ReleaseToComplete(list3, scheduleTypes, this.m_oCurrentMasterSchedule.ScheduleID, true);
+                        this.ReleaseToComplete(sequenceIDs, scheduleTypes, this.m_oCurrentMasterSchedule.ScheduleID, true);
                     }
                 }
                 if (scheduleTypes == ScheduleTypes.Assembly)
@@ -3375,10 +3375,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         {
             try
             {
-                string @string = "";
-                string string2 = "";
+                string binLocation = "";
+                string cartLocation = "";
                 var dlg = new FormSetBinLocation();
-                dlg.Initialize(@string, string2);
+                dlg.Initialize(binLocation, cartLocation);
                 dlg.Icon = this.ParentForm.Icon;
                 if (dlg.ShowDialog(this) == DialogResult.OK)
                 {
@@ -3533,10 +3533,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 result = typeof(MainSchedulesControl).Assembly.Location;
                 result = result.Substring(0, result.LastIndexOf("\\")) + "\\" + System.Guid.NewGuid().ToString() + ".xml";
-                int num2 = 0;
+                int scheduleID = 0;
                 if (this.m_oCurrentMasterSchedule != null)
                 {
-                    num2 = this.m_oCurrentMasterSchedule.ScheduleID;
+                    scheduleID = this.m_oCurrentMasterSchedule.ScheduleID;
                 }
                 System.Collections.Generic.List<int> viewFilterIDs = new System.Collections.Generic.List<int>();
                 foreach (ZALDETIA.View.IViewTag current in viewTagItems)
@@ -3563,7 +3563,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             }
                             else
                             {
-                                this.DoRefreshViewRelatedScheduleCutList(iView, viewFilterIDs, num2, string.Empty, sessionID);
+                                this.DoRefreshViewRelatedScheduleCutList(iView, viewFilterIDs, scheduleID, string.Empty, sessionID);
                             }
                         }
                         else if (this.m_eCurrentStatusView == CommonLibrary.Scheduling.AssemblyStatus.Batch)
@@ -3572,7 +3572,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                         else
                         {
-                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, ScheduleTypes.Assembly, sessionID);
+                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, scheduleID, string.Empty, ScheduleTypes.Assembly, sessionID);
                         }
                     }
                     else
@@ -3583,13 +3583,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                         else
                         {
-                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, ScheduleTypes.WorkOrder, sessionID);
+                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, scheduleID, string.Empty, ScheduleTypes.WorkOrder, sessionID);
                         }
                     }
                 }
                 else
                 {
-                    this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, ScheduleTypes.PMS, sessionID);
+                    this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, scheduleID, string.Empty, ScheduleTypes.PMS, sessionID);
                 }
 
                 // For QuoteHeader #, we want to secondary sort by our custom sort
@@ -3610,20 +3610,20 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     iView.SortMe();
                 }
 
-                string @string = "";
+                string reportXml = "";
                 if (iView.ViewItems.Count > 0)
                 {
                     try
                     {
                         using (new ViewPerformanceTimer("GetDataFromView", "Finished generating report XML", iView))
                         {
-                            @string = iView.GenerateReportXml(null, this.m_oConfig.ViewTagUseColumnName);
+                            reportXml = iView.GenerateReportXml(null, this.m_oConfig.ViewTagUseColumnName);
                         }
                     }
                     catch (OutOfMemoryException)
                     {
                         MessageBox.Show(this, "You have run out of sufficient memory to view this report. Try making the report smaller or free up some resources on the computer and try again.", "Schedules", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                        @string = "";
+                        reportXml = "";
                     }
                 }
                 // An existing file with the same GUID name is deleted before the new file is
@@ -3632,15 +3632,15 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     System.IO.File.Delete(result);
                 }
-                if (@string.Length > 0)
+                if (reportXml.Length > 0)
                 {
                     var schedulerReport = report as SchedulerActiveReport;
                     if (schedulerReport != null && schedulerReport.GenerateDataSourceOnly)
                     {
-                        ReportingHelper.AddDataSourceInfo(ref @string, schedulerReport, m_clsAppObject.User, m_oDataAccess);
+                        ReportingHelper.AddDataSourceInfo(ref reportXml, schedulerReport, m_clsAppObject.User, m_oDataAccess);
                     }
                     System.IO.StreamWriter streamWriter = System.IO.File.CreateText(result);
-                    streamWriter.Write(@string);
+                    streamWriter.Write(reportXml);
                     streamWriter.Flush();
                     streamWriter.Close();
                 }
