@@ -760,16 +760,16 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             treeNode.Tag = current;
                             treeNode.Name = current.ScheduleID.ToString();
                             MasterScheduleList relatedSchedulesCount = this.m_oDataAccess.GetRelatedSchedulesCount(current.ScheduleID);
-                            foreach (MasterSchedule current2 in relatedSchedulesCount)
+                            foreach (MasterSchedule relatedSchedule in relatedSchedulesCount)
                             {
-                                if (current2.ScheduleID != current.ScheduleID)
+                                if (relatedSchedule.ScheduleID != current.ScheduleID)
                                 {
                                     System.Windows.Forms.TreeNode treeNode2 = new System.Windows.Forms.TreeNode();
-                                    treeNode2.Text = current2.Name;
-                                    treeNode2.Tag = current2;
-                                    treeNode2.Name = current2.ScheduleID.ToString();
+                                    treeNode2.Text = relatedSchedule.Name;
+                                    treeNode2.Tag = relatedSchedule;
+                                    treeNode2.Name = relatedSchedule.ScheduleID.ToString();
                                     treeNode.Nodes.Add(treeNode2);
-                                    list.Add(current2.ScheduleID);
+                                    list.Add(relatedSchedule.ScheduleID);
                                     // A related schedule that was already added at the top level
                                     // before its parent turned up is moved out of the top level.
                                     if (this.tvSchedules.Nodes.ContainsKey(treeNode2.Name))
@@ -1920,15 +1920,15 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             try
             {
                 PerformanceData performanceData = new PerformanceData(PerformanceDataType.Search);
-                PerformanceData performanceData2 = new PerformanceData(PerformanceDataType.ReleaseAll);
-                PerformanceData performanceData3 = new PerformanceData(PerformanceDataType.NextbatchNumber);
-                PerformanceData performanceData4 = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
-                PerformanceData performanceData5 = new PerformanceData(PerformanceDataType.ReleasePaperwork);
+                PerformanceData releaseAllPerformance = new PerformanceData(PerformanceDataType.ReleaseAll);
+                PerformanceData nextBatchNumberPerformance = new PerformanceData(PerformanceDataType.NextbatchNumber);
+                PerformanceData machineFilesPerformance = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
+                PerformanceData paperworkPerformance = new PerformanceData(PerformanceDataType.ReleasePaperwork);
                 performanceData.Size = viewTagItems.Count;
-                performanceData2.Size = viewTagItems.Count;
-                performanceData3.Size = viewTagItems.Count;
-                performanceData5.Size = viewTagItems.Count;
-                performanceData4.Size = viewTagItems.Count;
+                releaseAllPerformance.Size = viewTagItems.Count;
+                nextBatchNumberPerformance.Size = viewTagItems.Count;
+                paperworkPerformance.Size = viewTagItems.Count;
+                machineFilesPerformance.Size = viewTagItems.Count;
                 performanceData.StartDate = System.DateTime.Now;
                 ZALDETIA.View.ViewBatch viewBatch = new ZALDETIA.View.ViewBatch();
                 // The batch number is reserved before the dialog so the form can show it. The same
@@ -1938,17 +1938,17 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // integrations.
                 this.m_sBatchName = viewBatch.Name;
                 FormRelease formRelease = new FormRelease();
-                System.Collections.Generic.List<LinkToReportListGroup> list2 = new System.Collections.Generic.List<LinkToReportListGroup>();
+                System.Collections.Generic.List<LinkToReportListGroup> linkToReportListGroups = new System.Collections.Generic.List<LinkToReportListGroup>();
                 if (m_oConfig.CanModifyScheduleLinkReport)
                 {
-                    list2 = this.m_oDataAccess.GetAllLinkToReportListGroupByScheduleLinkType(scheduleID);
+                    linkToReportListGroups = this.m_oDataAccess.GetAllLinkToReportListGroupByScheduleLinkType(scheduleID);
                 }
-                System.Collections.Generic.List<SchedulerActiveReportTypes> list3 = new System.Collections.Generic.List<SchedulerActiveReportTypes>();
-                list3.Add(SchedulerActiveReportTypes.ShopFloorPaperwork);
-                list3.Add(SchedulerActiveReportTypes.Labels);
-                list3.Add(SchedulerActiveReportTypes.CutList);
-                System.Collections.ArrayList scheduleReportsForMasterSchedule = this.m_oDataAccess.GetScheduleReportsForMasterSchedule(scheduleID, list3);
-                formRelease.Initialize(this.m_eCurrentViewType, this.m_oDataAccess.GetAllCompanyShifts(), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.ShopFloorPaperwork, scheduleID), this.m_oDataAccess.GetMachinesScheduleForMasterScheduleByScheduleID(scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.Labels, scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.CutList, scheduleID), viewBatch.Name, list2, m_oConfig);
+                System.Collections.Generic.List<SchedulerActiveReportTypes> reportTypes = new System.Collections.Generic.List<SchedulerActiveReportTypes>();
+                reportTypes.Add(SchedulerActiveReportTypes.ShopFloorPaperwork);
+                reportTypes.Add(SchedulerActiveReportTypes.Labels);
+                reportTypes.Add(SchedulerActiveReportTypes.CutList);
+                System.Collections.ArrayList scheduleReportsForMasterSchedule = this.m_oDataAccess.GetScheduleReportsForMasterSchedule(scheduleID, reportTypes);
+                formRelease.Initialize(this.m_eCurrentViewType, this.m_oDataAccess.GetAllCompanyShifts(), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.ShopFloorPaperwork, scheduleID), this.m_oDataAccess.GetMachinesScheduleForMasterScheduleByScheduleID(scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.Labels, scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.CutList, scheduleID), viewBatch.Name, linkToReportListGroups, m_oConfig);
                 performanceData.EndDate = System.DateTime.Now;
                 System.Windows.Forms.DialogResult dialogResult = formRelease.ShowDialog(this);
                 System.Collections.ArrayList selectedPaperwork = formRelease.SelectedPaperwork;
@@ -1975,27 +1975,27 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 this.Refresh();
                 if (dialogResult == System.Windows.Forms.DialogResult.OK)
                 {
-                    performanceData2.StartDate = System.DateTime.Now;
+                    releaseAllPerformance.StartDate = System.DateTime.Now;
                     this.AbortCurrentBackgroundPagingThread();
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                     result = true;
-                    System.Collections.Generic.List<int> list4 = new System.Collections.Generic.List<int>();
+                    System.Collections.Generic.List<int> sequenceIDs = new System.Collections.Generic.List<int>();
                     for (int i = 0; i < viewTagItems.Count; i++)
                     {
                         ZALDETIA.View.IViewTag viewTag = viewTagItems[i];
-                        list4.Add(viewTag.SequenceID);
+                        sequenceIDs.Add(viewTag.SequenceID);
                     }
                     bool flag = true;
                     // Items already in WIP or a later status are reported. The user can drop them
                     // and go on, or cancel the whole release.
-                    System.Collections.Generic.List<int> startedItemsToBeReleased = this.m_oDataAccess.GetStartedItemsToBeReleased(list4, oScheduleTypes, this.m_oCurrentMasterSchedule);
+                    System.Collections.Generic.List<int> startedItemsToBeReleased = this.m_oDataAccess.GetStartedItemsToBeReleased(sequenceIDs, oScheduleTypes, this.m_oCurrentMasterSchedule);
                     if (startedItemsToBeReleased.Count > 0)
                     {
                         if (TormeVex.ZALDETIABox.Show("Some of the selected assemblies or work orders already have a status of WIP or beyond. Would you still like to release the remaining assemblies or work orders?", "Release To WIP", System.Windows.Forms.MessageBoxButtons.YesNo) == System.Windows.Forms.DialogResult.Yes)
                         {
                             foreach (int current in startedItemsToBeReleased)
                             {
-                                list4.Remove(current);
+                                sequenceIDs.Remove(current);
                             }
                         }
                         else
@@ -2003,7 +2003,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             flag = false;
                         }
                     }
-                    if (flag && list4.Count > 0)
+                    if (flag && sequenceIDs.Count > 0)
                     {
                         // A background release writes no files here. The paperwork, cut list and
                         // label selections are merged into one list of report paths for the queue
@@ -2017,29 +2017,29 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             MasterSchedule schedule = GetMasterSchedule(scheduleID);
                             // -1 is passed when the schedule is not in the cached list.
                             int binsPerCart = schedule == null ? -1 : schedule.BinsPerCart;
-                            this.m_oDataAccess.AddToScheduleReleaseQueue(list4, viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, oScheduleTypes, TormeVex.Scheduling.AssemblyStatus.InProduction, this.m_oCurrentMasterSchedule.ScheduleID, allReportPath, new System.Collections.ArrayList(selectedMachines), false, null, null, binsPerCart, false, null);
+                            this.m_oDataAccess.AddToScheduleReleaseQueue(sequenceIDs, viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, oScheduleTypes, TormeVex.Scheduling.AssemblyStatus.InProduction, this.m_oCurrentMasterSchedule.ScheduleID, allReportPath, new System.Collections.ArrayList(selectedMachines), false, null, null, binsPerCart, false, null);
                         }
                         else
                         {
                             // The filter session must be filled before the release, printing and
                             // machine output, because all of them query through it. It is purged
                             // in the finally block.
-                            num = this.m_oDataAccess.PopulateViewFilterIDs(list4);
-                            this.m_oDataAccess.ReleaseScheduleToWIP(list4, ref viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, oScheduleTypes, this.m_oCurrentMasterSchedule.ScheduleID);
-                            performanceData3.StartDate = System.DateTime.Now;
+                            num = this.m_oDataAccess.PopulateViewFilterIDs(sequenceIDs);
+                            this.m_oDataAccess.ReleaseScheduleToWIP(sequenceIDs, ref viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, oScheduleTypes, this.m_oCurrentMasterSchedule.ScheduleID);
+                            nextBatchNumberPerformance.StartDate = System.DateTime.Now;
                             // Binning runs after the release to WIP, so the bins are created for
                             // items that now belong to the batch.
                             this.RunBinLogic(scheduleID, viewTagItems);
-                            performanceData3.EndDate = System.DateTime.Now;
+                            nextBatchNumberPerformance.EndDate = System.DateTime.Now;
                             if (releasePaperwork || releaseLabels || releaseCutList)
                             {
-                                performanceData5.StartDate = System.DateTime.Now;
-                                this.PrintReleaseReports(view, selectedPaperwork, selectedLabels, selectedCutList, list4, viewBatch, this.m_oCurrentMasterSchedule.ScheduleID, oScheduleTypes, this.m_oCurrentMasterSchedule.Name, num);
-                                performanceData5.EndDate = System.DateTime.Now;
+                                paperworkPerformance.StartDate = System.DateTime.Now;
+                                this.PrintReleaseReports(view, selectedPaperwork, selectedLabels, selectedCutList, sequenceIDs, viewBatch, this.m_oCurrentMasterSchedule.ScheduleID, oScheduleTypes, this.m_oCurrentMasterSchedule.Name, num);
+                                paperworkPerformance.EndDate = System.DateTime.Now;
                             }
                             if (releaseMachines)
                             {
-                                performanceData4.StartDate = System.DateTime.Now;
+                                machineFilesPerformance.StartDate = System.DateTime.Now;
                                 if (selectedMachines.Count > 0)
                                 {
                                     _saveData = MainSchedulesControl.IsRelatedToCNCIntegration(selectedMachines);
@@ -2060,10 +2060,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     }
                                 }
                                 this.OutputMachineFiles(view, selectedMachines, viewBatch.ID, string.Empty, this.m_oCurrentMasterSchedule.ScheduleID, oScheduleTypes, num);
-                                performanceData4.EndDate = System.DateTime.Now;
+                                machineFilesPerformance.EndDate = System.DateTime.Now;
                             }
                         }
-                        performanceData2.EndDate = System.DateTime.Now;
+                        releaseAllPerformance.EndDate = System.DateTime.Now;
                     }
                     this.Cursor = System.Windows.Forms.Cursors.Default;
                 }
@@ -2090,26 +2090,26 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                 }
                 performanceData.Identifier = viewBatch.ID.ToString();
-                performanceData2.Identifier = viewBatch.ID.ToString();
-                performanceData3.Identifier = viewBatch.ID.ToString();
-                performanceData4.Identifier = viewBatch.ID.ToString();
-                performanceData5.Identifier = viewBatch.ID.ToString();
+                releaseAllPerformance.Identifier = viewBatch.ID.ToString();
+                nextBatchNumberPerformance.Identifier = viewBatch.ID.ToString();
+                machineFilesPerformance.Identifier = viewBatch.ID.ToString();
+                paperworkPerformance.Identifier = viewBatch.ID.ToString();
                 // save the performance data in one transaction
-                System.Collections.Generic.List<PerformanceData> list5 = new System.Collections.Generic.List<PerformanceData>();
-                list5.Add(performanceData2);
-                list5.Add(performanceData);
-                list5.Add(performanceData3);
+                System.Collections.Generic.List<PerformanceData> performanceDataList = new System.Collections.Generic.List<PerformanceData>();
+                performanceDataList.Add(releaseAllPerformance);
+                performanceDataList.Add(performanceData);
+                performanceDataList.Add(nextBatchNumberPerformance);
                 // Machine and print timings are recorded only if those steps started. A StartDate
                 // of MinValue means the step did not run.
-                if (performanceData4.StartDate != System.DateTime.MinValue)
+                if (machineFilesPerformance.StartDate != System.DateTime.MinValue)
                 {
-                    list5.Add(performanceData4);
+                    performanceDataList.Add(machineFilesPerformance);
                 }
-                if (performanceData5.StartDate != System.DateTime.MinValue)
+                if (paperworkPerformance.StartDate != System.DateTime.MinValue)
                 {
-                    list5.Add(performanceData5);
+                    performanceDataList.Add(paperworkPerformance);
                 }
-                this.m_oDataAccess.SavePerformanceData(list5);
+                this.m_oDataAccess.SavePerformanceData(performanceDataList);
                 selectedPaperwork = null;
                 selectedMachines = null;
                 selectedLabels = null;
@@ -2146,7 +2146,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             try
             {
                 PerformanceData performanceData = new PerformanceData(PerformanceDataType.Search);
-                PerformanceData performanceData2 = new PerformanceData(PerformanceDataType.ReleaseAll);
+                PerformanceData releaseAllPerformance = new PerformanceData(PerformanceDataType.ReleaseAll);
                 System.Collections.Generic.List<PerformanceData> list = new System.Collections.Generic.List<PerformanceData>();
                 performanceData.StartDate = System.DateTime.Now;
                 ZALDETIA.View.ViewBatch viewBatch = new ZALDETIA.View.ViewBatch();
@@ -2160,7 +2160,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 this.Refresh();
                 if (dialogResult == System.Windows.Forms.DialogResult.OK)
                 {
-                    performanceData2.StartDate = System.DateTime.Now;
+                    releaseAllPerformance.StartDate = System.DateTime.Now;
                     this.AbortCurrentBackgroundPagingThread();
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                     result = true;
@@ -2202,23 +2202,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                         if (masterScheduleAssembly.AssemblySequencesObj.Count > 0)
                         {
-                            System.Collections.Generic.List<int> list2 = new System.Collections.Generic.List<int>();
-                            list2.Add(masterSchedule.ScheduleID);
+                            System.Collections.Generic.List<int> releasedScheduleIDs = new System.Collections.Generic.List<int>();
+                            releasedScheduleIDs.Add(masterSchedule.ScheduleID);
                             System.Collections.ArrayList alSelectedPaperwork = releaseRelatedSchedulesForm.SelectedPaperwork(i);
-                            System.Collections.Generic.List<MachineSchedule> list4 = releaseRelatedSchedulesForm.SelectedMachines(i);
+                            System.Collections.Generic.List<MachineSchedule> machinesForSchedule = releaseRelatedSchedulesForm.SelectedMachines(i);
                             System.Collections.ArrayList selectedLabels = releaseRelatedSchedulesForm.SelectedLabels(i);
                             System.Collections.ArrayList selectedCutList = releaseRelatedSchedulesForm.SelectedCutLists(i);
                             bool releasePaperwork = releaseRelatedSchedulesForm.ReleasePaperwork(i);
                             bool releaseMachines = releaseRelatedSchedulesForm.ReleaseMachines(i);
                             bool releaseLabels = releaseRelatedSchedulesForm.ReleaseLabels(i);
                             bool releaseCutList = releaseRelatedSchedulesForm.ReleaseCutLists(i);
-                            System.Collections.Generic.List<TormeVex.Scheduling.AssemblySequence> list3 = new System.Collections.Generic.List<TormeVex.Scheduling.AssemblySequence>();
+                            System.Collections.Generic.List<TormeVex.Scheduling.AssemblySequence> assemblySequences = new System.Collections.Generic.List<TormeVex.Scheduling.AssemblySequence>();
                             System.Collections.Generic.List<int> assemblySequenceIDs = new System.Collections.Generic.List<int>();
                             foreach (AssemblySequenceArray current in masterScheduleAssembly.AssemblySequencesObj)
                             {
                                 TormeVex.Scheduling.AssemblySequence assemblySequence = new TormeVex.Scheduling.AssemblySequence();
                                 assemblySequence.AssemblySequenceID = current.AssemblySequenceID;
-                                list3.Add(assemblySequence);
+                                assemblySequences.Add(assemblySequence);
                                 assemblySequenceIDs.Add(current.AssemblySequenceID);
                             }
                             num += masterScheduleAssembly.AssemblySequencesObj.Count; // counter performanceData
@@ -2231,7 +2231,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 allReportPaths.AddRange((System.Collections.ArrayList)selectedLabels.Clone());
                                 int jobId = this.m_oDataAccess.AddToScheduleReleaseQueue(assemblySequenceIDs, viewBatch2, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID,
                                     shiftID, masterSchedule.ScheduleType, TormeVex.Scheduling.AssemblyStatus.InProduction, masterSchedule.ScheduleID, allReportPaths,
-                                    new System.Collections.ArrayList(list4), false, null, null, masterSchedule.BinsPerCart, false, batchId);
+                                    new System.Collections.ArrayList(machinesForSchedule), false, null, null, masterSchedule.BinsPerCart, false, batchId);
                                 // it doesn't matter which assembly sequence we take batchID from
                                 if (i == 0 && jobId != 0)
                                 {
@@ -2251,21 +2251,21 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     viewBatch2.StartDate = masterScheduleAssembly.BatchObj.StartDate;
                                     viewBatch2.Notes = masterScheduleAssembly.BatchObj.Notes;
                                 }
-                                PerformanceData performanceData3 = new PerformanceData(PerformanceDataType.NextbatchNumber);
-                                PerformanceData performanceData4 = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
-                                PerformanceData performanceData5 = new PerformanceData(PerformanceDataType.ReleasePaperwork);
-                                list.Add(performanceData3);
-                                list.Add(performanceData4);
-                                list.Add(performanceData5);
-                                performanceData3.Identifier = viewBatch2.ID.ToString();
-                                performanceData4.Identifier = viewBatch2.ID.ToString();
-                                performanceData5.Identifier = viewBatch2.ID.ToString();
-                                performanceData5.Size = masterScheduleAssembly.AssemblySequencesObj.Count;
-                                performanceData3.Size = masterScheduleAssembly.AssemblySequencesObj.Count;
-                                performanceData4.Size = masterScheduleAssembly.AssemblySequencesObj.Count;
-                                performanceData3.StartDate = System.DateTime.Now;
-                                this.RunBinLogicPMS(masterSchedule.ScheduleID, list3);
-                                performanceData3.EndDate = System.DateTime.Now;
+                                PerformanceData nextBatchNumberPerformance = new PerformanceData(PerformanceDataType.NextbatchNumber);
+                                PerformanceData machineFilesPerformance = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
+                                PerformanceData paperworkPerformance = new PerformanceData(PerformanceDataType.ReleasePaperwork);
+                                list.Add(nextBatchNumberPerformance);
+                                list.Add(machineFilesPerformance);
+                                list.Add(paperworkPerformance);
+                                nextBatchNumberPerformance.Identifier = viewBatch2.ID.ToString();
+                                machineFilesPerformance.Identifier = viewBatch2.ID.ToString();
+                                paperworkPerformance.Identifier = viewBatch2.ID.ToString();
+                                paperworkPerformance.Size = masterScheduleAssembly.AssemblySequencesObj.Count;
+                                nextBatchNumberPerformance.Size = masterScheduleAssembly.AssemblySequencesObj.Count;
+                                machineFilesPerformance.Size = masterScheduleAssembly.AssemblySequencesObj.Count;
+                                nextBatchNumberPerformance.StartDate = System.DateTime.Now;
+                                this.RunBinLogicPMS(masterSchedule.ScheduleID, assemblySequences);
+                                nextBatchNumberPerformance.EndDate = System.DateTime.Now;
                                 if (releasePaperwork || releaseLabels || releaseCutList || releaseMachines)
                                 {
                                     ZALDETIA.View.ViewTypes _viewType = (ZALDETIA.View.ViewTypes)masterSchedule.ScheduleType;
@@ -2295,20 +2295,20 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     {
                                         iView.ClearFilterColumns();
                                     }
-                                    this.m_oDataAccess.GetAssemblySequenceViewItemsWithPaging(iView, list2, assemblySequenceIDs, text, sessionID);
+                                    this.m_oDataAccess.GetAssemblySequenceViewItemsWithPaging(iView, releasedScheduleIDs, assemblySequenceIDs, text, sessionID);
                                     if (flag && WOSortList.Count > 0)
                                     {
                                         iView = this.m_oDataAccess.SortAssemblySequenceByWorkOrderID(iView, WOSortList);
                                     }
                                     if (releasePaperwork || releaseLabels || releaseCutList)
                                     {
-                                        performanceData5.StartDate = System.DateTime.Now;
+                                        paperworkPerformance.StartDate = System.DateTime.Now;
                                         this.PrintReleaseReportsRelatedSchedule(iView, alSelectedPaperwork, selectedLabels, selectedCutList, viewBatch2, assemblySequenceIDs, masterSchedule.ScheduleID, WOSortList, flag, text, ScheduleTypes.Assembly, masterSchedule.Name, sessionID);
-                                        performanceData5.EndDate = System.DateTime.Now;
+                                        paperworkPerformance.EndDate = System.DateTime.Now;
                                     }
                                     if (releaseMachines)
                                     {
-                                        performanceData4.StartDate = System.DateTime.Now;
+                                        machineFilesPerformance.StartDate = System.DateTime.Now;
                                         // The batch order column is found by field type. Each
                                         // entry in AssBatchOrders has the form "ID;value", for
                                         // example 123;4. "ID;None" is used when the view has no
@@ -2339,8 +2339,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                         // The loop index becomes the file counter, so each related
                                         // schedule writes a file with its own name. Index 0 adds
                                         // no suffix.
-                                        this.OutputMachineFiles(iView, list4, viewBatch2.ID, i.ToString(), masterSchedule.ScheduleID, masterSchedule.ScheduleType, sessionID);
-                                        performanceData4.EndDate = System.DateTime.Now;
+                                        this.OutputMachineFiles(iView, machinesForSchedule, viewBatch2.ID, i.ToString(), masterSchedule.ScheduleID, masterSchedule.ScheduleType, sessionID);
+                                        machineFilesPerformance.EndDate = System.DateTime.Now;
                                     }
                                 }
                                 // The session is purged at the end of each schedule's pass. The
@@ -2352,7 +2352,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             }
                         }
                     }
-                    performanceData2.EndDate = System.DateTime.Now;
+                    releaseAllPerformance.EndDate = System.DateTime.Now;
                     this.Cursor = System.Windows.Forms.Cursors.Default;
                 }
                 else
@@ -2362,7 +2362,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // The search and release timings are sized by the total number of assembly
                 // sequences across all schedules.
                 performanceData.Size = num;
-                performanceData2.Size = num;
+                releaseAllPerformance.Size = num;
 
                 //
                 // get batchID that was processed
@@ -2383,9 +2383,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         viewBatch.ID = processingBatchID.Value;
                     }
                 }
-                performanceData2.Identifier = viewBatch.ID.ToString();
+                releaseAllPerformance.Identifier = viewBatch.ID.ToString();
                 performanceData.Identifier = viewBatch.ID.ToString();
-                list.Add(performanceData2);
+                list.Add(releaseAllPerformance);
                 list.Add(performanceData);
                 this.m_oDataAccess.SavePerformanceData(list);
                 releaseRelatedSchedulesForm.Close();
