@@ -137,19 +137,20 @@ namespace ZALDETIA.AutoloaderLib
         public void UpdatePercentCompleted()
         {
             m_nBufferPctCounter++;
+            int nPrevPctCompletedBuffer = m_nPctCompletedBuffer;
 
-            // On the final buffer step the value is set to the remainder instead of adding another
-            // share.
+            // On the final buffer step the value is set to the full buffer, which adds the
+            // remainder instead of another share.
             if (m_nBufferPctCounter == m_nBufferPctTotal)
             {
-                m_nPctCompletedBuffer = BUFFER - m_nPctCompletedBuffer;
+                m_nPctCompletedBuffer = BUFFER;
             }
             else
             {
                 m_nPctCompletedBuffer += m_nBufferPct;
             }
 
-            m_nPctCompleted += m_nPctCompletedBuffer;
+            m_nPctCompleted += m_nPctCompletedBuffer - nPrevPctCompletedBuffer;
             if (m_nPctCompleted > MAX_PCT)
             {
                 m_nPctCompleted = MAX_PCT;
