@@ -868,8 +868,8 @@ namespace ZALDETIA.AutoloaderLib
         }
         /// <summary>
         /// Fetches the configurator's definition from the server and inserts or updates its local
-        /// Configurators row. It then adds a Versions row and, for type 0, touches the users'
-        /// last-update date. Any exception is logged and reported as false.
+        /// Configurators row. It then adds its Versions row where there is none and, for type 0,
+        /// touches the users' last-update date. Any exception is logged and reported as false.
         /// </summary>
         public bool AddNewConfigurator(ConfiguratorStruct oCS)
         {
@@ -975,7 +975,7 @@ namespace ZALDETIA.AutoloaderLib
                     dataAdapter.Update(recordSet, "Configurators");
 
                     //finally add a version identity for all ne configurator 
-                    sqlString = "SELECT * FROM Versions WHERE VersionID = '" + Guid.Empty + "'";
+                    sqlString = "SELECT * FROM Versions WHERE VersionID = '" + new Guid(strArr[6]) + "'";
                     oCommand = DBFactory.GetCommand(m_eDataProviderType, sqlString, oConnection);
 
                     oCommand.CommandType = CommandType.Text;

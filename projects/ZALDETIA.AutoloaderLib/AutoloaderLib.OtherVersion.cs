@@ -2019,7 +2019,7 @@ namespace ZALDETIA.AutoloaderLib
                 UpdateConfigurator(conn, sqlString, "ConfiguratorID", "GlobalChanges", oCS.ConfiguratorID, upgradePopup[8]);
 
                 //Insert the new configurator information to the Versions table
-                sqlString = "SELECT * FROM Versions WHERE VersionID = '" + Guid.Empty + "'";
+                sqlString = "SELECT * FROM Versions WHERE VersionID = '" + new Guid(upgradePopup[6]) + "'";
                 sqlCommand = new OleDbCommand(sqlString, conn);
                 sqlCommand.CommandType = CommandType.Text;
 
