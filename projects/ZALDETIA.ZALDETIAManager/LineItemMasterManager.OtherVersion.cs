@@ -107,15 +107,12 @@ namespace ZALDETIA.ZALDETIAManager
             if (oDA != null)
             {
                 // Only the remote SQL data access sends anything. With any other data access,
-                // nothing is sent.
+                // nothing is sent and false is returned.
                 ARemoteDataAccessSQL remoteDataAccess = oDA as ARemoteDataAccessSQL;
                 if (remoteDataAccess != null)
                 {
-                    remoteDataAccess.AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
+                    rc = remoteDataAccess.AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
                 }
-                // Returns true whenever oDA is set, even if nothing was sent. A false return means
-                // only that oDA was null.
-                rc = true;
             }
 
             return rc;

@@ -84,15 +84,13 @@ namespace ZALDETIA.ZALDETIAManager
         {
             bool bAdded = false;
 
-            // AddSmart reports success whenever data access exists. Only remote SQL data access
-            // actually saves the line here; with local data access nothing is written.
+            // AddSmart reports the server's save. Only remote SQL data access saves the line
+            // here; with local data access nothing is written and it reports false.
             if((oDA != null))
             {
                 // this is the currently new smart algorithm for updating the line (not for local runs)
                 if (oDA is ARemoteDataAccessSQL oRDA)
-                    oRDA.AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
-
-                bAdded = true;
+                    bAdded = oRDA.AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
             }
 
             return bAdded;

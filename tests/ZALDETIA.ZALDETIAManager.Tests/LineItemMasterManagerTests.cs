@@ -44,11 +44,12 @@ namespace ZALDETIA.ZALDETIAManager.Tests
         private class Server : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
         {
             public readonly List<object[]> Sent = new List<object[]>();
+            public bool Saves = true;
             public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { return false; }
             public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion)
             {
                 Sent.Add(new object[] { QuoteID, oIM, quoteHistoryID, ForceSaveAllLines, quoteLastModified, overrideHistoryAction, quoteHashCodeTypeVersion });
-                return true;
+                return Saves;
             }
         }
 
@@ -69,10 +70,12 @@ namespace ZALDETIA.ZALDETIAManager.Tests
             object[] sent = server.Sent.Single();
             Assert.Equal(new object[] { quoteID, master, Guid.Empty, false, null, null, QuoteHashCodeTypeVersion.Version1 }, sent);
 
-            // Any other data access sends nothing, yet reports success.
+            // A save the server refuses, or any other data access, which sends nothing, reports failure.
+            server.Saves = false;
+            Assert.False(new LineItemMasterManager(server).AddSmart(quoteID, master, Guid.Empty, null, null));
             using (LocalStore store = new LocalStore())
             {
-                Assert.True(new LineItemMasterManager(store.Access).AddSmart(quoteID, master, Guid.Empty, null, null));
+                Assert.False(new LineItemMasterManager(store.Access).AddSmart(quoteID, master, Guid.Empty, null, null));
                 Assert.Empty(Directory.GetFiles(store.Folder, quoteID + "*"));
             }
         }
