@@ -309,15 +309,14 @@ namespace TormeVex.Email
                     using (SmtpClient client = new SmtpClient(Options.EmailServer))
                     {
                         // Credentials are set only when both user name and password are present.
-                        // SSL is turned on only inside this block, so UseSsl is ignored for an
-                        // unauthenticated send.
+                        // SSL follows UseSsl, with or without them.
                         if (!string.IsNullOrEmpty(Options.AuthUserName) && !string.IsNullOrEmpty(Options.AuthPassword))
                         {
                             client.UseDefaultCredentials = false;
                             client.Credentials = new NetworkCredential(Options.AuthUserName, Options.AuthPassword);
-                            if (Options.UseSsl)
-                                client.EnableSsl = true;
                         }
+                        if (Options.UseSsl)
+                            client.EnableSsl = true;
                         if (Options.PortNumber > 0)
                             client.Port = Options.PortNumber;
                         // TimeOut defaults to -1, so the client keeps its own timeout unless a
