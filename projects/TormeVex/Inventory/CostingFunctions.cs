@@ -237,11 +237,12 @@ namespace TormeVex.Inventory
             Guid gSessionID = Guid.NewGuid();
 
             // Everything inside this lambda may run more than once on retry. All state must be
-            // built inside it, because a retry has to start clean.
+            // built or reset inside it, because a retry has to start clean.
             return myInventory.ExecuteWithRetry<OverallPartCost>((conn, trans) =>
             {
                 // WARNING!!!! Do not create variables outside, This represents one transaction
                 // and must be re-callable in case of a retry, so it will not find the variable
+                oPartCost.Parts.Clear();
 
                 foreach (PartInfo pi in lParts)
                 {
