@@ -152,10 +152,11 @@ namespace ZALDETIA.NonConfiguredParts.Data
 			}		
 			catch
 			{
-				// If the filtered query fails, for example because the internal column is missing,
-				// this reloads every row with no internal or effective-date filter. Internal items
-				// and older price versions then appear too.
+				// Retry without the internal filter, for tables that have no internal column. The
+				// effective-date filter is kept.
 				sqlCommand = "select ID, Class, itemnumber, Description, UOM, Price, ExtraData, QuantityCanHaveDecimal from items ";
+				if (m_bHaveEffectiveDate)
+					sqlCommand += " where (select top 1 CStr(id) from items as temptable where items.itemnumber = temptable.itemnumber and ((EffectiveDate <= " + FormatCurrentDate() + ") or EffectiveDate is null) order by effectivedate desc) = CStr(items.id)";
 				sqlCommand += " order by class, itemnumber";
 				OleDbDataAdapter myCommand = new OleDbDataAdapter(new OleDbCommand(sqlCommand, pplusConn) { CommandType = CommandType.Text });
 
