@@ -262,9 +262,12 @@ namespace WeltaRia.PKTestHarness
         {
             var startInfo = new ProcessStartInfo(GetType().Assembly.Location);
             
-            // The restarted process receives the user name and password as separate arguments. A
-            // space inside either value would split it into extra arguments.
-            startInfo.Arguments = m_oLoggedInUser.UserName + " " + m_oLoggedInUser.Password;
+            // The restarted process reads the user name and password through the credentials pipe,
+            // not from its command line.
+            string serverID = Guid.NewGuid().ToString("N");
+            var credentials = new TormeVex.Credentials.UserInfo { UserName = m_oLoggedInUser.UserName, Password = m_oLoggedInUser.Password };
+            Task handOver = Task.Run(() => new TormeVex.Credentials.NamedPipesCredentialsExchangeServer().WriteData(serverID, credentials, 60000));
+            startInfo.Arguments = TormeVex.Credentials.NamedPipesCredentialsExchangeServer.CommandLineParamName + serverID;
             if (m_oLoggedInUser.LocalMode)
             {
                 startInfo.Arguments += " local";
@@ -272,8 +275,9 @@ namespace WeltaRia.PKTestHarness
 
             Process.Start(startInfo);
 
-            // The new instance is started before this form closes, so both may run briefly at the
-            // same time.
+            // This form closes once the new instance has read the credentials, as this process
+            // ends with it.
+            handOver.Wait();
             Close();
         }
 

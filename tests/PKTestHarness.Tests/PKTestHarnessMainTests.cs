@@ -98,6 +98,36 @@ namespace PKTestHarness.Tests
             Assert.Equal(1, locations.Count);
         }
 
+        [Fact]
+        public void RestartStartsTheHarnessAgainSignedInAsTheUser()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "my secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            string harness = Path.Combine(m_sApp, "PKTestHarness.exe");
+            var running = new HashSet<int>(System.Diagnostics.Process.GetProcesses().Select(p => p.Id));
+            try
+            {
+                using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+                {
+                    form.Show();
+                    Click(form, "miRestart", f => DialogResult.OK);
+                }
+                for (int i = 0; i < 600 && m_lRequests.Count < 2; i++)
+                    System.Threading.Thread.Sleep(100);
+            }
+            finally
+            {
+                // The restarted harness, which runs until it is closed.
+                foreach (System.Diagnostics.Process started in System.Diagnostics.Process.GetProcesses().Where(p => !running.Contains(p.Id)))
+                    if (File.Exists("/proc/" + started.Id + "/cmdline") && File.ReadAllText("/proc/" + started.Id + "/cmdline").Contains(harness))
+                        started.Kill();
+            }
+            // The new instance signs in with the whole password, though it holds a space.
+            lock (m_lRequests) Assert.Contains("<password>my secret</password>", m_lRequests[1]);
+        }
+
         /// <summary>Clicks the form's menu item of that name (in its menus or the toolbar's drop-downs) and returns what it showed.</summary>
         private static List<string> Click(Form form, string item, Func<Form, DialogResult> answer)
         {
