@@ -3360,7 +3360,7 @@ namespace BaseCampService
                     }
 
                     DirectorySecurity oDS = Directory.GetAccessControl(m_sUpdatesPath);
-                    oDS.AddAccessRule(new FileSystemAccessRule(oSID, FileSystemRights.FullControl, AccessControlType.Allow));
+                    oDS.AddAccessRule(new FileSystemAccessRule(oSID, FileSystemRights.ReadAndExecute, AccessControlType.Allow));
                     Directory.SetAccessControl(m_sUpdatesPath, oDS);
 
                     FileSecurity oFS = File.GetAccessControl(m_sAppPath + "\\BaseCampTray.exe");
