@@ -946,10 +946,8 @@ namespace WeltaRia.BusinessLogic
                                 {
                                     if (oA == oQ.CurrentAnswer)
                                     {
-                                        // The flag is overwritten by each window in turn, so the
-                                        // returned value and the refill below reflect the last
-                                        // window that had a matching question.
-                                        answeredQuestion = false;
+                                        // A window that already has the answer leaves the flag
+                                        // as the earlier windows set it.
                                         break;
                                     }
                                     answeredQuestion = true;
@@ -1053,7 +1051,6 @@ namespace WeltaRia.BusinessLogic
                                 }
                                 else
                                 {
-                                    answeredQuestion = false;
                                     break;
                                 }
                             }
@@ -1071,7 +1068,6 @@ namespace WeltaRia.BusinessLogic
                                 {
                                     if (oA == oQ.CurrentAnswer)
                                     {
-                                        answeredQuestion = false;
                                         break;
                                     }
                                     answeredQuestion = true;
@@ -1176,7 +1172,6 @@ namespace WeltaRia.BusinessLogic
                                     }
                                     else
                                     {
-                                        answeredQuestion = false;
                                         break;
                                     }
                                 }
@@ -1191,7 +1186,6 @@ namespace WeltaRia.BusinessLogic
                                     {
                                         if (oA == oQ.CurrentAnswer)
                                         {
-                                            answeredQuestion = false;
                                             break;
                                         }
                                         answeredQuestion = true;

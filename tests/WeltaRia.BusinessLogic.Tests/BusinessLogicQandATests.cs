@@ -103,6 +103,28 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal("Tan", ColorOf(second));
         }
 
+        /// <summary>A grille app answer that only the earlier of the selected windows take is a change, though the last window already has it.</summary>
+        [Fact]
+        public void AGrilleAppAnswerIsAChangeWhenTheLastWindowAlreadyHasIt()
+        {
+            Func<Answer, Window> windowWithStyle = current =>
+            {
+                var style = new Question { BackendName = "Style", DisplayName = "Style", QuestionType = QuestionTypes.Answer };
+                style.Answers.Add(White);
+                style.Answers.Add(Tan);
+                style.CurrentAnswer = current;
+                var window = new Window { Grilleapp = new clsGrilleApp() };
+                window.Grilleapp.Questions.Add(style);
+                return window;
+            };
+            var first = windowWithStyle(White);
+            var last = windowWithStyle(Tan);
+            var group = GroupOf(first, last);
+
+            Assert.True(Choose(new QuestionInformation { Question = (Question)first.Grilleapp.Questions[0], QuestionClass = QuestionClass.WindowCommonQuestion }, Tan, group));
+            Assert.Same(Tan, ((Question)first.Grilleapp.Questions[0]).CurrentAnswer);
+        }
+
         [Fact]
         public void DifferingAnswersBreakOutOneQuestionAWindowOnlyWhenAskedFor()
         {
