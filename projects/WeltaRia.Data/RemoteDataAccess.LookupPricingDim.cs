@@ -878,15 +878,15 @@ namespace WeltaRia.Data
     [Obsolete("Use LookupQAFilteringTable to get the table data in rows instead of columns")]
     public List<List<string>> LookupFilteringTable(int GroupID)
     {
-      // This per-instance cache has no time-to-live. Entries live as long as the instance does.
-      if (m_QuestionFilteringLookupTable == null)
-        m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
       List<List<string>> oLookupResults = null;
-      // The lookup is checked before taking the lock. The lock only guards the database read and
-      // the insert.
-      if (!m_QuestionFilteringLookupTable.TryGetValue(GroupID, out oLookupResults))
+      // The creation, the lookup and the insert all run under the lock, so a second caller
+      // missing the same GroupID finds the first caller's entry.
+      lock (m_sLocker)
       {
-        lock (m_sLocker)
+        // This per-instance cache has no time-to-live. Entries live as long as the instance does.
+        if (m_QuestionFilteringLookupTable == null)
+          m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
+        if (!m_QuestionFilteringLookupTable.TryGetValue(GroupID, out oLookupResults))
         {
           using (SqlConnection pplusConn = this.GetSQLConnection())
           {
