@@ -61,7 +61,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
         #endregion
 
         #region Private Methods
-        private Boolean AutoSortOption, LineStandardOption, LinkedLengthAngleOption, RadiusStandardOption, ImportColorOption, ImportTextOption;
+        private Boolean AutoSortOption, LineStandardOption, LinkedEndPointOption, LinkedLengthAngleOption, RadiusStandardOption, ImportColorOption, ImportTextOption;
 
         private void BeginLoadDXFComponents(String[] FileNames)
         {
@@ -70,6 +70,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             // The options are read here on the UI thread so that one import uses one set of options.
             AutoSortOption = cbxAutoSort.Checked;
             LineStandardOption = radLineStandardImport.Checked;
+            LinkedEndPointOption = radLineLinkedEndPointImport.Checked;
             LinkedLengthAngleOption = radLinkedLengthAngleImport.Checked;
             RadiusStandardOption = radRadiusStandardImport.Checked;
             ImportColorOption = cbxImportColor.Checked;
@@ -181,7 +182,10 @@ namespace ZALDETIA.EDMLDesigner.Controls
                             case ComponentTypes.Line:
                                 {
                                     LineComponent Line = (LineComponent)IC;
-                                    if (LineStandardOption)
+                                    // A linked end point line is a start and end point line: the
+                                    // sorting that the linked modes turn on starts each line at
+                                    // the last one's end point.
+                                    if (LineStandardOption || LinkedEndPointOption)
                                         EDMLObject = new StartPointEndPointLineComponent(
                                             new TwoDimensionalPoint(new StaticValue(Line.StartPoint.X.ToString(), "Double"), 
                                                                     new StaticValue(Line.StartPoint.Y.ToString(), "Double")),

@@ -40,8 +40,13 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             Find<TextBox>(form, "tbxDXFPath").Text = string.Join(";", files);
             Find<Button>(form, "btnImport").PerformClick();
             DateTime end = DateTime.Now.AddSeconds(20);
+            // An import error's message box would wait for a click; it is closed at the deadline.
+            var closeErrors = new Timer { Interval = 20000 };
+            closeErrors.Tick += (s, e) => { closeErrors.Stop(); foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f != form).ToList()) f.Close(); };
+            closeErrors.Start();
             while (form.DialogResult != DialogResult.OK && DateTime.Now < end)
                 Application.DoEvents();
+            closeErrors.Dispose();
             return form;
         }
 
@@ -75,6 +80,21 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             var first = Assert.IsType<StartPointLengthAngleLineComponent>(components[0]);
             Assert.Equal("0", ((StaticValue)first.StartPoint.X).Value);
             Assert.IsType<LastPointLengthAngleLineComponent>(components[1]);
+        }
+
+        [Fact]
+        public void LinkedEndPointImportStartsEachLineAtTheLastEndPoint()
+        {
+            string path = WriteDXF(TwoLinesAndArc.Replace("0\nARC\n8\n0\n10\n5\n20\n5\n40\n2\n50\n0\n51\n90\n", ""));
+            ImportForm form = Import(f => Find<RadioButton>(f, "radLineLinkedEndPointImport").Checked = true, path);
+
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            var components = Assert.Single(form.ImportedModels).LoadedComponents;
+            Assert.Equal(new[] { "Line 1", "Line 2" }, components.Select(c => c.ID));
+            var first = Assert.IsType<StartPointEndPointLineComponent>(components[0]);
+            var second = Assert.IsType<StartPointEndPointLineComponent>(components[1]);
+            Assert.Equal(((StaticValue)first.EndPoint.X).Value, ((StaticValue)second.StartPoint.X).Value);
+            Assert.Equal(((StaticValue)first.EndPoint.Y).Value, ((StaticValue)second.StartPoint.Y).Value);
         }
 
         [Fact]
