@@ -97,11 +97,8 @@ namespace ZALDETIA.EDMLDesigner.Controls
         public AtomMoleculeElement GenerateAtomFromEDMLElement(AEDMLElement SourceElement)
         {
             AtomMoleculeElement oUpdatedAtom = null;
-            // The map is cleared on every call, so after this returns it holds only the atoms
-            // built for this one source element. Nested atoms are added by the GenerateAtomFrom*
-            // calls below. Callers that need a binding must look it up before the next call to
-            // this method.
-            oMoleculeToEDMLBinding.Clear();
+            // The atoms built for this element, nested ones included, are added to the map by the
+            // GenerateAtomFrom* calls below; UpdateMoleculeLayout clears it before a rebuild.
 
             switch (SourceElement.EDMLElementType)
             {
@@ -742,6 +739,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             // The whole diagram is rebuilt from scratch each time, so any atom reference held
             // elsewhere becomes stale after this call.
             oMoleculeRenderControl.Atoms.Clear();
+            oMoleculeToEDMLBinding.Clear();
             foreach (AEDMLElement oProperty in oSourceElements)
             {
                 AtomMoleculeElement oAtomMolecule = GenerateAtomFromEDMLElement(oProperty);

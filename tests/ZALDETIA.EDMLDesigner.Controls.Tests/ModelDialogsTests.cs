@@ -105,6 +105,25 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void WithTwoPropertiesInTheMoleculeViewTheFirstIsStillEditable()
+        {
+            StandardProperty width = new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double"));
+            StandardProperty height = new StandardProperty("Height", "Double", "m_Height", new StaticValue("48", "Double"));
+            AdvancedGraphicalEditPropertyDetailsForm form = new AdvancedGraphicalEditPropertyDetailsForm();
+            form.SourceProperties.Add(new System.Collections.Generic.KeyValuePair<AEDMLElement, AEDMLElement>(width, (AEDMLElement)width.DeepClone()));
+            form.SourceProperties.Add(new System.Collections.Generic.KeyValuePair<AEDMLElement, AEDMLElement>(height, (AEDMLElement)height.DeepClone()));
+            form.Show();
+
+            MoleculeRenderControl molecule = Find<MoleculeRenderControl>(form, "oMoleculeRenderControl");
+            Assert.Equal(2, molecule.Atoms.Count);
+            Click(molecule, molecule.Atoms[0].Location);
+
+            EntryFieldControl id = Find<EntryFieldGroupControl>(form, "oEntryFieldTest").EntryFieldGroups.Single().EntryFields.Single(f => f.ID == "ID");
+            Assert.Equal("Width", Find<ComboBox>(id, "cbxValue").Text);
+            form.Dispose();
+        }
+
+        [Fact]
         public void EnterInAPropertysFieldAppliesItThereAndLeavesTheDetailsFormOpen()
         {
             StandardProperty width = new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double"));
