@@ -223,6 +223,27 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void AChildWithNoAngleDoesNotTakeTheAngleOfTheChildShownBeforeIt()
+        {
+            SimpleModel sill = new SimpleModel { ID = "Sill", BackendID = 1 };
+            ComplexModelChildModelDetail turned = new ComplexModelChildModelDetail { Model = sill, ModelID = "Sill", ChildID = "Turned", RotationalAngle = new StaticValue("90", "Double") };
+            ComplexModelChildModelDetail plain = new ComplexModelChildModelDetail { Model = sill, ModelID = "Sill", ChildID = "Plain" };
+            EditComplexModelChildModelDetailForm form = new EditComplexModelChildModelDetailForm();
+            form.ModelOptions.Add(sill);
+            form.SourceModelDetail = turned;
+            form.Show();
+            TextBox angle = Find<TextBox>(form, "tbxRotationalAngle");
+            Assert.Equal("90", angle.Text);
+
+            form.SourceModelDetail = plain;
+            Raise(angle, "OnValidated", System.EventArgs.Empty);
+
+            Assert.Equal("", angle.Text);
+            Assert.NotEqual("90", (plain.RotationalAngle as StaticValue)?.Value);
+            form.Dispose();
+        }
+
+        [Fact]
         public void AComponentSelectedInTheListStaysListedAndSelected()
         {
             var model = new SimpleModel { ID = "Sash" };

@@ -85,11 +85,15 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                 this.oModelListControl.SetSelection(this.SourceModelDetail.Model, true);
                 this.tbxChildID.Text = this.SourceModelDetail.ChildID;
 
-                // Only a static angle is shown. Any other value type, or null, leaves the box's
-                // current text in place.
+                // Only a static angle is shown. Any other value type, or null, empties the box, so
+                // no earlier detail's angle is left in it.
                 if (this.SourceModelDetail.RotationalAngle != null && this.SourceModelDetail.RotationalAngle.Type == ValueTypes.StaticValue)
                 {
                     this.tbxRotationalAngle.Text = ((StaticValue)this.SourceModelDetail.RotationalAngle).Value;
+                }
+                else
+                {
+                    this.tbxRotationalAngle.Text = String.Empty;
                 }
 
 
