@@ -249,20 +249,20 @@ namespace ZALDETIA.EDMLCore.Elements.Component
         public virtual CodeStatementCollection GenerateAddComponentStatements(ScriptGenerationParameters ScriptGenerationParameters)
         {
             CodeStatementCollection statement_Collection = new CodeStatementCollection();
-            // The generic path only emits an Add call when exactly one construction expression is
-            // produced; otherwise only the ID assignment below is emitted.
+            // The generic path only emits an Add call, and the ID assignment after it, when exactly
+            // one construction expression is produced; otherwise nothing is emitted.
             CodeExpressionCollection expressionCollection = this.GenerateExpression();
 
             if (expressionCollection.Count == 1)
             {
                 CodeMethodInvokeExpression methodInvoke = new CodeMethodInvokeExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), "Components"), "Add", new CodeExpression[] { expressionCollection[0] });
                 statement_Collection.Add(methodInvoke);
-            }
 
-            // Assigns the ID to the last item in Components, relying on the Add above having just
-            // appended this component. The index is written as a property named "Count - 1", which
-            // makes the generated text read Components[Components.Count - 1].
-            statement_Collection.Add(new CodeAssignStatement(new CodePropertyReferenceExpression(new CodeArrayIndexerExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), "Components"), new CodePropertyReferenceExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), "Components"), "Count - 1")), "ID"), new CodePrimitiveExpression(this.ID.ToString())));
+                // Assigns the ID to the last item in Components, which the Add above has just
+                // appended. The index is written as a property named "Count - 1", which makes the
+                // generated text read Components[Components.Count - 1].
+                statement_Collection.Add(new CodeAssignStatement(new CodePropertyReferenceExpression(new CodeArrayIndexerExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), "Components"), new CodePropertyReferenceExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), "Components"), "Count - 1")), "ID"), new CodePrimitiveExpression(this.ID.ToString())));
+            }
 
             return statement_Collection;
         }
