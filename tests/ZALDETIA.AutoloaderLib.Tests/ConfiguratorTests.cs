@@ -32,14 +32,7 @@ namespace ZALDETIA.AutoloaderLib.Tests
             File.WriteAllText(Path.Combine(data, "Users.xml"), "<Users><User Name=\"demo\" Password=\"secret\" ID=\"" + Guid.NewGuid() + "\" /></Users>");
             File.WriteAllText(Path.Combine(data, "Configurators.xml"), "<Configurators><Configurator ID=\"" + configuratorID + "\" Name=\"Windows\" Type=\"5\" VersionID=\""
                 + Guid.NewGuid() + "\" Version=\"4\" WorkingPath=\"Configurators\\WN\" PKVersion=\"12\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
-            using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sRoot, "Braberen.sdf")))
-            {
-                connection.Open();
-                new SQLiteCommand("CREATE TABLE Configurators (ConfiguratorID uniqueidentifier NOT NULL PRIMARY KEY, ConfiguratorName nvarchar(100), AssemblyName nvarchar(255), "
-                    + "ClassName nvarchar(255), LastUpdateCheck datetime, TTL int, CurrentVersion uniqueidentifier, ConfiguratorType int, fldOrder int, PrefLastUpdated datetime, "
-                    + "GCLastUpdated datetime, Preferences ntext, GlobalChanges ntext, SecondaryConfiguratorName nvarchar(100), SecondaryClassName nvarchar(255));"
-                    + "CREATE TABLE Versions (VersionID uniqueidentifier NOT NULL PRIMARY KEY, ConfiguratorID uniqueidentifier, Version int, WorkingPath nvarchar(255), PKVersion int)", connection).ExecuteNonQuery();
-            }
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BlankBraberen.sdf"), Path.Combine(m_sRoot, "Braberen.sdf"));
             int port = SoapService.FreePort();
             File.WriteAllText(Path.Combine(m_sRoot, "autoloader.config"), "<autoloader><servers RemoteServer1=\"http://127.0.0.1:" + port
                 + "\" AutoloaderService=\"/AutoloaderServices.asmx\" SecureService=\"/SecureServices.asmx\" /></autoloader>");
