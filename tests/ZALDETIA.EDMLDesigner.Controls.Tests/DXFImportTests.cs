@@ -40,13 +40,12 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             Find<TextBox>(form, "tbxDXFPath").Text = string.Join(";", files);
             Find<Button>(form, "btnImport").PerformClick();
             DateTime end = DateTime.Now.AddSeconds(20);
-            // An import error's message box would wait for a click; it is closed at the deadline.
-            var closeErrors = new Timer { Interval = 20000 };
-            closeErrors.Tick += (s, e) => { closeErrors.Stop(); foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f != form).ToList()) f.Close(); };
-            closeErrors.Start();
-            while (form.DialogResult != DialogResult.OK && DateTime.Now < end)
-                Application.DoEvents();
-            closeErrors.Dispose();
+            // An import error's message box, which would wait for a click, is closed.
+            MessageBoxCloser.Run(() =>
+            {
+                while (form.DialogResult != DialogResult.OK && DateTime.Now < end)
+                    Application.DoEvents();
+            });
             return form;
         }
 
