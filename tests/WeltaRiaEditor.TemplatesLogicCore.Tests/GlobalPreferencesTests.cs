@@ -70,6 +70,22 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         }
 
         [Fact]
+        public void EachCulturesXmlIsSavedUnderItsOwnCulture()
+        {
+            var data = new PreferenceData();
+            data.Answers["UpdatePreferences"] = true;
+            var generator = new GenerateGlobalPreferences(EditorMemory.Editor(data), false, true, "<Preferences><Groups /></Preferences>");
+            generator.XMLByLcid = new System.Collections.Generic.Dictionary<int, string> { { 1036, "<Preferences><Groups><Group name=\"fr\" /></Groups></Preferences>" }, { -1, "<Preferences><Groups /></Preferences>" } };
+
+            // A brand that defines a nomenclature but has none regenerates nothing, so each culture's stored XML is saved as it is.
+            Assert.True(generator.GenerateXml(new Brand { BrandID = 7, DefinesNomenclature = true }, out string error, true), error);
+
+            var saves = data.Calls.Where(c => c.MethodName == "UpdatePreferences").ToList();
+            Assert.Equal(new object[] { 1036, -1 }, saves.Select(c => c.Args[1]));
+            Assert.Contains("fr", (string)saves[0].Args[0]);
+        }
+
+        [Fact]
         public void ADocumentWithoutGroupsIsNeitherGeneratedNorSaved()
         {
             var data = new PreferenceData();

@@ -220,9 +220,7 @@ namespace WeltaRiaEditor.EditorClassLibrary
                     // whatever text was last cached for the LCID is still written.
                     if (SaveXml)
                     {
-                        // Save writes under m_iCurrentSelectedLCID, not under lcidToUse. Only the
-                        // XML text comes from the culture being looped over.
-                        if (!Save(m_dctXml[lcidToUse], out error))
+                        if (!Save(m_dctXml[lcidToUse], lcidToUse, out error))
                         {
                             errorList.Add(error);
                         }
@@ -260,7 +258,7 @@ namespace WeltaRiaEditor.EditorClassLibrary
                 {
                     if (SaveXml == true)
                     {
-                        if (!Save(m_dctXml[lcidToUse], out sValidationMessage))
+                        if (!Save(m_dctXml[lcidToUse], lcidToUse, out sValidationMessage))
                         {
                             if (!string.IsNullOrEmpty(Error))
                             {
@@ -405,11 +403,16 @@ namespace WeltaRiaEditor.EditorClassLibrary
             return cultureFound;
         }
 
+        public bool Save(string ToSaveXml, out string Error)
+        {
+            return Save(ToSaveXml, m_iCurrentSelectedLCID, out Error);
+        }
+
         /// <summary>
-        /// Saves the XML for the current culture. Empty input skips formatting. When formatting
+        /// Saves the XML for the culture lcid. Empty input skips formatting. When formatting
         /// fails, nothing is saved and the method still returns true with no error.
         /// </summary>
-        public bool Save(string ToSaveXml, out string Error)
+        public bool Save(string ToSaveXml, int lcid, out string Error)
         {
             bool bRet = true;
             string sFormattedXML = ToSaveXml;
@@ -474,7 +477,7 @@ namespace WeltaRiaEditor.EditorClassLibrary
 
                 if (m_bPreferences == true)
                 {
-                    if (m_oAO.DataAccess.UpdatePreferences(sFormattedXML, m_iCurrentSelectedLCID))
+                    if (m_oAO.DataAccess.UpdatePreferences(sFormattedXML, lcid))
                     {
                         bRet = true;
                     }
@@ -486,7 +489,7 @@ namespace WeltaRiaEditor.EditorClassLibrary
                 }
                 else
                 {
-                    if (m_oAO.DataAccess.UpdateGlobalChanges(sFormattedXML, m_iCurrentSelectedLCID))
+                    if (m_oAO.DataAccess.UpdateGlobalChanges(sFormattedXML, lcid))
                     {
                         bRet = true;
                     }
