@@ -322,7 +322,7 @@ namespace WeltaRia.Grille
 					break;
 				case QuestionTypes.TextBox:
 					paiItem = new PropAttributeItem(oQ.DisplayName,oQ.CurrentStringValue);
-					paiItem.Type = PropAttributeType.Float;
+					paiItem.Type = PropAttributeType.Edit;
 					paiItem.Locked = oQ.Locked;
 					paiItem.ID = oQ.QuestionID;
 					paiItem.BackGroundColor = CommonFunctions.GetBackgroundColorForStopType(oQ.StopType, false);

@@ -123,6 +123,8 @@ namespace WeltaRia.Grille.Tests
             Assert.Equal(3, changes);
             Pick(props, "Profile", "Contour");
             Assert.Equal("Contour", colonial.Questions[1].CurrentAnswer.DisplayName);
+            // A text question's row takes free text, not a number.
+            Assert.Equal(PropAttributeType.Edit, Rows(props).Single(r => r.Name == "Note").Type);
             Type(props, "Note", "arched");
             Assert.Equal("arched", colonial.Questions[2].CurrentStringValue);
             Assert.Equal(0, standard.Layouts);
