@@ -79,5 +79,16 @@ namespace WeltaRia.Client.Tests
             Assert.Equal(set.CalculateWindowSetStandardHashCode(), hash);
             Assert.Equal(new[] { 30f, 31f }, proxy.Windows.ConvertAll(w => w.Width));
         }
+
+        [Fact]
+        public void OnlyTheMessagesOfTheAskedLevelAreCounted()
+        {
+            // A product knowledge update is good while its messages hold no fatal one, whatever warnings they hold.
+            string messages = "<Changes><Change Value=\"a\" ErrorLevel=\"1\" Message=\"\" /><Change Value=\"b\" ErrorLevel=\"3\" Message=\"\" /><Change Value=\"c\" ErrorLevel=\"1\" Message=\"\" /></Changes>";
+            MethodInfo count = typeof(WindowAndDoorConfigurator).GetMethod("MessageCount", BindingFlags.Instance | BindingFlags.NonPublic);
+
+            Assert.Equal(1, count.Invoke(new WindowAndDoorConfigurator(), new object[] { messages, PKConversionErrorLevels.Fatal }));
+            Assert.Equal(0, count.Invoke(new WindowAndDoorConfigurator(), new object[] { messages, PKConversionErrorLevels.Error }));
+        }
     }
 }

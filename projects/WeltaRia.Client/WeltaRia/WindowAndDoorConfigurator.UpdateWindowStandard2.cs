@@ -232,8 +232,9 @@ namespace WeltaRia
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(sXML);
 
-            // Counts the direct children of the root element. Malformed XML throws XmlException.
-            return doc.DocumentElement.ChildNodes.Count;
+            // Counts the direct children of the root element whose ErrorLevel is the level's
+            // number. Malformed XML throws XmlException.
+            return doc.DocumentElement.ChildNodes.Cast<XmlNode>().Count(node => node.Attributes?["ErrorLevel"]?.Value == ((int)type).ToString());
         }
 
 
