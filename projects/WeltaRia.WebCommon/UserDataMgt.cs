@@ -1441,6 +1441,8 @@ namespace WeltaRia.WebCommon
             writer.Write<Guid>(SupportedUsers);
             writer.Write(ManufacturerRestrictedClients);
             writer.Write(AutoAddNewBrands);
+            writer.WriteTypedArray(m_HashedPassword);
+            writer.WriteTypedArray(m_Salt);
 
             return SerializationWriter.ReturnData(writer, CalledFromParent);
         }
@@ -1525,6 +1527,8 @@ namespace WeltaRia.WebCommon
 
             ManufacturerRestrictedClients = reader.ReadBoolean();
             AutoAddNewBrands = reader.ReadBoolean();
+            HashedPassword = reader.ReadByteArray();
+            Salt = reader.ReadByteArray();
 
             if (!CalledFromParent)
             {

@@ -73,6 +73,8 @@ namespace WeltaRia.WebCommon.Tests
             user.TwoStep = true;
             user.CellPhoneNumber = "555";
             user.AutoAddNewBrands = true;
+            user.HashedPassword = new byte[] { 1, 2, 3 };
+            user.Salt = new byte[] { 9, 8 };
 
             UserDataMgt back = new UserDataMgt();
             back.LoadBinarySerialization(user.GetBinarySerialization());
@@ -92,6 +94,8 @@ namespace WeltaRia.WebCommon.Tests
             Assert.Equal("555", back.CellPhoneNumber);
             Assert.False(back.ManufacturerRestrictedClients);
             Assert.True(back.AutoAddNewBrands);
+            Assert.Equal(new byte[] { 1, 2, 3 }, back.HashedPassword);
+            Assert.Equal(new byte[] { 9, 8 }, back.Salt);
         }
 
         [Fact]
