@@ -389,9 +389,10 @@ public static class FileUtilities {
 			try {
 				regKey = regKey.OpenSubKey(@"Applications\WINZIP32.EXE\Shell\Open\Command");
 				retVal = (string)regKey.GetValue("");
-				// This keeps the text before the first quote, minus one more character. For a
-				// command like C:\WZ\winzip32.exe "%1" that drops the space before the quote.
-				retVal = retVal.Substring(0, retVal.IndexOf("\"") - 1);
+				// A quoted path is the text between the first two quotes. Otherwise this keeps the
+				// text before the first quote, minus one more character. For a command like
+				// C:\WZ\winzip32.exe "%1" that drops the space before the quote.
+				retVal = retVal.StartsWith("\"") ? retVal.Substring(1, retVal.IndexOf("\"", 1) - 1) : retVal.Substring(0, retVal.IndexOf("\"") - 1);
 			} catch { }
 		}
 

@@ -76,6 +76,16 @@ namespace FileUtilities.Tests
             Assert.False(File.GetAttributes(file).HasFlag(FileAttributes.ReadOnly));
         }
 
+        [Fact]
+        public void FindWinZip32Path_TakesTheQuotedPathOfTheRegisteredOpenCommand()
+        {
+            // Mono keeps the machine's registry under MONO_REGISTRY_PATH; this one starts empty.
+            Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(_root, "registry"));
+            using (var key = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(@"Applications\WINZIP32.EXE\Shell\Open\Command"))
+                key.SetValue("", "\"C:\\Program Files\\WinZip\\winzip32.exe\" \"%1\"");
+            Assert.Equal(@"C:\Program Files\WinZip\winzip32.exe", Utils.FindWinZip32Path());
+        }
+
         [Theory]
         [InlineData("Notes.TXT", false)]
         [InlineData("setup.exe", true)]
