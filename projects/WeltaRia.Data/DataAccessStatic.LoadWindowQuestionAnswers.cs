@@ -526,11 +526,11 @@ namespace WeltaRia.Data
                     WindowPrefsUsed++;
                     break;
                   case QuestionTypes.Numeric:
-                    windowGroup.TrackDimensionChange(d, sValue, AnsweredBy.ConfigPreferences);
+                    windowGroup.TrackDimensionChange(d, fValue, AnsweredBy.ConfigPreferences);
                     WindowPrefsUsed++;
                     break;
                   case QuestionTypes.Alphanumeric:
-                    windowGroup.TrackDimensionChange(d, fValue, AnsweredBy.ConfigPreferences);
+                    windowGroup.TrackDimensionChange(d, sValue, AnsweredBy.ConfigPreferences);
                     WindowPrefsUsed++;
                     break;
                 }
@@ -568,11 +568,11 @@ namespace WeltaRia.Data
                       WindowPrefsUsed++;
                       break;
                     case QuestionTypes.Numeric:
-                      wst.TrackDimensionChange(d, sValue, AnsweredBy.ConfigPreferences);
+                      wst.TrackDimensionChange(d, fValue, AnsweredBy.ConfigPreferences);
                       WindowPrefsUsed++;
                       break;
                     case QuestionTypes.Alphanumeric:
-                      wst.TrackDimensionChange(d, fValue, AnsweredBy.ConfigPreferences);
+                      wst.TrackDimensionChange(d, sValue, AnsweredBy.ConfigPreferences);
                       WindowPrefsUsed++;
                       break;
                   }

@@ -74,11 +74,11 @@ public class LocalDataAccessTests : IDisposable
     }
 
     /// <summary>Opens the brand's local database as the configurator opens each brand (InitializeSingleDataAccess).</summary>
-    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null, BrandList brands = null, int brandID = 1)
+    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null, BrandList brands = null, int brandID = 1, TormeVex.Preferences.clsPreferencesList preferences = null)
     {
         LocalDataAccess data = new LocalDataAccess();
         data.WorkingPath = m_sDir;
-        data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, client, new ParadigmPerformanceList(),
+        data.Initialize(m_sDatabase, preferences, null, string.Empty, new ClassFactory(), null, client, new ParadigmPerformanceList(),
             PKDataMethods.PKDLLDataMethod, config ?? new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
             null, brands ?? new BrandList(), brandID, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
             null, null, null, null, DateTime.Today, null, string.Empty, rules ?? new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
@@ -821,6 +821,30 @@ public class LocalDataAccessTests : IDisposable
         {
             Assert.Equal("bars/obrien", data.GetFieldForTable("Path", "Customers", "Name", "O'Brien"));
         }
+    }
+
+    private class Group : AWindowGroup
+    {
+        public override ArrayList GetPrimeContainers() { return new ArrayList(); }
+    }
+
+    [Fact]
+    public void AWindowGroupsAlphanumericDimensionTakesThePreferredTextAsAWindowsQuestionDoes()
+    {
+        Dimension finish = new Dimension { DisplayName = "Finish", QuestionType = QuestionTypes.Alphanumeric };
+        Answer oak = new Answer { BackendName = "OAK", FloatValue = 3 };
+        finish.Answers.Add(oak);
+        Group group = new Group();
+        group.Dimensions.Add(finish);
+        TormeVex.Preferences.clsPreferencesList preferences = new TormeVex.Preferences.clsPreferencesList
+        {
+            new TormeVex.Preferences.clsPreferences { HeaderName = "WindowSet Dimension", Name = "finish ", AnswerName = "OAK", AnswerValue = "OAK" }
+        };
+        int windowPrefsUsed = 0, grillePrefsUsed = 0;
+        using (LocalDataAccess data = Open(preferences: preferences))
+            data.ApplyWindowAndGrillePreference(group, ref windowPrefsUsed, ref grillePrefsUsed, false);
+        Assert.Same(oak, finish.CurrentAnswer);
+        Assert.Equal(1, windowPrefsUsed);
     }
 
     private class Pricing : AVSAPKLibrary { }
