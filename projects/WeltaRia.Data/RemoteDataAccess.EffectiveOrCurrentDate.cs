@@ -786,6 +786,7 @@ namespace WeltaRia.Data
                         // Return real part information for integrated parts
                         SqlCommand theCommand = new SqlCommand("GetItemMasterPartQtyOnHand", theConnection);
                         CreateParams(theCommand, "@Code", SqlDbType.VarChar, Code);
+                        CreateParams(theCommand, "@LocationCode", SqlDbType.VarChar, LocationCode);
                         theCommand.CommandType = CommandType.StoredProcedure;
                         theCommand.CommandTimeout = m_oAppConfig.CommandTimeOut;
 
