@@ -262,6 +262,21 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void ASingleSelectConnectionPointListCanBeCleared()
+        {
+            var list = new ConnectionPointListControl();
+            var hinge = new GenericConnectionPoint("Hinge", new ZALDETIA.EDMLCore.Elements.Point.TwoDimensionalPoint());
+            var latch = new GenericConnectionPoint("Latch", new ZALDETIA.EDMLCore.Elements.Point.TwoDimensionalPoint());
+            list.AddItems(new AConnectionPoint[] { hinge, latch });
+            list.SetSelection(hinge, true);
+            Assert.Equal(new AConnectionPoint[] { hinge }, list.GetSelectedPoints());
+
+            list.ClearSelection();
+
+            Assert.Empty(list.GetSelectedPoints());
+        }
+
+        [Fact]
         public void AModelIsShownWithItsComponentsAndConnectionPointsAndAsAComplexModelsChild()
         {
             var model = new SimpleModel { ID = "Sash" };

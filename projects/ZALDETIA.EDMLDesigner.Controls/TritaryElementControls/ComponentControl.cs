@@ -128,7 +128,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
 
         #region Private Methods
         /// <summary>
-        /// A click toggles the state, and the owning list may then override it.
+        /// A click toggles the state, and the owning list may then clear the other tiles.
         /// </summary>
         private void pnlSelect_Click(object sender, EventArgs e)
         {

@@ -194,10 +194,14 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                 bSelectionChanging = true;
                 if (!AllowMultiSelect)
                 {
-                    // In single-select mode the sender always ends selected, whatever value was
-                    // just assigned to it.
+                    // The sender's new state is read before ClearSelection, which also unselects
+                    // it; only a tile that was selected is selected again.
+                    bool bNewState = ((ComponentControl)sender).Selected;
                     ClearSelection();
-                    ((ComponentControl)sender).Selected = true;
+                    if (bNewState)
+                    {
+                        ((ComponentControl)sender).Selected = true;
+                    }
                 }
                 bSelectionChanging = false;
                 // Raised once per outer change, after the flag is cleared.

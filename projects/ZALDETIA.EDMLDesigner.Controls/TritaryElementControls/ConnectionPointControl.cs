@@ -133,7 +133,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
         private void pnlSelect_Click(object sender, EventArgs e)
         {
             // Clicking the panel or the ID label toggles the state. A list control in
-            // single-select mode may then set it back to selected.
+            // single-select mode then clears the other rows.
             if (Selected == true)
             {
                 Selected = false;

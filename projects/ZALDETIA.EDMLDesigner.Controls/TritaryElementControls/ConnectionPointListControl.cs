@@ -211,10 +211,14 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                 // Make sure we only have 1 selected component if we're not currently multi select enabled
                 if (AllowMultiSelect == false)
                 {
-                    // In single-select mode the clicked row always ends up selected, so clicking
-                    // the only selected row cannot deselect it.
+                    // The sender's new state is read before ClearSelection, which also unselects
+                    // it; only a row that was selected is selected again.
+                    Boolean bNewState = ((ConnectionPointControl)sender).Selected;
                     ClearSelection();
-                    ((ConnectionPointControl)sender).Selected = true;
+                    if (bNewState == true)
+                    {
+                        ((ConnectionPointControl)sender).Selected = true;
+                    }
                 }
                 // The flag is cleared before raising the event, so listeners that change the
                 // selection get normal handling.
