@@ -2928,6 +2928,10 @@ namespace WeltaRia.BusinessLogic
             AllMessages.Clear();
             ConflictNotificationMessages.Clear();
             AllMessages.AddRange(LimitationMessages);
+            if (nomenclatureMessages != null)
+            {
+                AllMessages.AddRange(nomenclatureMessages);
+            }
 
             WindowGroup.DrawMe();
             MainDrawingPrimes.Clear();

@@ -170,6 +170,19 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.DoesNotContain(notification, (LimitationList)allMessages.GetValue(session));
         }
 
+        /// <summary>A product change's failure messages are among the session's messages once it enters DEC (UpdateTheWorld dropped the messages handed to it).</summary>
+        [Fact]
+        public void AProductChangesFailureMessagesAreShownInDEC()
+        {
+            var parameters = EditParameters();
+            var failure = new Limitations { LimitationType = LimitationTypes.InformationalMessage, LimitationLevel = LimitationLevels.Informational, Message = "No product matches", ReferenceToSource = string.Empty };
+            parameters.ChangeProductFailureMessages = new LimitationList { failure };
+
+            var session = new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine);
+
+            Assert.Contains(failure, (LimitationList)typeof(ConfigurationSession).GetProperty("AllMessages", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(session));
+        }
+
         /// <summary>A restored session replays its steps; a quantity set past its hidden field (as build-more sets it) is set again (replay checked the field's visibility).</summary>
         [Fact]
         public void ARestoredSessionReplaysTheQuantitySet()
