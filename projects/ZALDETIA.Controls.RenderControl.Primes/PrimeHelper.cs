@@ -655,8 +655,8 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         /// This finds the pieces that enclose (X,Y) by casting rays from the point. Each ray
         /// records the nearest piece it hits and the angular range that piece covers as seen from
         /// the point. The next ray angle is aimed at the middle of the gap between the first two
-        /// stored ranges. The search stops when the ranges cover 0 to 360, or when a piece is hit a
-        /// second time.
+        /// stored ranges. The search stops when the ranges cover 0 to 360, when a piece is hit a
+        /// second time, or when a ray hits no piece.
         /// </summary>
         public static ArrayList GetEnclosingPrimes(float X, float Y, LayerContainer LC, bool NeedSegmentation, bool debug)
         {
@@ -965,6 +965,12 @@ namespace ZALDETIA.Controls.RenderControl.Primes
                                 }
                             }
                         }
+                    }
+                    else
+                    {
+                        // A ray that meets no piece leaves theta unchanged, so every later ray
+                        // would be this same one.
+                        break;
                     }
                 } // oLine != null
             }

@@ -99,6 +99,20 @@ namespace ZALDETIA.Controls.RenderControl.Primes.Tests
         }
 
         [Fact]
+        public void EnclosingPrimes_EndWhenARayHitsNothing()
+        {
+            // Only a left and a top side: the first ray, to the right, meets no piece.
+            LayerContainer lc = new LayerContainer();
+            lc.AddPrime(Line(0, 0, 0, 4));
+            lc.AddPrime(Line(0, 4, 4, 4));
+
+            System.Threading.Tasks.Task<ArrayList> search = System.Threading.Tasks.Task.Run(() => PrimeHelper.GetEnclosingPrimes(2, 2, lc, false));
+
+            Assert.True(search.Wait(10000));
+            Assert.Empty(search.Result);
+        }
+
+        [Fact]
         public void NormalDistance_IsPerpendicularToALineAndRadialToAnArc()
         {
             Assert.Equal(Math.Sqrt(2), PrimeHelper.GetNormalDistance(Line(0, 0, 4, 4), new PointF(0, 2)), 3);
