@@ -7,6 +7,8 @@ using TormeVex.Quotation;
 using Xunit;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.BraberenQuoteControls.CustomUI;
+using ZALDETIA.CustomUIFramework.Events;
+using ZALDETIA.CustomUIFramework.Modularity;
 using ZALDETIA.CustomUIFramework.Regions;
 
 namespace TorraTo.Tests
@@ -35,6 +37,47 @@ namespace TorraTo.Tests
             oUpdate.SelectedLIMs.Add(new clsLineItemMaster(1) { SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(new ZALDETIA.Controls.RenderControl.Primes.PrimeContainerList { new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer() }) });
             oRegion.RegionEventAggregator.GetEvent<UpdateCustomToolstripButtonsEvent>().Publish(oUpdate);
             Assert.True(oCAD.Enabled);
+        }
+
+        private class InitializationInfo : IModuleInitializationInfo
+        {
+            public object ModuleInitializationArgs { get; set; }
+            public IEventAggregator RegionEventAggregator { get; } = new EventAggregator();
+            public IEventAggregator GlobalEventAggregator { get; } = new EventAggregator();
+        }
+
+        [Fact]
+        public void APDFExportStartedWhileAnotherRunsIsTakenToo()
+        {
+            var oModule = new TorraTo.MasterControlQuoteToolstrip.MasterControlQuoteToolstripModule();
+            var oParameters = new CustomToolStripParameters { AppObject = new clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() } };
+            var oInfo = new InitializationInfo { ModuleInitializationArgs = oParameters };
+            oModule.Initialize(oInfo);
+            oInfo.RegionEventAggregator.GetEvent<UpdateCustomToolstripButtonsEvent>().Publish(new UpdateCustomToolstripButtonsEventParameters { Quote = new clsQuotation(), SelectedLIMs = new List<clsLineItemMaster>(), AppObject = oParameters.AppObject });
+            oInfo.RegionEventAggregator.GetEvent<CustomToolstripEvent>().Publish(new CustomToolstripEventParameters { Quote = new clsQuotation(), SelectedLIMs = new List<clsLineItemMaster>() });
+            var oPDF = ((ToolStripSplitButton)oParameters.CustomToolstrip.Items["CAD"]).DropDownItems["ExportPDF"];
+            string sFile = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".pdf");
+            Func<Control, IEnumerable<Control>> all = null;
+            all = c => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(all(x)));
+
+            using (var oRelease = new System.Threading.ManualResetEventSlim())
+            {
+                // A first export, of no file, is held running.
+                var oWorker = (System.ComponentModel.BackgroundWorker)oModule.View.GetType().GetField("m_oBackGroundWorker", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(oModule.View);
+                oWorker.DoWork += (s, e) => oRelease.Wait();
+                oWorker.RunWorkerAsync(new object[] { string.Empty, new List<clsLineItemMaster>(), string.Empty, false });
+
+                // The file is named in the save dialog and saved.
+                Exception oError = Record.Exception(() => MessageBoxCloser.Answer(() => oPDF.PerformClick(), f =>
+                {
+                    all(f).OfType<ComboBox>().Single(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle == ComboBoxStyle.DropDown).Text = sFile;
+                    all(f).OfType<Button>().Single(b => b.Text == "Save").PerformClick();
+                    return DialogResult.OK;
+                }));
+
+                oRelease.Set();
+                Assert.Null(oError);
+            }
         }
 
         [Fact]

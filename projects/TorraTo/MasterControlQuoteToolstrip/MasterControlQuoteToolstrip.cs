@@ -28,6 +28,7 @@ namespace TorraTo.MasterControlQuoteToolstrip
         
         private List<ToolStripItem> m_oCustomToolstripItems = new List<ToolStripItem>();
         private BackgroundWorker m_oBackGroundWorker = new BackgroundWorker();
+        private readonly object m_oExportLock = new object();
         private CustomToolstripEventParameters m_oCustomButtonInfo;
         private clsQuotation m_oQuote;
         private List<clsLineItemMaster> m_oSelectedLIMs;
@@ -64,8 +65,8 @@ namespace TorraTo.MasterControlQuoteToolstrip
             CustomToolstrip.Items.Add(cadExportButton);
             
             m_oCustomToolstripItems.Add(cadExportButton);
-            // One worker is reused for every export. RunWorkerAsync throws
-            // InvalidOperationException if it is called while a previous PDF export is still busy.
+            // The worker is reused while it is idle; an export started while it is busy gets a
+            // worker of its own.
             m_oBackGroundWorker.DoWork += new DoWorkEventHandler(backgroundWorker_DoWork);
 
         }
@@ -190,6 +191,11 @@ namespace TorraTo.MasterControlQuoteToolstrip
                 // name, lines, report name, border flag.
                 object[] workerArgs = { fileName, m_oCustomButtonInfo.SelectedLIMs, reportName, useBorder };
 
+                if (m_oBackGroundWorker.IsBusy)
+                {
+                    m_oBackGroundWorker = new BackgroundWorker();
+                    m_oBackGroundWorker.DoWork += new DoWorkEventHandler(backgroundWorker_DoWork);
+                }
                 m_oBackGroundWorker.RunWorkerAsync(workerArgs);
             }
         }
@@ -222,8 +228,12 @@ namespace TorraTo.MasterControlQuoteToolstrip
 
                     // The quote is read from the shared field at run time rather than captured
                     // with the arguments, so a CustomToolstripEvent arriving mid-export changes
-                    // it.
-                    renderPDF.ExportPdf(fileName, m_oCustomButtonInfo.Quote, selectedLims);
+                    // it. Exports take turns, as each writes its lines' temporary files, named by
+                    // line ID, beside its PDFs.
+                    lock (m_oExportLock)
+                    {
+                        renderPDF.ExportPdf(fileName, m_oCustomButtonInfo.Quote, selectedLims);
+                    }
                 } 
             }
         }
