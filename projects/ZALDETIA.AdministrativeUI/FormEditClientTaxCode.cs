@@ -403,38 +403,38 @@ namespace ZALDETIA.AdministrativeUI
 
                 if ((ClientTaxCodeGroups)this.cboCityGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + double.Parse(this.textBoxCityRate.Text);
+                    group2TotalTax = group2TotalTax + (this.textBoxCityRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCityRate.Text) : 0);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + double.Parse(this.textBoxCityRate.Text);
+                    group1TotalTax = group1TotalTax + (this.textBoxCityRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCityRate.Text) : 0);
                 }
 
                 if ((ClientTaxCodeGroups)this.cboStateGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + double.Parse(this.textBoxStateRate.Text);
+                    group2TotalTax = group2TotalTax + (this.textBoxStateRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxStateRate.Text) : 0);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + double.Parse(this.textBoxStateRate.Text);
+                    group1TotalTax = group1TotalTax + (this.textBoxStateRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxStateRate.Text) : 0);
                 }
 
                 if ((ClientTaxCodeGroups)this.cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + double.Parse(this.textBoxCountyRate.Text);
+                    group2TotalTax = group2TotalTax + (this.textBoxCountyRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCountyRate.Text) : 0);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + double.Parse(this.textBoxCountyRate.Text);
+                    group1TotalTax = group1TotalTax + (this.textBoxCountyRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCountyRate.Text) : 0);
                 }
 
                 if ((ClientTaxCodeGroups)this.cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + double.Parse(this.textBoxOtherRate.Text);
+                    group2TotalTax = group2TotalTax + (this.textBoxOtherRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxOtherRate.Text) : 0);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + double.Parse(this.textBoxOtherRate.Text);
+                    group1TotalTax = group1TotalTax + (this.textBoxOtherRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxOtherRate.Text) : 0);
                 }
 
                 // This is the group two tax applied on top of group one, as a fraction: (1 + g1)(1

@@ -77,6 +77,24 @@ namespace ZALDETIA.AdministrativeUI.Tests
         }
 
         [Fact]
+        public void AnEmptyRateBoxIsSavedAsZeroWhenTax2IsMultipliedOnTax1()
+        {
+            using (FormEditClientTaxCode form = new FormEditClientTaxCode(null, null, App("", null)))
+            {
+                form.Show();
+                Find<TextBox>(form, "textBoxName").Text = "Metro";
+                SetRates(form, "5", ClientTaxCodeGroups.Tax1, "2", ClientTaxCodeGroups.Tax2);
+                Find<TextBox>(form, "textBoxCountyRate").Text = "";
+                Find<CheckBox>(form, "chkTax2Mult").Checked = true;
+                Find<Button>(form, "butSave").PerformClick();
+
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+                Assert.Equal(0, form.TaxCode.CountyRate);
+                Assert.Equal(2.1, form.TaxCode.CityRate, 6);
+            }
+        }
+
+        [Fact]
         public void TheShippingAndHandlingTaxDefaultsAreShownAndSavedAsTheTaxesTheyName()
         {
             ClientTaxCode code = new ClientTaxCode { Name = "Metro", ShippingTaxableDefault = TaxCalculationTypes.Tax1 };
