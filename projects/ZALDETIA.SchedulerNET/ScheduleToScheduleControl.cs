@@ -133,8 +133,8 @@ namespace ZALDETIA.SchedulerNET
                     // skipped.
                     if (Convert.ToBoolean(row.Cells[DATACOL_CHECK].Value) == true)
                     {
-                        Workstation oWorkStation = (Workstation)row.Tag;
-                        if (oDA.WorkStationInUse(oWorkStation.ID, gScheduleID))
+                        Schedule oWorkStation = (Schedule)row.Tag;
+                        if (oDA.WorkStationInUse(oWorkStation.MasterScheduleID, gScheduleID))
                         {
                             oValidState = false;
                             ZALDETIABox.Show("WorkStation " + oWorkStation.Name + " is already in use on a master schedule",
@@ -213,8 +213,8 @@ namespace ZALDETIA.SchedulerNET
                 {
                     if (RowChecked(row))
                     {
-                        Workstation oWorkStation = (Workstation)row.Tag;
-                        if (oDA.WorkStationInUseForPMS(oWorkStation.ID, gScheduleID))
+                        Schedule oWorkStation = (Schedule)row.Tag;
+                        if (oDA.WorkStationInUseForPMS(oWorkStation.MasterScheduleID, gScheduleID))
                         {
                             oValidState = false;
                             ZALDETIABox.Show("WorkStation " + oWorkStation.Name + " is already in use on a parent master schedule",

@@ -22,7 +22,8 @@ namespace ZALDETIA.SchedulerNET.Tests
             public override ItemsToUserList GetAllUsersByItemID(List<int> ItemIDs, ItemType Type) { return new ItemsToUserList(); }
             public override List<Workstation> GetAllWorkstations() { return Workstations; }
             public override List<Workstation> GetAllWorkstationsForSchedule(int ScheduleID) { return Workstations.Where(w => w.MasterScheduleID == ScheduleID).ToList(); }
-            public override bool WorkStationInUse(int WorkStationID, int ScheduleID) { return false; }
+            public HashSet<int> InUse = new HashSet<int>();
+            public override bool WorkStationInUse(int WorkStationID, int ScheduleID) { return InUse.Contains(WorkStationID); }
             public override void SaveMasterSchedule(MasterSchedule Schedule, ItemsToUserList Users) { Writes.Add("schedule " + Schedule.ScheduleID + " " + Schedule.Name + " " + Schedule.LeadTime); }
             public override void DeleteWorkCenterEntries(int ScheduleID) { Writes.Add("clear workstations " + ScheduleID); }
             public override void AddMasterScheduleWorkCenter(int ScheduleID, List<Workstation> Workstations) { Writes.Add("workstations " + ScheduleID + ": " + string.Join(",", Workstations.Select(w => w.Name))); }
@@ -67,6 +68,28 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(DialogResult.OK, form.DialogResult);
                 // The Link to Report tab was never opened, so the schedule keeps its link.
                 Assert.Single(schedule.LinkToReportLists);
+            }
+        }
+
+        [Fact]
+        public void ATickedRelatedScheduleInUseOnAnotherMasterScheduleIsRefusedWithAWarning()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ScheduleData data = new ScheduleData();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            data.InUse.Add(4);
+            Schedule frames = new Schedule { MasterScheduleID = 4, Name = "Frames" };
+
+            using (Form form = new Form())
+            {
+                ScheduleToScheduleControl schedules = new ScheduleToScheduleControl { DataAccess = data, ScheduleID = 3 };
+                form.Controls.Add(schedules);
+                form.Show();
+                schedules.Initialize(new List<Schedule> { new Schedule { MasterScheduleID = 5, Name = "Glass" }, frames }, new List<Schedule> { frames });
+
+                bool valid = true;
+                Assert.Equal("WorkStation Frames is already in use on a master schedule", MessageBoxCloser.Run(() => valid = schedules.ValidInput));
+                Assert.False(valid);
             }
         }
     }
