@@ -491,15 +491,18 @@ namespace ZALDETIA.SchedulerNET
 
                     m_oDataAccess.SaveVendorDiscountTemplates(Discounts);
 
-                    // save the row index so we can read the new template's ID after reloading
-                    int RowIndex = dgvTemplates.CurrentRow.Index;
-
-                    // Replaces the table, so other unsaved edits in the grid are not carried over.
-                    // The new ID is then read at the same row index, which relies on the reload
-                    // putting the template back in the same position.
-                    PopulateDiscountTemplates();
-
-                    TemplateID = Convert.ToInt32(dgvTemplates.Rows[RowIndex].Cells["TemplateNumber"].Value);
+                    // The new template's ID is the highest stored one that no row of the grid
+                    // holds yet. The row takes it and counts as saved, so the grid keeps its
+                    // filter and the other unsaved edits, and Save does not add the template again.
+                    foreach (DataRow Saved in m_oDataAccess.GetVendorDiscountTemplates().Rows)
+                    {
+                        if (m_oDiscounts.Select("VendorDiscountTemplateID = " + Saved["VendorDiscountTemplateID"]).Length == 0)
+                        {
+                            TemplateID = Math.Max(TemplateID, Convert.ToInt32(Saved["VendorDiscountTemplateID"]));
+                        }
+                    }
+                    ThisRow["VendorDiscountTemplateID"] = TemplateID;
+                    ThisRow.AcceptChanges();
                 }
                 else
                 {

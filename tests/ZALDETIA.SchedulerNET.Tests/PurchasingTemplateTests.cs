@@ -1,5 +1,7 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using System.Windows.Forms;
 using Xunit;
 using TormeVex.Purchasing;
@@ -59,6 +61,67 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Null(MessageBoxCloser.Run(((Button)form.Controls.Find("btnSave", true)[0]).PerformClick));
                 Assert.Empty(data.Writes);
+            }
+        }
+
+        /// <summary>Keeps the templates saved to it, giving each added one the next ID, and notes whose filters are read.</summary>
+        private class StoredTemplates : RecordingDataAccess
+        {
+            public List<int> FilterTemplateIDs = new List<int>();
+
+            public override DataTable GetVendorDiscountTemplates()
+            {
+                DataTable copy = DiscountTemplates.Copy();
+                copy.AcceptChanges();
+                return copy;
+            }
+
+            public override void SaveVendorDiscountTemplates(DataTable Templates)
+            {
+                foreach (DataRow row in Templates.Rows)
+                    if (row.RowState == DataRowState.Added)
+                        DiscountTemplates.Rows.Add(row.ItemArray)["VendorDiscountTemplateID"] = DiscountTemplates.Rows.Count;
+            }
+
+            public override DataTable GetVendorDiscountTemplateFilters(int TemplateID)
+            {
+                FilterTemplateIDs.Add(TemplateID);
+                return new DataTable();
+            }
+        }
+
+        [Fact]
+        public void TheFiltersOfANewTemplateAreThoseOfItsSavedIDAndTheGridKeepsItsFilterAndUnsavedRows()
+        {
+            StoredTemplates data = new StoredTemplates();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            data.DiscountTemplates = new DataTable();
+            foreach (string column in new[] { "VendorDiscountTemplateID:Int32", "Name:String", "Description:String", "DiscountType:Byte", "Amount:Decimal", "RateType:Byte",
+                "PartInstructionForRateType:String", "DiscountOrder:Int32", "EffectiveDate:DateTime", "ExpirationDate:DateTime", "AlwaysApply:Boolean", "CalculateAcrossShipment:Boolean", "IsDeleted:Boolean" })
+                data.DiscountTemplates.Columns.Add(column.Split(':')[0], Type.GetType("System." + column.Split(':')[1]));
+            data.DiscountTemplates.Rows.Add(1, "Spring", "Spring promotion", (byte)VendorDiscountType.Manual, null, null, null, 1, null, DateTime.Today.AddDays(-1), false, false, false);
+            data.DiscountTemplates.Rows.Add(2, "Volume", "Volume discount", (byte)VendorDiscountType.Manual, null, null, null, 2, null, null, false, false, false);
+
+            using (FormVendorDiscountTemplates form = new FormVendorDiscountTemplates())
+            {
+                form.Initialize(data, null);
+                form.Show();
+                DataGridView grid = (DataGridView)form.Controls.Find("dgvTemplates", true)[0];
+                System.Reflection.BindingFlags flags = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+                form.GetType().GetMethod("tsbAdd_Click", flags).Invoke(form, new object[] { form, EventArgs.Empty });
+                DataTable shown = (DataTable)grid.DataSource;
+                shown.Rows[1]["Description"] = "Volume rebate";
+                DataRow added = shown.Rows[2];
+                added["Name"] = "Freight";
+                added["Description"] = "Freight allowance";
+                added["DiscountType"] = (byte)VendorDiscountType.Manual;
+                grid.CurrentCell = grid.Rows[1].Cells["Filters"];
+                MessageBoxCloser.Run(() => form.GetType().GetMethod("dgvTemplates_CellClick", flags).Invoke(form, new object[] { grid, new DataGridViewCellEventArgs(grid.CurrentCell.ColumnIndex, 1) }));
+
+                Assert.Equal(new[] { 3 }, data.FilterTemplateIDs);
+                Assert.Equal(new object[] { "Volume rebate", "Freight allowance" }, grid.Rows.Cast<DataGridViewRow>().Where(r => r.Visible).Select(r => r.Cells["Description"].Value));
+                Assert.Null(MessageBoxCloser.Run(((Button)form.Controls.Find("btnSave", true)[0]).PerformClick));
+                Assert.Equal(3, data.DiscountTemplates.Rows.Count);
             }
         }
 
