@@ -485,11 +485,11 @@ namespace ZALDETIA.SchedulerNET
             // dialog needs. The row stays flagged Verified false until Accept.
             m_oDataAdapter.Update(addedRows);
             // The local copy is removed from the table without being deleted in the database. Then
-            // one record is read back at position Rows.Count of the Status = 1 query to replace it
-            // with the stored row and its ID. This relies on the inserted row coming back last in
-            // that query.
+            // the stored row is read back by the ID the insert was given, to replace it with the
+            // stored row and its ID. @@IDENTITY is the last ID assigned on this connection, so
+            // the query's row order and other users' inserts do not matter.
             m_oDataTable.Rows.Remove(m_oDataTable.Rows[m_oDataTable.Rows.Count - 1]);
-            m_oDataAdapter.Fill(m_oDataTable.Rows.Count, 1, m_oDataTable);
+            new SqlDataAdapter(new SqlCommand("SELECT * FROM LandedCostTemplates WHERE LandedCostTemplateID = @@IDENTITY", m_oSqlConnection)).Fill(m_oDataTable);
         }
 
         private void tsbDelete_Click(object sender, EventArgs e)
