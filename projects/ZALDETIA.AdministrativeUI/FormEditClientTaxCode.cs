@@ -223,7 +223,7 @@ namespace ZALDETIA.AdministrativeUI
 				/ (1 + m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax1) / 100) - 1) * 100;
 
 			this.textBoxCity.Text = m_oClientTaxCode.City;
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CityGroup == ClientTaxCodeGroups.Tax2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CityGroup == ClientTaxCodeGroups.Tax2 & m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) != 0)
 			{
 				// When group two is multiplicative, a rate in group two is shown as its share of
 				// the stored group two total times the unscaled total. A stored 10.6 that is the
@@ -236,7 +236,7 @@ namespace ZALDETIA.AdministrativeUI
 			}
 
 			this.textBoxCounty.Text = m_oClientTaxCode.County;
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CountyGroup == ClientTaxCodeGroups.Tax2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CountyGroup == ClientTaxCodeGroups.Tax2 & m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) != 0)
 			{
 				this.textBoxCountyRate.Text = (((m_oClientTaxCode.CountyRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax)).ToString();
 			}
@@ -247,7 +247,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			this.textBoxName.Text = m_oClientTaxCode.Name;
 			this.textBoxState.Text = m_oClientTaxCode.State;
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.StateGroup == ClientTaxCodeGroups.Tax2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.StateGroup == ClientTaxCodeGroups.Tax2 & m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) != 0)
 			{
 				this.textBoxStateRate.Text = ((m_oClientTaxCode.StateRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax).ToString();
 			}
@@ -255,7 +255,7 @@ namespace ZALDETIA.AdministrativeUI
 			{
 				this.textBoxStateRate.Text = m_oClientTaxCode.StateRate.ToString();
 			}
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.OtherGroup == ClientTaxCodeGroups.Tax2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.OtherGroup == ClientTaxCodeGroups.Tax2 & m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) != 0)
 			{
 				this.textBoxOtherRate.Text = (((m_oClientTaxCode.OtherRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax)).ToString();
 			}
@@ -445,7 +445,7 @@ namespace ZALDETIA.AdministrativeUI
 			// An empty rate box stores 0.
 			if(this.textBoxCityRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboCityGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboCityGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked && group2TotalTax != 0)
                 {
                     // Each group two rate keeps its share of the entered group two total, scaled
                     // to the compounded total and turned back into a percent. An entered 10 that
@@ -463,7 +463,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			if(this.textBoxStateRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboStateGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboStateGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked && group2TotalTax != 0)
                 {
                     m_oClientTaxCode.StateRate = 100 * ((double.Parse(textBoxStateRate.Text) / group2TotalTax) * totalTax);
                 }
@@ -477,7 +477,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			if(this.textBoxCountyRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked && group2TotalTax != 0)
                 {
                     m_oClientTaxCode.CountyRate = 100 * ((double.Parse(this.textBoxCountyRate.Text) / group2TotalTax)) * totalTax;
                 }
@@ -491,7 +491,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			if(this.textBoxOtherRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked && group2TotalTax != 0)
                 {
                     m_oClientTaxCode.OtherRate = 100 * ((double.Parse(this.textBoxOtherRate.Text) / group2TotalTax)) * totalTax;
                 }

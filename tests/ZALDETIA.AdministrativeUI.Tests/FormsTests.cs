@@ -95,6 +95,29 @@ namespace ZALDETIA.AdministrativeUI.Tests
         }
 
         [Fact]
+        public void AZeroTax2GroupIsSavedAndShownAsZeroWhenTax2IsMultipliedOnTax1()
+        {
+            clsApplicationObject app = App("", null);
+            ClientTaxCode saved;
+            using (FormEditClientTaxCode form = new FormEditClientTaxCode(null, null, app))
+            {
+                form.Show();
+                Find<TextBox>(form, "textBoxName").Text = "Metro";
+                SetRates(form, "5", ClientTaxCodeGroups.Tax1, "0", ClientTaxCodeGroups.Tax2);
+                Find<CheckBox>(form, "chkTax2Mult").Checked = true;
+                Find<Button>(form, "butSave").PerformClick();
+                saved = form.TaxCode;
+            }
+            Assert.Equal(0, saved.CityRate);
+
+            using (FormEditClientTaxCode form = new FormEditClientTaxCode(null, saved, app))
+            {
+                form.Show();
+                Assert.Equal("0", Find<TextBox>(form, "textBoxCityRate").Text);
+            }
+        }
+
+        [Fact]
         public void TheShippingAndHandlingTaxDefaultsAreShownAndSavedAsTheTaxesTheyName()
         {
             ClientTaxCode code = new ClientTaxCode { Name = "Metro", ShippingTaxableDefault = TaxCalculationTypes.Tax1 };
