@@ -564,6 +564,7 @@ Public Class StileAndRailSlab
                             If oRad.SweepAngle > 0 Then bIsRail = True
                         Case Else
                             oRailStile = New StileAndRailStile
+                            If oRad.SweepAngle > 0 Then bIsRail = True
                     End Select
 
                     Dim oORad As New RadiusComponent   'Outer Radius
@@ -626,7 +627,8 @@ Public Class StileAndRailSlab
                                 Next
                             End If
 
-                        Case ComponentLocations.Sill, ComponentLocations.LeftSill, ComponentLocations.RightSill
+                        Case Else
+                            ' Sills, and arcs on the sides, which become stiles.
                             oIRad = New RadiusComponent(oRad.Radius, oRad.BrabeRen, oRad.StartAngle, oRad.EndAngle, ComponentLocations.Sill)
                             If bIsRail Then
                                 ' For sills the original arc is the inner edge and the offset
@@ -647,7 +649,10 @@ Public Class StileAndRailSlab
                     oRailStile.RecalcuatePropertiesFromComponents()
 
                     oRailStile.FaceDimension = oOffset
-                    oGenRails.Add(oRailStile)
+                    ' An arc on a side is a stile, which reaches its side's member below. It is kept
+                    ' out of the generated stiles, as those are stretched and rebuilt from a
+                    ' straight shape.
+                    If TypeOf oRailStile Is StileAndRailRail Then oGenRails.Add(oRailStile)
 
             End Select
 

@@ -194,6 +194,22 @@ Public Class DrawingTests
         Assert.Equal((1, 0), (door.Slabs.Count, door.Interlocks.Count))
     End Sub
 
+    <Fact>
+    Public Sub ASlabWithARoundedSideGetsACurvedStileOnThatSide()
+        ' A slab 20 high, drawn clockwise, whose left side is a half circle bulging out.
+        Dim slab As New StileAndRailSlab With {.AutoGenerateFromShape = True, .Shape = ExtendedShapes.Blank}
+        slab.Components.Add(New RadiusComponent(10, New PointD(0, 10), Math.PI * 1.5, Math.PI / 2, ComponentLocations.LeftSide))
+        slab.Components.Add(New LineComponent(New PointD(0, 20), New PointD(20, 20), ComponentLocations.Head))
+        slab.Components.Add(New LineComponent(New PointD(20, 20), New PointD(20, 0), ComponentLocations.RightSide))
+        slab.Components.Add(New LineComponent(New PointD(20, 0), New PointD(0, 0), ComponentLocations.Sill))
+
+        slab.Recalculate()
+
+        Dim radii = slab.LeftStile.Components.OfType(Of RadiusComponent)().Select(Function(r) Math.Round(r.Radius, 3)).OrderBy(Function(r) r).ToArray()
+        ' The outline's arc and one the stile's depth inside it.
+        Assert.Equal({10.0 - slab.AutoGenerateOffsets.LeftSideOffset, 10.0}, radii)
+    End Sub
+
     Private Shared Function Reload(ByVal shape As AAdvacnedDrawingParametric) As Xml.XmlNode
         Dim document As New Xml.XmlDocument
         document.LoadXml(shape.GetSerialization(False, False))
