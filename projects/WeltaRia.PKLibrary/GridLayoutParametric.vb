@@ -546,13 +546,24 @@ Public Class GridLayoutParametric
     Public Overloads Sub CopyFromExisting(ByVal SourceObject As GridLayoutParametric)
         MyBase.CopyFromExisting(SourceObject)
 
-        ' The source's item array is taken by reference, so both instances hold the same
-        ' GridItemParametric objects.
-        oGridItems = SourceObject.oGridItems
+        ' Each of the source's items is copied into a new item of this instance, so the two
+        ' layouts share no GridItemParametric objects.
+        oGridItems = CType(SourceObject.oGridItems.Clone(), GridItemParametric(,))
+        For iRow As Integer = 0 To UBound(oGridItems, 1)
+            For iColumn As Integer = 0 To UBound(oGridItems, 2)
+                Dim oSourceItem As GridItemParametric = SourceObject.oGridItems(iRow, iColumn)
+                oGridItems(iRow, iColumn) = New GridItemParametric(Me) With {
+                .Row = oSourceItem.Row,
+                .Column = oSourceItem.Column,
+                .HoldWidth = oSourceItem.HoldWidth,
+                .HoldHeight = oSourceItem.HoldHeight,
+                .FillChild = oSourceItem.FillChild}
+                oGridItems(iRow, iColumn).CopyFromExisting(oSourceItem)
+            Next
+        Next
 
         ' Setting RowCount and ColumnCount calls RegenerateGridItems, which replaces the
-        ' proportion arrays with equal shares and keeps the item objects taken from the
-        ' source.
+        ' proportion arrays with equal shares and keeps the copied items.
         RowCount = SourceObject.RowCount
         ColumnCount = SourceObject.ColumnCount
 

@@ -210,6 +210,20 @@ Public Class DrawingTests
         Assert.Equal({10.0 - slab.AutoGenerateOffsets.LeftSideOffset, 10.0}, radii)
     End Sub
 
+    <Fact>
+    Public Sub AGridCopiedFromAnotherHoldsItsOwnCells()
+        Dim original As New GridLayoutParametric With {.Width = 100, .Height = 100}
+        original.RowCount = 2
+        Dim copy As New GridLayoutParametric
+        copy.CopyFromExisting(original)
+
+        copy.SetRowProportion(1, 0.25)
+
+        Assert.Equal({1}, copy.GetFixedRowIndicies())
+        Assert.Empty(original.GetFixedRowIndicies())
+        Assert.Same(copy, copy.GridItems(0, 0).ParentGridLayout)
+    End Sub
+
     Private Shared Function Reload(ByVal shape As AAdvacnedDrawingParametric) As Xml.XmlNode
         Dim document As New Xml.XmlDocument
         document.LoadXml(shape.GetSerialization(False, False))
