@@ -514,7 +514,7 @@ Public Class ELMParametric
 
         ExtraDetails.Clear()
         For Each oComp As IComponent In SourceObject.ExtraDetails
-            ExtraDetails.Add(oComp)
+            ExtraDetails.Add(New LineComponent(oComp))
         Next
 
         sSourceFilePath = SourceObject.SourceFilePath

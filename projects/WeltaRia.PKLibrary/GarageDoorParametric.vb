@@ -590,9 +590,9 @@ Public MustInherit Class AELMParametric
         RotationAngle = SourceObject.RotationAngle
         DimensionReportingSettings = SourceObject.DimensionReportingSettings
 
-        LengthReferenceLine = SourceObject.LengthReferenceLine
-        ThicknessReferenceLine = SourceObject.ThicknessReferenceLine
-        VirtualLengthReferenceLine = SourceObject.VirtualLengthReferenceLine
+        LengthReferenceLine = New LineComponent(SourceObject.LengthReferenceLine)
+        ThicknessReferenceLine = New LineComponent(SourceObject.ThicknessReferenceLine)
+        VirtualLengthReferenceLine = New LineComponent(SourceObject.VirtualLengthReferenceLine)
     End Sub
 
 #End Region

@@ -224,6 +224,21 @@ Public Class DrawingTests
         Assert.Same(copy, copy.GridItems(0, 0).ParentGridLayout)
     End Sub
 
+    <Fact>
+    Public Sub MovingAnElementLoadedFromTheCacheLeavesTheCachedElementWhereItWas()
+        Dim cached As New ELMParametric With {.LengthReferenceLine = New LineComponent(New PointD(0, 0), New PointD(0, 10))}
+        cached.Components.Add(New LineComponent(New PointD(0, 0), New PointD(0, 10)))
+        cached.ExtraDetails.Add(New LineComponent(New PointD(0, 0), New PointD(0, 10)))
+        Dim cache As New Dictionary(Of String, ELMParametric) From {{"part.dxf", cached}}
+        Dim loaded As New ELMParametric
+        loaded.LoadDXF("part.dxf", cache)
+
+        loaded.Translate(New PointD(0, 0), New PointD(5, 0))
+
+        Assert.Equal((5.0, 5.0), (loaded.ExtraDetails(0).StartPoint.X, loaded.LengthReferenceLine.StartPoint.X))
+        Assert.Equal((0.0, 0.0), (cached.ExtraDetails(0).StartPoint.X, cached.LengthReferenceLine.StartPoint.X))
+    End Sub
+
     Private Shared Function Reload(ByVal shape As AAdvacnedDrawingParametric) As Xml.XmlNode
         Dim document As New Xml.XmlDocument
         document.LoadXml(shape.GetSerialization(False, False))
