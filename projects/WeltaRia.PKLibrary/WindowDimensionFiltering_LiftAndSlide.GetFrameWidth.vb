@@ -567,12 +567,13 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
         TotalConnectors = LeftDeduct + RightDeduct - CenterOverlap
 
         pGlassWidth = (pFinishOpening - TotalConnectors) / pPanelCount
-        For Each slab As AWindow In SourceWindow.SubUnits.GetByType(SubUnitTypes.Panel)
-            ' This loop replaces the even split computed above. With at least one panel, the
-            ' result is the current glass width of the last panel. The split itself is
-            ' returned only when there are no panels.
-            pGlassWidth = CSGetPanelGlassWidth(slab)
-        Next
+        If pFinishOpeningDIM Is Nothing Then
+            For Each slab As AWindow In SourceWindow.SubUnits.GetByType(SubUnitTypes.Panel)
+                ' With no Finish Opening there is nothing to split, so the last panel's current
+                ' glass width is kept.
+                pGlassWidth = CSGetPanelGlassWidth(slab)
+            Next
+        End If
 
         CSGetEvenSplitGlassWidthsFromFinishOpening = pGlassWidth
     End Function

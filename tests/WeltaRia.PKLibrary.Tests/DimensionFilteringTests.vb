@@ -130,4 +130,32 @@ Public Class DimensionFilteringTests
         Assert.Null(bay.Dimensions("Angle Of Deflection"))
     End Sub
 
+    <Fact>
+    Public Sub ADoorsFinishOpeningIsSharedEvenlyBetweenItsPanelsGlass()
+        Dim door As AWindow = New Window With {.ParentWindowset = New Windowset With {.Name = "Patio Door"}}
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Patio Door", 0)
+        door.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        door.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Finish Opening", .Value = 100}}
+        For Each name In {"Panel 1", "Panel 2"}
+            Dim panel As AWindow = New Window
+            panel.SubUnitType = SubUnitTypes.Panel
+            panel.SubUnitName = name
+            panel.ParentWindow = door
+            panel.ParentWindowset = door.ParentWindowset
+            panel.LibraryObject = door.LibraryObject
+            panel.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Glass Width", .Value = 30}}
+            door.SubUnits.Add(panel)
+        Next
+        ' The panel count as the door's filtering caches it.
+        door.PropertyBag = New Hashtable
+        SharedLibrary.SetCustomWindowProperty(door, "Panel Count", 2)
+        Dim filtering As New WindowDimensionFiltering_LiftAndSlide
+
+        ' The glass widths that a new finish opening gives the panels: it split in two.
+        Assert.Equal(50.0F, CSng(filtering.GetType().GetMethod("CSGetEvenSplitGlassWidthsFromFinishOpening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filtering, {door})))
+    End Sub
+
 End Class
