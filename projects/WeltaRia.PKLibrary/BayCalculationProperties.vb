@@ -154,7 +154,7 @@ Public Class BayCalculationProperties
                         ' change. For example, overall 120 with flankers of 35 and one center
                         ' unit gives 50.
                         dCenterUnitsFrameWidth = ((dOverallFrameWidth - (dFlankerUnitsFrameWidth * 2)) / CenterUnitCount)
-                        dCenterUnitsOpeningWidth = dCenterUnitsOpeningWidth
+                        dCenterUnitsOpeningWidth = dCenterUnitsFrameWidth
                 End Select
 
             Case StandardBayProperties.CenterUnitFrameWidth

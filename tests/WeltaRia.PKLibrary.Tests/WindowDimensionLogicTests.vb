@@ -155,4 +155,15 @@ Public Class WindowDimensionLogicTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ABayThatKeepsItsOpeningsGivesTheCenterUnitTheFlankersChangeInItsOpeningToo()
+        Dim bay As New BayCalculationProperties With {.CalculationOptions = New BayCalculationOptions With {.KeepGrowStatus = KeepGrowOptions.KeepOpenings}, .NumberWide = 3}
+        bay.OverallFrameWidth = 120
+
+        bay.FlankerUnitsFrameWidth = 35
+
+        ' The overall stays 120: the center unit is 50 wide, frame and opening alike.
+        Assert.Equal((50.0, 50.0), (bay.CenterUnitFrameWidth, bay.CenterUnitOpeningWidth))
+    End Sub
+
 End Class
