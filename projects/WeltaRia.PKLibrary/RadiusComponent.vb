@@ -165,7 +165,7 @@ Public Class RadiusComponent
         Else
             'Work with translated start and end angles to obtain the end angle
             Me.StartAngle = SourceDrawArc.StartAngleR
-            Me.EndAngle = SourceDrawArc.EndAngleR
+            Me.EndAngle = SourceDrawArc.StartAngleR + SourceDrawArc.EndAngleR
         End If
     End Sub
 

@@ -239,6 +239,14 @@ Public Class DrawingTests
         Assert.Equal((0.0, 0.0), (cached.ExtraDetails(0).StartPoint.X, cached.LengthReferenceLine.StartPoint.X))
     End Sub
 
+    <Fact>
+    Public Sub AnArcTakenFromADrawnArcEndsAtItsEndAngle()
+        ' A quarter circle from 90 to 180 degrees.
+        Dim arc As New RadiusComponent(New ZALDETIA.Controls.RenderControl.Primes.DrawArc(0, 0, 10, 90, 180, 0, Drawing.Color.Black))
+
+        Assert.Equal((Math.Round(Math.PI / 2, 5), Math.Round(Math.PI, 5)), (Math.Round(arc.StartAngle, 5), Math.Round(arc.EndAngle, 5)))
+    End Sub
+
     Private Shared Function Reload(ByVal shape As AAdvacnedDrawingParametric) As Xml.XmlNode
         Dim document As New Xml.XmlDocument
         document.LoadXml(shape.GetSerialization(False, False))
