@@ -377,6 +377,12 @@ namespace ZALDETIA.AdministrativeUI
 
 		}
 
+		// An empty rate box counts as 0.
+		private static double EnteredRate(TextBox RateBox)
+		{
+			return RateBox.Text.Trim().Length > 0 ? double.Parse(RateBox.Text) : 0;
+		}
+
 		private void SaveData()
 		{
 			if(m_oClientTaxCode == null)
@@ -403,38 +409,38 @@ namespace ZALDETIA.AdministrativeUI
 
                 if ((ClientTaxCodeGroups)this.cboCityGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + (this.textBoxCityRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCityRate.Text) : 0);
+                    group2TotalTax = group2TotalTax + EnteredRate(this.textBoxCityRate);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + (this.textBoxCityRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCityRate.Text) : 0);
+                    group1TotalTax = group1TotalTax + EnteredRate(this.textBoxCityRate);
                 }
 
                 if ((ClientTaxCodeGroups)this.cboStateGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + (this.textBoxStateRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxStateRate.Text) : 0);
+                    group2TotalTax = group2TotalTax + EnteredRate(this.textBoxStateRate);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + (this.textBoxStateRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxStateRate.Text) : 0);
+                    group1TotalTax = group1TotalTax + EnteredRate(this.textBoxStateRate);
                 }
 
                 if ((ClientTaxCodeGroups)this.cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + (this.textBoxCountyRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCountyRate.Text) : 0);
+                    group2TotalTax = group2TotalTax + EnteredRate(this.textBoxCountyRate);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + (this.textBoxCountyRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxCountyRate.Text) : 0);
+                    group1TotalTax = group1TotalTax + EnteredRate(this.textBoxCountyRate);
                 }
 
                 if ((ClientTaxCodeGroups)this.cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
-                    group2TotalTax = group2TotalTax + (this.textBoxOtherRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxOtherRate.Text) : 0);
+                    group2TotalTax = group2TotalTax + EnteredRate(this.textBoxOtherRate);
                 }
                 else
                 {
-                    group1TotalTax = group1TotalTax + (this.textBoxOtherRate.Text.Trim().Length > 0 ? double.Parse(this.textBoxOtherRate.Text) : 0);
+                    group1TotalTax = group1TotalTax + EnteredRate(this.textBoxOtherRate);
                 }
 
                 // This is the group two tax applied on top of group one, as a fraction: (1 + g1)(1
