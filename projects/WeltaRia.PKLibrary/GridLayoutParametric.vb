@@ -548,7 +548,7 @@ Public Class GridLayoutParametric
 
         ' Each of the source's items is copied into a new item of this instance, so the two
         ' layouts share no GridItemParametric objects.
-        oGridItems = CType(SourceObject.oGridItems.Clone(), GridItemParametric(,))
+        ReDim oGridItems(UBound(SourceObject.oGridItems, 1), UBound(SourceObject.oGridItems, 2))
         For iRow As Integer = 0 To UBound(oGridItems, 1)
             For iColumn As Integer = 0 To UBound(oGridItems, 2)
                 Dim oSourceItem As GridItemParametric = SourceObject.oGridItems(iRow, iColumn)
