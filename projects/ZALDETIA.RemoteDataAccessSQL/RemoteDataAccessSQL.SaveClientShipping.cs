@@ -234,10 +234,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					else
 						dr["ClientTaxCodeID"] = DBNull.Value;
 
-					// PriceAdjustmentPct is written only when ClientTaxCodeID is above zero; with
-					// a tax code of zero or less the adjustment factor is stored as NULL whatever
-					// its value.
-					if(updateClients.ClientTaxCodeID > 0)
+					// A price adjustment factor of zero is stored as NULL, which its readers take
+					// as zero.
+					if(updateClients.PriceAdjustmentFactor != 0)
 					{
 						dr["PriceAdjustmentPct"] = updateClients.PriceAdjustmentFactor;
 					}
