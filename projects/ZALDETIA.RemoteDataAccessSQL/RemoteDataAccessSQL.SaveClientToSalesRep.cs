@@ -34,6 +34,23 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 oConn.ConnectionString = sDataBaseLocation;
                 oConn.Open();
 
+                // Reps linked before the save and absent from the new list are read before the
+                // links are removed, for the ERP removal message.
+                using (var oExistingCmd = new SqlCommand("SELECT SalesRepID FROM ClientsToSalesRep where ClientID = @ClientID", oConn))
+                {
+                    oExistingCmd.Parameters.AddWithValue("@ClientID", ClientID);
+                    using (SqlDataReader oReader = oExistingCmd.ExecuteReader())
+                    {
+                        while (oReader.Read())
+                        {
+                            if (!alData.Contains(System.Guid.Parse(oReader["SalesRepID"].ToString())))
+                            {
+                                lDeleteIDs.Add(System.Guid.Parse(oReader["SalesRepID"].ToString()));
+                            }
+                        }
+                    }
+                }
+
                 // Existing links for the client are removed first, so the list passed in replaces
                 // the client's sales reps outright. An empty list leaves the client with no reps
                 // at all.
@@ -732,6 +749,23 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 oConn.ConnectionString = sDataBaseLocation;
                 oConn.Open();
+
+                // Pay terms linked before the save and absent from the new list are read before
+                // the links are removed, for the ERP removal message.
+                using (var oExistingCmd = new SqlCommand("SELECT PayTermsID FROM ClientsToPayTerms where ClientID = @ClientID", oConn))
+                {
+                    oExistingCmd.Parameters.AddWithValue("@ClientID", ClientID);
+                    using (SqlDataReader oReader = oExistingCmd.ExecuteReader())
+                    {
+                        while (oReader.Read())
+                        {
+                            if (!alData.Contains(System.Guid.Parse(oReader["PayTermsID"].ToString())))
+                            {
+                                lDeleteIDs.Add(System.Guid.Parse(oReader["PayTermsID"].ToString()));
+                            }
+                        }
+                    }
+                }
 
                 // Pay-term links are removed first, so alData becomes the client's full set. An
                 // empty list clears them.
