@@ -29,5 +29,19 @@ namespace ZALDETIA.SchedulerNET.Tests
             InventoryItem copy = (InventoryItem)new InventoryItem { MinimumReorderQuantity = 10 }.CloneWithOutQuantities();
             Assert.Equal(10, copy.AdjustSuggestedPurchaseQuantityForVendorRestrictions(5));
         }
+
+        [Fact]
+        public void AGroupSortsByCategoryThenByCode()
+        {
+            InventoryItemGroupLimitedInfo group = new InventoryItemGroupLimitedInfo();
+            group.Add(new InventoryItemLimitedInfo { Category = "B", Code = "2" });
+            group.Add(new InventoryItemLimitedInfo { Category = "A", Code = "10" });
+            group.Add(new InventoryItemLimitedInfo { Category = "B", Code = "1" });
+            group.Add(new InventoryItemLimitedInfo { Category = "A", Code = "9" });
+            group.AddSortColumn(new InventoryItemLimitedInfo.clsSortByCategory());
+            group.AddSortColumn(new InventoryItemLimitedInfo.clsSortByCode());
+
+            Assert.Equal(new[] { "A9", "A10", "B1", "B2" }, group.SortMe().ConvertAll(i => i.Category + i.Code));
+        }
     }
 }

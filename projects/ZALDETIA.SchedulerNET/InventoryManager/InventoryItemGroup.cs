@@ -65,7 +65,7 @@ namespace ZALDETIA.InventoryManager
         /// Sort comparers in priority order: index 0 is the primary key, the last entry the least
         /// significant. Null until first used.
         /// </summary>
-        private List<IComparer<InventoryItemLimitedInfo>> alSortOrder;
+        private List<IComparer> alSortOrder;
         private int m_iGroupID;
         private string m_sName;
 
@@ -109,7 +109,7 @@ namespace ZALDETIA.InventoryManager
         }
         private void InitializeSortOrder()
         {
-            alSortOrder = new List<IComparer<InventoryItemLimitedInfo>>();
+            alSortOrder = new List<IComparer>();
         }
 
         public void ClearSortOrder()
@@ -121,7 +121,7 @@ namespace ZALDETIA.InventoryManager
 
             this.alSortOrder.Clear();
         }
-        public void AddSortColumn(IComparer<InventoryItemLimitedInfo> oIC)
+        public void AddSortColumn(IComparer oIC)
         {
             if (alSortOrder == null)
             {
@@ -131,7 +131,7 @@ namespace ZALDETIA.InventoryManager
             this.alSortOrder.Add(oIC);
         }
 
-        public bool RemoveSortColumn(IComparer<InventoryItemLimitedInfo> oIC)
+        public bool RemoveSortColumn(IComparer oIC)
         {
             bool bRet = false;
             if (alSortOrder == null)
@@ -173,13 +173,13 @@ namespace ZALDETIA.InventoryManager
             }
             else
             {
-                IComparer<InventoryItemLimitedInfo> oSorter;
+                IComparer oSorter;
 
                 InventoryItemGroupLimitedInfo ret = this.CloneMe();
 
-                oSorter = (IComparer<InventoryItemLimitedInfo>)this.alSortOrder[this.alSortOrder.Count - 1];
+                oSorter = (IComparer)this.alSortOrder[this.alSortOrder.Count - 1];
 
-                ret.Sort(oSorter);
+                ret.Sort(oSorter.Compare);
 
                 for (int j = this.alSortOrder.Count - 2; j >= 0; j--)
                 {
@@ -196,8 +196,8 @@ namespace ZALDETIA.InventoryManager
                     // order.
                     InventoryItemGroupLimitedInfo Secondary = (InventoryItemGroupLimitedInfo)this.CloneMe();
 
-                    oSorter = (IComparer<InventoryItemLimitedInfo>)this.alSortOrder[j];
-                    Secondary.Sort(oSorter);
+                    oSorter = (IComparer)this.alSortOrder[j];
+                    Secondary.Sort(oSorter.Compare);
 
                     InventoryItemLimitedInfo oTmp;
                     InventoryItemLimitedInfo oSecondary;
