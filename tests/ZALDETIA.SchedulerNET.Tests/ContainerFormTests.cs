@@ -164,5 +164,33 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "Edit Quantity" }, MessageBoxCloser.Answer(() => edit.PerformClick(), dialog => DialogResult.Cancel));
             }
         }
+
+        private class SearchData : BaseDataAccess
+        {
+            public List<int> SearchedContainers = new List<int>();
+            public override List<object> SearchAssemblyWO(string SearchText, int ContainerID, ItemTypeInventoryTransfer ItemType, bool FromContainer)
+            {
+                SearchedContainers.Add(ContainerID);
+                return new List<object>();
+            }
+            public override List<TormeVex.Scheduling.WorkOrder> GetWorkorder(string IDs, int ContainerID, bool Loaded, bool FromContainer, bool IncludeShipped) { return new List<TormeVex.Scheduling.WorkOrder>(); }
+            public override List<TormeVex.Scheduling.AssemblySequence> GetAssembly(string IDs, int ContainerID, bool Loaded, bool FromContainer, bool IncludeShipped) { return new List<TormeVex.Scheduling.AssemblySequence>(); }
+        }
+
+        [Fact]
+        public void ASearchInAPickerOpenedFromAContainerLooksInThatContainerForWorkOrdersAsForAssemblies()
+        {
+            SearchData data = new SearchData();
+            foreach (bool workOrders in new[] { false, true })
+                using (ItemMasterControl.FormSelectAssemblyWO form = new ItemMasterControl.FormSelectAssemblyWO(12, data, "", true))
+                {
+                    if (workOrders) form.SetupWorkorderView(false); else form.SetupAssemblyView(false);
+                    form.Show();
+                    Find<TextBox>(form, "txtSearch").Text = "7";
+                    Find<Button>(form, "btnSearch").PerformClick();
+                }
+
+            Assert.Equal(new[] { 12, 12 }, data.SearchedContainers);
+        }
     }
 }

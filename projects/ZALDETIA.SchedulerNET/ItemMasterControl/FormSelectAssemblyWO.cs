@@ -123,7 +123,7 @@ namespace ZALDETIA.ItemMasterControl
             }
             else
             {
-                myAssmWO = m_oDataAccess.SearchAssemblyWO(this.txtSearch.Text.Trim(), flagContainer ? ContainerID :0, ItemTypeInventoryTransfer.WorkOrder,flagFromContainer);
+                myAssmWO = m_oDataAccess.SearchAssemblyWO(this.txtSearch.Text.Trim(), flagFromContainer ? ContainerID :0, ItemTypeInventoryTransfer.WorkOrder,flagFromContainer);
             }
             // Orders work orders numerically. The text before the first space must parse as an
             // integer, and so must the text between that space and "of". For example, "12 3of5"
