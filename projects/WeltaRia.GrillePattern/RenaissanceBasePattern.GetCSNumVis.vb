@@ -326,10 +326,10 @@ Partial Public MustInherit Class RenaissanceBasePattern
 							Select Case JoineryI.CustomSpecifyDirectionApplicable
 								Case CustomSpecifyDirections.UpToDown
 									oGlass.Questions("Custom Specify Direction").Visible = False
-									oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Bottom to Top"), AnsweredBy.System)
+									oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom"), AnsweredBy.System)
 								Case CustomSpecifyDirections.DowntoUp
 									oGlass.Questions("Custom Specify Direction").Visible = False
-									oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom"), AnsweredBy.System)
+									oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Bottom to Top"), AnsweredBy.System)
 								Case Else
 									oGlass.Questions("Custom Specify Direction").Visible = True
 							End Select
