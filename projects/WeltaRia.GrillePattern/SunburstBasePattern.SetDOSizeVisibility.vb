@@ -85,18 +85,18 @@ Partial Public MustInherit Class SunburstBasePattern
 
         Dim bVertical As Boolean
         Dim bHorizontal As Boolean
-        ' HorizontalBarsOnly sets bVertical, and VerticalBarsOnly sets bHorizontal. Any other
+        ' HorizontalBarsOnly sets bHorizontal, and VerticalBarsOnly sets bVertical. Any other
         ' option leaves both False, which skips the count checks below.
         Select Case oJoineryInfo.BringThroughOption
             Case BasePatternLibrary.BringThroughOptions.BothHorAndVertBars
                 bHorizontal = btypicallayout
                 bVertical = btypicallayout
             Case BasePatternLibrary.BringThroughOptions.HorizontalBarsOnly
-                bVertical = btypicallayout
-                bHorizontal = False
-            Case BasePatternLibrary.BringThroughOptions.VerticalBarsOnly
                 bVertical = False
                 bHorizontal = btypicallayout
+            Case BasePatternLibrary.BringThroughOptions.VerticalBarsOnly
+                bVertical = btypicallayout
+                bHorizontal = False
         End Select
 
         'For Radius Bar
