@@ -360,6 +360,20 @@ public class ChartTests
         Assert.False(loaded.Style.ZeroAxis);
     }
 
+    [Fact]
+    public void ClonedBarProperties_KeepSeriesStylesOfTheirOwn()
+    {
+        Valdezo.Charts.Bar.BarProperties source = new Valdezo.Charts.Bar.BarProperties { Series = true };
+        source.SeriesStyle.Add(new Valdezo.BackgroundSeriesStyle());
+        source.SeriesStyle[0].FillObject.BackColor = Color.Red;
+        Valdezo.Charts.Bar.BarProperties copy = new Valdezo.Charts.Bar.BarProperties();
+
+        Assert.True(copy.Clone(source));
+        source.SeriesStyle[0].FillObject.BackColor = Color.Blue;
+        Assert.Equal(1, copy.SeriesStyle.Count);
+        Assert.Equal(Color.Red, copy.SeriesStyle[0].FillObject.BackColor);
+    }
+
     static bool IsColor(Color pixel, Color expected)
     {
         return Math.Abs(pixel.R - expected.R) < 8 && Math.Abs(pixel.G - expected.G) < 8 && Math.Abs(pixel.B - expected.B) < 8;

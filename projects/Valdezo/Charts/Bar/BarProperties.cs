@@ -55,7 +55,7 @@ namespace Valdezo.Charts.Bar
 
 		/// <summary>
 		/// Copies spacing, cylinder, stacked, series and series styles, returning false if any step
-		/// throws. Existing styles are replaced by those of the source.
+		/// throws. Existing styles are replaced by copies of those of the source.
 		/// Setting Series first may already build a fresh style list.
 		/// </summary>
 		public bool Clone(BarProperties barProperties)
@@ -68,8 +68,13 @@ namespace Valdezo.Charts.Bar
 				this.Stacked = barProperties.Stacked;
 				this.Series = barProperties.Series;
 				this.SeriesStyle.Clear();
-				// Copies the same style object references into this list.
-				this.SeriesStyle.AddRange((BackgroundSeriesStyle[]) barProperties.SeriesStyle.InnerArray.ToArray(typeof(BackgroundSeriesStyle)));
+				// Copies each style into a new one, so the two objects keep styles of their own.
+				foreach (BackgroundSeriesStyle style in barProperties.SeriesStyle)
+				{
+					BackgroundSeriesStyle copy = new BackgroundSeriesStyle();
+					copy.Clone(style);
+					this.SeriesStyle.Add(copy);
+				}
 				return true;
 			}
 			catch
