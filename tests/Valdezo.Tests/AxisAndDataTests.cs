@@ -91,6 +91,7 @@ public class AxisAndDataTests
 
         Assert.Equal(3, labels.Count);
         Assert.Equal(new object[] { "a", "b", "c" }, new[] { labels[0].Value, labels[1].Value, labels[2].Value });
+        Assert.Same(labels[1], labels["b"]);
     }
 
     [Fact]

@@ -25,9 +25,19 @@ namespace Valdezo.Glib.Axis.Label
 			get{return (TickMarkItem)this.items[index];}
 		}
 
+		/// <summary>
+		/// The label whose text (its default ToString) is name; a name no label has throws.
+		/// </summary>
 		public TickMarkItem this[string name]
 		{
-			get{return (TickMarkItem)this.items[this.items.IndexOf(name)];}
+			get
+			{
+				int index = -1;
+				for(int i = 0; i<this.Count && index < 0;i++)
+					if(this[i].ToString() == name)
+						index = i;
+				return (TickMarkItem)this.items[index];
+			}
 		}
 
 		public int Count
