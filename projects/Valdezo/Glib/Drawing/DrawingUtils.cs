@@ -98,13 +98,11 @@ namespace Valdezo.Glib.Drawing
             // ratio zero or negative.
             float ratio = 1 - shadow * 2 / gp.GetBounds().Width;
             
-            // The brush takes its geometry from the path before the translation below. Because of
-            // that, the gradient stays aligned with the original rectangle, not with the shifted
-            // one.
+            // The brush takes its geometry from the path before the translation below, so it is
+            // shifted with it, and its centre is the rectangle's centre.
             PathGradientBrush pb = new PathGradientBrush(gp);
-            // Places the gradient centre at the origin of the device space, not at the rectangle's
-            // centre.
-            pb.CenterPoint = new Point(0, 0);
+            pb.CenterPoint = new PointF(bound.X + bound.Width / 2f, bound.Y + bound.Height / 2f);
+            pb.TranslateTransform(shadow, shadow);
             pb.CenterColor = shadowColor;
             pb.FocusScales = new PointF(ratio, ratio);
             pb.SurroundColors = new Color[]{Color.Transparent};
