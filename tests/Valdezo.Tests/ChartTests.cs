@@ -374,6 +374,18 @@ public class ChartTests
         Assert.Equal(Color.Red, copy.SeriesStyle[0].FillObject.BackColor);
     }
 
+    [Fact]
+    public void Real3DView_TurnedToOtherAngles_IsWrittenByTheDesigner()
+    {
+        Valdezo.Glib.Drawing.Real3DView view = new ValdezoChart().Real3DSetting;
+        view.Horizontal_Rotate = 45;
+        view.Vertical_Rotate = -30;
+
+        System.ComponentModel.PropertyDescriptorCollection properties = System.ComponentModel.TypeDescriptor.GetProperties(view);
+        Assert.True(properties["Horizontal_Rotate"].ShouldSerializeValue(view));
+        Assert.True(properties["Vertical_Rotate"].ShouldSerializeValue(view));
+    }
+
     static bool IsColor(Color pixel, Color expected)
     {
         return Math.Abs(pixel.R - expected.R) < 8 && Math.Abs(pixel.G - expected.G) < 8 && Math.Abs(pixel.B - expected.B) < 8;

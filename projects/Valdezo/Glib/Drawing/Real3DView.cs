@@ -67,21 +67,17 @@ namespace Valdezo.Glib.Drawing
 			}
 		}
 		
-		/// <summary>
-		/// The DefaultValue attributes on these two properties are swapped against the
-		/// constructor's -30 and 45.
-		/// </summary>
 		[
             Description("Determines how horizontal angle for view of a Real3D."),
 			NotifyParentProperty(true), 
-			DefaultValue(45)
+			DefaultValue(-30)
 		]
 		public int Horizontal_Rotate { get => hRotate; set { if(hRotate != value) { hRotate = value;Value_Changed(EventArgs.Empty);}; } }
 
 		[
             Description("Determines how vertical angle for view of a Real3D."),
 			NotifyParentProperty(true), 
-			DefaultValue(-30)
+			DefaultValue(45)
 		]
 		public int Vertical_Rotate { get => vRotate; set { if(vRotate != value) { vRotate = value;Value_Changed(EventArgs.Empty);}; } }
 
