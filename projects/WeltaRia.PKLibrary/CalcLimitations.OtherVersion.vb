@@ -300,7 +300,10 @@ Partial Public Class CalcLimitations
             ' discards the value set by the colour chip check above, so the estimate and drawing
             ' checks later see only the value this loop leaves.
             Limit5 = False
-            referencedQuestion = common.Windows(i).QuestionGroups("Registration").Questions("Registered Company or Name")
+            referencedQuestion = Nothing
+            If common.Windows(i).QuestionGroups("Registration") IsNot Nothing Then
+                referencedQuestion = common.Windows(i).QuestionGroups("Registration").Questions("Registered Company or Name")
+            End If
             strItem = common.Windows(i).ParentWindowset.Name
             strValue = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(i), common.Windows(i).ParentWindowset.Name, "Item", True, "")
             'If the registered company or name question is found on the price catalog and has no entry, flag it
