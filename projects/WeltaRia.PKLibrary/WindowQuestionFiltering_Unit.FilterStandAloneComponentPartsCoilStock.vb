@@ -73,7 +73,9 @@ Partial Public Class WindowQuestionFiltering_Unit
 
             Series.Visible = True
 
-            Series.ShowAllAnswers()
+            ' Series answers start hidden, and each is shown if any of four Attr1 rows has a value,
+            ' as the subcategories below are.
+            Series.HideAllAnswers()
             ' "*All" is the wildcard used in the Attr1 keys, not a real series, so it is hidden.
             ' An answer with that exact key must exist.
             Series.Answers.Item("*All").Visible = False
@@ -85,8 +87,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             For Each currentAnswer In Series.Answers
                 CurrentSeries = currentAnswer.BackendName
 
-                ' Every series answer is checked against every subcategory answer, with two
-                ' queries per pair. With 4 series and 5 subcategories that is 40 queries. The
+                ' Every series answer is checked against every subcategory answer, with four
+                ' queries per pair. With 4 series and 5 subcategories that is 80 queries. The
                 ' *All::*All query does not depend on either loop value, so it gives the same
                 ' result for every pair.
                 For Each CurrentSubCategoryAnswer As Answer In SubCategory.Answers
@@ -139,11 +141,51 @@ Partial Public Class WindowQuestionFiltering_Unit
 
                     Next
 
+                    'XXX::*All
+                    strSQL = "SELECT AttrValue FROM Attributes WHERE "
+                    strSQL = strSQL & "Attr1 = '" & CurrentSeries & "::*All'"
+                    strSQL = strSQL & " AND GroupID = 341"
+                    CurrentAttributeTable = Nothing
+                    CurrentAttributeRow = Nothing
+                    FillAttributeDataset(strSQL, CurrentAttributeTable)
+
+                    For Each CurrentAttributeRow In CurrentAttributeTable.Rows
+
+                        CurrentAttributeRowValue = CurrentAttributeRow.Item("AttrValue").ToString
+                        If CurrentAttributeRowValue <> "" Then
+
+                            currentAnswer.Visible = True
+
+
+                        End If
+
+                    Next
+
+                    '*ALL::XXX
+                    strSQL = "SELECT AttrValue FROM Attributes WHERE "
+                    strSQL = strSQL & "Attr1 = '*All::" & CurrentSubCategory & "'"
+                    strSQL = strSQL & " AND GroupID = 341"
+                    CurrentAttributeTable = Nothing
+                    CurrentAttributeRow = Nothing
+                    FillAttributeDataset(strSQL, CurrentAttributeTable)
+
+                    For Each CurrentAttributeRow In CurrentAttributeTable.Rows
+
+                        CurrentAttributeRowValue = CurrentAttributeRow.Item("AttrValue").ToString
+                        If CurrentAttributeRowValue <> "" Then
+
+                            currentAnswer.Visible = True
+
+
+                        End If
+
+                    Next
+
                 Next
 
             Next
-            ' The loop also visits the "*All" answer itself and can make it visible when the
-            ' *All::*All row has a value, so it is hidden again here.
+            ' The loop also visits the "*All" answer itself and can make it visible when a
+            ' *All::*All or *All::SubCategory row has a value, so it is hidden again here.
             Series.Answers.Item("*All").Visible = False
 
 

@@ -1,4 +1,5 @@
 Imports System.Collections
+Imports System.Data
 Imports System.Data.SQLite
 Imports System.IO
 Imports TormeVex
@@ -43,6 +44,38 @@ Public NotInheritable Class LocalDatabase
         data.PKPath = m_sDir
         Return data
     End Function
+
+    ''' <summary>A PK library's query cache, holding those given, that answers each attribute query it lacks from this database, as the library's OLE DB connection (not in Mono) would.</summary>
+    Public Function QueryCache(ByVal given As Hashtable) As Hashtable
+        Return New AttributeQueryCache(given, m_sDatabase)
+    End Function
+
+    Private NotInheritable Class AttributeQueryCache
+        Inherits Hashtable
+
+        Private ReadOnly m_sDatabase As String
+
+        Public Sub New(ByVal given As Hashtable, ByVal database As String)
+            MyBase.New(given)
+            m_sDatabase = database
+        End Sub
+
+        Default Public Overrides Property Item(ByVal key As Object) As Object
+            Get
+                If Not ContainsKey(key) AndAlso CStr(key).Contains(" FROM Attributes ") Then
+                    Dim table As New DataTable
+                    Using adapter As New SQLiteDataAdapter(CStr(key), "Data Source=" & m_sDatabase)
+                        adapter.Fill(table)
+                    End Using
+                    MyBase.Item(key) = table
+                End If
+                Return MyBase.Item(key)
+            End Get
+            Set(ByVal value As Object)
+                MyBase.Item(key) = value
+            End Set
+        End Property
+    End Class
 
     Public Sub Dispose() Implements IDisposable.Dispose
         SQLiteConnection.ClearAllPools()

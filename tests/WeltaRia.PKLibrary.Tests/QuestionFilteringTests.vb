@@ -604,4 +604,31 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheCoilStockFilterOffersOnlyTheSeriesThatHaveCoilStock()
+        ' Coil stock in table 341 for the Classic Series' trim coil and for any Forgent Series product; none for the Ultra Series.
+        Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (341, 0)",
+                                            "INSERT INTO Attributes VALUES (341, 'Classic Series::Trim Coil', '-', '-', 'True', '2000-01-01')",
+                                            "INSERT INTO Attributes VALUES (341, 'Forgent Series::*All', '-', '-', 'True', '2000-01-01')")
+            Dim unit = WrappedUnit(database, "Coil Stock", "Classic Series", {"Component Parts|Component Series|Classic Series", "Component Parts|Component Product|Trim Coil"}, {})
+            For Each name In {"Display", "Unit", "Lineal-Bulk Parts", "myQ Pet Portal", "myQ Pet Portal Site Verification", "Complementary Parts", "Additional Items"}
+                unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = name})
+            Next
+            Dim parts = unit.QuestionGroups("Component Parts")
+            Dim series = parts.Questions("Component Series")
+            For Each name In {"*All", "Classic Series", "Forgent Series", "Ultra Series"}
+                series.Answers.Add(New Answer With {.BackendName = name, .Visible = True})
+            Next
+            parts.Questions("Component Product").Answers.Add(New Answer With {.BackendName = "Trim Coil", .Visible = True})
+            For Each name In {"Width", "Size", "Finish Type", "Color", "Specify Part Length"}
+                parts.Questions.Add(New Question With {.BackendName = name, .Visible = False})
+            Next
+            unit.LibraryObject.PropertyBag = database.QueryCache(unit.LibraryObject.PropertyBag)
+
+            unit.LibraryObject.RunPKLibraryClassFunction(1003, "WindowQuestionFiltering_Unit", "QuestionFilters_Unit", New Object() {unit})
+
+            Assert.Equal({"Classic Series", "Forgent Series"}, series.Answers.Where(Function(a) a.Visible).Select(Function(a) a.BackendName).ToArray())
+        End Using
+    End Sub
+
 End Class
