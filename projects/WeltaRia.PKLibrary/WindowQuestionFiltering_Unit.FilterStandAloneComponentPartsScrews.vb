@@ -66,9 +66,9 @@ Partial Public Class WindowQuestionFiltering_Unit
             Dim AttributeValue As String = ""
             ' Begin 
             Series.Visible = True
-            ' Series starts with all its answers shown, minus the "*All" answer, which is stored
-            ' as a wildcard key rather than a real series.
-            Series.ShowAllAnswers()
+            ' Series starts with all its answers hidden, and the loop below shows each that has a
+            ' row. The "*All" answer is stored as a wildcard key rather than a real series.
+            Series.HideAllAnswers()
             Series.Answers("*All").Visible = False
             Dim AnswersFound As Boolean = False
             ' Series

@@ -604,30 +604,52 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The series a stand-alone component part of that window set is offered after the unit filter (PK 1003) runs: the
+    ''' Classic Series and the first of its products chosen, the part's further questions those named.
+    ''' </summary>
+    Private Shared Function OfferedComponentSeries(ByVal database As LocalDatabase, ByVal windowsetName As String, ByVal products As String(), ByVal questions As String()) As String()
+        Dim unit = WrappedUnit(database, windowsetName, "Classic Series", {"Component Parts|Component Series|Classic Series", "Component Parts|Component Product|" & products(0)}, {})
+        For Each name In {"Display", "Unit", "Lineal-Bulk Parts", "myQ Pet Portal", "myQ Pet Portal Site Verification", "Complementary Parts", "Additional Items"}
+            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = name})
+        Next
+        Dim parts = unit.QuestionGroups("Component Parts")
+        Dim series = parts.Questions("Component Series")
+        For Each name In {"*All", "Classic Series", "Forgent Series", "Ultra Series"}
+            series.Answers.Add(New Answer With {.BackendName = name, .Visible = True})
+        Next
+        For Each name In products
+            parts.Questions("Component Product").Answers.Add(New Answer With {.BackendName = name, .Visible = True})
+        Next
+        For Each name In questions
+            parts.Questions.Add(New Question With {.BackendName = name, .Visible = False})
+        Next
+        unit.LibraryObject.PropertyBag = database.QueryCache(unit.LibraryObject.PropertyBag)
+
+        unit.LibraryObject.RunPKLibraryClassFunction(1003, "WindowQuestionFiltering_Unit", "QuestionFilters_Unit", New Object() {unit})
+
+        Return series.Answers.Where(Function(a) a.Visible).Select(Function(a) a.BackendName).ToArray()
+    End Function
+
     <Fact>
     Public Sub TheCoilStockFilterOffersOnlyTheSeriesThatHaveCoilStock()
         ' Coil stock in table 341 for the Classic Series' trim coil and for any Forgent Series product; none for the Ultra Series.
         Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (341, 0)",
                                             "INSERT INTO Attributes VALUES (341, 'Classic Series::Trim Coil', '-', '-', 'True', '2000-01-01')",
                                             "INSERT INTO Attributes VALUES (341, 'Forgent Series::*All', '-', '-', 'True', '2000-01-01')")
-            Dim unit = WrappedUnit(database, "Coil Stock", "Classic Series", {"Component Parts|Component Series|Classic Series", "Component Parts|Component Product|Trim Coil"}, {})
-            For Each name In {"Display", "Unit", "Lineal-Bulk Parts", "myQ Pet Portal", "myQ Pet Portal Site Verification", "Complementary Parts", "Additional Items"}
-                unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = name})
-            Next
-            Dim parts = unit.QuestionGroups("Component Parts")
-            Dim series = parts.Questions("Component Series")
-            For Each name In {"*All", "Classic Series", "Forgent Series", "Ultra Series"}
-                series.Answers.Add(New Answer With {.BackendName = name, .Visible = True})
-            Next
-            parts.Questions("Component Product").Answers.Add(New Answer With {.BackendName = "Trim Coil", .Visible = True})
-            For Each name In {"Width", "Size", "Finish Type", "Color", "Specify Part Length"}
-                parts.Questions.Add(New Question With {.BackendName = name, .Visible = False})
-            Next
-            unit.LibraryObject.PropertyBag = database.QueryCache(unit.LibraryObject.PropertyBag)
+            Assert.Equal({"Classic Series", "Forgent Series"},
+                         OfferedComponentSeries(database, "Coil Stock", {"Trim Coil"}, {"Width", "Size", "Finish Type", "Color", "Specify Part Length"}))
+        End Using
+    End Sub
 
-            unit.LibraryObject.RunPKLibraryClassFunction(1003, "WindowQuestionFiltering_Unit", "QuestionFilters_Unit", New Object() {unit})
-
-            Assert.Equal({"Classic Series", "Forgent Series"}, series.Answers.Where(Function(a) a.Visible).Select(Function(a) a.BackendName).ToArray())
+    <Fact>
+    Public Sub TheScrewFilterOffersOnlyTheSeriesThatHaveScrews()
+        ' Screws in table 340 for the Classic Series' frame screws and for any Forgent Series product; none for the Ultra Series.
+        Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (340, 0)",
+                                            "INSERT INTO Attributes VALUES (340, 'Classic Series::Frame Screws', '-', '-', 'True', '2000-01-01')",
+                                            "INSERT INTO Attributes VALUES (340, 'Forgent Series::*All', '-', '-', 'True', '2000-01-01')")
+            Assert.Equal({"Classic Series", "Forgent Series"},
+                         OfferedComponentSeries(database, "Screws", {"Frame Screws", "*All"}, {"Diameter", "Length", "Head Drive Type", "Head Shape", "Thread Type", "Material", "Screw Color", "Part Number"}))
         End Using
     End Sub
 
