@@ -385,26 +385,6 @@ Public Class CardinalManawa
                         sPreserveInteriorCutback & "," &
                         sExteriorScoringWidth & "," &
                         sInteriorScoringWidth & "," &
-                        dr("EDI Grid Horizontal Placement 1").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 2").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 3").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 4").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 5").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 6").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 7").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 8").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 9").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 10").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 11").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 12").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 13").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 14").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 15").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 16").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 17").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 18").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 19").ToString & "," &
-                        dr("EDI Grid Horizontal Placement 20").ToString & "," &
                         dr("EDI Grid Vertical Placement 1").ToString & "," &
                         dr("EDI Grid Vertical Placement 2").ToString & "," &
                         dr("EDI Grid Vertical Placement 3").ToString & "," &
@@ -425,6 +405,26 @@ Public Class CardinalManawa
                         dr("EDI Grid Vertical Placement 18").ToString & "," &
                         dr("EDI Grid Vertical Placement 19").ToString & "," &
                         dr("EDI Grid Vertical Placement 20").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 1").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 2").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 3").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 4").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 5").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 6").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 7").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 8").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 9").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 10").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 11").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 12").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 13").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 14").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 15").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 16").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 17").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 18").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 19").ToString & "," &
+                        dr("EDI Grid Horizontal Placement 20").ToString & "," &
                         sReworkCode & "," &
                         sNFRC_SalesOrderLine & "," &
                         sFiller & "," &
