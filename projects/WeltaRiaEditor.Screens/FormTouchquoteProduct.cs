@@ -138,10 +138,20 @@ namespace WeltaRiaEditor
                 if (ofd.ShowDialog() == DialogResult.OK)
                 {
                     // The file's bytes are stored unchanged and assigned before decoding. If
-                    // LoadImage then throws, _product.Image still holds the unreadable bytes.
+                    // they do not decode, the previous image comes back, so they are never saved.
+                    byte[] previous = _product.Image;
                     _product.Image = System.IO.File.ReadAllBytes(ofd.FileName);
 
-                    LoadImage(_product);
+                    try
+                    {
+                        LoadImage(_product);
+                    }
+                    catch (ArgumentException)
+                    {
+                        _product.Image = previous;
+                        LoadImage(_product);
+                        MessageBox.Show(this, "The selected file is not a readable image");
+                    }
                 }
             }
         }

@@ -295,5 +295,30 @@ namespace WeltaRiaEditor.Screens.Tests
                 Assert.Equal(new[] { TormeVex.StopTypeEnum.e_HardStop, TormeVex.StopTypeEnum.NOSTOP }, saved.ToArray());
             }
         }
-    }
+    
+
+        [Fact]
+        public void TouchquoteProductRefusesAFileThatIsNoImageAndSavesWithoutIt()
+        {
+            var dataAccess = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAvailableStepSets"] = new System.Collections.Generic.List<AvailableStepSetInformation> { new AvailableStepSetInformation(3, "Steps") };
+            var file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".PNG");
+            System.IO.File.WriteAllText(file, "no image");
+            var product = new TouchQuoteProduct { DisplayName = "Patio", BackendName = "PATIO", StepSetID = 3 };
+            using (var form = new FormTouchquoteProduct(System.Drawing.SystemIcons.Application, WeltaRiaEditor.Tests.EditorMemory.Editor(dataAccess), product))
+            {
+                form.Show();
+                var said = MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("buttonSetImage", true)[0]).PerformClick(), dialog =>
+                {
+                    var name = dialog.Controls.OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
+                    if (name != null) { name.Text = file; ((Button)dialog.AcceptButton).PerformClick(); }
+                    return DialogResult.OK;
+                });
+                Assert.Equal(2, said.Count);
+                ((Button)form.Controls.Find("buttonAccept", true)[0]).PerformClick();
+            }
+            System.IO.File.Delete(file);
+            Assert.Null(((System.Collections.Generic.List<TouchQuoteProduct>)dataAccess.Calls.Single(c => c.MethodName == "SaveTouchQuoteProducts").Args[0])[0].Image);
+        }
+}
 }
