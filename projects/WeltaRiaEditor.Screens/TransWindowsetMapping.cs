@@ -284,6 +284,12 @@ namespace WeltaRiaEditor
             {
                if (!m_dctRecordsOnLoad[rec.SourceWindowsetID].SameData(rec))
                {
+                  // A brand with no target window set is incomplete and blocks the whole save.
+                  if (rec.TargetBrandID != -1 && !rec.IsFullyPopulated())
+                  {
+                     MessageBox.Show("Please choose a target window set for WSID record: " + rec.SourceWindowsetID.ToString());
+                     return;
+                  }
                   lstRecordsToUpdate.Add(rec);
                }
             }

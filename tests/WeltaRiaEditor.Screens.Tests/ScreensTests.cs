@@ -320,5 +320,34 @@ namespace WeltaRiaEditor.Screens.Tests
             System.IO.File.Delete(file);
             Assert.Null(((System.Collections.Generic.List<TouchQuoteProduct>)dataAccess.Calls.Single(c => c.MethodName == "SaveTouchQuoteProducts").Args[0])[0].Image);
         }
+
+        [Fact]
+        public void WindowsetMappingWithABrandButNoTargetWindowsetIsNotSaved()
+        {
+            var flags = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+            var instance = typeof(EditorAppObject).GetField("_EditorAppObject", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static);
+            instance.SetValue(null, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            try
+            {
+                using (var form = new TransWindowsetMapping())
+                {
+                    // The grid as its load leaves it, one source window set unmapped, its brand's window sets on this machine.
+                    typeof(TransWindowsetMapping).GetField("m_dctBrandWindowSetLists", flags).SetValue(form, new System.Collections.Generic.Dictionary<int, WindowSetList> { [3] = new WindowSetList { new WindowSet { WindowSetID = 40, stext = "Bay" } } });
+                    var grid = (DataGridView)form.Controls.Find("dgvMain", true)[0];
+                    var brand = (DataGridViewComboBoxCell)grid.Rows[grid.Rows.Add(12, "Bow")].Cells["clmBrand"];
+                    brand.DataSource = new TormeVex.Brands.BrandList { new TormeVex.Brands.Brand { BrandID = 3, DisplayName = "North" }, new TormeVex.Brands.Brand { BrandID = -1, DisplayName = "(Not Set)" } };
+                    brand.ValueMember = "DisplayName";
+                    brand.Value = "(Not Set)";
+                    typeof(TransWindowsetMapping).GetField("m_dctRecordsOnLoad", flags).SetValue(form, typeof(TransWindowsetMapping).GetMethod("GetRecordsFromCurrentGridState", flags).Invoke(form, null));
+                    brand.Value = "North";
+                    var said = MessageBoxCloser.Run(() => typeof(TransWindowsetMapping).GetMethod("btnSave_Click", flags).Invoke(form, new object[] { null, EventArgs.Empty }));
+                    Assert.Contains("12", said);
+                }
+            }
+            finally
+            {
+                instance.SetValue(null, null);
+            }
+        }
 }
 }
