@@ -278,11 +278,13 @@ namespace WeltaRiaEditor
 
 		private void butEditDim_Click(object sender, System.EventArgs e)
 		{
-			// Pending moves are offered for saving before the dimension editor opens.
+			// Pending moves are offered for saving before the dimension editor opens. The selection
+			// is read first, as saving reloads both lists and clears it.
+			object selected = lstDimensions.SelectedItem;
 			CheckDirty();
-			if (lstDimensions.SelectedItem != null)
+			if (selected != null)
 			{
-				Dimension item = (Dimension)lstDimensions.SelectedItem;
+				Dimension item = (Dimension)selected;
 				frmDimensionQsToAs f = new frmDimensionQsToAs(item, iWindowSetID, m_AO);
 				f.ShowDialog(this);
 			}//if

@@ -283,13 +283,14 @@ namespace WeltaRiaEditor
 		private void butEditDim_Click(object sender, System.EventArgs e)
 		{
 			// Offer to save first, because Initialize after the dialog rebuilds the lists from the
-			// database.
-			CheckDirty();
+			// database. The selection is read before, as saving reloads the lists and clears it.
 			// With multi-select, SelectedItem is the first selected entry, so only one dimension
 			// is edited.
-			if (lstDimensions.SelectedItem != null)
+			object selected = lstDimensions.SelectedItem;
+			CheckDirty();
+			if (selected != null)
 			{
-                Dimension d = (Dimension)lstDimensions.SelectedItem;
+                Dimension d = (Dimension)selected;
                 frmWindowDimensionQsToAs f = new frmWindowDimensionQsToAs(d, iWindowID, m_AO);
 				f.ShowDialog(this);
 				Initialize();
