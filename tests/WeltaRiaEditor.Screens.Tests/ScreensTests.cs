@@ -295,7 +295,6 @@ namespace WeltaRiaEditor.Screens.Tests
                 Assert.Equal(new[] { TormeVex.StopTypeEnum.e_HardStop, TormeVex.StopTypeEnum.NOSTOP }, saved.ToArray());
             }
         }
-    
 
         [Fact]
         public void TouchquoteProductRefusesAFileThatIsNoImageAndSavesWithoutIt()
@@ -304,6 +303,8 @@ namespace WeltaRiaEditor.Screens.Tests
             dataAccess.Answers["GetAvailableStepSets"] = new System.Collections.Generic.List<AvailableStepSetInformation> { new AvailableStepSetInformation(3, "Steps") };
             var file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".PNG");
             System.IO.File.WriteAllText(file, "no image");
+            // Mono's file dialog opens on the desktop folder and refuses to go on when it is missing.
+            System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop));
             var product = new TouchQuoteProduct { DisplayName = "Patio", BackendName = "PATIO", StepSetID = 3 };
             using (var form = new FormTouchquoteProduct(System.Drawing.SystemIcons.Application, WeltaRiaEditor.Tests.EditorMemory.Editor(dataAccess), product))
             {
@@ -311,7 +312,7 @@ namespace WeltaRiaEditor.Screens.Tests
                 var said = MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("buttonSetImage", true)[0]).PerformClick(), dialog =>
                 {
                     var name = dialog.Controls.OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
-                    if (name != null) { name.Text = file; ((Button)dialog.AcceptButton).PerformClick(); }
+                    if (name != null) { name.Text = file; dialog.BeginInvoke((Action)(() => ((Button)dialog.AcceptButton).PerformClick())); return DialogResult.None; }
                     return DialogResult.OK;
                 });
                 Assert.Equal(2, said.Count);
@@ -349,5 +350,5 @@ namespace WeltaRiaEditor.Screens.Tests
                 instance.SetValue(null, null);
             }
         }
-}
+    }
 }
