@@ -85,18 +85,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                         oClientsToSalesRepAdapter.Fill(ods, "ClientsToSalesRep");
 
-                        // This filters the filled table in memory by the client's GUID string,
-                        // which is compared against the ClientID column.
-                        foreach (DataRow odr in ods.Tables[0].Select("ClientID = '" + ClientID.ToString() + "'"))
-                        {
-                            // A rep already linked to the client but absent from the new list is
-                            // recorded for the ERP removal message.
-                            if (!alData.Contains(System.Guid.Parse(odr["SalesRepID"].ToString())))
-                            {
-                                lDeleteIDs.Add(System.Guid.Parse(odr["SalesRepID"].ToString()));
-                            }
-                        }
-
                         // Every entry in alData becomes a new row. Update therefore sends one
                         // INSERT per entry.
                         foreach (NameGUID of in alData)
@@ -793,16 +781,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                         oClientsToSalesRepAdapter.Fill(ods, "ClientsToPayTerms");
 
-
-                        foreach (DataRow odr in ods.Tables[0].Select("ClientID = '" + ClientID.ToString() + "'"))
-                        {
-                            // A pay term already linked but missing from the new list is recorded
-                            // for the ERP removal message.
-                            if (!alData.Contains(System.Guid.Parse(odr["PayTermsID"].ToString())))
-                            {
-                                lDeleteIDs.Add(System.Guid.Parse(odr["PayTermsID"].ToString()));
-                            }
-                        }
 
                         foreach (NameGUID of in alData)
                         {
