@@ -6,7 +6,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 #Region " CSI.1171W "
     ''' <summary>
     ''' Walks the assembly tree depth-first and gives loose-shipped parts a VistaLuxe
-    ''' packing-list group. Only parts whose Part Type is "Threshold" reach the group selection.
+    ''' packing-list group. Parts whose Part Type is "Threshold" get no group.
     ''' </summary>
     Private Sub Add_1171W_VistaLuxePartsPackingList(ByVal oWindow As AWindow, ByVal oAssembly As CommonLibrary.MultilevelBom)
         Dim oPart As CommonLibrary.MultilevelBomPart
@@ -24,7 +24,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     strAssemblyName = oAssembly.Name
                     strPartType = GetInstructionValues(oPart.Instructions("Part Type"))
                     strPartClass = GetInstructionValues(oPart.Instructions("Part Class"))
-                    If strPartType = "Threshold" Then
+                    If strPartType <> "Threshold" Then
                         strPartPackingGroup = ""
                         If strPartType = "Box Ladder" Then
                             strPartPackingGroup = "10 Box Ladder"
