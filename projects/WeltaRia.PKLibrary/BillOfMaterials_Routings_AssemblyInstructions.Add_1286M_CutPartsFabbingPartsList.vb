@@ -225,7 +225,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                If strUnitReleasingView = strPrimaryReleasingView Then
                                    strReleasingView = strPrimaryReleasingView
                                Else
-                                   Dim strWindowVinylProduction As String = GetProductionLine_Units_Wood(oWindow, "Unit")
+                                   Dim strWindowVinylProduction As String = GetProductionLine_Units_Vinyl(oWindow)
                                    If strWindowVinylProduction = strVinylProduction Then
                                        strReleasingView = strPrimaryReleasingView
                                    Else
@@ -238,7 +238,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                            If oOtherWindow Is oWindow Then
                                                ' do nothing, this is the window we are on now
                                            Else
-                                               Dim strOtherWindowVinylProduction As String = GetProductionLine_Units_Wood(oOtherWindow, "Unit")
+                                               Dim strOtherWindowVinylProduction As String = GetProductionLine_Units_Vinyl(oOtherWindow)
                                                If strOtherWindowVinylProduction = strVinylProduction Then
 
                                                    ' this is the other window that also has this production line
