@@ -123,8 +123,6 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 				ThisOperationLaborCost = 3.6
 			ElseIf Series = "Latitude Series" And IsSlidingDoorTransom Then
 				ThisOperationLaborCost = 0.83
-			ElseIf Series = "Latitude Series" And KVW Then
-				ThisOperationLaborCost = ThisOperationLaborCost + 0.5	' add if option is true
 			ElseIf Series = "Windquest Series" And IsAwning Then
 				ThisOperationLaborCost = 1.66
 			ElseIf Series = "Windquest Series" And ProductType = "Casement" Then
@@ -144,6 +142,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 			' The adds below apply even when no base branch matched. For example, an unmatched
 			' Windquest unit with a night latch returns 0.07. A Latitude awning with sash limiter,
 			' night latch and interior laminate gives 1.08 + 0.04 + 0.07 + 0.42 = 1.61.
+			If Series = "Latitude Series" And KVW Then ThisOperationLaborCost = ThisOperationLaborCost + 0.5	' add if option is true
 			If SashLimiter.Contains("Yes") Then ThisOperationLaborCost = ThisOperationLaborCost + 0.04 'sum of all adds done at end
 			' Unlike the sash limiter check, this needs the value to be exactly "Yes".
 			If NightLatchorFallProtection = "Yes" Then ThisOperationLaborCost = ThisOperationLaborCost + 0.07 ' for all series by one

@@ -236,10 +236,6 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 blnSlidingDoorTransom = True Then
             '' Latitude Sliding Door Transom
             intMinutesPerUnitToAdd = 0.83
-        ElseIf strProductSeries = "Latitude Series" And _
-                blnKVWPocket = True Then
-            '' This will be added on to the previous value
-            intMinutesPerUnitToAdd = intMinutesPerUnitToAdd + 0.5
         ElseIf strProductSeries = "Windquest Series" And _
                 blnAwning = True Then
             '' Windquest Awning
@@ -271,6 +267,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             blnRectangle = True Then
             '' This will cover: Basement Windows Only
             intMinutesPerUnitToAdd = 0.375
+        End If
+        If strProductSeries = "Latitude Series" And _
+                blnKVWPocket = True Then
+            '' This will be added on to the previous value
+            intMinutesPerUnitToAdd = intMinutesPerUnitToAdd + 0.5
         End If
 
         '' ASSESSS MISC. ADDITIONAL INFORMATION > '         
@@ -338,8 +339,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             intMinutesPerUnitToAdd = intMinutesPerUnitToAdd + 0.06
         End If
 
-        ' A sash assembly returns its base plus at most the 0.04 Top Sash Handle add-on. An
-        ' assembly named neither "Frame" nor containing "Sash" returns the base alone.
+        ' A sash assembly returns its base and the KVW add plus at most the 0.04 Top Sash Handle
+        ' add-on. An assembly named neither "Frame" nor containing "Sash" returns the base and the
+        ' KVW add alone.
         Return intMinutesPerUnitToAdd
 
     End Function
