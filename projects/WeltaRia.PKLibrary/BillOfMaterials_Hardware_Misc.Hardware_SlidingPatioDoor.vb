@@ -252,7 +252,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                         If strHardware.Contains("Pre-#404") Then
                             LegacyMultilevelBom_Instructions.Add(New CommonLibrary.MultilevelBomInstruction("Quantity", 1))
                             LegacyMultilevelBom_Instructions.Add(New CommonLibrary.MultilevelBomInstruction("Component Part Name", "Multi Point Extension"))
-                            If dblTotalUnitHeight <= 7939375.0F Then
+                            If dblTotalUnitHeight <= 79.9375 Then
                                 CreatePartByLookup(oPanelAssemblyMLB, "Hardware", "", "5020590", "Multi Point Extension", 1, "", "Multi Point Extension", strBackendString, LegacyMultilevelBom_Instructions, Nothing)
                             ElseIf dblTotalUnitHeight <= 82.4375 Then
                                 CreatePartByLookup(oPanelAssemblyMLB, "Hardware", "", "5023580", "Multi Point Extension", 1, "", "Multi Point Extension", strBackendString, LegacyMultilevelBom_Instructions, Nothing)
