@@ -161,7 +161,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 End If
 
                 'to adjust the mull heights again here after combining to allow for HR (Constant) Mulls.
-                ReCalculateVerticalMullHeight(Common, currentMull)
+                currentMull.Height = ReCalculateVerticalMullHeight(Common, currentMull)
             Next
 
             'now we need to adjust all of the radius head numbers
@@ -268,7 +268,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         bPartUpdated = True
                     End If
                 End If
-                ReCalculateVerticalMullHeight(Common, currentMull)
+                currentMull.Height = ReCalculateVerticalMullHeight(Common, currentMull)
             Next
         End If
         If Not bPartUpdated Then Exit Sub
