@@ -400,7 +400,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
                 "3 1/2"" Mitered Flat Casing (Profile Varies)", _
                 "2"" Mitered Flat Casing (B860/BU924)", _
                 "3 1/2"" Beaded Casing (BU917)", _
-                """ Flat Casing (BU922)", _
+                "3 1/2"" Flat Casing (BU922)", _
                 "2"" Beaded Casing", _
                 "3 1/2"" Beaded Casing", _
                 "Custom Casing"
