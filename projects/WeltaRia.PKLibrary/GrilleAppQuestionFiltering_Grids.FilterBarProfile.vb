@@ -83,7 +83,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             SecondBarSizeConst = SourceGA.Questions("Second Bar Size").CurrentAnswerBackendName
         End If
 
-        If InteriorBarProfile Is Nothing = False And (Bar_Interior Or Bar_InteriorPerformance And Not (IsVinyl Or IsVivante Or IsVistaLuxeAL) And UnitTypeName <> "Glass Only" And Not IsStandAloneComponentPartsGlass) Then
+        If InteriorBarProfile Is Nothing = False And ((Bar_Interior Or Bar_InteriorPerformance) And Not (IsVinyl Or IsVivante Or IsVistaLuxeAL) And UnitTypeName <> "Glass Only" And Not IsStandAloneComponentPartsGlass) Then
             InteriorBarProfile.Visible = True
 
             '2011.10.2

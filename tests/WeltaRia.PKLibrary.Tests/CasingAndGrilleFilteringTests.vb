@@ -43,4 +43,27 @@ Public Class CasingAndGrilleFilteringTests
         Assert.False(backBand.Answers("Yes, Narrow (BU905)").Visible)
     End Sub
 
+    <Fact>
+    Public Sub AWoodRemovableGrilleOffersTheInteriorBarProfileOnAWoodUnitButNotOnAVinylOne()
+        Dim filter = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1008", "GrilleAppQuestionFiltering_Grids", 0)
+        For Each series In {"Heritage Series", "Latitude Series"}
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.SeriesName = series
+            Dim grille As New clsGrilleApp With {.GAI = 5, .window = unit}
+            Dim interior = Answered("Bar Profile - Interior", Nothing, "Ovolo", "Beveled")
+            interior.Visible = False
+            grille.Questions.Add(interior)
+            Dim exterior = Answered("Bar Profile - Exterior", Nothing, "Beveled")
+            exterior.Visible = False
+            grille.Questions.Add(exterior)
+
+            Run(filter, "FilterBarProfile", grille)
+
+            ' Vinyl, like Vivante, VistaLuxe AL and glass alone, takes no interior bar profile.
+            Assert.Equal(series = "Heritage Series", interior.Visible)
+            Assert.False(exterior.Visible)
+        Next
+    End Sub
+
 End Class
