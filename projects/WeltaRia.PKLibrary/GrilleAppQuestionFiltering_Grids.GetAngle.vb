@@ -210,16 +210,17 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                         dPointYAngle = GetAngle(m_CenterP.X, m_CenterP.Y, oPointyObject.X, oPointyObject.Y)
 
 
-                        ' Two angles more than π apart straddle the 0/2π seam, so 2π is added
-                        ' to the lower one to keep the sweep continuous. Example: 350° and 10°
-                        ' become 350° and 370°. This is skipped when the start point's angle
-                        ' rounds to 6.28 at two decimals.
-                        If Math.Abs(dPointXAngle - dPointYAngle) > Math.PI And Not Math.Round(dStartAngle, 2) = Math.Round(2 * Math.PI, 2) Then
-                            If dPointXAngle > Math.PI And dPointYAngle < Math.PI Then
-                                dPointYAngle = dPointYAngle + (2 * Math.PI)
-                            Else
-                                dPointXAngle = dPointXAngle + (2 * Math.PI)
-                            End If
+                        ' Each angle is taken from the start point's angle in the sort's own
+                        ' direction, so the sweep stays continuous across the 0/2π seam and every
+                        ' pair is measured alike. Example: clockwise from 200°, 350° becomes
+                        ' -10° and comes after 90°. A point within 0.00001 of the start keeps
+                        ' its angle.
+                        If m_eSortDirection = SortDirection.RadiusClockwise Then
+                            If dPointXAngle > dStartAngle + 0.00001 Then dPointXAngle = dPointXAngle - (2 * Math.PI)
+                            If dPointYAngle > dStartAngle + 0.00001 Then dPointYAngle = dPointYAngle - (2 * Math.PI)
+                        Else
+                            If dPointXAngle < dStartAngle - 0.00001 Then dPointXAngle = dPointXAngle + (2 * Math.PI)
+                            If dPointYAngle < dStartAngle - 0.00001 Then dPointYAngle = dPointYAngle + (2 * Math.PI)
                         End If
 
                         ' Clockwise puts the larger angle first and counterclockwise the
@@ -312,8 +313,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
         End Sub
 
         ''' <summary>
-        ''' Angles are measured about BrabeRen, and StartAngleP's angle decides whether the
-        ''' seam adjustment in Compare applies.
+        ''' Angles are measured about BrabeRen, and Compare takes each from StartAngleP's angle.
         ''' </summary>
         Public Sub New(ByVal sortBy As SortDirection, _
                        ByVal BrabeRen As PointF, _

@@ -66,4 +66,17 @@ Public Class CasingAndGrilleFilteringTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ARadiusDividedClockwiseSortsItsPointsFromTheArcsStartWhateverTheirAngles()
+        ' An arch from 200 degrees clockwise over the top to 340 degrees, points at 190, 90 and 350 degrees about its center.
+        Dim around = Function(degrees As Double) New PointF(CSng(10 + 5 * Math.Cos(degrees * Math.PI / 180)), CSng(10 + 5 * Math.Sin(degrees * Math.PI / 180)))
+        Dim points As New List(Of PointF) From {around(190), around(350), around(90)}
+
+        ' As ParseDLOSegments sorts the points that split a radius DLO segment.
+        points.Sort(New GrilleAppQuestionFiltering_Grids.SegmentCompare(GrilleAppQuestionFiltering_Grids.SegmentCompare.SortDirection.RadiusClockwise,
+                                                                         New PointF(10, 10), around(200), around(340)))
+
+        Assert.Equal({around(190), around(90), around(350)}, points)
+    End Sub
+
 End Class
