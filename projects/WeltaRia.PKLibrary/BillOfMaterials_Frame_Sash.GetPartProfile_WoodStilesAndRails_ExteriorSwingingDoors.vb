@@ -566,7 +566,7 @@ NextDividingSubUnitEdge:
                                             Case "", "Beveled Sticking"
                                                 TestProfileSticking = "7531"
                                             Case "Ovolo Sticking"
-                                                TestProfileSticking = "7558"
+                                                TestProfileSticking = "7556"
                                             Case "Square Sticking"
                                                 TestProfileSticking = "7553"
                                         End Select
