@@ -252,6 +252,20 @@ Partial Public Class BillOfMaterials_Frame_Sash
         If ExteriorFrameFinishType = "K-Kron2" Then ExteriorFrameColor = ExteriorFrameMaterialInfo.ColorFinish ''Get whole description since interior and exterior could be veneer/laminate different
         AddNewAssembyInstruction(oFrameAssembly, "Finish Type", ExteriorFrameFinishType)
 
+        ''CustomBevels
+        '12-12-18: Check If Window has custom bevel
+        If CC_IsEvoOperatorKit(oWindow) Then
+            Dim TempStopMaterialInfo As MilenixSpeciesFinishColorInfo
+            TempStopMaterialInfo = GetSpeciesFinishColorDescription(oWindow, "Stops", "Interior")
+
+            ExteriorColor = TempStopMaterialInfo.Color
+            InteriorColor = TempStopMaterialInfo.Color
+            ExteriorFinishType = TempStopMaterialInfo.Finish
+            InteriorFinishType = TempStopMaterialInfo.Finish
+            Dim CustomBevelSpecies As String = TempStopMaterialInfo.DW_Material
+            InteriorFrameSpecies = CustomBevelSpecies
+        End If
+
         ' Each later line overrides the earlier ones, and the result is written as "Interior
         ' Color". Colour "White" with finish "Painted" gives "White Painted". An empty colour, or
         ' a colour equal to the finish, gives the finish alone.
@@ -294,20 +308,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
             If TempExteriorCasingAccessoriesFingerJoints <> "" Then ExteriorCasingAccessoriesFingerJoints = TempExteriorCasingAccessoriesFingerJoints
         End If
 
-
-        ''CustomBevels
-        '12-12-18: Check If Window has custom bevel
-        If CC_IsEvoOperatorKit(oWindow) Then
-            Dim TempStopMaterialInfo As MilenixSpeciesFinishColorInfo
-            TempStopMaterialInfo = GetSpeciesFinishColorDescription(oWindow, "Stops", "Interior")
-
-            ExteriorColor = TempStopMaterialInfo.Color
-            InteriorColor = TempStopMaterialInfo.Color
-            ExteriorFinishType = TempStopMaterialInfo.Finish
-            InteriorFinishType = TempStopMaterialInfo.Finish
-            Dim CustomBevelSpecies As String = TempStopMaterialInfo.DW_Material
-            InteriorFrameSpecies = CustomBevelSpecies
-        End If
 
         AddNewAssembyInstruction(oFrameAssembly, "Frame Species", FrameSpeciesDescription)
         AddNewAssembyInstruction(oFrameAssembly, "Interior Species", InteriorFrameSpecies)
