@@ -192,8 +192,8 @@ Partial Public Class WrappingQuestionFiltering_Casing
         limitedlist.Add("Yes")
         limitedlist.Add("No")
         defaultList.Add("No")
-        ' Internal users are limited to Yes or No with No as the default. Crating is visible
-        ' to everyone.
+        ' Yes and No are internal answers, with No as the default, so a user who is not
+        ' internal is not shown Crating unless an internal user chose Yes.
         ValidateInternalAnswers(oSMG.WIDs(0), Crating, limitedlist, defaultList)
         ValidateCurrentQuestion(Crating, SourceWrap, oSMG)
 
