@@ -21,9 +21,10 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
 
 #Region "Main Screen Color"
     ''' <summary>
-    ''' Shows the custom screen color question when Screen Color is "Custom", then the approval
-    ''' questions that follow it. Returns before any change or validation if one of the null-checked
-    ''' questions is Nothing. This method only ever sets Visible to True and never hides a question.
+    ''' Shows the custom screen color question when Screen Color is a custom one ("Custom" or "1st"
+    ''' to "5th Custom Color"), then the approval questions that follow it. Returns before any
+    ''' change or validation if one of the null-checked questions is Nothing. This method only
+    ''' ever sets Visible to True and never hides a question.
     ''' </summary>
     Private Sub FilterCustomScreenColor(ByVal SourceWindow As Window, ByRef CustomScreenColor As Question, ByRef FirstCustomExteriorMilenixColorCode As Question, _
                                         ByRef SecondCustomExteriorMilenixColorCode As Question, ByRef ThirdCustomExteriorMilenixColorCode As Question, ByRef FourthCustomExteriorMilenixColorCode As Question, ByRef FifthCustomExteriorMilenixColorCode As Question, _
@@ -64,7 +65,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
 
         Dim ScreenColorValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Screen Color", True, "")
 
-        If ScreenColorValue = "Custom" Then
+        If ScreenColorValue.Contains("Custom") Then
             CustomScreenColor.Visible = True
 
             ' Internal users answer the approval themselves. Other users never see the approval
