@@ -544,7 +544,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 If bForgent2_0 = True And bForgentTriple = True And (strSegOrientation = "Head" Or strSegOrientation = "Sill") And (bSashRightHinged Or bSashRightAsPerHinging) Then
                     If bForgentSplit13 Then
-                        dblCutLength = (dblWindowWidth / 3) - 0.331
+                        dblCutLength = (dblWindowWidth / 3) - 3.331
                     Else
                         dblCutLength = (dblWindowWidth / 4) - 2.5937
                     End If
