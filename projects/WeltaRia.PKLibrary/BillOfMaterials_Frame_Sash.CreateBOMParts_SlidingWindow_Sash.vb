@@ -380,6 +380,12 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 ' Both cover branches take their Finish Type from the assembly's finish
                 ' instruction. Only the part numbers and offsets differ.
                 Dim endSplineFinishInstruction As String = finishType
+                ' Every extruded cover starts from these four offsets. The Select below picks
+                ' the part number and may give the head and sill their own offsets.
+                _X1 = 1.3125
+                _Y = 1.3125
+                _l = -0.25
+                _c = -0.25
 
                 If oAssembly.Name = "Sash - Left" And reverse = "No" Then
                     _Z1 = 0.984375
@@ -486,12 +492,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         Case "RightSide" : partNumber = "BU212" : _X1 = 1.3125 : _Y = 1.3125
                     End Select
                 End If
-                ' Every extruded cover uses these four offsets, whatever the Select above
-                ' assigned. The Select decides only the part number.
-                _X1 = 1.3125
-                _Y = 1.3125
-                _l = -0.25
-                _c = -0.25
 
 
                 partDescription = BOM_CreatePartDescription(partName, "", exteriorColor, sectionText, True)
