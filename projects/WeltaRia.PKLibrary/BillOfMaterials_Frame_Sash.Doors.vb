@@ -1339,7 +1339,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                              "Astragal Margin Cover", 1, sFrameInteriorFinish, _
                                              "Astragal Margin Cover", sProductSeqCode, oSubInstructions)
                                     oSubInstructions.Add(New MultilevelBomInstruction("Cut Length", CStr(dAstragalPartLength)))
-                                    CreatePartByLookup(oHingedLeafFrame, "Weatherstrip", sWeatherstripPartNumber, sWeatherstripPartNumber, _
+                                    CreatePartByLookup(oStationaryLeafFrame, "Weatherstrip", sWeatherstripPartNumber, sWeatherstripPartNumber, _
                                             "Outswing Margin Cover Bulb Weatherstrip", 1, "Black", _
                                             "Outswing Margin Cover Bulb Weatherstrip", sProductSeqCode, oSubInstructions)
                                 End If
@@ -1716,7 +1716,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                         "Astragal Margin Cover", 1, sFrameInteriorFinish, _
                                         "Astragal Margin Cover", sProductSeqCode, oSubInstructions)
                                     oSubInstructions.Add(New MultilevelBomInstruction("Cut Length", CStr(dAstragalPartLength)))
-                                    CreatePartByLookup(oHingedLeafFrame, "Weatherstrip",
+                                    CreatePartByLookup(oStationaryLeafFrame, "Weatherstrip",
                                         sWeatherstripPartNumber, sWeatherstripPartNumber, _
                                         "Outswing Margin Cover Bulb Weatherstrip", 1, "Black", _
                                         "Outswing Margin Cover Bulb Weatherstrip", sProductSeqCode, oSubInstructions)
