@@ -311,6 +311,7 @@ Partial Public Class TaldaNix_2021
                 sMatch = castSeries & "::" & castStandAloneComponentPartsSeries
                 sLookup1 = castTapeUOM & "::" & castSealantThickness & "::" & castBalCordType & "::" & castBalCordLgStd
                 sLookup2 = castBalCordColor
+                sMatchLookupAttribute = PK_LookupAttribute(oWindow, "343", sMatch, sLookup1, sLookup2)
             End If
 
             '----------------- HANDLE SETS
