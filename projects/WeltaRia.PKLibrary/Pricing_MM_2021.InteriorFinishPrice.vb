@@ -1027,10 +1027,10 @@ Partial Public Class Pricing_MM_2021
                         End If
 
                         'Pocket adder for multi slide
+                        Dim dPocketPrice As Single = 0
                         If bIsMultiSlide AndAlso sPocket <> "No Pocket(s)" Then
                             Dim sTracks As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Total Number of Tracks", False, "")
                             Dim iTracks As Integer = 0
-                            Dim dPocketPrice As Single = 0
                             If IsNumeric(sTracks) Then
                                 iTracks = CInt(sTracks)
                             End If
@@ -1067,8 +1067,8 @@ Partial Public Class Pricing_MM_2021
                             dIntFinPrice = dIntFinPrice + dPocketPrice
                         End If
 
-                        ' This assignment replaces the total built above, including any pocket
-                        ' adder. And binds tighter than Or, so the style test reads as (not Full
+                        ' This assignment replaces the total built above and adds the pocket
+                        ' adder back. And binds tighter than Or, so the style test reads as (not Full
                         ' Lite And not Custom Panel Style) Or the "Craftsman" model.
                         If (Not (sStile = "Full Lite") And Not sStile.Contains("Custom Panel Style") Or sWinHardwareModel = "Craftsman") And (sSashFinish = "KP2 Primed" Or sSashFinish = "Double Coat Clear" Or sSashFinish = "Colored Prefinish" Or sSashFinish = "Stain with Double Coat Sealer" Or sSashFinish = "K-Kron2" Or sSashFinish = "Primed Latex") Then
                             If sHinging <> "SDLT" Then
@@ -1079,7 +1079,7 @@ Partial Public Class Pricing_MM_2021
                                 End If
                                 Dim dPanelRate As Single = oWindow.LookupPricingAttr(sSashFinCode, "9", sSizeCode, "Int", iAbsPriceBkID)
                                 Dim dFrameRate As Single = oWindow.LookupPricingAttr(sFrameFinCode, "473", sFrameWhite, "-", iAbsPriceBkID)
-                                dIntFinPrice = dPanelRate * dPanelWide + SharedLibrary.MathHelpers.Round(dRHeight * dFrameRate, 1.0F, RoundDirection.Down)
+                                dIntFinPrice = dPanelRate * dPanelWide + SharedLibrary.MathHelpers.Round(dRHeight * dFrameRate, 1.0F, RoundDirection.Down) + dPocketPrice
                             ElseIf sHinging = "SDLT" Then
                                 If dGlGarHeight > 96 Then
                                     sSizeCode = "999"
@@ -1088,7 +1088,7 @@ Partial Public Class Pricing_MM_2021
                                 End If
                                 Dim dPanelRate As Single = oWindow.LookupPricingAttr(sSashFinCode, "11", sSizeCode, "Int", iAbsPriceBkID)
                                 Dim dFrameRate As Single = oWindow.LookupPricingAttr(sFrameFinCode, "473", sFrameWhite, "-", iAbsPriceBkID)
-                                Dim dTotal As Single = dPanelRate * dPanelWide + SharedLibrary.MathHelpers.Round(dRHeight * dFrameRate, 1.0F, RoundDirection.Down)
+                                Dim dTotal As Single = dPanelRate * dPanelWide + SharedLibrary.MathHelpers.Round(dRHeight * dFrameRate, 1.0F, RoundDirection.Down) + dPocketPrice
                                 dIntFinPrice = dTotal
                             End If
                         End If
