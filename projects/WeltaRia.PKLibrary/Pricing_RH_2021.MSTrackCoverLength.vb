@@ -181,7 +181,7 @@ Partial Public Class Pricing_RH_2021 : Inherits WeltaRia.VSAPKLibrary
     End Function
 
     Private Function CustomInteriorAccessoryAddon(ByVal oCommon As VSACommon, ByVal oWindow As Window) As Single
-        Return CSSharedFunctions.ReturnWrappingAddonPrice(oWindow, "Casing-Jambs-Trim", "Custom Sill Nosing Add-on", False)
+        Return CSSharedFunctions.ReturnWrappingAddonPrice(oWindow, "Casing-Jambs-Trim", "Custom Interior Casing/Accessories Add-on", False)
     End Function
 #End Region
 

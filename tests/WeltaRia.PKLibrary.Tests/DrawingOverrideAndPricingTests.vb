@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports WeltaRia
 Imports Xunit
 
@@ -32,6 +33,28 @@ Public Class DrawingOverrideAndPricingTests
             Dim found As Boolean
             Assert.Equal(326.0F, pricing.CustomValue("ReturnInteriorFinishPrice", unit.ParentCommon, unit, found), 2)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACustomInteriorAccessoryAddOnIsPricedFromItsOwnAnswerAndNotTheSillNosings()
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        Dim group As New WindowGroup
+        Dim windowset As New Windowset With {.Name = "Casement", .ParentWindowGroup = group}
+        group.WindowSets.Add(windowset)
+        windowset.Windows.Add(unit)
+        asUnit.ParentWindowset = windowset
+        Dim wrapping As New VSAWrapping
+        wrapping.Windows.Add(unit)
+        asUnit.ParentWrapping = wrapping
+        wrapping.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Casing-Jambs-Trim"})
+        wrapping.QuestionGroups("Casing-Jambs-Trim").Questions.Add(New Question With {.BackendName = "Custom Sill Nosing Add-on", .CurrentStringValue = "40"})
+        wrapping.QuestionGroups("Casing-Jambs-Trim").Questions.Add(New Question With {.BackendName = "Custom Interior Casing/Accessories Add-on", .CurrentStringValue = "125"})
+        Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1018", "Pricing_RH_2021", 0)
+
+        Dim price = pricing.GetType().GetMethod("CustomInteriorAccessoryAddon", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(pricing, New Object() {New VSACommon, unit})
+
+        Assert.Equal(125.0F, CSng(price))
     End Sub
 
 End Class
