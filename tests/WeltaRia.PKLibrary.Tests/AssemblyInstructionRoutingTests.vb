@@ -8,12 +8,6 @@ Imports Xunit
 ''' </summary>
 Public Class AssemblyInstructionRoutingTests
 
-    ''' <summary>One of the routings' own members, run by name as the bills of materials run the routings through the library.</summary>
-    Private Shared Function Run(ByVal member As String, ByVal ParamArray arguments() As Object) As Object
-        Dim routings As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1029", "BillOfMaterials_Routings_AssemblyInstructions", 0)
-        Return routings.GetType().GetMethod(member, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routings, arguments)
-    End Function
-
     Private Shared Function WithReleasingView(ByVal name As String, ByVal view As String) As MultilevelBom
         Dim assembly As New MultilevelBom(name, 1)
         assembly.Instructions.Add(New MultilevelBomInstruction("Releasing View", view))
@@ -29,7 +23,7 @@ Public Class AssemblyInstructionRoutingTests
             Dim parent As MultilevelBom = WithReleasingView("Parent Window Assembly Instructions", "Elevation 1")
             unit.ParentCommon.MultiLevelBOM.Add(parent)
 
-            Run("Add_1016M_ShippingLabel", unit.ParentCommon)
+            RoutingTests.Run("Add_1016M_ShippingLabel", unit.ParentCommon)
 
             Assert.Equal("Elevation 1", parent.Instructions.Item("1016M - Shipping Label").Value)
             Assert.Equal("Elevation 1", unitBom.Instructions.Item("1016M - Shipping Label").Value)
@@ -55,7 +49,7 @@ Public Class AssemblyInstructionRoutingTests
             Dim unitBom As New MultilevelBom("Unit", 1)
             unitBom.Add(frame)
 
-            Run("Add_1171W_VistaLuxePartsPackingList", unit, unitBom)
+            RoutingTests.Run("Add_1171W_VistaLuxePartsPackingList", unit, unitBom)
 
             Assert.Equal("40 Drip Cap", dripCap.Instructions("1171W - VistaLuxe Parts Packing List").Value)
             Assert.Null(threshold.Instructions("1171W - VistaLuxe Parts Packing List"))
@@ -71,11 +65,11 @@ Public Class AssemblyInstructionRoutingTests
             unit.Dimensions.Add(New Dimension With {.BackendName = "Call Width", .CurrentAnswer = New Answer With {.BackendName = "3-0", .StringValue = "3-0"}})
             unit.Dimensions.Add(New Dimension With {.BackendName = "Call Height", .CurrentAnswer = New Answer With {.BackendName = "5-0", .StringValue = "5-0"}})
 
-            Dim labor As Single = CSng(Run("AddLaborAssemblyInstructions", unit.ParentCommon, New MultilevelBom("Unit", 1)))
+            Dim labor As Single = CSng(RoutingTests.Run("AddLaborAssemblyInstructions", unit.ParentCommon, New MultilevelBom("Unit", 1)))
 
             Assert.Equal(0.8 + 0.5, labor, 3)
             ' The frame's own minutes take the same add.
-            Dim minutes As Single = CSng(Run("AddLaborSubAssemblyInstructions", unit.ParentCommon, New MultilevelBom("Frame", 1)))
+            Dim minutes As Single = CSng(RoutingTests.Run("AddLaborSubAssemblyInstructions", unit.ParentCommon, New MultilevelBom("Frame", 1)))
             Assert.Equal(0.266 + 0.5, minutes, 3)
         End Using
     End Sub

@@ -1,23 +1,9 @@
-Imports System.Reflection
 Imports TormeVex
 Imports WeltaRia
 Imports Xunit
 
 ''' <summary>The frame and sash bill of materials' stile and rail profile and frame finish steps (PK library 1026), run as the bills run them.</summary>
 Public Class DoorPanelBillOfMaterialsTests
-
-    ''' <summary>Runs one of the bill's own members as its builders call it, its queries answered from the unit's library.</summary>
-    Private Shared Function Run(ByVal library As VSALibrary, ByVal member As String, ByVal ParamArray arguments() As Object) As Object
-        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1026", "BillOfMaterials_Frame_Sash", 0)
-        bill.LibraryObject = library
-        bill.PropertyBag = library.PropertyBag
-        Try
-            Return bill.GetType().GetMethod(member, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(bill, arguments)
-        Catch ex As TargetInvocationException
-            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-            Return Nothing
-        End Try
-    End Function
 
     ''' <summary>A slab sub-unit of that name, added to the unit.</summary>
     Private Shared Function AddSlab(ByVal unit As AWindow, ByVal name As String) As AWindow
@@ -44,7 +30,7 @@ Public Class DoorPanelBillOfMaterialsTests
             Dim profile = Function(member As String) As String
                               Dim part As New MultilevelBomPart(member, 1)
                               part.Instructions.Add(New MultilevelBomInstruction("Overall Stile Width", "4.5"))
-                              Return CStr(Run(unit.LibraryObject, "GetPartProfile_WoodStilesAndRails_ExteriorSwingingDoors", unit, slab,
+                              Return CStr(FrameSashBillOfMaterialsTests.Run(unit.LibraryObject, "GetPartProfile_WoodStilesAndRails_ExteriorSwingingDoors", unit, slab,
                                               New Window With {.SubUnitName = member}, New MultilevelBom("Panel 1", 1), part, 1))
                           End Function
 
@@ -64,7 +50,7 @@ Public Class DoorPanelBillOfMaterialsTests
             Dim frame As New MultilevelBom("Frame", 1)
 
             ' As the casement frame adds its species and finish.
-            Run(unit.LibraryObject, "AddSpeciesFinishAssemblyInstructions_Frames_All", unit, frame)
+            FrameSashBillOfMaterialsTests.Run(unit.LibraryObject, "AddSpeciesFinishAssemblyInstructions_Frames_All", unit, frame)
 
             ' The kit's custom bevel is its stops' oak, painted white.
             Assert.Equal("Oak", frame.Instructions("Frame Species")?.Value)

@@ -21,7 +21,7 @@ Public Class FrameSashBillOfMaterialsTests
     End Function
 
     ''' <summary>Runs one of the bill's own members as its builders call it, its queries answered from the unit's library when one is given.</summary>
-    Private Shared Function Run(ByVal library As VSALibrary, ByVal member As String, ByVal ParamArray arguments() As Object) As Object
+    Friend Shared Function Run(ByVal library As VSALibrary, ByVal member As String, ByVal ParamArray arguments() As Object) As Object
         Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1026", "BillOfMaterials_Frame_Sash", 0)
         If library IsNot Nothing Then
             bill.LibraryObject = library

@@ -14,7 +14,7 @@ Public Class PricingTests
     End Sub
 
     ''' <summary>The brand's local database with its attribute pricing tables, holding these rows.</summary>
-    Private Shared Function PricingDatabase(ByVal ParamArray rows As String()) As LocalDatabase
+    Friend Shared Function PricingDatabase(ByVal ParamArray rows As String()) As LocalDatabase
         Return New LocalDatabase({"CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
                                   "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)"}.Concat(rows).ToArray())
     End Function

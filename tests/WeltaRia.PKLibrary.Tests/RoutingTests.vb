@@ -39,7 +39,7 @@ Public Class RoutingTests
     End Sub
 
     ''' <summary>One of the routings' own members, run by name as the bills of materials run the routings through the library.</summary>
-    Private Shared Function Run(ByVal member As String, ByVal ParamArray arguments() As Object) As Object
+    Friend Shared Function Run(ByVal member As String, ByVal ParamArray arguments() As Object) As Object
         Dim routings As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1029", "BillOfMaterials_Routings_AssemblyInstructions", 0)
         Return routings.GetType().GetMethod(member, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routings, arguments)
     End Function

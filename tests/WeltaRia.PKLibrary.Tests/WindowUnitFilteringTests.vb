@@ -8,21 +8,9 @@ Public Class WindowUnitFilteringTests
     Public Sub AnInternalUserWhoApprovesTheFirstCustomScreenColorIsAskedItsColorCode()
         Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1006", "WindowQuestionFiltering_Species_Finish_Color", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Species_Finish_Color)
         Using database As New LocalDatabase()
-            Dim unit As New Window
+            Dim unit As Window = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Classic Series")
             Dim asUnit As AWindow = unit
-            asUnit.DataAccess = database.Open()
-            Dim tree As New System.Data.DataTable
-            tree.Columns.Add("NAME")
-            tree.Columns.Add("PARENT", GetType(Integer))
-            tree.Rows.Add("Casement", 0)
-            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-            asUnit.PropertyBag = New System.Collections.Hashtable
-            asUnit.ParentCommon = New VSACommon
             asUnit.UserObject = New ZALDETIA.User.clsUser With {.Manufacturer = True, .UserName = "Estimator"}
-            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
-            windowset.Windows.Add(unit)
-            asUnit.ParentWindowset = windowset
-            asUnit.SeriesName = "Classic Series"
             Dim colorGroup As New QuestionGroup With {.BackendName = "Species-Finish-Color"}
             For Each answered In {"Screen Color|1st Custom Color", "Custom Screen Color Approval|Yes"}
                 Dim question As New Question With {.BackendName = answered.Split("|"c)(0), .QuestionType = QuestionTypes.Standard_Question, .Visible = True}

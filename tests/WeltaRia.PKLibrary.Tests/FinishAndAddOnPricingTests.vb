@@ -3,13 +3,11 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>The 2021 pricing classes' finish and add-on prices, loaded through the class factory as the library loads them.</summary>
-Public Class DrawingOverrideAndPricingTests
+Public Class FinishAndAddOnPricingTests
 
     <Fact>
     Public Sub AMultiSlideDoorsPanelFinishedInteriorKeepsItsPocketAdder()
-        Using database As New LocalDatabase(
-                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+        Using database As LocalDatabase = PricingTests.PricingDatabase(
                 "INSERT INTO AttrPricing VALUES (9, 'Double Coat Clear', '96', 'Int', 150, NULL)",
                 "INSERT INTO AttrPricing VALUES (473, 'Double Coat Clear', '-', '-', 0, NULL)",
                 "INSERT INTO AttrPricing VALUES (608, 'Double Coat Clear', '-', '-', 3.25, NULL)")
